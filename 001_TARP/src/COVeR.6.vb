@@ -1,0 +1,6 @@
+Namespace TARP
+Partial Public Class COVeR
+    Inherits System.Windows.Forms.Form
+
+End Class
+End Namespace

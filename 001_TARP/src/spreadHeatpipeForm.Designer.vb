@@ -1,0 +1,888 @@
+Namespace TARP
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class spreadHeatpipeForm
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.GradientUnits = New System.Windows.Forms.ComboBox()
+        Me.StabilityUnits = New System.Windows.Forms.ComboBox()
+        Me.SurvHighUnits = New System.Windows.Forms.ComboBox()
+        Me.OpHighUnits = New System.Windows.Forms.ComboBox()
+        Me.OpLowUnits = New System.Windows.Forms.ComboBox()
+        Me.SurvLowUnits = New System.Windows.Forms.ComboBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.TempValue = New System.Windows.Forms.Label()
+        Me.lblStability = New System.Windows.Forms.Label()
+        Me.Stability = New System.Windows.Forms.TextBox()
+        Me.lblGradient = New System.Windows.Forms.Label()
+        Me.Gradient = New System.Windows.Forms.TextBox()
+        Me.lblOpHigh = New System.Windows.Forms.Label()
+        Me.OpHigh = New System.Windows.Forms.TextBox()
+        Me.lblSurvHigh = New System.Windows.Forms.Label()
+        Me.SurvHigh = New System.Windows.Forms.TextBox()
+        Me.lblSurvLow = New System.Windows.Forms.Label()
+        Me.SurvLow = New System.Windows.Forms.TextBox()
+        Me.lblOpLow = New System.Windows.Forms.Label()
+        Me.OpLow = New System.Windows.Forms.TextBox()
+        Me.lblComponentName = New System.Windows.Forms.Label()
+        Me.ComponentName = New System.Windows.Forms.TextBox()
+        Me.DesignElementFrame = New System.Windows.Forms.GroupBox()
+        Me.Label8 = New System.Windows.Forms.Label()
+        Me.WorkingFluid = New System.Windows.Forms.ComboBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.FlangeWidth = New System.Windows.Forms.TextBox()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.FlangeThickness = New System.Windows.Forms.TextBox()
+        Me.FlangeThicknessUnits = New System.Windows.Forms.ComboBox()
+        Me.FlangeWidthUnits = New System.Windows.Forms.ComboBox()
+        Me.DualBore = New System.Windows.Forms.CheckBox()
+        Me.lblCBE_Dissipation = New System.Windows.Forms.Label()
+        Me.Length = New System.Windows.Forms.TextBox()
+        Me.lblMEV_Dissipation = New System.Windows.Forms.Label()
+        Me.Diameter = New System.Windows.Forms.TextBox()
+        Me.DiameterUnits = New System.Windows.Forms.ComboBox()
+        Me.LengthUnits = New System.Windows.Forms.ComboBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.lblPF_Qual_Low = New System.Windows.Forms.Label()
+        Me.PF_Qual_Low = New System.Windows.Forms.TextBox()
+        Me.lblPF_Qual_High = New System.Windows.Forms.Label()
+        Me.PF_Qual_High = New System.Windows.Forms.TextBox()
+        Me.PFQualHighUnits = New System.Windows.Forms.ComboBox()
+        Me.PFQualLowUnits = New System.Windows.Forms.ComboBox()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.DateModified = New System.Windows.Forms.TextBox()
+        Me.lblDateModified = New System.Windows.Forms.Label()
+        Me.lblTRL = New System.Windows.Forms.Label()
+        Me.TRL = New System.Windows.Forms.ComboBox()
+        Me.costUnits = New System.Windows.Forms.ComboBox()
+        Me.MassUnits = New System.Windows.Forms.ComboBox()
+        Me.Cost = New System.Windows.Forms.TextBox()
+        Me.lblCost = New System.Windows.Forms.Label()
+        Me.Mass = New System.Windows.Forms.TextBox()
+        Me.lblMass = New System.Windows.Forms.Label()
+        Me.SerialNumber = New System.Windows.Forms.TextBox()
+        Me.lblSerialNumber = New System.Windows.Forms.Label()
+        Me.PartNumber = New System.Windows.Forms.TextBox()
+        Me.blPartNumber = New System.Windows.Forms.Label()
+        Me.GroupBox1.SuspendLayout()
+        Me.DesignElementFrame.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.GradientUnits)
+        Me.GroupBox1.Controls.Add(Me.StabilityUnits)
+        Me.GroupBox1.Controls.Add(Me.SurvHighUnits)
+        Me.GroupBox1.Controls.Add(Me.OpHighUnits)
+        Me.GroupBox1.Controls.Add(Me.OpLowUnits)
+        Me.GroupBox1.Controls.Add(Me.SurvLowUnits)
+        Me.GroupBox1.Controls.Add(Me.Label1)
+        Me.GroupBox1.Controls.Add(Me.TempValue)
+        Me.GroupBox1.Controls.Add(Me.lblStability)
+        Me.GroupBox1.Controls.Add(Me.Stability)
+        Me.GroupBox1.Controls.Add(Me.lblGradient)
+        Me.GroupBox1.Controls.Add(Me.Gradient)
+        Me.GroupBox1.Controls.Add(Me.lblOpHigh)
+        Me.GroupBox1.Controls.Add(Me.OpHigh)
+        Me.GroupBox1.Controls.Add(Me.lblSurvHigh)
+        Me.GroupBox1.Controls.Add(Me.SurvHigh)
+        Me.GroupBox1.Controls.Add(Me.lblSurvLow)
+        Me.GroupBox1.Controls.Add(Me.SurvLow)
+        Me.GroupBox1.Controls.Add(Me.lblOpLow)
+        Me.GroupBox1.Controls.Add(Me.OpLow)
+        Me.GroupBox1.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.GroupBox1.Location = New System.Drawing.Point(20, 487)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(411, 226)
+        Me.GroupBox1.TabIndex = 50
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Temperatures"
+        '
+        'GradientUnits
+        '
+        Me.GradientUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.GradientUnits.FormattingEnabled = True
+        Me.GradientUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.GradientUnits.Location = New System.Drawing.Point(287, 189)
+        Me.GradientUnits.Name = "GradientUnits"
+        Me.GradientUnits.Size = New System.Drawing.Size(101, 24)
+        Me.GradientUnits.TabIndex = 13
+        Me.GradientUnits.Text = "C"
+        '
+        'StabilityUnits
+        '
+        Me.StabilityUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.StabilityUnits.FormattingEnabled = True
+        Me.StabilityUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.StabilityUnits.Location = New System.Drawing.Point(287, 161)
+        Me.StabilityUnits.Name = "StabilityUnits"
+        Me.StabilityUnits.Size = New System.Drawing.Size(101, 24)
+        Me.StabilityUnits.TabIndex = 11
+        Me.StabilityUnits.Text = "C"
+        '
+        'SurvHighUnits
+        '
+        Me.SurvHighUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SurvHighUnits.FormattingEnabled = True
+        Me.SurvHighUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.SurvHighUnits.Location = New System.Drawing.Point(287, 129)
+        Me.SurvHighUnits.Name = "SurvHighUnits"
+        Me.SurvHighUnits.Size = New System.Drawing.Size(101, 24)
+        Me.SurvHighUnits.TabIndex = 9
+        Me.SurvHighUnits.Text = "C"
+        '
+        'OpHighUnits
+        '
+        Me.OpHighUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.OpHighUnits.FormattingEnabled = True
+        Me.OpHighUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.OpHighUnits.Location = New System.Drawing.Point(287, 103)
+        Me.OpHighUnits.Name = "OpHighUnits"
+        Me.OpHighUnits.Size = New System.Drawing.Size(101, 24)
+        Me.OpHighUnits.TabIndex = 7
+        Me.OpHighUnits.Text = "C"
+        '
+        'OpLowUnits
+        '
+        Me.OpLowUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.OpLowUnits.FormattingEnabled = True
+        Me.OpLowUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.OpLowUnits.Location = New System.Drawing.Point(287, 75)
+        Me.OpLowUnits.Name = "OpLowUnits"
+        Me.OpLowUnits.Size = New System.Drawing.Size(101, 24)
+        Me.OpLowUnits.TabIndex = 5
+        Me.OpLowUnits.Text = "C"
+        '
+        'SurvLowUnits
+        '
+        Me.SurvLowUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SurvLowUnits.FormattingEnabled = True
+        Me.SurvLowUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.SurvLowUnits.Location = New System.Drawing.Point(287, 45)
+        Me.SurvLowUnits.Name = "SurvLowUnits"
+        Me.SurvLowUnits.Size = New System.Drawing.Size(101, 24)
+        Me.SurvLowUnits.TabIndex = 3
+        Me.SurvLowUnits.Text = "C"
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(318, 22)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(37, 16)
+        Me.Label1.TabIndex = 26
+        Me.Label1.Text = "Units"
+        '
+        'TempValue
+        '
+        Me.TempValue.AutoSize = True
+        Me.TempValue.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.TempValue.Location = New System.Drawing.Point(221, 22)
+        Me.TempValue.Name = "TempValue"
+        Me.TempValue.Size = New System.Drawing.Size(42, 16)
+        Me.TempValue.TabIndex = 26
+        Me.TempValue.Text = "Value"
+        '
+        'lblStability
+        '
+        Me.lblStability.AutoSize = True
+        Me.lblStability.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblStability.Location = New System.Drawing.Point(15, 164)
+        Me.lblStability.Name = "lblStability"
+        Me.lblStability.Size = New System.Drawing.Size(54, 16)
+        Me.lblStability.TabIndex = 25
+        Me.lblStability.Text = "Stability"
+        '
+        'Stability
+        '
+        Me.Stability.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Stability.Location = New System.Drawing.Point(200, 161)
+        Me.Stability.Name = "Stability"
+        Me.Stability.Size = New System.Drawing.Size(81, 22)
+        Me.Stability.TabIndex = 10
+        Me.Stability.Text = "0"
+        Me.Stability.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblGradient
+        '
+        Me.lblGradient.AutoSize = True
+        Me.lblGradient.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblGradient.Location = New System.Drawing.Point(15, 192)
+        Me.lblGradient.Name = "lblGradient"
+        Me.lblGradient.Size = New System.Drawing.Size(58, 16)
+        Me.lblGradient.TabIndex = 23
+        Me.lblGradient.Text = "Gradient"
+        '
+        'Gradient
+        '
+        Me.Gradient.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Gradient.Location = New System.Drawing.Point(200, 189)
+        Me.Gradient.Name = "Gradient"
+        Me.Gradient.Size = New System.Drawing.Size(81, 22)
+        Me.Gradient.TabIndex = 12
+        Me.Gradient.Text = "0"
+        Me.Gradient.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblOpHigh
+        '
+        Me.lblOpHigh.AutoSize = True
+        Me.lblOpHigh.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblOpHigh.Location = New System.Drawing.Point(15, 106)
+        Me.lblOpHigh.Name = "lblOpHigh"
+        Me.lblOpHigh.Size = New System.Drawing.Size(138, 16)
+        Me.lblOpHigh.TabIndex = 17
+        Me.lblOpHigh.Text = "Operational High Limit"
+        '
+        'OpHigh
+        '
+        Me.OpHigh.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.OpHigh.Location = New System.Drawing.Point(200, 103)
+        Me.OpHigh.Name = "OpHigh"
+        Me.OpHigh.Size = New System.Drawing.Size(81, 22)
+        Me.OpHigh.TabIndex = 6
+        Me.OpHigh.Text = "40"
+        Me.OpHigh.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblSurvHigh
+        '
+        Me.lblSurvHigh.AutoSize = True
+        Me.lblSurvHigh.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblSurvHigh.Location = New System.Drawing.Point(15, 134)
+        Me.lblSurvHigh.Name = "lblSurvHigh"
+        Me.lblSurvHigh.Size = New System.Drawing.Size(116, 16)
+        Me.lblSurvHigh.TabIndex = 15
+        Me.lblSurvHigh.Text = "Survival High Limit"
+        '
+        'SurvHigh
+        '
+        Me.SurvHigh.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SurvHigh.Location = New System.Drawing.Point(200, 131)
+        Me.SurvHigh.Name = "SurvHigh"
+        Me.SurvHigh.Size = New System.Drawing.Size(81, 22)
+        Me.SurvHigh.TabIndex = 8
+        Me.SurvHigh.Text = "50"
+        Me.SurvHigh.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblSurvLow
+        '
+        Me.lblSurvLow.AutoSize = True
+        Me.lblSurvLow.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblSurvLow.Location = New System.Drawing.Point(15, 50)
+        Me.lblSurvLow.Name = "lblSurvLow"
+        Me.lblSurvLow.Size = New System.Drawing.Size(112, 16)
+        Me.lblSurvLow.TabIndex = 13
+        Me.lblSurvLow.Text = "Survival Low Limit"
+        '
+        'SurvLow
+        '
+        Me.SurvLow.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SurvLow.Location = New System.Drawing.Point(200, 47)
+        Me.SurvLow.Name = "SurvLow"
+        Me.SurvLow.Size = New System.Drawing.Size(81, 22)
+        Me.SurvLow.TabIndex = 2
+        Me.SurvLow.Text = "-20"
+        Me.SurvLow.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblOpLow
+        '
+        Me.lblOpLow.AutoSize = True
+        Me.lblOpLow.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblOpLow.Location = New System.Drawing.Point(15, 78)
+        Me.lblOpLow.Name = "lblOpLow"
+        Me.lblOpLow.Size = New System.Drawing.Size(134, 16)
+        Me.lblOpLow.TabIndex = 11
+        Me.lblOpLow.Text = "Operational Low Limit"
+        '
+        'OpLow
+        '
+        Me.OpLow.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.OpLow.Location = New System.Drawing.Point(200, 75)
+        Me.OpLow.Name = "OpLow"
+        Me.OpLow.Size = New System.Drawing.Size(81, 22)
+        Me.OpLow.TabIndex = 4
+        Me.OpLow.Text = "-10"
+        Me.OpLow.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblComponentName
+        '
+        Me.lblComponentName.AutoSize = True
+        Me.lblComponentName.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblComponentName.Location = New System.Drawing.Point(16, 15)
+        Me.lblComponentName.Name = "lblComponentName"
+        Me.lblComponentName.Size = New System.Drawing.Size(136, 20)
+        Me.lblComponentName.TabIndex = 49
+        Me.lblComponentName.Text = "Design Element"
+        '
+        'ComponentName
+        '
+        Me.ComponentName.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ComponentName.Location = New System.Drawing.Point(174, 12)
+        Me.ComponentName.Name = "ComponentName"
+        Me.ComponentName.Size = New System.Drawing.Size(257, 26)
+        Me.ComponentName.TabIndex = 47
+        '
+        'DesignElementFrame
+        '
+        Me.DesignElementFrame.Controls.Add(Me.Label8)
+        Me.DesignElementFrame.Controls.Add(Me.WorkingFluid)
+        Me.DesignElementFrame.Controls.Add(Me.Label4)
+        Me.DesignElementFrame.Controls.Add(Me.FlangeWidth)
+        Me.DesignElementFrame.Controls.Add(Me.Label5)
+        Me.DesignElementFrame.Controls.Add(Me.FlangeThickness)
+        Me.DesignElementFrame.Controls.Add(Me.FlangeThicknessUnits)
+        Me.DesignElementFrame.Controls.Add(Me.FlangeWidthUnits)
+        Me.DesignElementFrame.Controls.Add(Me.DualBore)
+        Me.DesignElementFrame.Controls.Add(Me.lblCBE_Dissipation)
+        Me.DesignElementFrame.Controls.Add(Me.Length)
+        Me.DesignElementFrame.Controls.Add(Me.lblMEV_Dissipation)
+        Me.DesignElementFrame.Controls.Add(Me.Diameter)
+        Me.DesignElementFrame.Controls.Add(Me.DiameterUnits)
+        Me.DesignElementFrame.Controls.Add(Me.LengthUnits)
+        Me.DesignElementFrame.Controls.Add(Me.Label2)
+        Me.DesignElementFrame.Controls.Add(Me.Label3)
+        Me.DesignElementFrame.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DesignElementFrame.Location = New System.Drawing.Point(20, 260)
+        Me.DesignElementFrame.Name = "DesignElementFrame"
+        Me.DesignElementFrame.Size = New System.Drawing.Size(411, 221)
+        Me.DesignElementFrame.TabIndex = 53
+        Me.DesignElementFrame.TabStop = False
+        Me.DesignElementFrame.Text = "Heatpipe"
+        '
+        'Label8
+        '
+        Me.Label8.AutoSize = True
+        Me.Label8.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label8.Location = New System.Drawing.Point(15, 164)
+        Me.Label8.Name = "Label8"
+        Me.Label8.Size = New System.Drawing.Size(89, 16)
+        Me.Label8.TabIndex = 40
+        Me.Label8.Text = "Working Fluid"
+        '
+        'WorkingFluid
+        '
+        Me.WorkingFluid.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.WorkingFluid.FormattingEnabled = True
+        Me.WorkingFluid.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.WorkingFluid.Location = New System.Drawing.Point(200, 161)
+        Me.WorkingFluid.Name = "WorkingFluid"
+        Me.WorkingFluid.Size = New System.Drawing.Size(188, 24)
+        Me.WorkingFluid.TabIndex = 39
+        Me.WorkingFluid.Text = "C"
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label4.Location = New System.Drawing.Point(15, 106)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(86, 16)
+        Me.Label4.TabIndex = 38
+        Me.Label4.Text = "Flange Width"
+        '
+        'FlangeWidth
+        '
+        Me.FlangeWidth.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FlangeWidth.Location = New System.Drawing.Point(200, 103)
+        Me.FlangeWidth.Name = "FlangeWidth"
+        Me.FlangeWidth.Size = New System.Drawing.Size(81, 22)
+        Me.FlangeWidth.TabIndex = 33
+        Me.FlangeWidth.Text = "0"
+        Me.FlangeWidth.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'Label5
+        '
+        Me.Label5.AutoSize = True
+        Me.Label5.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label5.Location = New System.Drawing.Point(15, 134)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Size = New System.Drawing.Size(114, 16)
+        Me.Label5.TabIndex = 37
+        Me.Label5.Text = "Flange Thickness"
+        '
+        'FlangeThickness
+        '
+        Me.FlangeThickness.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FlangeThickness.Location = New System.Drawing.Point(200, 131)
+        Me.FlangeThickness.Name = "FlangeThickness"
+        Me.FlangeThickness.Size = New System.Drawing.Size(81, 22)
+        Me.FlangeThickness.TabIndex = 35
+        Me.FlangeThickness.Text = "0"
+        Me.FlangeThickness.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'FlangeThicknessUnits
+        '
+        Me.FlangeThicknessUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FlangeThicknessUnits.FormattingEnabled = True
+        Me.FlangeThicknessUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.FlangeThicknessUnits.Location = New System.Drawing.Point(287, 131)
+        Me.FlangeThicknessUnits.Name = "FlangeThicknessUnits"
+        Me.FlangeThicknessUnits.Size = New System.Drawing.Size(101, 24)
+        Me.FlangeThicknessUnits.TabIndex = 36
+        Me.FlangeThicknessUnits.Text = "C"
+        '
+        'FlangeWidthUnits
+        '
+        Me.FlangeWidthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FlangeWidthUnits.FormattingEnabled = True
+        Me.FlangeWidthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.FlangeWidthUnits.Location = New System.Drawing.Point(287, 101)
+        Me.FlangeWidthUnits.Name = "FlangeWidthUnits"
+        Me.FlangeWidthUnits.Size = New System.Drawing.Size(101, 24)
+        Me.FlangeWidthUnits.TabIndex = 34
+        Me.FlangeWidthUnits.Text = "C"
+        '
+        'DualBore
+        '
+        Me.DualBore.AutoSize = True
+        Me.DualBore.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DualBore.Location = New System.Drawing.Point(18, 195)
+        Me.DualBore.Name = "DualBore"
+        Me.DualBore.Size = New System.Drawing.Size(86, 20)
+        Me.DualBore.TabIndex = 32
+        Me.DualBore.Text = "Dual Bore"
+        Me.DualBore.UseVisualStyleBackColor = True
+        '
+        'lblCBE_Dissipation
+        '
+        Me.lblCBE_Dissipation.AutoSize = True
+        Me.lblCBE_Dissipation.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblCBE_Dissipation.Location = New System.Drawing.Point(15, 48)
+        Me.lblCBE_Dissipation.Name = "lblCBE_Dissipation"
+        Me.lblCBE_Dissipation.Size = New System.Drawing.Size(47, 16)
+        Me.lblCBE_Dissipation.TabIndex = 31
+        Me.lblCBE_Dissipation.Text = "Length"
+        '
+        'Length
+        '
+        Me.Length.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Length.Location = New System.Drawing.Point(200, 45)
+        Me.Length.Name = "Length"
+        Me.Length.Size = New System.Drawing.Size(81, 22)
+        Me.Length.TabIndex = 14
+        Me.Length.Text = "0"
+        Me.Length.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblMEV_Dissipation
+        '
+        Me.lblMEV_Dissipation.AutoSize = True
+        Me.lblMEV_Dissipation.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblMEV_Dissipation.Location = New System.Drawing.Point(15, 76)
+        Me.lblMEV_Dissipation.Name = "lblMEV_Dissipation"
+        Me.lblMEV_Dissipation.Size = New System.Drawing.Size(121, 16)
+        Me.lblMEV_Dissipation.TabIndex = 29
+        Me.lblMEV_Dissipation.Text = "Heatpipe Diameter"
+        '
+        'Diameter
+        '
+        Me.Diameter.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Diameter.Location = New System.Drawing.Point(200, 73)
+        Me.Diameter.Name = "Diameter"
+        Me.Diameter.Size = New System.Drawing.Size(81, 22)
+        Me.Diameter.TabIndex = 16
+        Me.Diameter.Text = "0"
+        Me.Diameter.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'DiameterUnits
+        '
+        Me.DiameterUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DiameterUnits.FormattingEnabled = True
+        Me.DiameterUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.DiameterUnits.Location = New System.Drawing.Point(287, 73)
+        Me.DiameterUnits.Name = "DiameterUnits"
+        Me.DiameterUnits.Size = New System.Drawing.Size(101, 24)
+        Me.DiameterUnits.TabIndex = 17
+        Me.DiameterUnits.Text = "C"
+        '
+        'LengthUnits
+        '
+        Me.LengthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LengthUnits.FormattingEnabled = True
+        Me.LengthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.LengthUnits.Location = New System.Drawing.Point(287, 43)
+        Me.LengthUnits.Name = "LengthUnits"
+        Me.LengthUnits.Size = New System.Drawing.Size(101, 24)
+        Me.LengthUnits.TabIndex = 15
+        Me.LengthUnits.Text = "C"
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label2.Location = New System.Drawing.Point(318, 22)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(37, 16)
+        Me.Label2.TabIndex = 26
+        Me.Label2.Text = "Units"
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label3.Location = New System.Drawing.Point(221, 22)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(42, 16)
+        Me.Label3.TabIndex = 26
+        Me.Label3.Text = "Value"
+        '
+        'lblPF_Qual_Low
+        '
+        Me.lblPF_Qual_Low.AutoSize = True
+        Me.lblPF_Qual_Low.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblPF_Qual_Low.Location = New System.Drawing.Point(15, 48)
+        Me.lblPF_Qual_Low.Name = "lblPF_Qual_Low"
+        Me.lblPF_Qual_Low.Size = New System.Drawing.Size(170, 16)
+        Me.lblPF_Qual_Low.TabIndex = 31
+        Me.lblPF_Qual_Low.Text = "Protoflight/Qualification Low"
+        '
+        'PF_Qual_Low
+        '
+        Me.PF_Qual_Low.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PF_Qual_Low.Location = New System.Drawing.Point(200, 45)
+        Me.PF_Qual_Low.Name = "PF_Qual_Low"
+        Me.PF_Qual_Low.Size = New System.Drawing.Size(81, 22)
+        Me.PF_Qual_Low.TabIndex = 18
+        Me.PF_Qual_Low.Text = "-20"
+        Me.PF_Qual_Low.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lblPF_Qual_High
+        '
+        Me.lblPF_Qual_High.AutoSize = True
+        Me.lblPF_Qual_High.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblPF_Qual_High.Location = New System.Drawing.Point(15, 76)
+        Me.lblPF_Qual_High.Name = "lblPF_Qual_High"
+        Me.lblPF_Qual_High.Size = New System.Drawing.Size(174, 16)
+        Me.lblPF_Qual_High.TabIndex = 29
+        Me.lblPF_Qual_High.Text = "Protoflight/Qualification High"
+        '
+        'PF_Qual_High
+        '
+        Me.PF_Qual_High.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PF_Qual_High.Location = New System.Drawing.Point(200, 73)
+        Me.PF_Qual_High.Name = "PF_Qual_High"
+        Me.PF_Qual_High.Size = New System.Drawing.Size(81, 22)
+        Me.PF_Qual_High.TabIndex = 20
+        Me.PF_Qual_High.Text = "50"
+        Me.PF_Qual_High.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'PFQualHighUnits
+        '
+        Me.PFQualHighUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PFQualHighUnits.FormattingEnabled = True
+        Me.PFQualHighUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.PFQualHighUnits.Location = New System.Drawing.Point(287, 73)
+        Me.PFQualHighUnits.Name = "PFQualHighUnits"
+        Me.PFQualHighUnits.Size = New System.Drawing.Size(101, 24)
+        Me.PFQualHighUnits.TabIndex = 21
+        Me.PFQualHighUnits.Text = "C"
+        '
+        'PFQualLowUnits
+        '
+        Me.PFQualLowUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PFQualLowUnits.FormattingEnabled = True
+        Me.PFQualLowUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.PFQualLowUnits.Location = New System.Drawing.Point(287, 43)
+        Me.PFQualLowUnits.Name = "PFQualLowUnits"
+        Me.PFQualLowUnits.Size = New System.Drawing.Size(101, 24)
+        Me.PFQualLowUnits.TabIndex = 19
+        Me.PFQualLowUnits.Text = "C"
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.lblPF_Qual_Low)
+        Me.GroupBox2.Controls.Add(Me.PF_Qual_Low)
+        Me.GroupBox2.Controls.Add(Me.lblPF_Qual_High)
+        Me.GroupBox2.Controls.Add(Me.PF_Qual_High)
+        Me.GroupBox2.Controls.Add(Me.PFQualHighUnits)
+        Me.GroupBox2.Controls.Add(Me.PFQualLowUnits)
+        Me.GroupBox2.Controls.Add(Me.Label6)
+        Me.GroupBox2.Controls.Add(Me.Label7)
+        Me.GroupBox2.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.GroupBox2.Location = New System.Drawing.Point(20, 719)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(411, 112)
+        Me.GroupBox2.TabIndex = 51
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Testing"
+        '
+        'Label6
+        '
+        Me.Label6.AutoSize = True
+        Me.Label6.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label6.Location = New System.Drawing.Point(318, 22)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(37, 16)
+        Me.Label6.TabIndex = 26
+        Me.Label6.Text = "Units"
+        '
+        'Label7
+        '
+        Me.Label7.AutoSize = True
+        Me.Label7.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label7.Location = New System.Drawing.Point(221, 22)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(42, 16)
+        Me.Label7.TabIndex = 26
+        Me.Label7.Text = "Value"
+        '
+        'DateModified
+        '
+        Me.DateModified.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.DateModified.Location = New System.Drawing.Point(174, 124)
+        Me.DateModified.Name = "DateModified"
+        Me.DateModified.Size = New System.Drawing.Size(257, 26)
+        Me.DateModified.TabIndex = 86
+        '
+        'lblDateModified
+        '
+        Me.lblDateModified.AutoSize = True
+        Me.lblDateModified.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblDateModified.Location = New System.Drawing.Point(15, 127)
+        Me.lblDateModified.Name = "lblDateModified"
+        Me.lblDateModified.Size = New System.Drawing.Size(108, 20)
+        Me.lblDateModified.TabIndex = 87
+        Me.lblDateModified.Text = "Date Modified"
+        '
+        'lblTRL
+        '
+        Me.lblTRL.AutoSize = True
+        Me.lblTRL.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblTRL.Location = New System.Drawing.Point(16, 222)
+        Me.lblTRL.Name = "lblTRL"
+        Me.lblTRL.Size = New System.Drawing.Size(39, 20)
+        Me.lblTRL.TabIndex = 85
+        Me.lblTRL.Text = "TRL"
+        '
+        'TRL
+        '
+        Me.TRL.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.TRL.FormattingEnabled = True
+        Me.TRL.Items.AddRange(New Object() {"1", "2", "3", "4", "5", "6", "7", "8", "9"})
+        Me.TRL.Location = New System.Drawing.Point(174, 220)
+        Me.TRL.Name = "TRL"
+        Me.TRL.Size = New System.Drawing.Size(87, 24)
+        Me.TRL.TabIndex = 83
+        Me.TRL.Text = "9"
+        '
+        'costUnits
+        '
+        Me.costUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.costUnits.FormattingEnabled = True
+        Me.costUnits.Items.AddRange(New Object() {"$", "Euro", "Other"})
+        Me.costUnits.Location = New System.Drawing.Point(330, 189)
+        Me.costUnits.Name = "costUnits"
+        Me.costUnits.Size = New System.Drawing.Size(101, 24)
+        Me.costUnits.TabIndex = 84
+        Me.costUnits.Text = "$"
+        '
+        'MassUnits
+        '
+        Me.MassUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.MassUnits.FormattingEnabled = True
+        Me.MassUnits.Items.AddRange(New Object() {"kg", "g", "lb", "oz"})
+        Me.MassUnits.Location = New System.Drawing.Point(330, 157)
+        Me.MassUnits.Name = "MassUnits"
+        Me.MassUnits.Size = New System.Drawing.Size(101, 24)
+        Me.MassUnits.TabIndex = 74
+        Me.MassUnits.Text = "kg"
+        '
+        'Cost
+        '
+        Me.Cost.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Cost.Location = New System.Drawing.Point(174, 188)
+        Me.Cost.Name = "Cost"
+        Me.Cost.Size = New System.Drawing.Size(150, 26)
+        Me.Cost.TabIndex = 81
+        Me.Cost.Text = "0"
+        '
+        'lblCost
+        '
+        Me.lblCost.AutoSize = True
+        Me.lblCost.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblCost.Location = New System.Drawing.Point(15, 191)
+        Me.lblCost.Name = "lblCost"
+        Me.lblCost.Size = New System.Drawing.Size(42, 20)
+        Me.lblCost.TabIndex = 82
+        Me.lblCost.Text = "Cost"
+        '
+        'Mass
+        '
+        Me.Mass.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Mass.Location = New System.Drawing.Point(174, 156)
+        Me.Mass.Name = "Mass"
+        Me.Mass.Size = New System.Drawing.Size(150, 26)
+        Me.Mass.TabIndex = 79
+        Me.Mass.Text = "0"
+        '
+        'lblMass
+        '
+        Me.lblMass.AutoSize = True
+        Me.lblMass.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblMass.Location = New System.Drawing.Point(15, 159)
+        Me.lblMass.Name = "lblMass"
+        Me.lblMass.Size = New System.Drawing.Size(47, 20)
+        Me.lblMass.TabIndex = 80
+        Me.lblMass.Text = "Mass"
+        '
+        'SerialNumber
+        '
+        Me.SerialNumber.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SerialNumber.Location = New System.Drawing.Point(174, 76)
+        Me.SerialNumber.Name = "SerialNumber"
+        Me.SerialNumber.Size = New System.Drawing.Size(257, 26)
+        Me.SerialNumber.TabIndex = 77
+        '
+        'lblSerialNumber
+        '
+        Me.lblSerialNumber.AutoSize = True
+        Me.lblSerialNumber.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblSerialNumber.Location = New System.Drawing.Point(15, 79)
+        Me.lblSerialNumber.Name = "lblSerialNumber"
+        Me.lblSerialNumber.Size = New System.Drawing.Size(122, 20)
+        Me.lblSerialNumber.TabIndex = 78
+        Me.lblSerialNumber.Text = "Serial Number"
+        '
+        'PartNumber
+        '
+        Me.PartNumber.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PartNumber.Location = New System.Drawing.Point(174, 44)
+        Me.PartNumber.Name = "PartNumber"
+        Me.PartNumber.Size = New System.Drawing.Size(257, 26)
+        Me.PartNumber.TabIndex = 75
+        '
+        'blPartNumber
+        '
+        Me.blPartNumber.AutoSize = True
+        Me.blPartNumber.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.blPartNumber.Location = New System.Drawing.Point(15, 47)
+        Me.blPartNumber.Name = "blPartNumber"
+        Me.blPartNumber.Size = New System.Drawing.Size(109, 20)
+        Me.blPartNumber.TabIndex = 76
+        Me.blPartNumber.Text = "Part Number"
+        '
+        'spreadHeatpipeForm
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(454, 844)
+        Me.Controls.Add(Me.DateModified)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.lblDateModified)
+        Me.Controls.Add(Me.lblComponentName)
+        Me.Controls.Add(Me.lblTRL)
+        Me.Controls.Add(Me.ComponentName)
+        Me.Controls.Add(Me.TRL)
+        Me.Controls.Add(Me.DesignElementFrame)
+        Me.Controls.Add(Me.costUnits)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.MassUnits)
+        Me.Controls.Add(Me.PartNumber)
+        Me.Controls.Add(Me.Cost)
+        Me.Controls.Add(Me.blPartNumber)
+        Me.Controls.Add(Me.lblCost)
+        Me.Controls.Add(Me.lblSerialNumber)
+        Me.Controls.Add(Me.Mass)
+        Me.Controls.Add(Me.SerialNumber)
+        Me.Controls.Add(Me.lblMass)
+        Me.Name = "spreadHeatpipeForm"
+        Me.Text = "Heatpipe"
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox1.PerformLayout()
+        Me.DesignElementFrame.ResumeLayout(False)
+        Me.DesignElementFrame.PerformLayout()
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents GradientUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents StabilityUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents SurvHighUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents OpHighUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents OpLowUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents SurvLowUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TempValue As System.Windows.Forms.Label
+    Friend WithEvents lblStability As System.Windows.Forms.Label
+    Friend WithEvents Stability As System.Windows.Forms.TextBox
+    Friend WithEvents lblGradient As System.Windows.Forms.Label
+    Friend WithEvents Gradient As System.Windows.Forms.TextBox
+    Friend WithEvents lblOpHigh As System.Windows.Forms.Label
+    Friend WithEvents OpHigh As System.Windows.Forms.TextBox
+    Friend WithEvents lblSurvHigh As System.Windows.Forms.Label
+    Friend WithEvents SurvHigh As System.Windows.Forms.TextBox
+    Friend WithEvents lblSurvLow As System.Windows.Forms.Label
+    Friend WithEvents SurvLow As System.Windows.Forms.TextBox
+    Friend WithEvents lblOpLow As System.Windows.Forms.Label
+    Friend WithEvents OpLow As System.Windows.Forms.TextBox
+    Friend WithEvents lblComponentName As System.Windows.Forms.Label
+    Friend WithEvents ComponentName As System.Windows.Forms.TextBox
+    Friend WithEvents DesignElementFrame As System.Windows.Forms.GroupBox
+    Friend WithEvents DualBore As System.Windows.Forms.CheckBox
+    Friend WithEvents lblCBE_Dissipation As System.Windows.Forms.Label
+    Friend WithEvents Length As System.Windows.Forms.TextBox
+    Friend WithEvents lblMEV_Dissipation As System.Windows.Forms.Label
+    Friend WithEvents Diameter As System.Windows.Forms.TextBox
+    Friend WithEvents DiameterUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents LengthUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lblPF_Qual_Low As System.Windows.Forms.Label
+    Friend WithEvents PF_Qual_Low As System.Windows.Forms.TextBox
+    Friend WithEvents lblPF_Qual_High As System.Windows.Forms.Label
+    Friend WithEvents PF_Qual_High As System.Windows.Forms.TextBox
+    Friend WithEvents PFQualHighUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents PFQualLowUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents FlangeWidth As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents FlangeThickness As System.Windows.Forms.TextBox
+    Friend WithEvents FlangeThicknessUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents FlangeWidthUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents WorkingFluid As System.Windows.Forms.ComboBox
+    Friend WithEvents DateModified As System.Windows.Forms.TextBox
+    Friend WithEvents lblDateModified As System.Windows.Forms.Label
+    Friend WithEvents lblTRL As System.Windows.Forms.Label
+    Friend WithEvents TRL As System.Windows.Forms.ComboBox
+    Friend WithEvents costUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents MassUnits As System.Windows.Forms.ComboBox
+    Friend WithEvents Cost As System.Windows.Forms.TextBox
+    Friend WithEvents lblCost As System.Windows.Forms.Label
+    Friend WithEvents Mass As System.Windows.Forms.TextBox
+    Friend WithEvents lblMass As System.Windows.Forms.Label
+    Friend WithEvents SerialNumber As System.Windows.Forms.TextBox
+    Friend WithEvents lblSerialNumber As System.Windows.Forms.Label
+    Friend WithEvents PartNumber As System.Windows.Forms.TextBox
+    Friend WithEvents blPartNumber As System.Windows.Forms.Label
+End Class
+End Namespace
