@@ -1,6 +1,5 @@
 Imports System.Math
 Imports Microsoft.Office.Interop
-Imports Interop.IWshRuntimeLibrary
 Imports System.IO.Compression
 Imports System.Globalization
 

@@ -6,26 +6,6 @@ Partial Public Class coverDataObject
         Inherits Printing.PrintDocument
         ' Print document for printing plots, heat maps and heat flow matrix
         ' Also print the calibration matrix below the plot or heat flow matrix
-        ''' <summary>
-        ''' -1 means that table is finished and 0 means it has not started. Any other value is the
-        ''' next row to print.
-        ''' </summary>
-        Public PlotStartRow,
-               HeatFlowStartRow As Integer   ' row number of spatial calibration matrix
-        ''' <summary>
-        ''' First data column for the next table page, moved past the last column that fit.
-        ''' </summary>
-        Private PlotStartCol,
-                HeatFlowStartCol As Integer   ' column number of spatial calibration matrix
-        ''' <summary>
-        ''' Inclusive bounds, used directly as For loop limits.
-        ''' </summary>
-        Public PlotStartHeaderRow,
-               PlotEndHeaderRow,
-               HeatFlowStartHeaderRow,
-               HeatFlowEndHeaderRow,
-               HeatFlowStartHeaderCol,
-               HeatFlowEndHeaderCol As Integer
         ' starting and ending row and column numbers for header
 
         Protected Overrides Sub OnPrintPage(e As Printing.PrintPageEventArgs)

@@ -6,7 +6,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Namespace TARP
 Partial Friend Class tarpDerivedDataSet_Properties
 	Inherits System.Windows.Forms.Form
-    Public Shared Property DefInstance As tarpDataSet_Properties
     ''' <summary>
     ''' Rejects names containing ":", "\" or "*", and names that match an existing sheet, ignoring
     ''' case. On rejection the box goes back to the stored sheet name and Cancel keeps focus here.

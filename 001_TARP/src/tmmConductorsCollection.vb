@@ -50,6 +50,30 @@ Partial Public Class ThermalModel
         End Property
 #End Region
 
+        ''' <summary>
+        ''' Submodel, SubmodelI and SubmodelJ end with "." when set. CondType is "R" for a negative
+        ''' CondNo and "L" otherwise. The index fields point into tmmSubmodels and tmmNodeList
+        ''' (or the radk lists); -1 means not found.
+        ''' </summary>
+        Public Class tmmConductor
+            Public PreceedingComment As String
+            Public TrailingComment As String
+            Public Submodel As String
+            Public SubmodelIndex As Integer
+            Public CondNo As Integer
+            Public CondType As String
+            Public CondGenerationType As String
+            Public NodeI As Integer
+            Public SubmodelI As String
+            Public NodeIIndex As Integer
+            Public IndexForNodeI As Integer
+            Public NodeJ As Integer
+            Public SubmodelJ As String
+            Public NodeJIndex As Integer
+            Public IndexForNodeJ As Integer
+            Public CondExpression As String
+            Public CondValue As Single
+        End Class
     End Class
 End Class
 End Namespace
