@@ -4,6 +4,7 @@ Option Explicit On
 Imports System.ComponentModel
 Imports System.IO
 Imports TARP.GraphicalHMObjects
+Imports TARP.tarpSession
 
 Namespace TARP
 Partial Public Class COVeR

@@ -208,6 +208,36 @@ Partial Public Class COVeR
             MsgBox("Error in Canvas_MouseMove Method:" & vbCrLf & ex.Message)
         End Try
     End Sub
+    ''' <summary>
+    ''' A left press on the canvas selects the box or connector under the pointer and starts its
+    ''' move or resize, which Canvas_MouseMove and Canvas_MouseUp carry on; a press on the legend
+    ''' opens its dialog. The right button opens the canvas menu, or the plot menu over a plot.
+    ''' </summary>
+    Private Sub Canvas_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
+        On Error GoTo ErrorHandler
+        If IsNothing(CoverGUIIndex) Then CoverGUIIndex = 0
+        CoverGUIIndex = CoverGUIIndex + 1
+        If CoverGUIIndex > UBound(CoverGUILog) Then CoverGUIIndex = 1
+        CoverGUILog(CoverGUIIndex) = "Canvas_MouseDown"
+
+ErrorHandler:
+        If Err.Number Then
+            MsgBox("Error in Canvas_MouseDown Method:" & vbCrLf & Err.Description)
+            Exit Sub
+        End If
+        If ShowingPlot Then
+            If e.Button = MouseButtons.Right Then PlotMenu.Show(PictureBox1, e.Location)
+            Exit Sub
+        End If
+        If IsNothing(CurrentGHM) Then Exit Sub
+        If e.Button = MouseButtons.Right Then
+            BoxMenu.Show(PictureBox1, e.Location)
+        ElseIf e.Button = MouseButtons.Left Then
+            CurrentGHM.HitTest(e.X, e.Y)
+            If CurrentGHM.ShowLegend Then CurrentGHM.Legend.HitTest(e.X, e.Y)
+            PictureBox1.Refresh()
+        End If
+    End Sub
     Private Sub Canvas_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
         Dim i As Integer
         On Error GoTo ErrorHandler

@@ -546,5 +546,88 @@ ErrorHandler:
 
     End Function
 
+    ''' <summary>
+    ''' KeyPreview sends every key here first: the modifier flags follow the keys held down.
+    ''' </summary>
+    Private Sub COVeR_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        CtrlDown = e.Control
+        AltDown = e.Alt
+        ShiftDown = e.Shift
+    End Sub
+
+    ''' <summary>
+    ''' Releasing a key clears the flags of the modifiers no longer held and stops the movement
+    ''' that an arrow key started in ProcessCmdKey.
+    ''' </summary>
+    Private Sub COVeR_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+        CtrlDown = e.Control
+        AltDown = e.Alt
+        ShiftDown = e.Shift
+        CursorDown = 0
+    End Sub
+
+    ''' <summary>
+    ''' While an arrow key is held (CursorDown 1 to 4 for up, right, down and left, 11 to 14 with
+    ''' Control) the selected box of the canvas moves 1 pixel, or 10 with Control, each tick.
+    ''' </summary>
+    Private Sub PicBoxTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PicBoxTimer.Tick
+        Dim StepSize As Single, Box As GraphicalHMObjects.HMBoxCollection.HMBox
+        On Error GoTo ErrorHandler
+        If CursorDown = 0 Or ShowingPlot Or IsNothing(CurrentGHM) Then Exit Sub
+        If CurrentGHM.SelectedType <> "Box" Or CurrentGHM.SelectedObject = "" Then Exit Sub
+        StepSize = IIf(CursorDown > 10, 10, 1)
+        Box = CurrentGHM.HMBoxes.Item(CurrentGHM.SelectedObject)
+        Select Case CursorDown Mod 10
+            Case 1 : Box.Top = Box.Top - StepSize
+            Case 2 : Box.Left = Box.Left + StepSize
+            Case 3 : Box.Top = Box.Top + StepSize
+            Case 4 : Box.Left = Box.Left - StepSize
+        End Select
+        CurrentGHM.AdjustConnectorsAfterMoveOrResize(Box.Name)
+        PictureBox1.Refresh()
+        Exit Sub
+
+ErrorHandler:
+        CursorDown = 0
+        MsgBox("Error in PicBoxTimer_Tick Method:" & vbCrLf & Err.Description)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the hidden connector with the largest heat flow between two visible boxes of the
+    ''' current canvas.
+    ''' </summary>
+    Private Sub ShowNextConnector()
+        Dim i As Integer, Best As Integer = -1
+        If IsNothing(CurrentGHM) Then Exit Sub
+        With CurrentGHM
+            For i = 0 To .HMConnectors.Count - 1
+                If Not .HMConnectors(i).Visible AndAlso .HMBoxes.Item(.HMConnectors(i).BoxStart).Visible AndAlso .HMBoxes.Item(.HMConnectors(i).BoxEnd).Visible Then
+                    If Best = -1 OrElse Math.Abs(.HMConnectors(i).TotHeatFlow) > Math.Abs(.HMConnectors(Best).TotHeatFlow) Then Best = i
+                End If
+            Next i
+            If Best = -1 Then Exit Sub
+            .HMConnectors(Best).Visible = True
+            .HMConnectors(Best).TempVisible = True
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Hides the visible connector with the smallest heat flow on the current canvas.
+    ''' </summary>
+    Private Sub HideLastConnector()
+        Dim i As Integer, Least As Integer = -1
+        If IsNothing(CurrentGHM) Then Exit Sub
+        With CurrentGHM
+            For i = 0 To .HMConnectors.Count - 1
+                If .HMConnectors(i).Visible Then
+                    If Least = -1 OrElse Math.Abs(.HMConnectors(i).TotHeatFlow) < Math.Abs(.HMConnectors(Least).TotHeatFlow) Then Least = i
+                End If
+            Next i
+            If Least = -1 Then Exit Sub
+            .HMConnectors(Least).Visible = False
+            .HMConnectors(Least).TempVisible = False
+        End With
+    End Sub
+
 End Class
 End Namespace

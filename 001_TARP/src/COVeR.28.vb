@@ -32,7 +32,7 @@ Partial Public Class COVeR
     End Sub
     Public Sub UpdateUndoList()
 
-        If tarpSession.tarpPreference.SaveUndoActions <> True Then Exit Sub
+        If tarpSession.tarpPreference.SaveUndoActions = 0 Then Exit Sub
         If IsNothing(UndoGHMs) Then
 
         End If
@@ -52,26 +52,26 @@ Partial Public Class COVeR
                 End If
             Next j
         Next i
-        ' Clone on a Nothing diagram throws, so all five must exist before a save.
-        UndoGHMs(0, 0) = MajorGHM.Clone
-        UndoGHMs(0, 1) = MinorGHM.Clone
-        UndoGHMs(0, 2) = SubGHM.Clone
-        UndoGHMs(0, 3) = Sub2GHM.Clone
-        UndoGHMs(0, 4) = Sub3GHM.Clone
+        ' A canvas not made yet keeps the row it had.
+        If Not IsNothing(MajorGHM) Then UndoGHMs(0, 0) = MajorGHM.Clone
+        If Not IsNothing(MinorGHM) Then UndoGHMs(0, 1) = MinorGHM.Clone
+        If Not IsNothing(SubGHM) Then UndoGHMs(0, 2) = SubGHM.Clone
+        If Not IsNothing(Sub2GHM) Then UndoGHMs(0, 3) = Sub2GHM.Clone
+        If Not IsNothing(Sub3GHM) Then UndoGHMs(0, 4) = Sub3GHM.Clone
 
     End Sub
     Public Function RestoreUndo() As GraphicalHMObjects
 
         'Restore a version if available...
 
-        If tarpSession.tarpPreference.SaveUndoActions <> True Then Exit Function
+        If tarpSession.tarpPreference.SaveUndoActions = 0 Then Exit Function
 
         ' Restores row 1, not row 0. The shift below then drops row 0.
-        MajorGHM = UndoGHMs(1, 0).Clone
-        MinorGHM = UndoGHMs(1, 1).Clone
-        SubGHM = UndoGHMs(1, 2).Clone
-        Sub2GHM = UndoGHMs(1, 3).Clone
-        Sub3GHM = UndoGHMs(1, 4).Clone
+        If Not IsNothing(UndoGHMs(1, 0)) Then MajorGHM = UndoGHMs(1, 0).Clone
+        If Not IsNothing(UndoGHMs(1, 1)) Then MinorGHM = UndoGHMs(1, 1).Clone
+        If Not IsNothing(UndoGHMs(1, 2)) Then SubGHM = UndoGHMs(1, 2).Clone
+        If Not IsNothing(UndoGHMs(1, 3)) Then Sub2GHM = UndoGHMs(1, 3).Clone
+        If Not IsNothing(UndoGHMs(1, 4)) Then Sub3GHM = UndoGHMs(1, 4).Clone
 
         Dim i As Integer
         Dim j As Integer
@@ -519,6 +519,66 @@ makeGHMfgp_Err:
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' One handler serves the check boxes of the preference tab and the decimal format. Each stores
+    ''' its state in the preference it was loaded from (COVeR_Load), the preferences are saved, the
+    ''' open canvas takes the drawing options, and the selection is replayed so the plot and grids
+    ''' show the change. The settings InitializeComponent makes before the form exists are skipped.
+    ''' </summary>
+    Private Sub IncludeTemp_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles IncludeTemp.CheckedChanged, IncludeHeat.CheckedChanged, IncludeEnv.CheckedChanged, IncludeSink.CheckedChanged, IncludeCap.CheckedChanged, IncludeBL.CheckedChanged, LinkCanvasAndTreeSelection.CheckedChanged, SaveUndoActions.CheckedChanged, HighlightVisibleConnectors.CheckedChanged, DrawCompoundConnectors.CheckedChanged, CompactToolTip.CheckedChanged, RemoveEnvFromHeatToSpace.CheckedChanged, DrawSpecialHeatToSpace.CheckedChanged, CombineStructureAndInsulationBoxes.CheckedChanged, DecimalPlaces.SelectedIndexChanged
+        On Error GoTo Err_Handler
+
+        If Not Me.IsHandleCreated Then Exit Sub
+        If IsNothing(CoverGUIIndex) Then CoverGUIIndex = 0
+        CoverGUIIndex += 1
+        If CoverGUIIndex > CoverGUILog.GetUpperBound(0) Then CoverGUIIndex = 1
+        CoverGUILog(CoverGUIIndex) = "Preference_Changed: " & sender.name
+
+Err_Handler:
+
+        If Err.Number <> 0 Then
+            MsgBox("Error in IncludeTemp_CheckedChanged Method:" & vbCrLf & Err.Description)
+            Exit Sub
+        End If
+
+        Select Case sender.name
+            Case "IncludeTemp" : tarpSession.tarpPreference.IncludeTemperatures = IIf(IncludeTemp.Checked, 1, 0)
+            Case "IncludeHeat" : tarpSession.tarpPreference.IncludeHeats = IIf(IncludeHeat.Checked, 1, 0)
+            Case "IncludeEnv" : tarpSession.tarpPreference.IncludeEnvHeats = IIf(IncludeEnv.Checked, 1, 0)
+            Case "IncludeSink" : tarpSession.tarpPreference.IncludeSinks = IIf(IncludeSink.Checked, 1, 0)
+            Case "IncludeCap" : tarpSession.tarpPreference.IncludeCaps = IIf(IncludeCap.Checked, 1, 0)
+            Case "IncludeBL" : tarpSession.tarpPreference.IncludeBackloads = IIf(IncludeBL.Checked, 1, 0)
+            Case "LinkCanvasAndTreeSelection" : tarpSession.tarpPreference.LinkGroupSelection = IIf(LinkCanvasAndTreeSelection.Checked, 1, 0)
+            Case "SaveUndoActions" : tarpSession.tarpPreference.SaveUndoActions = IIf(SaveUndoActions.Checked, 1, 0)
+            Case "HighlightVisibleConnectors" : tarpSession.tarpPreference.HighlightVisibleConnectors = IIf(HighlightVisibleConnectors.Checked, 1, 0)
+            Case "DrawCompoundConnectors" : tarpSession.tarpPreference.DrawCompoundConnectors = IIf(DrawCompoundConnectors.Checked, 1, 0)
+            Case "CompactToolTip" : tarpSession.tarpPreference.CompactToolTip = IIf(CompactToolTip.Checked, 1, 0)
+            Case "RemoveEnvFromHeatToSpace" : tarpSession.tarpPreference.RemoveEnvFromHeatToSpace = IIf(RemoveEnvFromHeatToSpace.Checked, 1, 0)
+            Case "DrawSpecialHeatToSpace" : tarpSession.tarpPreference.DrawSpecialHeatToSpace = IIf(DrawSpecialHeatToSpace.Checked, 1, 0)
+            Case "CombineStructureAndInsulationBoxes" : tarpSession.tarpPreference.CombineStructureAndInsulationBoxes = IIf(CombineStructureAndInsulationBoxes.Checked, 1, 0)
+            Case "DecimalPlaces" : tarpSession.tarpPreference.DecimalFormat = DecimalPlaces.Text
+        End Select
+        If Not IsNothing(CurrentGHM) Then
+            CurrentGHM.DrawCompoundConnectors = tarpSession.tarpPreference.DrawCompoundConnectors
+            CurrentGHM.DrawSpecialToSpace = tarpSession.tarpPreference.DrawSpecialHeatToSpace
+            CurrentGHM.CombineStructureAndInsulationBoxes = tarpSession.tarpPreference.CombineStructureAndInsulationBoxes
+        End If
+        tarpSession.tarpPreferences.SavePreferences()
+
+        ' The selection is replayed as ShowT_CheckedChanged does; without one the canvas is redrawn.
+        If Not IsNothing(TempTree) AndAlso Not IsNothing(TempTree.SelectedNode) Then
+            Dim tempArgs As New TreeViewEventArgs(TempTree.SelectedNode)
+            LastTempTreeNodeSelection = ""
+            LastTempTreeSubmodelSelection = ""
+            LastTempTreeSuperGroupSelection = ""
+            LastTempTreeGroupSelection = ""
+            LastTempTreeGroupLevel = 0
+            TempTree_AfterSelect(TempTree, tempArgs)
+        Else
+            PictureBox1.Refresh()
+        End If
+    End Sub
+
     Private Sub TempTree_BeforeCollapse(sender As Object, e As TreeViewCancelEventArgs) Handles TempTree.BeforeCollapse
         ' Top-level nodes are ignored.
         If IsNothing(e.Node.Parent) Then Exit Sub

@@ -675,10 +675,10 @@ ErrHandler:
             ' iStart is one less than the first index whose label is not Nothing, empty, "SS" or
             ' "-99999". If no label qualifies, it stays 0.
             For i = 0 To CoverData.Temps.NoTimesteps
-                If Not IsNothing(CoverData.Temps.TimeSteps.Item(i)) Then
-                    If CoverData.Temps.TimeSteps.Item(i) <> "" Then
-                        If CoverData.Temps.TimeSteps.Item(i) <> "SS" Then
-                            If CoverData.Temps.TimeSteps.Item(i) <> "-99999" Then
+                If Not IsNothing(CoverData.Temps.TimeSteps(i)) Then
+                    If CoverData.Temps.TimeSteps(i) <> "" Then
+                        If CoverData.Temps.TimeSteps(i) <> "SS" Then
+                            If CoverData.Temps.TimeSteps(i) <> "-99999" Then
                                 iStart = i - 1
                                 Exit For
                             End If
@@ -721,7 +721,7 @@ ErrHandler:
             Dim StartTime As Date
             For j = iStart To (CoverData.Temps.NoTimesteps - 1)
                 CurrentGHM.ResynchronizeHeatFlows(CurSelectionType - 2, j)
-                CurrentGHM.CurTimeStep = CoverData.Temps.TimeSteps.Item(j)
+                CurrentGHM.CurTimeStep = CoverData.Temps.TimeSteps(j)
                 PictureBox1.Refresh()
                 StartTime = Now
                 ' DoEvents runs once per frame, before the wait, so clicks are handled only here,
@@ -789,7 +789,7 @@ ErrHandler:
             CoverOutputForm.TimestepList.Items.Clear()
             ' The list shows the labels at indices 0 to NoTimesteps - 1, one per step.
             For i = 1 To CoverData.Temps.NoTimesteps
-                CoverOutputForm.TimestepList.Items.Add(CoverData.Temps.TimeSteps.Item(i - 1))
+                CoverOutputForm.TimestepList.Items.Add(CoverData.Temps.TimeSteps(i - 1))
             Next
             CoverOutputForm.ShowDialog()
             ' The export does not set WhereToOutput, so OutputData uses whatever value

@@ -2,6 +2,7 @@ Imports System.ComponentModel
 Imports System.IO.File
 Imports Microsoft.VisualBasic.FileIO
 Imports System.Text.RegularExpressions
+Imports TARP.Plotting
 
 Namespace TARP
 Partial Public Class COVeR

@@ -330,7 +330,7 @@ Partial Module Common
         ' Checks the array just sorted, using the same ascending LongThenString mode.
         CheckIfSort.StringArray = RLlngString
         CheckIfSort.CompareOption = CompareOptions.LongThenString
-        SortDetail2 = CType(CheckIfSort.IsSorted(), Boolean)
+        SortDetail2 = CType(CheckIfSort.CheckIfSorted(), Boolean)
         watch2.Stop()
         StartQuickSort = StartQuickSort & vbCrLf & CType(watch2.ElapsedMilliseconds / 1000, String) & " s for Sort Check:" & SortDetail2.ToString
 

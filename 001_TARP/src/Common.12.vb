@@ -289,7 +289,7 @@ ErrorHandler:
         For Index1 = 0 To NewCount
             NewCount = IIf(UpperBound2 > NewIndex2, NewIndex2, UpperBound2)
             For Index2 = 0 To NewCount
-                RedimArrayPreserve(Index1, Index2) = BaseArray(Index1, Index2)
+                RedimArrayPreserve.SetValue(BaseArray(Index1, Index2), Index1, Index2)
             Next Index2
         Next Index1
     End Function
@@ -322,7 +322,7 @@ ErrorHandler:
         For Index1 = 0 To NewCount
             NewCount = IIf(UpperBound2 > NewIndex2, NewIndex2, UpperBound2)
             For Index2 = 0 To NewCount
-                RedimArrayPreserve(Index1, Index2) = BaseArray(Index1, Index2)
+                RedimArrayPreserve.SetValue(BaseArray(Index1, Index2), Index1, Index2)
             Next Index2
         Next Index1
     End Function
@@ -355,7 +355,7 @@ ErrorHandler:
         For Index1 = 0 To NewCount
             NewCount = IIf(UpperBound2 > NewIndex2, NewIndex2, UpperBound2)
             For Index2 = 0 To NewCount
-                RedimArrayPreserve(Index1, Index2) = BaseArray(Index1, Index2)
+                RedimArrayPreserve.SetValue(BaseArray(Index1, Index2), Index1, Index2)
             Next Index2
         Next Index1
     End Function
@@ -758,7 +758,7 @@ ExitFunction:
 
             End If
 
-            Return New StreamReaderPlus(Filename)
+            Return New tarpSession.StreamReaderPlus(Filename)
 
         Catch ex As Exception
             Return Nothing

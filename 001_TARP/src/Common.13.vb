@@ -11,16 +11,17 @@ Partial Module Common
 
     ''' <summary>
     ''' Returns Nothing if the writer cannot be created, so callers must check the result.
+    ''' CheckAppPath is taken for the same call shape as OpenStreamReader.
     ''' </summary>
-    Function OpenStreamWriter(ByVal Filename As String, Optional ByVal CheckSessionDir As Boolean = True, Optional ByVal CheckHomePath As Boolean = True) As StreamWriterPlus
+    Function OpenStreamWriter(ByVal Filename As String, Optional ByVal CheckSessionDir As Boolean = True, Optional ByVal CheckHomePath As Boolean = True, Optional ByVal CheckAppPath As Boolean = True) As StreamWriterPlus
         Dim FSO As New FSO2
         Try
             If FSO.FolderExists(FSO.GetParentFolderName(Filename)) Then
             Else
                 Stop
             End If
-            ' Passing True means an existing file is appended to, and a missing one is created.
-            Return New StreamWriterPlus(Filename, True)
+            ' The file is written afresh: an existing file is overwritten.
+            Return New tarpSession.StreamWriterPlus(Filename)
 
         Catch
             Return Nothing
@@ -75,9 +76,9 @@ Partial Module Common
     Public Class StreamWriterPlus : Inherits StreamWriter
         Public Filename As String
         Public Sub New(ByVal Path As String, Optional ByVal Overwrite As Boolean = False)
-            ' This is StreamWriter's append flag. It is True whenever the file exists or Overwrite
-            ' is False, so an existing file is never truncated here.
-            MyBase.New(Path, IIf(File.Exists(Path) Or Not Overwrite, True, False))
+            ' This is StreamWriter's append flag. It is True only when the file exists and
+            ' Overwrite is False, so Overwrite truncates an existing file.
+            MyBase.New(Path, IIf(File.Exists(Path) And Not Overwrite, True, False))
             Filename = Path
         End Sub
 

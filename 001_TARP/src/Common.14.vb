@@ -220,7 +220,7 @@ ErrorHandler:
                 t.Start()
 
                 'Sort the second half
-                MergeSort(SortArray, MidPt + 1, Last, SortAscending, CompareMethod, "Unknown", False, Nothing)
+                Common.MergeSort(SortArray, MidPt + 1, Last, SortAscending, CompareMethod, "Unknown", False, Nothing)
 
                 'Wait for the first half to finish
                 t.Join()
@@ -250,8 +250,8 @@ ErrorHandler:
                 MidPt = (Last + First) \ 2
 
                 'Recursively sort the first and second half
-                MergeSort(SortArray, First, MidPt, SortAscending, CompareMethod, "Unknown", False, Nothing)
-                MergeSort(SortArray, MidPt + 1, Last, SortAscending, CompareMethod, "Unknown", False, Nothing)
+                Common.MergeSort(SortArray, First, MidPt, SortAscending, CompareMethod, "Unknown", False, Nothing)
+                Common.MergeSort(SortArray, MidPt + 1, Last, SortAscending, CompareMethod, "Unknown", False, Nothing)
 
                 ' Merge works on this instance's First, MidPt and Last, so MidPt must still hold
                 ' the split computed above.

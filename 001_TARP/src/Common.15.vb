@@ -415,13 +415,39 @@ NotExists:
 
     ''' <summary>
     ''' Chosen per CheckIfSorted instance and handed to CompareValues for each comparison.
+    ''' LongThenString is 0 and is BinarySearch's default. The names after Values are the ones
+    ''' callers use for lists sorted by node or group name, so they compare as LongThenString;
+    ''' ByUserSelectionThenBus sorts numbers held as text and compares as Values.
     ''' </summary>
     Public Enum CompareOptions
-        LongThenString
+        LongThenString = 0
         StringLength
         CommaSeparatedHeirarchy
         NodePair
         Values
+        None = LongThenString
+        Binary = LongThenString
+        Text = LongThenString
+        [String] = LongThenString
+        StringOnly = LongThenString
+        DoubleAndString = LongThenString
+        ArrayAndString = LongThenString
+        ExactMatchOnly = LongThenString
+        Ordinal = LongThenString
+        ByUserSelectionThenBus = Values
+    End Enum
+
+    ''' <summary>
+    ''' The node or conductor block an output value was read from, kept per node as IDType and
+    ''' shown as D, A, B, H, L or R in NodeTypeList.
+    ''' </summary>
+    Public Enum CellTypes As Byte
+        DiffusionNodes = 1
+        ArithmeticNodes
+        BoundaryNodes
+        HeaterNodes
+        LinearConductors
+        RadiationConductors
     End Enum
 
     ''' <summary>

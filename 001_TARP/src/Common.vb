@@ -6,7 +6,7 @@ Imports Microsoft.Office.Interop
 Imports Microsoft.Win32
 
 Namespace TARP
-Partial Module Common
+Partial Public Module Common
     '************************************************************************************
     Public thermal_model_no_conds As Integer
     Public text_editor_loc As Object
@@ -390,7 +390,7 @@ SearchAgain:
     End Function
 
     Public Sub QuickSort(ByRef SortArray() As String, ByVal First As Integer, ByVal Last As Integer,
-                         ByRef SortAscending As Boolean, ByRef CompareMethod As CompareOptions,
+                         Optional ByRef SortAscending As Boolean = True, Optional ByRef CompareMethod As CompareOptions = CompareOptions.LongThenString,
                          Optional ByVal CallingFunction As String = "Unknown",
                          Optional ByVal TestForLargeSortedBlock As Boolean = False)
         Dim startidx As Integer, Endidx As Integer, Ref As String, Switch As String

@@ -1,3 +1,4 @@
+Imports TARP.tarpSession
 Namespace TARP
 Partial Public Class COVeR
     Inherits System.Windows.Forms.Form

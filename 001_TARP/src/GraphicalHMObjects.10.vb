@@ -7,6 +7,15 @@ Partial Public Class GraphicalHMObjects
 
     Partial Class HMBoxCollection
         Inherits CollectionBase
+        ''' <summary>
+        ''' The corner codes HMBox.HitTest returns.
+        ''' </summary>
+        Public Enum SizingVarsEnum
+            NorthWest = 11
+            NorthEast = 12
+            SouthEast = 13
+            SouthWest = 14
+        End Enum
         Partial Public Class HMBox
             '** HITTEST determines if the point supplied as X,Y is inside the GHMBox
             Public Function HitTest(ByVal x As Single, ByVal y As Single) As Byte
@@ -232,7 +241,7 @@ Partial Public Class GraphicalHMObjects
             End If
 
         End Sub
-        Public Overloads Property Item(ByVal index As Integer) As Connector
+        Default Public Overloads Property Item(ByVal index As Integer) As Connector
             Get
 
                 ' An index outside 0 to Count - 1 returns Nothing instead of throwing.
@@ -311,7 +320,7 @@ Partial Public Class GraphicalHMObjects
             End Set
 
         End Property
-        Public Overloads Property Item(ByVal Name As String) As Connector
+        Default Public Overloads Property Item(ByVal Name As String) As Connector
             Get
 
 

@@ -1,3 +1,4 @@
+Imports TARP.tarpSession
 Namespace TARP
 Partial Public Class GraphicalHMObjects
     Public Sub ResynchronizeHeatFlows(ByVal GroupLevel As Byte, ByVal TimestepIndex As Integer)

@@ -118,7 +118,7 @@ Partial Public Class GraphicalHMObjects
             End Select
         Else
             'Sort the array in decreasing weights
-            Common.QuickSort(SmallUnitGroupWeights, 0, ArrayLength, True, , SmallUnitGroups)
+            Common.QuickSort(SmallUnitGroupWeights, 0, ArrayLength, True, Common.CompareOptions.Values, SmallUnitGroups)
 
             'Set the main box position
             TopHeight = (HMBoxes.Item(GroupName, False).Height)

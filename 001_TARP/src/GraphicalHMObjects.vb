@@ -1,5 +1,6 @@
 Option Strict Off
 Option Explicit On
+Imports TARP.tarpSession
 Namespace TARP
 
 Partial Public Class GraphicalHMObjects

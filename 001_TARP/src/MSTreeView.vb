@@ -1478,16 +1478,6 @@ ErrorTrap:
         Me.MSTreeCtrlDown = False : Me.MSTreeShiftDown = False     'Bugfix change, 3/04/2005
     End Sub
 
-    ''' <summary>
-    ''' LongThenString is 0 and is BinarySearch's default.
-    ''' </summary>
-    Public Enum CompareOptions
-        LongThenString = 0
-        StringLength
-        CommaSeparatedHeirarchy
-        NodePair
-        Values
-    End Enum
 
 End Class
 End Namespace

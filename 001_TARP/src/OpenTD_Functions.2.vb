@@ -111,7 +111,7 @@ Partial Module OpenTD_Functions
                                 ' Only the handle side is sorted here. The file was written in
                                 ' sorted LookupByNodeID order, so the node ID side is loaded
                                 ' already in that order.
-                                QuickSort(LookupByHandle, 0, LineCount - 1, True, , ReturnByHandle)
+                                QuickSort(LookupByHandle, 0, LineCount - 1, True, CompareOptions.LongThenString, ReturnByHandle)
                                 NodeAssociationComplete = True
                                 TDReadStatus = ""
                                 ' Exit Sub skips the rebuild, so the loaded tables stand as the
@@ -384,7 +384,7 @@ ReopenAllEntities:
                         TDReadStatus = "Sorting Node-Handle Lookups"
                         ' Sorted by handle so the solid FE step can turn attached node handles
                         ' into names by BinarySearch. NodeNameReturn moves in step.
-                        QuickSort(NodeHandleLookup, 0, NodeHandleLookup.GetUpperBound(0), True, , NodeNameReturn)
+                        QuickSort(NodeHandleLookup, 0, NodeHandleLookup.GetUpperBound(0), True, CompareOptions.LongThenString, NodeNameReturn)
                     End If
                 Else  'From Selection Set
                     TDReadStatus = "Reading Selection Set"
@@ -516,7 +516,7 @@ ReopenAllEntities:
                         TempNode = TD.GetNode(NodeSetCol(i).Handle)
                         NodeNameReturn(i) = TempNode.Submodel.Name & "." & TempNode.Id.ToString
                     Next
-                    QuickSort(NodeHandleLookup, 0, NodeHandleLookup.GetUpperBound(0), True, , NodeNameReturn)
+                    QuickSort(NodeHandleLookup, 0, NodeHandleLookup.GetUpperBound(0), True, CompareOptions.LongThenString, NodeNameReturn)
                 End If
 
                 ' AndAlso binds tighter than OrElse. The test is therefore (index 19 with tris),
@@ -822,7 +822,7 @@ ReopenAllEntities:
             ' ModelSurfaceList moves with ModelNodeList, so each row keeps its owning handle.
             ' ReturnModelSurfaceHandleList is not moved because it is still empty here. It is
             ' filled by index after the sort, which is what keeps it aligned.
-            QuickSort(ModelNodeList, 0, UserNodeCount - 1, True, , ModelSurfaceList)
+            QuickSort(ModelNodeList, 0, UserNodeCount - 1, True, CompareOptions.LongThenString, ModelSurfaceList)
 
             TDReadStatus = "Processing NodeID-Handles for Nodes"
             UserNodeList = New String(1000) {}
@@ -890,7 +890,7 @@ ReopenAllEntities:
                 tmpMLINodeList = tmpMLIList.ToArray
                 tmpMLIHandleList = tmpMLIHandles.ToArray
                 ' Insulation names are sorted with their handles moving in step.
-                QuickSort(tmpMLINodeList, 0, tmpMLINodeList.GetUpperBound(0), True, , tmpMLIHandleList)
+                QuickSort(tmpMLINodeList, 0, tmpMLINodeList.GetUpperBound(0), True, CompareOptions.LongThenString, tmpMLIHandleList)
             End If
             If IsNothing(Selection) Then
                 'Make master Node-Surface Handle List
@@ -1136,8 +1136,8 @@ ReopenAllEntities:
                     UserNodeCount = LocalReturnByHandle.GetUpperBound(0) + 1
                 End If
                 'Sort All
-                QuickSort(LocalLookupByNodeID, 0, UserNodeCount - 1, True, , LocalReturnByNodeID)
-                QuickSort(LocalLookupByHandle, 0, UserNodeCount - 1, True, , LocalReturnByHandle)
+                QuickSort(LocalLookupByNodeID, 0, UserNodeCount - 1, True, CompareOptions.LongThenString, LocalReturnByNodeID)
+                QuickSort(LocalLookupByHandle, 0, UserNodeCount - 1, True, CompareOptions.LongThenString, LocalReturnByHandle)
             End If
             TDReadStatus = ""
         End If

@@ -153,9 +153,9 @@ Public Class Plotting
 
         ''' <summary>
         ''' SubNodeGroup is stored as NodeSubGroup. SmoothCurve and the data arrays keep their
-        ''' defaults.
+        ''' defaults. Left out, a series goes hidden on the secondary axis with line weight 1.
         ''' </summary>
-        Public Sub New(ByVal SubNodeGroup As String, ByVal DataType As String, ByVal Source As String, ByVal Label As String, ByVal LineType As String, ByVal LineColor As String, ByVal SecAxis As Boolean, ByVal Lineweight As Byte, ByVal Visible As Boolean)
+        Public Sub New(ByVal SubNodeGroup As String, ByVal DataType As String, ByVal Source As String, ByVal Label As String, ByVal LineType As String, ByVal LineColor As String, Optional ByVal SecAxis As Boolean = True, Optional ByVal Lineweight As Byte = 1, Optional ByVal Visible As Boolean = False)
             Me.NodeSubGroup = SubNodeGroup
             Me.DataType = DataType
             Me.Source = Source

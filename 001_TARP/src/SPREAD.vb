@@ -234,22 +234,22 @@ Public Class SPREAD
                             PropertyData.Items.Add("BOL Sol Absorptivity").SubItems.Add(CurCoat.BOL_Sol_Absorptivity(curindex).ToString)
                             PropertyData.Items.Add("BOL Sol Transmissivity").SubItems.Add(CurCoat.BOL_Sol_Transmissivity(curindex).ToString)
                             PropertyData.Items.Add("BOL Sol % Specular Reflectance").SubItems.Add(CurCoat.BOL_Sol_PercentSpecularReflection(curindex).ToString)
-                            PropertyData.Items.Add("BOL Sol % Specular Transmittance").SubItems.Add(CurCoat.BOL_Sol_PercentSpecularReflection(curindex).ToString)
+                            PropertyData.Items.Add("BOL Sol % Specular Transmittance").SubItems.Add(CurCoat.BOL_Sol_PercentSpecularTransmission(curindex).ToString)
 
                             PropertyData.Items.Add("BOL IR Emissivity").SubItems.Add(CurCoat.BOL_IR_Emissivity(curindex).ToString)
                             PropertyData.Items.Add("BOL IR Transmissivity").SubItems.Add(CurCoat.BOL_IR_Transmissivity(curindex).ToString)
                             PropertyData.Items.Add("BOL IR % Specular Reflectance").SubItems.Add(CurCoat.BOL_IR_PercentSpecularReflection(curindex).ToString)
-                            PropertyData.Items.Add("BOL IR % Specular Transmittance").SubItems.Add(CurCoat.BOL_IR_PercentSpecularReflection(curindex).ToString)
+                            PropertyData.Items.Add("BOL IR % Specular Transmittance").SubItems.Add(CurCoat.BOL_IR_PercentSpecularTransmission(curindex).ToString)
 
                             PropertyData.Items.Add("EOL Sol Absorptivity").SubItems.Add(CurCoat.EOL_Sol_Absorptivity(curindex).ToString)
                             PropertyData.Items.Add("EOL Sol Transmissivity").SubItems.Add(CurCoat.EOL_Sol_Transmissivity(curindex).ToString)
                             PropertyData.Items.Add("EOL Sol % Specular Reflectance").SubItems.Add(CurCoat.EOL_Sol_PercentSpecularReflection(curindex).ToString)
-                            PropertyData.Items.Add("EOL Sol % Specular Transmittance").SubItems.Add(CurCoat.EOL_Sol_PercentSpecularReflection(curindex).ToString)
+                            PropertyData.Items.Add("EOL Sol % Specular Transmittance").SubItems.Add(CurCoat.EOL_Sol_PercentSpecularTransmission(curindex).ToString)
 
                             PropertyData.Items.Add("EOL IR Emissivity").SubItems.Add(CurCoat.EOL_IR_Emissivity(curindex).ToString)
                             PropertyData.Items.Add("EOL IR Transmissivity").SubItems.Add(CurCoat.EOL_IR_Transmissivity(curindex).ToString)
                             PropertyData.Items.Add("EOL IR % Specular Reflectance").SubItems.Add(CurCoat.EOL_IR_PercentSpecularReflection(curindex).ToString)
-                            PropertyData.Items.Add("EOL IR % Specular Transmittance").SubItems.Add(CurCoat.EOL_IR_PercentSpecularReflection(curindex).ToString)
+                            PropertyData.Items.Add("EOL IR % Specular Transmittance").SubItems.Add(CurCoat.EOL_IR_PercentSpecularTransmission(curindex).ToString)
                             CurCoat = Nothing
 
 
@@ -306,7 +306,7 @@ Public Class SPREAD
                             PropertyData.Items.Item(10).SubItems.Add(curheatpipe.MassUnits.ToString)
                             curheatpipe = Nothing
 
-                        Case "HeaterCircuit"
+                        Case "HeaterBus"
                             Dim curheaterbus = CType(curCompo, SpreadObjects.SpreadDesigns.SpreadHeaterBus)
                             curindex = curheaterbus.DateModified.Count - 1
                             PropertyData.Items.Add("Minimum Voltage").SubItems.Add(curheaterbus.MinimumVoltage(curindex).ToString)
@@ -415,7 +415,7 @@ Public Class SPREAD
     ''' Option Strict Off; each case string must equal the button's designer Name. An empty second
     ''' argument is the add path; the double-click handler passes a node's text instead.
     ''' </summary>
-    Private Sub AddRequirement_Click(sender As System.Object, e As System.EventArgs) Handles AddRequirement.Click, AddCoating.Click, AddRadiator.Click, AddHeaterBus.Click, AddHeater.Click, AddSensor.Click, AddInsulation.Click, AddIFMaterial.Click, AddDoubler.Click
+    Private Sub AddRequirement_Click(sender As System.Object, e As System.EventArgs) Handles AddRequirement.Click, AddCoating.Click, AddRadiator.Click, AddHeatpipe.Click, AddSensor.Click, AddInsulation.Click, AddIFMaterial.Click, AddDoubler.Click
         Select Case sender.Name
             Case "AddRequirement"
                 SpreadGlobals.SpreadData.AddOrModifyObject("Requirement", "")
@@ -423,7 +423,7 @@ Public Class SPREAD
                 SpreadGlobals.SpreadData.AddOrModifyObject("Coating", "")
             Case "AddRadiator"
                 SpreadGlobals.SpreadData.AddOrModifyObject("Radiator", "")
-            Case "AddHeatPipe"
+            Case "AddHeatpipe"
                 SpreadGlobals.SpreadData.AddOrModifyObject("Heatpipe", "")
             Case "AddHeaterBus"
                 SpreadGlobals.SpreadData.AddOrModifyObject("HeaterBus", "")
@@ -469,6 +469,10 @@ Public Class SPREAD
         curveater.MinimumVoltage.Add(CSng(InputForm.Min_Voltage.Text))
         curveater.MaximumVoltage.Add(CSng(InputForm.Max_Voltage.Text))
         curveater.AlwaysEnabled.Add(InputForm.AlwaysEnabled.Checked)
+        ' The circuit form has no mass, cost or TRL boxes; the session reader's defaults stand in.
+        curveater.Mass.Add(0)
+        curveater.Cost.Add(0)
+        curveater.TRL.Add(9)
 
         'Dereference property data
         curveater = Nothing
@@ -531,6 +535,12 @@ Public Class SPREAD
         curheat.Width.Add(CSng(InputForm.Width.Text))
 
         curheat.HeaterDesignation.Add(InputForm.CircuitDesignation.Text)
+        ' The heater belongs to the selected circuit, or to the circuit above the selected node.
+        curheat.HeaterBus.Add(If(SPREAD_Tree.SelectedNode.Parent.Text = "Heater Bus", SPREAD_Tree.SelectedNode.Text, SPREAD_Tree.SelectedNode.Parent.Text))
+        curheat.ResistanceInOhms.Add(CSng(InputForm.Resistance.Text))
+        curheat.Mass.Add(CSng(InputForm.Mass.Text))
+        curheat.Cost.Add(CSng(InputForm.Cost.Text))
+        curheat.TRL.Add(CByte(InputForm.TRL.Text))
 
 
         'Now have to set enumerated values based on combobox text
@@ -541,9 +551,9 @@ Public Class SPREAD
                 curheat.ControlMethod.Add(SpreadObjects.HeaterControlMethod.MechanicalThermostat)
             Case "Electrical Thermostat"
                 curheat.ControlMethod.Add(SpreadObjects.HeaterControlMethod.ElectricalThermostat)
-            Case "Software Thermostat"
+            Case "Software Thermostatic"
                 curheat.ControlMethod.Add(SpreadObjects.HeaterControlMethod.SoftwareThermostatic)
-            Case "Software P"
+            Case "Software Proportional"
                 curheat.ControlMethod.Add(SpreadObjects.HeaterControlMethod.SoftwareProportional)
             Case "Software PI"
                 curheat.ControlMethod.Add(SpreadObjects.HeaterControlMethod.SoftwarePI)
@@ -669,7 +679,7 @@ Public Class SPREAD
 
 
     End Sub
-    Private Sub ComponentLinks_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ComponentLinks.DoubleClick
+    Private Sub ComponentLinks_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ComponentLinks.CellDoubleClick
         'double click checks
         ' -Verify that a cell in coulumm 2 has been selected
         ' -Check to see if analysis increment has been selected
@@ -683,7 +693,7 @@ Public Class SPREAD
                 ' case, is updated, so an analysis node must be selected.
                 If SpreadGlobals.SpreadData.Analysis(i).ModelName.ToUpper = SPREAD_Tree.SelectedNode.Text.ToUpper Then
                     Dim myhandle As String  'string that represents the TD handle
-                    If ComponentLinks.Rows(e.RowIndex).Cells(2).Value = "Requirment" Then
+                    If ComponentLinks.Rows(e.RowIndex).Cells(1).Value = "Requirement" Then
                         Dim analysis As SpreadObjects.SpreadModel = SpreadGlobals.SpreadData.Analysis(i)
                         analysis.AssignHandles(curcomp, "", False)
                         ' RequirementsHandles is parallel to RequirementsName: the component's

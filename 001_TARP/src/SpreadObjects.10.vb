@@ -107,6 +107,8 @@ Partial Public Class SpreadObjects
                         Case "DesignElementName"
                         Case "ThicknessUnits"
                             CurIF.ThicknessUnits = fieldValue
+                        Case "HeatTransferCoefficientUnits"
+                            CurIF.HeatTransferCoefficientUnits = fieldValue
                         Case "MassUnits"
                             CurIF.MassUnits = fieldValue
                         Case "CostUnits"
@@ -230,6 +232,7 @@ Partial Public Class SpreadObjects
                         .WriteLine("PF_Qual_Low: " & Me.PF_Qual_Low(X).ToString)
                         .WriteLine("PF_Qual_High: " & Me.PF_Qual_High(X).ToString)
                         .WriteLine("Stability: " & Me.Stability(X).ToString)
+                        .WriteLine("Gradient: " & Me.Gradient(X).ToString)
                         .WriteLine("Mass: " & Me.Mass(X).ToString)
                         .WriteLine("Cost: " & Me.Cost(X).ToString)
                         .WriteLine("TRL: " & Me.TRL(X).ToString)
@@ -312,6 +315,8 @@ Partial Public Class SpreadObjects
                             CurSpr.SurvHigh.Add(Nothing)
                             CurSpr.PF_Qual_Low.Add(Nothing)
                             CurSpr.PF_Qual_High.Add(Nothing)
+                            CurSpr.Stability.Add(Nothing)
+                            CurSpr.Gradient.Add(Nothing)
                             CurSpr.Length.Add(Nothing)
                             CurSpr.Width.Add(Nothing)
                             CurSpr.Thickness.Add(Nothing)
@@ -331,6 +336,14 @@ Partial Public Class SpreadObjects
                             CurSpr.OpHigh(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
                         Case "SurvHigh"
                             CurSpr.SurvHigh(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
+                        Case "PF_Qual_Low"
+                            CurSpr.PF_Qual_Low(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
+                        Case "PF_Qual_High"
+                            CurSpr.PF_Qual_High(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
+                        Case "Stability"
+                            CurSpr.Stability(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
+                        Case "Gradient"
+                            CurSpr.Gradient(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
                         Case "Length"
                             CurSpr.Length(CurSpr.SurvLow.Count - 1) = CSng(fieldValue)
                         Case "Width"

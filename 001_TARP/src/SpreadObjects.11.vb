@@ -195,16 +195,6 @@ Partial Public Class SpreadObjects
 
         End Sub
 
-        ''' <summary>
-        ''' SpreadModel.SpreadResults and SpreadPerformance.SpreadResults are separate types even
-        ''' though their fields match. Results below uses the SpreadPerformance one.
-        ''' </summary>
-        Public Class SpreadResults
-            Public CaseName As String
-            Public DataResults As tarpSession.tarpDataSetCollection.tarpDataSet
-        End Class
-
-
     End Class
     Public Class SpreadPerformance
         Public PerformanceName As String

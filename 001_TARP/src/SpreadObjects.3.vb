@@ -172,10 +172,14 @@ Partial Public Class SpreadObjects
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadCoating(MySpreadCoating.ComponentName.Text.Trim))
                         Coating = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToCoating
                     End If
-                    ' Coatings keep only optical property histories. There is no serial number,
-                    ' part number, mass, cost, TRL or units field to set.
+                    ' The coating form has only optical property boxes. Mass, cost and TRL take
+                    ' the session reader's defaults, and no serial number, part number or units
+                    ' field is set.
                     With Coating
                         .DateModified.Add(MySpreadCoating.DateModified.Text)
+                        .Mass.Add(0)
+                        .Cost.Add(0)
+                        .TRL.Add(9)
                         .BOL_Sol_Absorptivity.Add(MySpreadCoating.BOL_Solar_Absorptivity.Text)
                         .BOL_Sol_Transmissivity.Add(MySpreadCoating.BOL_Solar_Transmissivity.Text)
                         .BOL_Sol_PercentSpecularReflection.Add(MySpreadCoating.BOL_Solar_SpecReflPercent.Text)
@@ -873,6 +877,8 @@ Partial Public Class SpreadObjects
                         .OpLowUnits = MySpreadDoubler.OpLowUnits.Text
                         .OpHigh.Add(MySpreadDoubler.OpHigh.Text)
                         .OpHighUnits = MySpreadDoubler.OpHighUnits.Text
+                        .Stability.Add(MySpreadDoubler.Stability.Text)
+                        .Gradient.Add(MySpreadDoubler.Gradient.Text)
 
                         .PF_Qual_Low.Add(MySpreadDoubler.PF_Qual_Low.Text)
                         .PF_QualLowUnits = MySpreadDoubler.PFQualLowUnits.Text

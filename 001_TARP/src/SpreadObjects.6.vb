@@ -53,6 +53,8 @@ Partial Public Class SpreadObjects
                     ' Keys with no case here, such as DesignElementName, are read and ignored.
                     Select Case prefix
                         Case "ComponentName"
+                        Case "HasEmbeddedPipes"
+                            CurRad.HasEmbeddedHeatPipes = suffix
                         Case "SurvLowUnits"
                             CurRad.SurvLowUnits = suffix
                         Case "OpLowUnits"
@@ -65,6 +67,8 @@ Partial Public Class SpreadObjects
                             CurRad.StabilityUnits = suffix
                         Case "GradientUnits"
                             CurRad.GradientUnits = suffix
+                        Case "AreaUnits"
+                            CurRad.AreaUnits = suffix
                         Case "MassUnits"
                             CurRad.MassUnits = suffix
                         Case "CostUnits"

@@ -57,7 +57,7 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                             CurHP.SurvHighUnits = ValueString
                         Case "LengthUnits"
                             CurHP.LengthUnits = ValueString
-                        Case "HeatPipeDiameterUnits"
+                        Case "HeatpipeDiameterUnits"
                             CurHP.HeatpipeDiameterUnits = ValueString
                         Case "FlangeWidthUnits"
                             CurHP.FlangeWidthUnits = ValueString
@@ -293,12 +293,13 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                         .WriteLine("DateModified: " & DateModified(i).ToString)
                         .WriteLine("HeaterBus: " & HeaterBus(i))
                         .WriteLine("HeaterDesignation: " & HeaterDesignation(i))
-                        .WriteLine("HeaterType: " & HeaterType(i).ToString)
+                        ' The three enums are written as their codes, which the reader matches.
+                        .WriteLine("HeaterType: " & CInt(HeaterType(i)).ToString)
                         .WriteLine("Width: " & Width(i).ToString)
                         .WriteLine("Length: " & Length(i).ToString)
                         .WriteLine("ResistanceInOhms: " & ResistanceInOhms(i).ToString)
-                        .WriteLine("ControlMethod: " & ControlMethod(i).ToString)
-                        .WriteLine("ControlRedundancy: " & ControlRedundancy(i).ToString)
+                        .WriteLine("ControlMethod: " & CInt(ControlMethod(i)).ToString)
+                        .WriteLine("ControlRedundancy: " & CInt(ControlRedundancy(i)).ToString)
                         .WriteLine("SetPointHighP: " & SetPointHighP(i).ToString)
                         .WriteLine("SetPointLowP: " & SetPointLowP(i).ToString)
                         .WriteLine("SetPointHighR: " & SetPointHighR(i).ToString)

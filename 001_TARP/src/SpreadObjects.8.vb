@@ -81,6 +81,7 @@ Partial Public Class SpreadObjects
                         Case "HeaterDesignation"
                             CurHtr.HeaterDesignation(CurHtr.HeaterBus.Count - 1) = Value
                         Case "HeaterType"
+                            CurHtr.HeaterType(CurHtr.HeaterBus.Count - 1) = CInt(Value)
                         Case "Width"
                             CurHtr.Width(CurHtr.HeaterBus.Count - 1) = Value
                         Case "Length"

@@ -29,7 +29,7 @@ Partial Public Class SpreadObjects
         SpreadTree.Nodes(1).Nodes.Add("Coatings")
         SpreadTree.Nodes(1).Nodes.Add("Radiators")
         SpreadTree.Nodes(1).Nodes.Add("Heatpipes")
-        SpreadTree.Nodes(1).Nodes.Add("HeaterBus")
+        SpreadTree.Nodes(1).Nodes.Add("Heater Bus")
         SpreadTree.Nodes(1).Nodes.Add("Sensors")
         SpreadTree.Nodes(1).Nodes.Add("Insulation")
         SpreadTree.Nodes(1).Nodes.Add("I/F Materials")
@@ -243,7 +243,7 @@ Partial Public Class SpreadObjects
 
     ''' <summary>
     ''' Writes requirements first, then designs grouped by type in a fixed order, then analysis
-    ''' models. Within each group, list order is kept. Only the eight DesignElementType strings
+    ''' models. Within each group, list order is kept. Only the nine DesignElementType strings
     ''' tested below are written. An element whose type string matches none of them produces no
     ''' output.
     ''' </summary>
@@ -279,6 +279,13 @@ Partial Public Class SpreadObjects
             For index = 0 To Designs.Count - 1
                 If Designs(index).DesignElementType = "HeaterBus" Then
                     DirectCast(Designs(index), SpreadDesigns.SpreadHeaterBus).WriteToSession(SessionTextStream)
+                End If
+            Next index
+
+            ' Heaters follow the circuits, so a reader meets each circuit before its heaters.
+            For index = 0 To Designs.Count - 1
+                If Designs(index).DesignElementType = "Heater" Then
+                    DirectCast(Designs(index), SpreadDesigns.SpreadHeater).WriteToSession(SessionTextStream)
                 End If
             Next index
 
@@ -324,7 +331,7 @@ Partial Public Class SpreadObjects
         Do Until SessionTextStream.EndOfStream
             ' Headers are compared after trimming and are case-sensitive. They are not the
             ' DesignElementType strings: "[SpreadHeatpipe]" maps to "Heatpipe", and
-            ' "[DoublerSpreader]" maps to "Doubler/Spreader".
+            ' "[SpreadDoubler]" maps to "Doubler/Spreader".
             line = SessionTextStream.ReadLine().Trim()
 
             ' Each header must be followed by a name line. If the header is the last line,
@@ -409,8 +416,17 @@ Partial Public Class SpreadObjects
                 Designs.Add(New SpreadDesigns.SpreadInterfaceMaterial(itemName))
                 Designs.Last.ToInterfaceMaterial.ReadFromSession(SessionTextStream, Designs.Last.ToInterfaceMaterial)
 
-            ElseIf (line = "[DoublerSpreader]") Then
-                '[DoublerSpreader]
+            ElseIf (line = "[SpreadHeater]") Then
+                '[SpreadHeater]
+                line = SessionTextStream.ReadLine().Trim()
+                itemType = line.Substring(0, line.IndexOf(":") + 1).Trim
+                itemName = line.Substring(line.IndexOf(":") + 1).Trim
+
+                Designs.Add(New SpreadDesigns.SpreadHeater(itemName))
+                Designs.Last.ToHeater.ReadFromSession(SessionTextStream, Designs.Last.ToHeater)
+
+            ElseIf (line = "[SpreadDoubler]") Then
+                '[SpreadDoubler]
                 line = SessionTextStream.ReadLine().Trim()
                 itemType = line.Substring(0, line.IndexOf(":") + 1).Trim
                 itemName = line.Substring(line.IndexOf(":") + 1).Trim
@@ -441,7 +457,7 @@ Partial Public Class SpreadObjects
             SpreadTree.Nodes(0).Nodes.Add(requirement.ComponentName)
         Next
 
-        For Each design In Designs
+        For Each design As SpreadDesigns In Designs
             ' Matching is exact and case-sensitive on DesignElementType. An element whose type is
             ' none of these cases is left out of the tree.
             Select Case design.DesignElementType
@@ -453,6 +469,11 @@ Partial Public Class SpreadObjects
                     SpreadTree.Nodes(1).Nodes(2).Nodes.Add(design.DesignElementName)
                 Case "HeaterBus"
                     SpreadTree.Nodes(1).Nodes(3).Nodes.Add(design.DesignElementName)
+                ' A heater goes under the node of its circuit.
+                Case "Heater"
+                    For Each busnode As TreeNode In SpreadTree.Nodes(1).Nodes(3).Nodes
+                        If busnode.Text = design.ToHeater.HeaterBus.Last Then busnode.Nodes.Add(design.DesignElementName)
+                    Next
                 Case "Sensor"
                     SpreadTree.Nodes(1).Nodes(4).Nodes.Add(design.DesignElementName)
                 Case "Insulation"

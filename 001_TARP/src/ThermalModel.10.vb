@@ -15,7 +15,7 @@ Partial Public Class ThermalModel
         'IsExtRadk=TRUE if this is a conductor file containing 
         'IsExtRadk requires TMG conductor number be in cond number and temperature nodes should be ignored
         Dim i As Integer, stringHold As String
-        Dim dataArray() As String
+        Dim dataArray() As String, NoEntries As Integer
         Dim iStartCountTotal As Long
         Dim TempSubmodel As String, TempSubmodelIndex As String, TempNodeiIndex As Integer
         Dim TempSubmodelj As String, TempNodejIndex As Integer
@@ -61,7 +61,7 @@ Partial Public Class ThermalModel
             InputStr = InputStr.Substring(0, 3) & InputStr.Substring(4)
         'remove extraneous comma at end of string.  This can happen if comment was removed above
         If InputStr Like "*," Then InputStr = InputStr.Substring(0, InputStr.Length - 1)
-        dataArray = ParseString(InputStr, ",")
+        dataArray = ParseString(InputStr, ",", NoEntries)
         ' Once capacity is above 10,000,000, it is raised in fixed steps just before it would be
         ' exceeded. For example, it goes from 20,000,000 to 30,000,000 when the 20,000,001st entry
         ' is about to be added, and a forced collection follows. Below that size this code leaves
@@ -298,7 +298,7 @@ Partial Public Class ThermalModel
                     'remove extraneous comma at end of string.  This can happen if comment was removed above
                     If stringHold Like "*," Then stringHold = stringHold.Substring(0, stringHold.Length - 1)
                     InputStr = InputStr & "," & stringHold
-                    dataArray = ParseString(InputStr, ",")
+                    dataArray = ParseString(InputStr, ",", NoEntries)
                 Loop
                 ' For this FileType, a non-integer fourth field means the line is a run of
                 ' four-field groups: conductor, node I, node J, value. Each group becomes one

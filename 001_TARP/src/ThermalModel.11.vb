@@ -35,7 +35,7 @@ Partial Public Class ThermalModel
     Public Sub GetNode(InputStr As String, TextStream As tarpSession.StreamReaderPlus, Optional CurrentSubmodel As String = "", Optional CurrentComment As String = "")
         Dim Ln As String 'TrailingComment
         Dim I As Integer 'Dummy variable used in loops
-        Dim ParseArray As String()
+        Dim ParseArray As String(), NoEntries As Integer
         On Error GoTo Err_Handler
         If CurrentSubmodel <> "" Then
             CurrentSubmodel &= "."
@@ -63,7 +63,7 @@ Partial Public Class ThermalModel
         If InputStr.Substring(3, 1) = "," And IsNumericPlus(InputStr.Substring(0, 3)) = False Then
             InputStr = InputStr.Substring(0, 3) & InputStr.Substring(4)
         End If
-        ParseArray = ParseString(InputStr, ",")
+        ParseArray = ParseString(InputStr, ",", NoEntries)
 
         ' A numeric first field marks a plain node record: number, temperature, capacitance.
         If IsNumericPlus(ParseArray(0)) Then 'Line is a normal node statement

@@ -108,11 +108,11 @@ Partial Public Class ThermalModel
 
         ' The process working directory is changed to the session folder, so a relative FileName
         ' and relative INSERT paths resolve there.
-        If SessionFilename <> "" Then
+        If tarpSession.SessionFilename <> "" Then
             FSO.CheckAlternateDirectories = True
             ReDim FSO.AlternateDirectories(0)
-            FSO.AlternateDirectories(0) = FSO.GetParentFolderName(SessionFilename)
-            ChDir(FSO.GetParentFolderName(SessionFilename))
+            FSO.AlternateDirectories(0) = FSO.GetParentFolderName(tarpSession.SessionFilename)
+            ChDir(FSO.GetParentFolderName(tarpSession.SessionFilename))
         End If
 
         If Not FSO.FileExists(FileName) Then

@@ -188,8 +188,8 @@ Partial Public Class ThermalModel
 
         Dim numsubcktconductors As Integer
         Dim RadCondNames() As String
-        Dim NodeA() As Long
-        Dim NodeB() As Long
+        Dim NodeA() As Integer
+        Dim NodeB() As Integer
         Dim NumLRConductorsSC(), NumRadConductorsSC() As Long
         Dim NodeONode2() As Long
 

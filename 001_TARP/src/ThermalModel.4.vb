@@ -37,7 +37,7 @@ Partial Public Class ThermalModel
         Dim Batch() As String
         Dim IEqu1 As Boolean, IEqu2 As Boolean
         Dim X1 As Integer
-        Dim Indx4 As Long
+        Dim Indx4 As Integer
         Dim Submodel As String
         Dim i As Integer
         Dim ProgressIndicator As Integer
@@ -463,7 +463,7 @@ Label1:
                     ReDim Preserve RadkNodeList(RadkNodeCount)
                     ReDim Preserve Temp(RadkNodeCount)
                     ' Temp is passed so each summed value moves with its name.
-                    QuickSort(RadkNodeList, 0, RadkNodeCount, , , Temp)
+                    QuickSort(RadkNodeList, 0, RadkNodeCount, True, CompareOptions.LongThenString, Temp)
                     Proceed = True
                 End If
             End If

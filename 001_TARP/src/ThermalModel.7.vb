@@ -159,7 +159,7 @@ Partial Public Class ThermalModel
             IPtr(I) = I
         Next I
 
-        QuickSort(SortedNodeJ, 0, tmmConductors.Count - 1, , , IPtr)
+        QuickSort(SortedNodeJ, 0, tmmConductors.Count - 1, True, CompareOptions.LongThenString, IPtr)
 
         If FormOutput Then
             ProgressCount = 50
@@ -189,7 +189,7 @@ Partial Public Class ThermalModel
             JPtr(I) = IPtr(I)
         Next
 
-        QuickSort(SortedIPtr, 0, tmmConductors.Count - 1, True, , JPtr)
+        QuickSort(SortedIPtr, 0, tmmConductors.Count - 1, True, CompareOptions.LongThenString, JPtr)
 
         For I = 0 To tmmConductors.Count - 1
             tmmConductors(I).IndexForNodeJ = JPtr(I)

@@ -1,6 +1,6 @@
 Imports System.Threading
 Imports tarpDataOperations.tarpDataOperations
-Imports tarpSession.tarpSession
+Imports TARP.tarpSession
 Namespace TARP
 Partial Public Class coverDataObject
 
@@ -9,8 +9,8 @@ Partial Public Class coverDataObject
     ''' method replaces its field with a new thread, so a field only ever refers to the latest
     ''' thread for that job.
     ''' </summary>
-    Public Groups As tarpGroupCollection 'group sets currently associated with data objects, initially these are local groups.
-    Public Submodels As tarpGroupCollection
+    Public Groups As New tarpGroupCollection 'group sets currently associated with data objects, initially these are local groups.
+    Public Submodels As New tarpGroupCollection
     Public GroupFilename As String
     ''' <summary>
     ''' Source of the conduction-link and heat-flow jobs started by StartMakeCondLinks,

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Data.OleDb
 Imports excel = Microsoft.Office.Interop.Excel
+Imports TARP.tarpSession
 Imports TARP.tarpSession.tarpDataSetCollection
 Imports TARP.tarpSession.tarpMonthInfo
 Imports TARP.tarpSession.tarpTimeStepInfo

@@ -1,7 +1,7 @@
 Imports System.IO
 
 Namespace TARP
-Partial Public Class coverObjects
+Partial Public Class coverDataObject
     ''' <summary>
     ''' Holds one post-processing run: the options that choose what to process, the node and
     ''' timestep filters, and the result data sets. Only Temps, Heats, Conds and Caps are set in
@@ -12,38 +12,12 @@ Partial Public Class coverObjects
     Public HeatMapHeader(,) As String
     Public HeatMapData(,) As String
     Public CoverFilename As String
-    Public GroupFilename As String
-    Public Groups As New tarpSession.tarpGroupCollection
-    Public Submodels As New tarpSession.tarpGroupCollection
     Public PlotFileName As String
-    Public PrintDocument As CoverPrint
     Public AveragedData() As Boolean
     Public UseThreads As Boolean = True
 
-    Private MakeCondLinksThread As System.Threading.Thread
-    Private CalculateSubmodelTempsThread As System.Threading.Thread
-    Private CalculateSubmodelHeatsThread As System.Threading.Thread
-    Private CalculateSubmodelCapsThread As System.Threading.Thread
-    Private CalculateGroupTempsThread As System.Threading.Thread
-    Private CalculateGroupHeatsThread As System.Threading.Thread
-    Private CalculateGroupCapsThread As System.Threading.Thread
-    Private CalculateGroupEnvHeatsThread As System.Threading.Thread
-    Private CalculateGroupEqSinksThread As System.Threading.Thread
-    Private CalculateGroupBackloadsThread As System.Threading.Thread
-    Private MakeSubmodelHeatFlowsThread As System.Threading.Thread
-    Private MakeGroupHeatFlowsThread As System.Threading.Thread
-    Private CalculateSubmodelEnvHeatsThread As System.Threading.Thread
-    Private CalculateSubmodelBackloadsThread As System.Threading.Thread
-    Private CalculateSubmodelEqSinksThread As System.Threading.Thread
 
-    Public BHF As tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
-    Public Temps As tarpSession.tarpDataSetCollection.tarpDataSet
-    Public Heats As tarpSession.tarpDataSetCollection.tarpDataSet
-    Public Caps As tarpSession.tarpDataSetCollection.tarpDataSet
     Public Conds As tarpSession.tarpDataSetCollection.tarpDataSet
-    Public EnvHeats As tarpSession.tarpDataSetCollection.tarpDataSet
-    Public Backloads As tarpSession.tarpDataSetCollection.tarpDataSet
-    Public EqSinks As tarpSession.tarpDataSetCollection.tarpDataSet
 
     Public Radks As New ThermalModel
 
@@ -79,7 +53,6 @@ Partial Public Class coverObjects
     ''' A Byte, so any level count must stay within 0 to 255.
     ''' </summary>
     Public SubNetworkLevels As Byte = 5
-    Public OutputProperties As OutputDocumentProperties
     Public CoverFile As String
     Public OutputFile As String
     Public Inputfile As String = ""
@@ -88,13 +61,19 @@ Partial Public Class coverObjects
     Public GroupFile As String = ""
     Public FormOutput As Boolean = False
     Public Progress As ProgressBar = Nothing
-    Public Status As StatusBar = Nothing
+    Public StatusListBox As ListBox = Nothing
+    ''' <summary>
+    ''' Radk filters handed to the model reader, and the submodel grouping options.
+    ''' </summary>
+    Public RadkTextFilter As String = ""
+    Public MinRadkValue As Single = 0, MinRadkHFValue As Single = 0
+    Public MLIOffset As Long = 0
+    Public MakeTopLevelGroups As Boolean = False
     Private CondNodeIMaster() As String
     Private CondNodeJMaster() As String
     Private CondNodeICondIndex() As Integer
     Private CondNodeJCondIndex() As Integer
     Private CondLinks() As coverGlobals.CondLink
-    Public CoverPlot As New Plotting
 
     Public Sub New()
         Dim FSO2 As New Common.FSO2

@@ -211,7 +211,7 @@ Namespace TARP
                                 NodeGroupAssignments(2, icount0) = SubGroupNames.GetUpperBound(0)
                                 NodeGroupAssignments(3, icount0) = Sub2GroupNames.GetUpperBound(0)
                                 NodeGroupAssignments(4, icount0) = Sub3GroupNames.GetUpperBound(0)
-                                NodeGroupNames(icount0) = Groups.Item(p).NodesInGroup.Item(q)
+                                NodeGroupNames(icount0) = Groups.Item(p).NodesInGroup(q)
                                 NodeGroupIndexes(icount0) = icount0
                             Else
                                 NodeGroupAssignments(0, icount0) = icount
@@ -219,7 +219,7 @@ Namespace TARP
                                 NodeGroupAssignments(2, icount0) = kcount
                                 NodeGroupAssignments(3, icount0) = Lcount
                                 NodeGroupAssignments(4, icount0) = Mcount
-                                NodeGroupNames(icount0) = Groups.Item(p).NodesInGroup.Item(q)
+                                NodeGroupNames(icount0) = Groups.Item(p).NodesInGroup(q)
                                 NodeGroupIndexes(icount0) = icount0
                             End If
 

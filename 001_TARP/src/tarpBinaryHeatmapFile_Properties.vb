@@ -1,3 +1,5 @@
+Imports TARP.tarpSession
+
 Namespace TARP
 Public Class tarpBinaryHeatmapFile_Properties
 
@@ -547,7 +549,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 	''' The loop walks backwards so that RemoveAt does not shift unvisited entries. BoundaryNodes is
 	''' then rebuilt 1-based from the list.
 	''' </summary>
-	Private Sub RemoveFromBoundaries_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles RemoveFromBoundaries.KeyUp
+	Private Sub RemoveFromBoundaries_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Boundaries.KeyUp
 		Dim i As Integer
 		If e.KeyCode = Windows.Forms.Keys.Delete Then
 			For i = Boundaries.Items.Count - 1 To 0 Step -1

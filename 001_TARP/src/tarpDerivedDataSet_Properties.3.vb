@@ -7,7 +7,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
     Inherits System.Windows.Forms.Form
 
     #Region "Upgrade Support "
-	Public Shared Property DefInstance() As TARP.tarpDataSet_Properties
+	Public Shared Property DefInstance() As TARP.tarpDerivedDataSet_Properties
 		Get
 			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
 				m_InitializingDefInstance = True

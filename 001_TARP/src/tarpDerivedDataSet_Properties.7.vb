@@ -3,6 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 
+Imports TARP.tarpSession
 Namespace TARP
 Partial Friend Class tarpDerivedDataSet_Properties
 	Inherits System.Windows.Forms.Form
@@ -68,8 +69,8 @@ Partial Friend Class tarpDerivedDataSet_Properties
             ' Reached only when every check has passed. This is the only place the stored sheet
             ' name changes.
             CurrentDerivedDataSet.SheetName = UserSheetName.Text
-            DefInstance.UserSheetName.Text = UserSheetName.Text
-            DefInstance.UserSheetName.Text = UserSheetName.Text
+            TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
+            TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
         End If
 EventExitSub:
         eventArgs.Cancel = Value

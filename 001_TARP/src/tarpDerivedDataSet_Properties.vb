@@ -96,7 +96,7 @@ Partial Class tarpDerivedDataSet_Properties
     Friend WithEvents lblOutputTimestepCount As Label
     Friend WithEvents lblLastCycleTimestepCount As Label
 
-    Private Shared m_vb6FormDefInstance As tarpDataSet_Properties
+    Private Shared m_vb6FormDefInstance As tarpDerivedDataSet_Properties
     Private Shared m_InitializingDefInstance As Boolean
 
 End Class

@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 
+Imports TARP.tarpSession
 Namespace TARP
 Friend Class tarpDynamicPlot_Properties
     Inherits System.Windows.Forms.Form
@@ -874,7 +875,7 @@ EventExitSub:
         ReDim tarpPreference.DefaultSeriesCharacteristics(CurrentPlot.SeriesData.GetUpperBound(0))
         Dim J As Integer
         For J = 1 To CurrentPlot.SeriesData.GetUpperBound(0)
-            tarpPreference.DefaultSeriesCharacteristics(J) = New tarpPlotCollection.tarpPlotSeries
+            tarpPreference.DefaultSeriesCharacteristics(J) = New tarpSession.tarpPlotCollection.tarpPlotSeries
             With tarpPreference.DefaultSeriesCharacteristics(J)
                 .Linetype = CurrentPlot.SeriesData(J).Linetype
                 .Color = CurrentPlot.SeriesData(J).Color

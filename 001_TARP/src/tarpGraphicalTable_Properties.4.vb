@@ -301,6 +301,43 @@ Partial Public Class tarpGraphicalTable_Properties
     End Sub
 
     ''' <summary>
+    ''' A chosen sheet fills the row's timestep list with that data set's output timesteps, in the
+    ''' order Closing counts them for "TS(n)", then Min, Avg and Max where the data set includes
+    ''' them. Load sets each row's timestep after this has filled its list.
+    ''' </summary>
+    Private Sub UP_Sheet_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
+            UP1_Sheet.SelectedIndexChanged, UP2_Sheet.SelectedIndexChanged, UP3_Sheet.SelectedIndexChanged,
+            UP4_Sheet.SelectedIndexChanged, UP5_Sheet.SelectedIndexChanged, UP6_Sheet.SelectedIndexChanged
+        Dim i As Integer
+        Dim Timesteps As ComboBox
+
+        Select Case sender.Name
+            Case "UP1_Sheet" : Timesteps = UP1_Timestep
+            Case "UP2_Sheet" : Timesteps = UP2_Timestep
+            Case "UP3_Sheet" : Timesteps = UP3_Timestep
+            Case "UP4_Sheet" : Timesteps = UP4_Timestep
+            Case "UP5_Sheet" : Timesteps = UP5_Timestep
+            Case Else : Timesteps = UP6_Timestep
+        End Select
+        Timesteps.Items.Clear()
+        If sender.SelectedIndex = -1 Then Exit Sub
+
+        Dim tdset As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(sender.SelectedItem.ToString)
+        For i = 0 To tdset.NoTimesteps - 1
+            If tdset.OutputTimeStepsBool(i) = True Then
+                If Not (tdset.ConvertTimeFrom = tdset.ConvertTimeTo) And Not tdset.TimeSteps(i) = "SS" Then
+                    Timesteps.Items.Add(CStr(CSng(tdset.TimeSteps(i)) * tdset.ConversionArray(0, tdset.ConvertTimeFrom, tdset.ConvertTimeTo, 0)))
+                Else
+                    Timesteps.Items.Add(tdset.TimeSteps(i))
+                End If
+            End If
+        Next
+        If tdset.IncludeMin Then Timesteps.Items.Add("Min")
+        If tdset.IncludeAvg Then Timesteps.Items.Add("Avg")
+        If tdset.IncludeMax Then Timesteps.Items.Add("Max")
+    End Sub
+
+    ''' <summary>
     ''' One owner-draw handler for every image combo. Each item is drawn as the image at the same
     ''' index, followed by the item text, so each combo's items and its image list must stay in the
     ''' same order.

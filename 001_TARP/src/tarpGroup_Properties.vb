@@ -321,7 +321,7 @@ Public Class tarpGroup_Properties
 
     Private Sub Apply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Apply.Click
         Dim i As Integer
-        For i = 1 To Me.GroupSortIndexes.GetUpperBound(0)
+        For i = 0 To Me.GroupSortIndexes.GetUpperBound(0)
             ' The header holds the indented display name; Trim removes the indent so it can be
             ' used as the group key.
             Me.CurrentGroupCollection.Item(Me.GroupFilters.Rows(i).HeaderCell.Value.Trim).Filter = Me.GroupFilters.Rows(i).Cells(0).Value

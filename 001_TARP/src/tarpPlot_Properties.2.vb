@@ -1,5 +1,6 @@
 Option Strict Off
 Option Explicit On
+Imports TARP.tarpSession
 Namespace TARP
 Partial Friend Class tarpPlot_Properties
 	Inherits System.Windows.Forms.Form

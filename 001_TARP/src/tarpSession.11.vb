@@ -487,7 +487,7 @@ Partial Public Class tarpSession
                                                 If tarpStripCharts(currentLocation).UseDescriptionsAsLabels Then
 
                                                     If BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1) = -1 Then
-                                                        ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ":" & tarpPlots(currentLocation).SeriesData(tplot).NodeNo
+                                                        ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo
                                                     Else
                                                         ChartGroupSeries.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1))
                                                     End If
@@ -575,7 +575,7 @@ Partial Public Class tarpSession
                                                 ChartGroupSeries.Border.Weight = CInt(xlWeights(LookupIndex, 1))
                                             End If
 
-                                            Select Case tarpPlots(currentLocation).SeriesData(tplot).Linetype
+                                            Select Case tarpStripCharts(currentLocation).SeriesData(tplot).Linetype
                                                 Case "Solid"
                                                     ChartSht.FullSeriesCollection(SeriesNo).select()
                                                     xlApp.Selection.format.line.dashstyle = 1 ' (msodashsolid)

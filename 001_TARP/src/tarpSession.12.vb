@@ -521,8 +521,8 @@ Partial Public Class tarpSession
                                 Select Case SheetType
                                     Case 0 : ParamString = (tarpDataSets(SheetString).NoOutputTimeSteps + IIf(tarpDataSets(SheetString).IncludeMin, 1, 0)).ToString
                                     Case 1 : ParamString = (tarpDerivedDataSets(SheetString).NoOutputTimeSteps + IIf(tarpDerivedDataSets(SheetString).IncludeMin, 1, 0)).ToString
-                                    Case 2 : ParamString = (tarpMinMaxDataSets(SheetString).MinDataSet.NoOutputTimeSteps + IIf(tarpMinMaxDataSets(SheetString).MinDataSet.IncludeMin, 1, 0)).ToString
-                                    Case 3 : ParamString = (tarpMinMaxDataSets(SheetString).MaxDataSet.NoOutputTimeSteps + IIf(tarpMinMaxDataSets(SheetString).MaxDataSet.IncludeMin, 1, 0)).ToString
+                                    Case 2 : ParamString = (tarpMinMaxDataSets(SheetString.Substring(3)).MinDataSet.NoOutputTimeSteps + IIf(tarpMinMaxDataSets(SheetString.Substring(3)).MinDataSet.IncludeMin, 1, 0)).ToString
+                                    Case 3 : ParamString = (tarpMinMaxDataSets(SheetString.Substring(3)).MaxDataSet.NoOutputTimeSteps + IIf(tarpMinMaxDataSets(SheetString.Substring(3)).MaxDataSet.IncludeMin, 1, 0)).ToString
                                     Case 4 : ParamString = (tarpBackloads(SheetString.Substring(0, SheetString.Length - 3)).TempDataSet.NoOutputTimeSteps + IIf(tarpBackloads(SheetString.Substring(0, SheetString.Length - 3)).TempDataSet.IncludeMin, 1, 0)).ToString
                                     Case 5 : ParamString = (tarpBackloads(SheetString.Substring(0, SheetString.Length - 4)).TempDataSet.NoOutputTimeSteps + IIf(tarpBackloads(SheetString.Substring(0, SheetString.Length - 4)).TempDataSet.IncludeMin, 1, 0)).ToString
                                 End Select
@@ -556,8 +556,8 @@ Partial Public Class tarpSession
                                 Select Case SheetType
                                     Case 0 : ParamString = tarpDataSets(SheetString).SSIndexFiltered.ToString
                                     Case 1 : ParamString = tarpDerivedDataSets(SheetString).SSIndexFiltered.ToString
-                                    Case 2 : ParamString = tarpMinMaxDataSets(SheetString).MinDataSet.SSIndexFiltered.ToString
-                                    Case 3 : ParamString = tarpMinMaxDataSets(SheetString).MaxDataSet.SSIndexFiltered.ToString
+                                    Case 2 : ParamString = tarpMinMaxDataSets(SheetString.Substring(3)).MinDataSet.SSIndexFiltered.ToString
+                                    Case 3 : ParamString = tarpMinMaxDataSets(SheetString.Substring(3)).MaxDataSet.SSIndexFiltered.ToString
                                     Case 4 : ParamString = "0"
                                     Case 5 : ParamString = tarpBackloads(SheetString.Substring(0, SheetString.Length - 4)).TempDataSet.SSIndexFiltered.ToString
                                 End Select
@@ -786,6 +786,7 @@ Partial Public Class tarpSession
                             'skip
                         Else
                             CheckSheet = True
+                            ConditionalText = ConditionalFormat
                             d = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Defining Conditional Formatting " & ConditionalNumber & " for Column " & j
                             LogStream.WriteLine(d)
                             If tarpPreference.DebugTable Then MsgBox(d)
@@ -832,7 +833,7 @@ Partial Public Class tarpSession
                                 ConditionalFormatting = ConditionalFormatting & (1 + NewSheetOffset).ToString & ":$" & (1 + NewSheetOffset).ToString & ",0)),"
                             End If
 
-                            ConditionalFormatting = ConditionalFormatting & IIf(tarpTables(SheetIdx).Conditional1(j).Substring(0, 1) = ">", "999999,", "-999999,")
+                            ConditionalFormatting = ConditionalFormatting & IIf(ConditionalText.Substring(0, 1) = ">", "999999,", "-999999,")
 
                             ConditionalFormatting = ConditionalFormatting & "IF(INDIRECT(""" & RowChar & ColChar & """ & MATCH(""" & ConditionalFormat & """,$"
                             If tarpTables(SheetIdx).SheetsOnTop Then
@@ -840,7 +841,7 @@ Partial Public Class tarpSession
                             Else
                                 ConditionalFormatting = ConditionalFormatting & (1 + NewSheetOffset).ToString & ":$" & (1 + NewSheetOffset).ToString & ",0),FALSE)="""","
                             End If
-                            ConditionalFormatting = ConditionalFormatting & IIf(tarpTables(SheetIdx).Conditional1(j).Substring(0, 1) = ">", "999999,", "-999999,")
+                            ConditionalFormatting = ConditionalFormatting & IIf(ConditionalText.Substring(0, 1) = ">", "999999,", "-999999,")
                             ConditionalFormatting = ConditionalFormatting & "INDIRECT(""" & RowChar & ColChar & """ & MATCH(""" & ConditionalFormat & """,$"
                             If tarpTables(SheetIdx).SheetsOnTop Then
                                 ConditionalFormatting = ConditionalFormatting & (2 + NewSheetOffset).ToString & ":$" & (2 + NewSheetOffset).ToString & ",0),FALSE)))"

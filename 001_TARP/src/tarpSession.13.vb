@@ -195,17 +195,17 @@ Partial Public Class tarpSession
             For TempLng = 1 To tarpGraphicalTables.Item(I).MinSheets.GetUpperBound(0)
                 ' The next line overwrites this value, so every SUMIF range runs to the fixed row
                 ' limit.
-                Row = 4 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets.Item(TempLng)).OutputNodeList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets.Item(TempLng)).LocalGroupList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets.Item(TempLng)).LocalParameterList.GetUpperBound(0)
+                Row = 4 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets(TempLng)).OutputNodeList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets(TempLng)).LocalGroupList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets(TempLng)).LocalParameterList.GetUpperBound(0)
                 Row = CInt(RowLimitStr)
                 ' Worked column: with LeftColumnCount 3 and 10 output time steps this is 14, or 15
                 ' when IncludeMin adds one.
-                Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets.Item(TempLng)).NoOutputTimeSteps
-                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets.Item(TempLng)).IncludeMin Then Count = Count + 1
+                Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets(TempLng)).NoOutputTimeSteps
+                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MinSheets(TempLng)).IncludeMin Then Count = Count + 1
                 ' Each source sheet adds one SUMIF. The criterion is "Min" plus the trimmed node
                 ' name when that label exists in the label column, otherwise the name with its
                 ' trailing padding removed. Example: "    N    " loses 4 characters and becomes "
                 ' N". A sheet without the label contributes 0 to the MIN.
-                TempStr2 = TempStr2 + ",SUMIF('" + tarpGraphicalTables.Item(I).MinSheets.Item(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",IF(COUNTIF('" + tarpGraphicalTables.Item(I).MinSheets.Item(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + "4:" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",""Min"" & TRIM(RC2))=0,MID(RC2,1,LEN(RC2)-IF(MID(RC2,1,8)=""        "",2,0)-IF(MID(RC2,1,6)=""      "",2,0)-IF(MID(RC2,1,4)=""    "",2,0)-IF(MID(RC2,1,2)=""  "",2,0)),""Min"" & TRIM(RC2)),'" + tarpGraphicalTables.Item(I).MinSheets.Item(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(Count) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(Count) + ")"
+                TempStr2 = TempStr2 + ",SUMIF('" + tarpGraphicalTables.Item(I).MinSheets(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",IF(COUNTIF('" + tarpGraphicalTables.Item(I).MinSheets(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + "4:" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",""Min"" & TRIM(RC2))=0,MID(RC2,1,LEN(RC2)-IF(MID(RC2,1,8)=""        "",2,0)-IF(MID(RC2,1,6)=""      "",2,0)-IF(MID(RC2,1,4)=""    "",2,0)-IF(MID(RC2,1,2)=""  "",2,0)),""Min"" & TRIM(RC2)),'" + tarpGraphicalTables.Item(I).MinSheets(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(Count) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(Count) + ")"
             Next TempLng
             XLNewSheet.Select()
             XLNewSheet.Cells(StartRow, 5).select()
@@ -217,17 +217,17 @@ Partial Public Class tarpSession
             LogStream.WriteLine(TempStr)
             TempStr2 = ""
             For TempLng = 1 To tarpGraphicalTables.Item(I).MaxSheets.GetUpperBound(0)
-                Row = 4 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).OutputNodeList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).LocalGroupList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).LocalParameterList.GetUpperBound(0)
+                Row = 4 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).OutputNodeList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).LocalGroupList.GetUpperBound(0) + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).LocalParameterList.GetUpperBound(0)
                 ' User-point formulas below reuse Row from this loop, or from the minimum loop
                 ' when MaxSheets is empty.
                 If CSng(XLNewSheet.Application.Version) >= 12 Then Row = 213072 Else Row = 65536
                 ' Here every included summary column adds one. Example: 3 + 1 + 10 time steps plus
                 ' Min, Avg and Max gives 17.
-                Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).NoOutputTimeSteps
-                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).IncludeMin Then Count = Count + 1
-                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).IncludeAvg Then Count = Count + 1
-                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng)).IncludeMax Then Count = Count + 1
-                TempStr2 = TempStr2 + ",SUMIF('" + tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",IF(COUNTIF('" + tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + "4:" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",""Max"" & TRIM(RC2))=0,MID(RC2,1,LEN(RC2)-IF(MID(RC2,1,8)=""        "",2,0)-IF(MID(RC2,1,6)=""      "",2,0)-IF(MID(RC2,1,4)=""    "",2,0)-IF(MID(RC2,1,2)=""  "",2,0)),""Max"" & TRIM(RC2)),'" + tarpGraphicalTables.Item(I).MaxSheets.Item(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(Count) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(Count) + ")"
+                Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).NoOutputTimeSteps
+                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).IncludeMin Then Count = Count + 1
+                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).IncludeAvg Then Count = Count + 1
+                If tarpDataSets.Item(tarpGraphicalTables.Item(I).MaxSheets(TempLng)).IncludeMax Then Count = Count + 1
+                TempStr2 = TempStr2 + ",SUMIF('" + tarpGraphicalTables.Item(I).MaxSheets(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",IF(COUNTIF('" + tarpGraphicalTables.Item(I).MaxSheets(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + "4:" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(LeftColumnCount + 1) + ",""Max"" & TRIM(RC2))=0,MID(RC2,1,LEN(RC2)-IF(MID(RC2,1,8)=""        "",2,0)-IF(MID(RC2,1,6)=""      "",2,0)-IF(MID(RC2,1,4)=""    "",2,0)-IF(MID(RC2,1,2)=""  "",2,0)),""Max"" & TRIM(RC2)),'" + tarpGraphicalTables.Item(I).MaxSheets(TempLng) + "'!" + tarpPreference.RowChar + "3" + tarpPreference.ColChar + CStr(Count) + ":" + tarpPreference.RowChar + Row.ToString + tarpPreference.ColChar + CStr(Count) + ")"
             Next TempLng
             XLNewSheet.Select()
             XLNewSheet.Cells(StartRow, 6).select()

@@ -374,9 +374,7 @@ NotANewDataSet:
                                     Submodels(DataGrid - 1).IDIndexList(GlobalNodeCounter) = CStr(GlobalNodeCounter)
                                     DataValue = CSng(ParsedString(i).Substring(ParsedString(i).IndexOf("=") + 1).Trim)
 
-                                    ' And binds tighter than Or, so this reads NoTimesteps = 1 Or
-                                    ' (NoTimesteps = 2 And FoundData).
-                                    If NoTimesteps = 1 Or NoTimesteps = 2 And FoundData Then
+                                    If NoTimesteps = 1 Then
                                         Submodels(DataGrid - 1).DataList(GlobalNodeCounter) = New SubmodelData.Data
                                         Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue
                                         Submodels(DataGrid - 1).DataList(GlobalNodeCounter).IDType = NodeTypeI
@@ -621,7 +619,7 @@ NotANewDataSet:
                     If GrandTotal > 0 Then
                         ReDim ConstantNodeList(GrandTotal - 1), ConstantNodeIndexes(GrandTotal - 1), ConstantData(GrandTotal - 1)
                     Else
-                        ReDim ConstantNodeList(-1), ConstantNodeIndexes(-1), ConstantData(-ConvertParam1From)
+                        ReDim ConstantNodeList(-1), ConstantNodeIndexes(-1), ConstantData(-1)
                     End If
 
                     'Repopulate the node lists from the submodels that will have been
@@ -693,6 +691,248 @@ ErrTrap:
                     MsgBox("Error in ReadDataAlternate:" & Err.Description)
                     Exit Function
                 End Function
+
+                ''' <summary>
+                ''' Reads SourceFile into the data set according to SourceFormat: "COVER" files
+                ''' through the binary block readers (the first block of SourceParameter), "TARP"
+                ''' backload and sink files (.bl, .snk), delimited tables ("CSV", "SPACE", "TAB"
+                ''' and their transposed "_TR" forms, one row per node after a header of
+                ''' timesteps) and every other format through ReadDataAlternate. An output
+                ''' timestep selection made before the read that still covers every timestep read
+                ''' is kept; otherwise every timestep is output. OutputToLogStream and
+                ''' StatusListBox are handed to the binary reader.
+                ''' </summary>
+                Public Sub GetCSVData(Optional ByVal DataToGet As ValidData = ValidData.AllData, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As StatusBar = Nothing, Optional ByVal Progress As ProgressBar = Nothing, Optional ByVal OutputToLogStream As Boolean = False, Optional ByVal FilterSubmodels As String = "", Optional ByVal StatusListBox As Object = Nothing)
+                    Dim SavedOutput() As Boolean = OutputTimeStepsBool, i As Integer
+                    Dim Wanted As String, Location As Long, FileLength As Long, BlockType As Integer, fs As IO.FileStream
+
+                    If OutputToLogStream AndAlso Not IsNothing(tarpGlobals.LogStream) Then
+                        tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Reading " & SourceParameter & " (" & SourceFormat & ") from " & SourceFile)
+                    End If
+                    Select Case SourceFormat.ToUpper
+                        Case "COVER"
+                            ' Blocks follow one another; the type byte of each is read first, and a
+                            ' byte above 16 (the trailer) ends the walk.
+                            Wanted = SourceParameter
+                            fs = New IO.FileStream(SourceFile, IO.FileMode.Open, IO.FileAccess.Read)
+                            FileLength = fs.Length
+                            fs.Close()
+                            Do While Location < FileLength
+                                fs = New IO.FileStream(SourceFile, IO.FileMode.Open, IO.FileAccess.Read)
+                                fs.Position = Location
+                                BlockType = fs.ReadByte
+                                fs.Close()
+                                If BlockType < 0 Or BlockType > 16 Then Exit Do
+                                ReadHeaderFromBINFile(SourceFile, Location)
+                                If SourceParameter = Wanted Then
+                                    ReadDataFromBINFile(SourceFile, Location, FormOutput, Status, Progress, OutputToLogStream, StatusListBox)
+                                    Exit Do
+                                End If
+                                Location += ReadHeaderFromBINFile(SourceFile, Location, True)
+                            Loop
+                            SourceParameter = Wanted
+                        Case "TARP"
+                            ReadTARPArrayFile()
+                        Case "CSV", "SPACE", "TAB", "CSV_TR", "SPACE_TR", "TAB_TR"
+                            ReadDelimitedFile()
+                        Case Else
+                            ReadDataAlternate(DataToGet, FormOutput, Status, Progress, FilterSubmodels)
+                    End Select
+
+                    If Not IsNothing(SavedOutput) AndAlso NoTimesteps > 0 AndAlso SavedOutput.GetUpperBound(0) >= NoTimesteps - 1 AndAlso SavedOutput.GetUpperBound(0) > 0 Then
+                        ReDim Preserve OutputTimeStepsBool(Math.Max(OutputTimeStepsBool.GetUpperBound(0), NoTimesteps - 1))
+                        For i = 0 To NoTimesteps - 1
+                            OutputTimeStepsBool(i) = SavedOutput(i)
+                        Next i
+                    End If
+                End Sub
+
+                ''' <summary>
+                ''' Reads a delimited table: the first row holds a label and the timesteps, each
+                ''' further row a node and its values. In the "_TR" forms rows and columns are
+                ''' swapped. A leading "=" on a value is dropped, and an empty or non-numeric cell
+                ''' reads as 0.
+                ''' </summary>
+                Private Sub ReadDelimitedFile()
+                    Dim Reader As StreamReaderPlus, LineIn As String, Delimiter As String, Transposed As Boolean
+                    Dim Rows As New List(Of String()), i As Integer, j As Integer
+                    Dim Names() As String, Times() As String, Values(,) As Single, Cell As String, Row() As String
+
+                    Select Case SourceFormat.ToUpper
+                        Case "TAB", "TAB_TR" : Delimiter = vbTab
+                        Case "SPACE", "SPACE_TR" : Delimiter = " "
+                        Case Else : Delimiter = ","
+                    End Select
+                    Transposed = SourceFormat.ToUpper Like "*_TR"
+                    Reader = OpenStreamReader(SourceFile, True, True, True)
+                    If IsNothing(Reader) Then
+                        MsgBox("Dataset File " & SourceFile & " not found for " & SheetName)
+                        Exit Sub
+                    End If
+                    Do
+                        LineIn = Reader.ReadLine
+                        If IsNothing(LineIn) Then Exit Do
+                        If LineIn.Trim = "" Then Continue Do
+                        If Delimiter = " " Then
+                            Rows.Add(LineIn.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries))
+                        Else
+                            Rows.Add(Split(LineIn, Delimiter))
+                        End If
+                    Loop
+                    Reader.Close()
+                    If Rows.Count = 0 Then Exit Sub
+
+                    If Transposed Then
+                        ReDim Names(Rows(0).GetUpperBound(0) - 1), Times(Rows.Count - 2)
+                    Else
+                        ReDim Names(Rows.Count - 2), Times(Rows(0).GetUpperBound(0) - 1)
+                    End If
+                    ReDim Values(Names.GetUpperBound(0), Times.GetUpperBound(0))
+                    For i = 0 To Names.GetUpperBound(0)
+                        Names(i) = If(Transposed, Rows(0)(i + 1), Rows(i + 1)(0)).Trim
+                    Next i
+                    For j = 0 To Times.GetUpperBound(0)
+                        Times(j) = If(Transposed, Rows(j + 1)(0), Rows(0)(j + 1)).Trim
+                    Next j
+                    ' A short row leaves its missing cells at 0.
+                    For i = 0 To Names.GetUpperBound(0)
+                        For j = 0 To Times.GetUpperBound(0)
+                            If Transposed Then
+                                Row = Rows(j + 1) : Cell = If(i + 1 <= Row.GetUpperBound(0), Row(i + 1), "")
+                            Else
+                                Row = Rows(i + 1) : Cell = If(j + 1 <= Row.GetUpperBound(0), Row(j + 1), "")
+                            End If
+                            Cell = Cell.Trim.TrimStart("="c)
+                            If IsNumericPlus(Cell) Then Values(i, j) = CSng(Cell)
+                        Next j
+                    Next i
+                    StoreNodeTable(Names, Times, Values)
+                End Sub
+
+                ''' <summary>
+                ''' Reads a backload (.bl, SourceParameter "BL") or equivalent sink (.snk, "Sink")
+                ''' file as OutputBackload and OutputEqSinks write it: the "Backload" or "Eq Sink"
+                ''' time array, one array per node ("... Array for Node SUB.12") and the steady
+                ''' state lines of the IF(NSOL.LE.1) block, which become a first "SS" timestep.
+                ''' Heat rate arrays in the file are skipped, and a node without a value reads 0.
+                ''' </summary>
+                Private Sub ReadTARPArrayFile()
+                    Dim Reader As StreamReaderPlus, LineIn As String, Prefix As String, Comment As String
+                    Dim TimeList As New List(Of String), Steady As New Dictionary(Of String, Single), Arrays As New Dictionary(Of String, List(Of Single))
+                    Dim NodeOrder As New List(Of String), Current As List(Of Single) = Nothing, InSteady As Boolean, InTimes As Boolean
+                    Dim Item As String, NodeName As String, i As Integer, j As Integer, Offset As Integer
+                    Dim Names() As String, Times() As String, Values(,) As Single
+
+                    Prefix = IIf(SourceParameter = "Sink", "Eq Sink", "Backload")
+                    Reader = OpenStreamReader(SourceFile, True, True, True)
+                    If IsNothing(Reader) Then
+                        MsgBox("Dataset File " & SourceFile & " not found for " & SheetName)
+                        Exit Sub
+                    End If
+                    Do
+                        LineIn = Reader.ReadLine
+                        If IsNothing(LineIn) Then Exit Do
+                        If LineIn.StartsWith("C") Or LineIn.StartsWith("M") Then
+                            Current = Nothing : InTimes = False
+                            If LineIn.StartsWith("C Steady State " & Prefix) Then InSteady = True
+                            If LineIn.StartsWith("C Steady State HeatRates") Or LineIn Like "M*ELSE*" Then InSteady = False
+                            If InSteady And LineIn.StartsWith("M") And LineIn.IndexOf("=") <> -1 Then
+                                ' Backload lines name the node as SUB.Q12 (or Q12); sink lines
+                                ' carry it after "$ Node".
+                                If LineIn.IndexOf("$ Node ") <> -1 Then
+                                    NodeName = LineIn.Substring(LineIn.IndexOf("$ Node ") + 7).Trim
+                                Else
+                                    NodeName = LineIn.Substring(1, LineIn.IndexOf("=") - 1).Trim
+                                    NodeName = If(NodeName.IndexOf(".Q") <> -1, NodeName.Replace(".Q", "."), NodeName.Substring(1))
+                                End If
+                                Item = LineIn.Substring(LineIn.IndexOf("=") + 1)
+                                If Item.IndexOf("$") <> -1 Then Item = Item.Substring(0, Item.IndexOf("$"))
+                                If IsNumericPlus(Item.Trim) Then
+                                    Steady(NodeName) = CSng(Item.Trim)
+                                    If Not NodeOrder.Contains(NodeName) Then NodeOrder.Add(NodeName)
+                                End If
+                            End If
+                        ElseIf LineIn.IndexOf("= $") <> -1 Then
+                            Comment = LineIn.Substring(LineIn.IndexOf("= $") + 3).Trim
+                            Current = Nothing : InTimes = False
+                            If Comment = Prefix & " Time Array" Then
+                                TimeList.Clear()
+                                InTimes = True
+                            ElseIf Comment.StartsWith(Prefix & " Array for Node ") Then
+                                NodeName = Comment.Substring(Prefix.Length + 16).Trim
+                                Current = New List(Of Single)
+                                Arrays(NodeName) = Current
+                                If Not NodeOrder.Contains(NodeName) Then NodeOrder.Add(NodeName)
+                            End If
+                        Else
+                            For Each Item In LineIn.Split(New Char() {","c, " "c}, StringSplitOptions.RemoveEmptyEntries)
+                                If IsNumericPlus(Item) Then
+                                    If InTimes Then TimeList.Add(Item)
+                                    If Not IsNothing(Current) Then Current.Add(CSng(Item))
+                                End If
+                            Next
+                        End If
+                    Loop
+                    Reader.Close()
+
+                    Offset = IIf(Steady.Count > 0, 1, 0)
+                    ReDim Names(NodeOrder.Count - 1), Times(TimeList.Count + Offset - 1), Values(NodeOrder.Count - 1, TimeList.Count + Offset - 1)
+                    If Offset = 1 Then Times(0) = "SS"
+                    For j = 0 To TimeList.Count - 1
+                        Times(j + Offset) = TimeList(j)
+                    Next j
+                    For i = 0 To NodeOrder.Count - 1
+                        Names(i) = NodeOrder(i)
+                        If Steady.ContainsKey(Names(i)) Then Values(i, 0) = Steady(Names(i))
+                        If Arrays.ContainsKey(Names(i)) Then
+                            For j = 0 To Math.Min(Arrays(Names(i)).Count, TimeList.Count) - 1
+                                Values(i, j + Offset) = Arrays(Names(i))(j)
+                            Next j
+                        End If
+                    Next i
+                    StoreNodeTable(Names, Times, Values)
+                End Sub
+
+                ''' <summary>
+                ''' Fills the node lists, timesteps and data from one value row per node, every
+                ''' node kept as varying data. NodeList keeps the order given; the sorted
+                ''' VaryingNodeList maps to it through VaryingNodeIndexes.
+                ''' </summary>
+                Private Sub StoreNodeTable(ByVal Names() As String, ByVal Times() As String, ByVal Values(,) As Single)
+                    Dim i As Integer, j As Integer, Submodels As New List(Of String), Submodel() As String
+
+                    NoNodes = Names.GetUpperBound(0) + 1
+                    NoTimesteps = Times.GetUpperBound(0) + 1
+                    TimeSteps = Times
+                    ReDim NodeList(NoNodes - 1), NodeListSorted(NoNodes - 1), NodeTypeList(NoNodes - 1), NodeTypes(NoNodes - 1), NodeNosI(NoNodes - 1), NodeSubmodelsI(NoNodes - 1), Submodel(NoNodes - 1)
+                    ReDim ConstantNodeList(-1), ConstantNodeIndexes(-1), ConstantData(-1)
+                    ReDim VaryingNodeList(NoNodes - 1), VaryingNodeIndexes(NoNodes - 1)
+                    VaryingData = Values
+                    For i = 0 To NoNodes - 1
+                        NodeList(i) = Names(i)
+                        NodeListSorted(i) = Names(i)
+                        VaryingNodeList(i) = Names(i)
+                        VaryingNodeIndexes(i) = i
+                        ' "SUB.12" gives submodel SUB and node number 12; a bare number has no
+                        ' submodel.
+                        Submodel(i) = If(Names(i).IndexOf(".") = -1, "", Names(i).Substring(0, Names(i).IndexOf(".")))
+                        If Not Submodels.Contains(Submodel(i)) Then Submodels.Add(Submodel(i))
+                        If IsNumericPlus(Names(i).Substring(Names(i).IndexOf(".") + 1)) Then NodeNosI(i) = CInt(Names(i).Substring(Names(i).IndexOf(".") + 1))
+                    Next i
+                    SubmodelList = Submodels.ToArray
+                    If NoNodes > 0 Then
+                        QuickSort(SubmodelList, 0, SubmodelList.GetUpperBound(0), True, CompareOptions.LongThenString, "StoreNodeTable", False)
+                        For i = 0 To NoNodes - 1
+                            NodeSubmodelsI(i) = Array.IndexOf(SubmodelList, Submodel(i))
+                        Next i
+                        QuickSort(NodeListSorted, 0, NoNodes - 1, True, CompareOptions.LongThenString, "StoreNodeTable", False)
+                        QuickSort(VaryingNodeList, 0, NoNodes - 1, True, CompareOptions.LongThenString, VaryingNodeIndexes, Nothing, Nothing, Nothing, -1, False, "StoreNodeTable", False)
+                    End If
+                    ReDim OutputTimeStepsBool(NoTimesteps - 1)
+                    For j = 0 To NoTimesteps - 1
+                        OutputTimeStepsBool(j) = True
+                    Next j
+                End Sub
             End Class
         End Class
     End Class

@@ -224,9 +224,9 @@ Partial Public Class tarpSession
                                 AvgOverLastCycle(i) = AvgOverLastCycle(i) * ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)
                             End If
                         ElseIf SourceParameter = "C" Then
-                            MaxOverLastCycle(i) = MaxOverLastCycle(i) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
-                            MinOverLastCycle(i) = MinOverLastCycle(i) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
-                            AvgOverLastCycle(i) = AvgOverLastCycle(i) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
+                            MaxOverLastCycle(i) = MaxOverLastCycle(i) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
+                            MinOverLastCycle(i) = MinOverLastCycle(i) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
+                            AvgOverLastCycle(i) = AvgOverLastCycle(i) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
                         End If
                     Next i
                 End If

@@ -97,7 +97,7 @@ Partial Public Class tarpSession
 
                 ' OpenStreamWriter returns Nothing when the file cannot be opened. That case is
                 ' reported and the method returns before anything is written.
-                ts = tarpSession.OpenStreamWriter(Filename, True, True, True)
+                ts = Common.OpenStreamWriter(Filename, True, True, True)
 
                 If IsNothing(ts) Then
                     MsgBox("Filename " & Filename & " could not be accessed.  Please make sure it is not in use")
@@ -320,7 +320,7 @@ Partial Public Class tarpSession
                                             ElseIf SourceParameter = "C" Then
                                                 ' Unlike the other parameters, "C" has no sentinel
                                                 ' check, so every value is scaled.
-                                                cmdtext &= ",=" & CStr(CSng(GetDataPoint(ColonPos, j)) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                cmdtext &= ",=" & CStr(CSng(GetDataPoint(ColonPos, j)) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)).Trim
 
                                             End If
                                         Else
@@ -372,7 +372,7 @@ Partial Public Class tarpSession
                                                 End If
 
                                             ElseIf SourceParameter = "C" Then
-                                                cmdtext &= ",=" & CStr(CDbl(GetDataPointD(ColonPos, j)) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                cmdtext &= ",=" & CStr(CDbl(GetDataPointD(ColonPos, j)) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)).Trim
 
                                             End If
                                         End If
@@ -454,7 +454,7 @@ Partial Public Class tarpSession
                                                     End If
 
                                                 ElseIf SourceParameter = "C" Then
-                                                    cmdtext &= " * " & ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
+                                                    cmdtext &= " * " & ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
 
                                                 End If
                                             ElseIf SourceFormat = "TMG" Then
@@ -512,7 +512,7 @@ Partial Public Class tarpSession
                                                     End If
 
                                                 ElseIf SourceParameter = "C" Then
-                                                    cmdtext &= " * " & ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
+                                                    cmdtext &= " * " & ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
 
                                                 End If
                                             End If
@@ -569,7 +569,7 @@ Partial Public Class tarpSession
                             ts = Nothing
                             OutputRow += 1
                             Dim tmpStr As String = FSO.GetParentFolderName(Filename) & "\" & FSO.GetBaseName(Filename) & OutputRow & "." & FSO.GetExtensionName(Filename)
-                            ts = tarpSession.OpenStreamWriter(tmpStr, True, True, True)
+                            ts = Common.OpenStreamWriter(tmpStr, True, True, True)
                             ts.WriteLine(FStr)
                         End If
                     End If

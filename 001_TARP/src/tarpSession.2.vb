@@ -29,71 +29,7 @@ Partial Public Class tarpSession
         SessionFilename = SessionFile
         Cursor.Current = Cursors.WaitCursor
 
-        ' Each collection is emptied from the last index down, because removing an entry by name
-        ' shifts the entries after it.
-        For i = tarpDataSets.Count - 1 To 0 Step -1
-            tarpDataSets.Remove(tarpDataSets(i).SheetName)
-        Next
-
-        For i = tarpDerivedDataSets.Count - 1 To 0 Step -1
-            tarpDerivedDataSets.Remove(tarpDerivedDataSets(i).SheetName)
-        Next
-
-        For i = tarpMinMaxDataSets.Count - 1 To 0 Step -1
-            tarpMinMaxDataSets.Remove(tarpMinMaxDataSets(i).SheetName)
-        Next
-
-        For i = tarpPlots.Count - 1 To 0 Step -1
-            tarpPlots.Remove(tarpPlots(i).SheetName)
-        Next
-
-        For i = tarpDynamicPlots.Count - 1 To 0 Step -1
-            tarpDynamicPlots.Remove(tarpDynamicPlots(i).SheetName)
-        Next
-
-        For i = tarpStripCharts.Count - 1 To 0 Step -1
-            tarpStripCharts.Remove(tarpStripCharts(i).SheetName)
-        Next
-
-        For i = tarpTables.Count - 1 To 0 Step -1
-            tarpTables.Remove(tarpTables(i).SheetName)
-        Next
-
-        For i = tarpGraphicalTables.Count - 1 To 0 Step -1
-            tarpGraphicalTables.Remove(tarpGraphicalTables(i).SheetName)
-        Next
-
-        For i = tarpGroups.Count - 1 To 0 Step -1
-            tarpGroups.Remove(tarpGroups(i).GroupName, True)
-        Next
-
-        For i = tarpGroupAlbums.Count - 1 To 0 Step -1
-            tarpGroupAlbums.Remove(tarpGroupAlbums(i).AlbumName)
-        Next
-
-        For i = tarpParameters.Count - 1 To 0 Step -1
-            tarpParameters.Remove(tarpParameters(i).ParameterName)
-        Next
-
-        For i = tarpRadkManipulations.Count - 1 To 0 Step -1
-            tarpRadkManipulations.Remove(tarpRadkManipulations(i).SheetName)
-        Next
-
-        For i = tarpRadkCompares.Count - 1 To 0 Step -1
-            tarpRadkCompares.Remove(tarpRadkCompares(i).SheetName)
-        Next
-
-        For i = tarpBackloads.Count - 1 To 0 Step -1
-            tarpBackloads.Remove(tarpBackloads(i).SheetName)
-        Next
-
-        For i = tarpBinaryHeatmaps.Count - 1 To 0 Step -1
-            tarpBinaryHeatmaps.Remove(tarpBinaryHeatmaps(i).ObjectName)
-        Next
-
-        For i = tarpStaticHeatmaps.Count - 1 To 0 Step -1
-            tarpStaticHeatmaps.Remove(tarpStaticHeatmaps(i).SheetName)
-        Next
+        ClearSession()
 
         ' The collections are already empty at this point. A file that cannot be opened therefore
         ' leaves an empty session rather than the previous one.
@@ -947,6 +883,83 @@ TroubleShoot:
                "Last line read was " & TextLine & vbCrLf & _
                Err.Description & vbCrLf & _
                "Please contact Contoso Engineering at support@contoso.example")
+    End Sub
+
+    ''' <summary>
+    ''' Empties every collection of the session, with the tree nodes of their items.
+    ''' </summary>
+    Public Sub ClearSession()
+        Dim i As Integer
+
+        ' Each collection is emptied from the last index down, because removing an entry by name
+        ' shifts the entries after it.
+        For i = tarpDataSets.Count - 1 To 0 Step -1
+            tarpDataSets.Remove(tarpDataSets(i).SheetName)
+        Next
+
+        For i = tarpDerivedDataSets.Count - 1 To 0 Step -1
+            tarpDerivedDataSets.Remove(tarpDerivedDataSets(i).SheetName)
+        Next
+
+        For i = tarpMinMaxDataSets.Count - 1 To 0 Step -1
+            tarpMinMaxDataSets.Remove(tarpMinMaxDataSets(i).SheetName)
+        Next
+
+        For i = tarpUserDataSets.Count - 1 To 0 Step -1
+            tarpUserDataSets.Remove(tarpUserDataSets(i).SheetName)
+        Next
+
+        For i = tarpPlots.Count - 1 To 0 Step -1
+            tarpPlots.Remove(tarpPlots(i).SheetName)
+        Next
+
+        For i = tarpDynamicPlots.Count - 1 To 0 Step -1
+            tarpDynamicPlots.Remove(tarpDynamicPlots(i).SheetName)
+        Next
+
+        For i = tarpStripCharts.Count - 1 To 0 Step -1
+            tarpStripCharts.Remove(tarpStripCharts(i).SheetName)
+        Next
+
+        For i = tarpTables.Count - 1 To 0 Step -1
+            tarpTables.Remove(tarpTables(i).SheetName)
+        Next
+
+        For i = tarpGraphicalTables.Count - 1 To 0 Step -1
+            tarpGraphicalTables.Remove(tarpGraphicalTables(i).SheetName)
+        Next
+
+        For i = tarpGroups.Count - 1 To 0 Step -1
+            tarpGroups.Remove(tarpGroups(i).GroupName, True)
+        Next
+
+        For i = tarpGroupAlbums.Count - 1 To 0 Step -1
+            tarpGroupAlbums.Remove(tarpGroupAlbums(i).AlbumName)
+        Next
+
+        For i = tarpParameters.Count - 1 To 0 Step -1
+            tarpParameters.Remove(tarpParameters(i).ParameterName)
+        Next
+
+        For i = tarpRadkManipulations.Count - 1 To 0 Step -1
+            tarpRadkManipulations.Remove(tarpRadkManipulations(i).SheetName)
+        Next
+
+        For i = tarpRadkCompares.Count - 1 To 0 Step -1
+            tarpRadkCompares.Remove(tarpRadkCompares(i).SheetName)
+        Next
+
+        For i = tarpBackloads.Count - 1 To 0 Step -1
+            tarpBackloads.Remove(tarpBackloads(i).SheetName)
+        Next
+
+        For i = tarpBinaryHeatmaps.Count - 1 To 0 Step -1
+            tarpBinaryHeatmaps.Remove(tarpBinaryHeatmaps(i).ObjectName)
+        Next
+
+        For i = tarpStaticHeatmaps.Count - 1 To 0 Step -1
+            tarpStaticHeatmaps.Remove(tarpStaticHeatmaps(i).SheetName)
+        Next
     End Sub
 End Class
 End Namespace

@@ -380,7 +380,7 @@ Partial Public Class tarpSession
                                     FileCounter = FileCounter + 1
                                     BLSTextName = TARPScratchDirectory & "\GroupParamData_" & FileCounter.ToString & tAFO.GetBaseName(LogFile) & ".csv_TARP"
                                 Loop
-                                BLSTextStream = tarpSession.OpenStreamWriter(BLSTextName, True, True, True)
+                                BLSTextStream = OpenStreamWriter(BLSTextName, True, True, True)
                                 ' Execution continues after the message. The next WriteLine on
                                 ' Nothing then raises an error that goes to LocalError.
                                 If IsNothing(BLSTextStream) Then
@@ -635,7 +635,7 @@ Partial Public Class tarpSession
                                     BLSTextName = TARPScratchDirectory & "\GroupParamData_" & FileCounter.ToString & tAFO.GetBaseName(LogFile) & ".csv_TARP"
                                 Loop
 
-                                BLSTextStream = tarpSession.OpenStreamWriter(BLSTextName, True, True, True)
+                                BLSTextStream = OpenStreamWriter(BLSTextName, True, True, True)
                                 If IsNothing(BLSTextStream) Then
                                     MsgBox("Error opening TextStream for:" & ControlChars.NewLine & BLSTextName)
                                 End If
@@ -720,7 +720,7 @@ Partial Public Class tarpSession
                                     BLSTextName = TARPScratchDirectory & "\GroupParamData_" & FileCounter.ToString & tAFO.GetBaseName(LogFile) & ".csv_TARP"
                                 Loop
 
-                                BLSTextStream = tarpSession.OpenStreamWriter(BLSTextName, True, True, True)
+                                BLSTextStream = OpenStreamWriter(BLSTextName, True, True, True)
                                 If IsNothing(BLSTextStream) Then
                                     MsgBox("Error opening TextStream for:" & ControlChars.NewLine & BLSTextName)
                                 End If
@@ -826,7 +826,7 @@ Partial Public Class tarpSession
                                         BLSTextName = TARPScratchDirectory & "\GroupParamData_" & FileCounter.ToString & tAFO.GetBaseName(LogFile) & ".csv_TARP"
                                     Loop
 
-                                    BLSTextStream = tarpSession.OpenStreamWriter(BLSTextName, True, True, True)
+                                    BLSTextStream = OpenStreamWriter(BLSTextName, True, True, True)
                                     If IsNothing(BLSTextStream) Then
                                         MsgBox("Error opening TextStream for:" & ControlChars.NewLine & BLSTextName)
                                     End If

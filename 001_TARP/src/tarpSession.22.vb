@@ -395,7 +395,7 @@ Namespace TARP
                                             LocalSubmodelData(l, n) = LocalSubmodelData(l, n) * ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)
                                         End If
                                     ElseIf SourceParameter = "C" Then
-                                        LocalSubmodelData(l, n) = LocalSubmodelData(l, n) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
+                                        LocalSubmodelData(l, n) = LocalSubmodelData(l, n) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
                                     End If
                                 End If
                             Next
@@ -549,7 +549,7 @@ Namespace TARP
                                             LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)
                                         End If
                                     ElseIf SourceParameter = "C" Then
-                                        LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(6, ConvertParam1From, ConvertParam1To, 0)
+                                        LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
                                     End If
                                 Next
                             Next

@@ -489,7 +489,7 @@ Partial Public Class tarpSession
                                                 .LocalGroupData(j1, k) = CType(.LocalGroupData(j1, k) * CType(.ConversionArray(3, .ConvertParam1From, .ConvertParam1To, 0), Single), Single)
                                             End If
                                         ElseIf .SourceParameter = "C" Then
-                                            .LocalGroupData(j1, k) = CType(.LocalGroupData(j1, k) * CType(.ConversionArray(6, .ConvertParam1From, .ConvertParam1To, 0), Single), Single)
+                                            .LocalGroupData(j1, k) = CType(.LocalGroupData(j1, k) * CType(.ConversionArray(5, .ConvertParam1From, .ConvertParam1To, 0), Single), Single)
                                         End If
                                     End If
                                 Next
@@ -509,6 +509,196 @@ errhandler:
 #End Region
 
             End Class
+
+#Region "CalculateLocalGroupsAndParameters"
+            ''' <summary>
+            ''' Builds the group slots of LocalGroups (the session groups when LocalGroups is
+            ''' Nothing) as CalculateLocalSubmodelsAndParameters builds the submodel ones: a
+            ''' level-1 group takes five slots at levels 0 to 4, a level-2 child four at levels 1
+            ''' to 4, and so on; the first slot of a group holds its nodes and those of every
+            ''' group below it, the others only its own, and slots without nodes are dropped.
+            ''' LocalGroupData gets one row per slot, a column per timestep and a last column
+            ''' with the mean over LastCycleStart..LastCycleEnd: temperatures and sinks are
+            ''' weighted by AdditionalFiles.WeightingValues, other parameters summed. For G, GL
+            ''' and GR only the lists are built. LocalParameterData gets one row per parameter of
+            ''' LocalParameters: Difference subtracts the later nodes from the first, Min/Max
+            ''' Nodes and Min/Max Group take the extreme over nodes or over a group's first slot.
+            ''' </summary>
+            Public Sub CalculateLocalGroupsAndParameters(ByVal FormOutput As Boolean, ByVal Status As StatusBar, ByVal Progress As ProgressBar)
+                Dim Groups As tarpGroupCollection, Params As tarpParameterCollection
+                Dim Slots As New List(Of String), Levels As New List(Of Byte), Members As New List(Of String)
+                Dim i As Integer, l As Integer, m As Integer, n As Integer, node As Integer, NodeCount As Integer
+                Dim Nodes() As String, Weight As Single, SumWeight As Single, SumCount As Single, Sum() As Single
+                Dim Value As Single, Count As Integer, Mean As Double, WeightIndex As Integer
+
+                On Error GoTo ErrorHandler
+                If FormOutput Then Status.Panels(0).Text = SheetName & ":Calculating Groups and Parameters"
+                Groups = IIf(IsNothing(LocalGroups), tarpGroups, LocalGroups)
+                Params = IIf(IsNothing(LocalParameters), New tarpParameterCollection, LocalParameters)
+                If IsNothing(Groups) Then Groups = New tarpGroupCollection
+
+                For i = 0 To Groups.Count - 1
+                    If Groups(i).GroupLevel = 1 Then AddGroupSlots(Groups, i, Slots, Levels, Members)
+                Next i
+                For i = Slots.Count - 1 To 0 Step -1
+                    If Members(i) = "" Then
+                        Slots.RemoveAt(i) : Levels.RemoveAt(i) : Members.RemoveAt(i)
+                    Else
+                        Members(i) = Members(i).Substring(1)
+                    End If
+                Next i
+                LocalGroupList = Slots.ToArray
+                LocalGroupLevel = Levels.ToArray
+
+                If Not (SourceParameter = "G" Or SourceParameter = "GL" Or SourceParameter = "GR") Then
+                    ReDim LocalGroupData(Slots.Count - 1, NoTimesteps)
+                    For l = 0 To Slots.Count - 1
+                        Nodes = Common.ParseString(Members(l), "|", NodeCount, True)
+                        SumWeight = 0 : SumCount = 0
+                        ReDim Sum(NoTimesteps - 1)
+                        For m = 0 To NodeCount - 1
+                            ' A name not found is tried again with a leading "-".
+                            node = GetNodeIndex(Nodes(m))
+                            If node = -1 Then node = GetNodeIndex("-" & Nodes(m))
+                            If node = -1 Then Continue For
+                            ' No weighting table, or "*" in its first entry, weights every node 1;
+                            ' a node missing from the table weighs 0.
+                            Weight = 1.0
+                            If Not IsNothing(AdditionalFiles) AndAlso Not IsNothing(AdditionalFiles.WeightingNodes) AndAlso AdditionalFiles.WeightingNodes(0) <> "*" Then
+                                WeightIndex = Common.BinarySearch(Nodes(m), AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                                Weight = IIf(WeightIndex = -1, 0, AdditionalFiles.WeightingValues(Math.Max(WeightIndex, 0)))
+                            End If
+                            SumWeight += Weight
+                            SumCount += 1
+                            For n = 0 To NoTimesteps - 1
+                                Value = GetDataPoint(node, n)
+                                If SourceParameter = "T" Or SourceParameter = "Sink" Then
+                                    LocalGroupData(l, n) += Value * Weight
+                                    Sum(n) += Value
+                                Else
+                                    LocalGroupData(l, n) += Value
+                                End If
+                            Next n
+                        Next m
+                        For n = 0 To NoTimesteps - 1
+                            If SourceParameter = "T" Or SourceParameter = "Sink" Then
+                                If SumWeight = 0 And tarpPreference.ReturnUnweightedForZeroWeightingSum <> 0 Then
+                                    LocalGroupData(l, n) = Sum(n) / SumCount
+                                Else
+                                    LocalGroupData(l, n) = LocalGroupData(l, n) / SumWeight
+                                End If
+                            End If
+                            LocalGroupData(l, n) = ConvertValue(LocalGroupData(l, n))
+                        Next n
+                        ' The last column holds the mean over the last cycle; without a cycle
+                        ' it is 0/0.
+                        Count = 0 : Mean = 0
+                        If LastCycleStart <> -1 And LastCycleEnd <> -1 Then
+                            For n = LastCycleStart To Math.Min(LastCycleEnd, NoTimesteps - 1)
+                                Mean += LocalGroupData(l, n)
+                                Count += 1
+                            Next n
+                        End If
+                        LocalGroupData(l, NoTimesteps) = Mean / Count
+                    Next l
+                End If
+
+                ReDim LocalParameterList(Params.Count - 1), LocalParameterData(Params.Count - 1, NoTimesteps)
+                For m = 0 To Params.Count - 1
+                    LocalParameterList(m) = Params(m).ParameterName
+                    For n = 0 To NoTimesteps - 1
+                        Select Case Params(m).ParameterType
+                            Case ParameterTypes.MaxNodes, ParameterTypes.MaxGroup
+                                LocalParameterData(m, n) = Single.NegativeInfinity
+                            Case ParameterTypes.MinNodes, ParameterTypes.MinGroup
+                                LocalParameterData(m, n) = Single.PositiveInfinity
+                        End Select
+                    Next n
+                    For i = 1 To Params(m).NodesInParameter.GetUpperBound(0)
+                        If Params(m).ParameterType = ParameterTypes.MinGroup Or Params(m).ParameterType = ParameterTypes.MaxGroup Then
+                            ' A group is looked up by name; its first slot holds all its nodes.
+                            For l = 0 To LocalGroupList.GetUpperBound(0)
+                                If LocalGroupList(l).ToUpper = Params(m).NodesInParameter(i).ToUpper Then Exit For
+                            Next l
+                            If l > LocalGroupList.GetUpperBound(0) Then Continue For
+                            Nodes = Common.ParseString(Members(l), "|", NodeCount, True)
+                        Else
+                            Nodes = New String() {Params(m).NodesInParameter(i)}
+                            NodeCount = 1
+                        End If
+                        For l = 0 To NodeCount - 1
+                            node = GetNodeIndex(Nodes(l))
+                            If node = -1 Then Continue For
+                            For n = 0 To NoTimesteps - 1
+                                Value = GetDataPoint(node, n)
+                                Select Case Params(m).ParameterType
+                                    Case ParameterTypes.Difference
+                                        LocalParameterData(m, n) = IIf(i = 1, Value, LocalParameterData(m, n) - Value)
+                                    Case ParameterTypes.MaxNodes, ParameterTypes.MaxGroup
+                                        If Value > LocalParameterData(m, n) Then LocalParameterData(m, n) = Value
+                                    Case ParameterTypes.MinNodes, ParameterTypes.MinGroup
+                                        If Value < LocalParameterData(m, n) Then LocalParameterData(m, n) = Value
+                                End Select
+                            Next n
+                        Next l
+                    Next i
+                    For n = 0 To NoTimesteps - 1
+                        LocalParameterData(m, n) = ConvertValue(LocalParameterData(m, n))
+                    Next n
+                Next m
+                Exit Sub
+
+ErrorHandler:
+                MsgBox("Error in CalculateLocalGroupsAndParameters Method: " & Err.Description)
+            End Sub
+
+            ''' <summary>
+            ''' The same calculation without a calling form, as the COVeR threads start it.
+            ''' </summary>
+            Public Sub CalculateLocalGroupsAndParameters()
+                CalculateLocalGroupsAndParameters(False, Nothing, Nothing)
+            End Sub
+
+            ''' <summary>
+            ''' Adds the slots of one group and, below them, those of its child groups in
+            ''' collection order. Returns the group's nodes with those of all groups below it,
+            ''' each preceded by "|", which is also what its first slot holds.
+            ''' </summary>
+            Private Function AddGroupSlots(ByVal Groups As tarpGroupCollection, ByVal GroupIndex As Integer, ByVal Slots As List(Of String), ByVal Levels As List(Of Byte), ByVal Members As List(Of String)) As String
+                Dim First As Integer = Slots.Count, i As Integer, Own As String = "", Level As Integer = Groups(GroupIndex).GroupLevel
+                For i = 1 To Groups(GroupIndex).NodesInGroup.GetUpperBound(0)
+                    Own &= "|" & Groups(GroupIndex).NodesInGroup(i)
+                Next i
+                For i = Level - 1 To 4
+                    Slots.Add(Groups(GroupIndex).GroupName) : Levels.Add(i) : Members.Add(Own)
+                Next i
+                For i = 0 To Groups.Count - 1
+                    If Level < 5 AndAlso Groups(i).GroupLevel = Level + 1 AndAlso Groups(i).ParentGroup = Groups(GroupIndex).GroupName Then
+                        Members(First) &= AddGroupSlots(Groups, i, Slots, Levels, Members)
+                    End If
+                Next i
+                Return Members(First)
+            End Function
+
+            ''' <summary>
+            ''' Converts a value of SourceParameter to the target units when a unit pair differs,
+            ''' as the group and parameter rows of the submodel calculation are converted.
+            ''' </summary>
+            Private Function ConvertValue(ByVal Value As Single) As Single
+                If ConvertParam1From = ConvertParam1To And ConvertParam2From = ConvertParam2To Then Return Value
+                Select Case SourceParameter
+                    Case "T", "Sink"
+                        Return Value * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
+                    Case "Q"
+                        Return Value * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
+                    Case "Q"""
+                        Return Value * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(3, ConvertParam2From, ConvertParam2To, 0)
+                    Case "C"
+                        Return Value * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)
+                End Select
+                Return Value
+            End Function
+#End Region
 
 #Region "Enumerations"
             ''' <summary>

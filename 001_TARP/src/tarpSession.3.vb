@@ -15,6 +15,19 @@ Partial Public Class tarpSession
 
     Private Shared TreeViewControl As System.Windows.Forms.TreeView
 
+    ''' <summary>
+    ''' The main window's tree, whose category nodes the collections add their items under.
+    ''' Nothing detaches the session from the tree.
+    ''' </summary>
+    Public Shared Property TreeView() As System.Windows.Forms.TreeView
+        Get
+            Return TreeViewControl
+        End Get
+        Set(ByVal Value As System.Windows.Forms.TreeView)
+            TreeViewControl = Value
+        End Set
+    End Property
+
 
     Public Sub LoadGroupsAndMakeMaxMinParams(ByVal Filename As String)
         Dim i As Integer, j As Integer

@@ -441,6 +441,13 @@ A:
         End Sub
 
         ''' <summary>
+        ''' The level of the named group, 1 for a group under Root and up to 5, as Add set it.
+        ''' </summary>
+        Public Function GroupLevel(ByVal GroupName As String) As Integer
+            Return Me(GroupName).GroupLevel
+        End Function
+
+        ''' <summary>
         ''' Rebuilds the children of the top-level tree node whose text equals GroupLabel: first the
         ''' groups by level, then each group's member nodes. Does nothing when no such node exists.
         ''' </summary>
@@ -488,7 +495,7 @@ L0:
                     FullName = GroupLabel + "\" + Me(a).ParentGroup
                     ' Level-2 groups hang directly under the label, so the path is just label and
                     ' parent name, for example "Groups\A".
-                    GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
+                    Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
                 End If
             Next a
 
@@ -499,7 +506,7 @@ L0:
                     ' The path comes from the parent's full name with ":" turned into "\". A
                     ' parent full name "A:B" gives "Groups\A\B".
                     FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).FullGroupName.Replace(":", "\")
-                    GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
+                    Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
                 End If
             Next a
 
@@ -508,7 +515,7 @@ L0:
                 If GroupLevel(Me(a).GroupName) = 4 Then
                     FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).ParentGroup + "\" + Me(a).ParentGroup
                     FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).FullGroupName.Replace(":", "\")
-                    GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
+                    Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
                 End If
             Next a
 
@@ -517,7 +524,7 @@ L0:
                 If GroupLevel(Me(a).GroupName) = 5 Then
                     FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).ParentGroup + "\" + Me(a).ParentGroup
                     FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).FullGroupName.Replace(":", "\")
-                    GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
+                    Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add(Me(a).GroupName)
                 End If
             Next a
 
@@ -530,13 +537,13 @@ L0:
                         ' the group's tree node already has children, the members go under a
                         ' separate "Nodes..." entry. Otherwise they are added straight to the
                         ' group's own node below.
-                        If GetNodeFromName(GroupLabel + "\" + Me(a).FullGroupName.Replace(":", "\"), LocalTreeView, Nothing, False).Nodes.Count Then
+                        If Common.GetNodeFromName(GroupLabel + "\" + Me(a).FullGroupName.Replace(":", "\"), LocalTreeView, Nothing, False).Nodes.Count Then
                             If Me(a).ParentGroup = "Root" Then
                                 FullName = GroupLabel + "\" + Me(a).GroupName.Replace(":", "\")
                             Else
                                 FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).FullGroupName.Replace(":", "\")
                             End If
-                            TreeNode = GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add("Nodes...")
+                            TreeNode = Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add("Nodes...")
                             ' Slot 0 of the member array is skipped here as everywhere else.
                             For b = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                 TreeNode.Nodes.Add(Me(a).NodesInGroup(b))
@@ -548,7 +555,7 @@ L0:
                             Else
                                 FullName = GroupLabel + "\" + Me(a).FullGroupName.Replace(":", "\")
                             End If
-                            TreeNode = GetNodeFromName(FullName, LocalTreeView, Nothing, False)
+                            TreeNode = Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False)
                             For b = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                 TreeNode.Nodes.Add(Me(a).NodesInGroup(b))
                             Next b

@@ -155,12 +155,12 @@ Partial Public Class tarpSession
                     Next CondTimesteps
                     ' TempIndexList starts as the identity and is sorted along with the names, so
                     ' it maps each sorted position back to the data set's node position.
-                    QuickSort(TempNodeList, 0, .NoNodes - 1, True, , TempIndexList, Nothing, Nothing, Nothing, True, False, "tarpBackload.Calculate", False)
+                    QuickSort(TempNodeList, 0, .NoNodes - 1, True, CompareOptions.LongThenString, TempIndexList, Nothing, Nothing, Nothing, True, False, "tarpBackload.Calculate", False)
 
                     ' And binds tighter than Or, so this reads SSIndex <> -1 Or (LastCycleStart <>
-                    ' -1 And LastCycleEnd <> -1). The scan runs only when neither a steady state
-                    ' index nor a complete cycle is already set.
-                    If Not (SSIndex <> -1 Or LastCycleStart <> -1 And LastCycleEnd <> -1) Then
+                    ' -1 And LastCycleEnd <> -1). The scan runs only when the data set has neither a
+                    ' steady state index nor a complete cycle, and its result is handed to the data set.
+                    If Not (.SSIndex <> -1 Or .LastCycleStart <> -1 And .LastCycleEnd <> -1) Then
                         'Need to determine SS Index and last cycle
                         SSIndex = -1 : LastCycleStart = -1 : LastCycleEnd = -1
                         ' Scans backward. The last numeric time becomes LastCycleEnd; a
@@ -197,6 +197,7 @@ Partial Public Class tarpSession
                                 Exit For
                             End If
                         Next CondTimesteps
+                        .SSIndex = SSIndex : .LastCycleStart = LastCycleStart : .LastCycleEnd = LastCycleEnd
                     End If
                 End With
 

@@ -16,7 +16,7 @@ Partial Public Class tarpSession
                 ' zeroed before the call, and a second call doubles the totals.
                 Dim i, j, k, n1, n2, n3 As Integer
                 Dim cond, tempsI, tempsJ, QI As Single
-                Dim c As OpenTD.ThermalModel.tmmConductorsCollection.tmmConductor
+                Dim c As ThermalModel.tmmConductorsCollection.tmmConductor
                 Dim ISI, ISJ, ICI, ICJ As Integer
                 Dim LastSubI, LastNodeI, LastNodeJ As String
                 ' Any runtime error jumps back to L0, where the nonzero Err.Number shows a message
@@ -191,7 +191,7 @@ L0:
             Public Sub MakeGroupHeatFlowsSub3DofJ()
                 Dim i, j, k, n1, n2, n3 As Integer
                 Dim cond, tempsI, tempsJ, QI As Single
-                Dim c As OpenTD.ThermalModel.tmmConductorsCollection.tmmConductor
+                Dim c As ThermalModel.tmmConductorsCollection.tmmConductor
                 Dim ISI, ISJ, ICI, ICJ As Integer
                 Dim LastSubI, LastNodeI, LastNodeJ As String
                 On Error GoTo L0

@@ -1427,6 +1427,307 @@ ErrorHandler:
                     MsgBox("Error in SetHeatFlowNetwork" & Err.Description)
                 End Sub
 
+                ''' <summary>
+                ''' Fills HeatFlowData for a node, a submodel or a group. A node, or FromTables
+                ''' False, goes to SetHeatFlowDataNetwork. A submodel is looked for in the submodel
+                ''' region tables from level 1 down, a group in the group tables of GroupLevel 1 to
+                ''' 5. DataView 0 (transient) and 1 (one timestep) list one row per other region and
+                ''' link type; 2 to 8 show the region matrix from HeatFlowMatrix, which
+                ''' MakeHeatFlowMatrix must have built for the timestep shown.
+                ''' </summary>
+                Public Sub SetHeatFlowData(Optional NodeStr As String = "", Optional SubmodelStr As String = "", Optional GroupStr As String = "", Optional GroupLevel As Byte = 0, Optional SortByValue As String = "Type then Heat", Optional MinHeat As Single = 0, Optional FromTables As Boolean = True, Optional DataView As Byte = 0)
+                    Dim Level As Integer
+                    If NodeStr <> "" Or Not FromTables Then
+                        SetHeatFlowDataNetwork(NodeStr, SubmodelStr, GroupStr, GroupLevel, SortByValue, MinHeat)
+                    ElseIf SubmodelStr <> "" Then
+                        For Level = 1 To 5
+                            If RegionIndex(SubmodelStr, RegionNames(Level, True)) <> -1 Then Exit For
+                        Next
+                        SetRegionHeatFlowData(SubmodelStr, RegionNames(Level, True), RegionFlows(Level, True), Level, SortByValue, MinHeat, DataView)
+                    Else
+                        SetRegionHeatFlowData(GroupStr, RegionNames(GroupLevel, False), RegionFlows(GroupLevel, False), GroupLevel, SortByValue, MinHeat, DataView)
+                    End If
+                End Sub
+
+                ''' <summary>
+                ''' The same for a supergroup of GroupLevel 1 to 5, read from the supergroup tables
+                ''' (level 1 shares the major group tables).
+                ''' </summary>
+                Public Sub SetHeatFlowDataSuper(Optional NodeStr As String = "", Optional SubmodelStr As String = "", Optional GroupStr As String = "", Optional GroupLevel As Byte = 1, Optional SortByValue As String = "Type then Heat", Optional MinHeat As Single = 0, Optional FromTables As Boolean = True, Optional DataView As Byte = 0)
+                    If NodeStr <> "" Or SubmodelStr <> "" Or Not FromTables Then
+                        SetHeatFlowData(NodeStr, SubmodelStr, GroupStr, GroupLevel, SortByValue, MinHeat, FromTables, DataView)
+                    Else
+                        SetRegionHeatFlowData(GroupStr, RegionNames(GroupLevel + 10, False), RegionFlows(GroupLevel + 10, False), GroupLevel, SortByValue, MinHeat, DataView)
+                    End If
+                End Sub
+
+                ''' <summary>
+                ''' Group names of a level: 1 to 5 for groups, 11 to 15 for supergroups, with
+                ''' Submodel the submodel group names. Nothing for any other level.
+                ''' </summary>
+                Private Function RegionNames(ByVal Level As Integer, ByVal Submodel As Boolean) As String()
+                    Select Case If(Submodel, 100, 0) + Level
+                        Case 1, 11 : Return MajorGroupNames
+                        Case 2 : Return MinorGroupNames
+                        Case 3 : Return SubGroupNames
+                        Case 4 : Return Sub2GroupNames
+                        Case 5 : Return Sub3GroupNames
+                        Case 12 : Return MinorSuperGroupNames
+                        Case 13 : Return SubSuperGroupNames
+                        Case 14 : Return Sub2SuperGroupNames
+                        Case 15 : Return Sub3SuperGroupNames
+                        Case 101 : Return MajorSubmodelGroupNames
+                        Case 102 : Return MinorSubmodelGroupNames
+                        Case 103 : Return SubSubmodelGroupNames
+                        Case 104 : Return Sub2SubmodelGroupNames
+                        Case 105 : Return Sub3SubmodelGroupNames
+                    End Select
+                    Return Nothing
+                End Function
+
+                ''' <summary>
+                ''' The region heat-flow table that goes with RegionNames for the same level.
+                ''' </summary>
+                Private Function RegionFlows(ByVal Level As Integer, ByVal Submodel As Boolean) As Single(,,,)
+                    Select Case If(Submodel, 100, 0) + Level
+                        Case 1, 11 : Return MajorGroupHeatFlows
+                        Case 2 : Return MinorGroupHeatFlows
+                        Case 3 : Return SubGroupHeatFlows
+                        Case 4 : Return Sub2GroupHeatFlows
+                        Case 5 : Return Sub3GroupHeatFlows
+                        Case 12 : Return MinorSuperGroupHeatFlows
+                        Case 13 : Return SubSuperGroupHeatFlows
+                        Case 14 : Return Sub2SuperGroupHeatFlows
+                        Case 15 : Return Sub3SuperGroupHeatFlows
+                        Case 101 : Return MajorSubmodelGroupHeatFlows
+                        Case 102 : Return MinorSubmodelGroupHeatFlows
+                        Case 103 : Return SubSubmodelGroupHeatFlows
+                        Case 104 : Return Sub2SubmodelGroupHeatFlows
+                        Case 105 : Return Sub3SubmodelGroupHeatFlows
+                    End Select
+                    Return Nothing
+                End Function
+
+                ''' <summary>
+                ''' Position of Name in Names, compared without regard to case; -1 when absent.
+                ''' </summary>
+                Private Function RegionIndex(ByVal Name As String, ByVal Names() As String) As Integer
+                    Dim I As Integer
+                    If Not IsNothing(Names) Then
+                        For I = 0 To Names.GetUpperBound(0)
+                            If Not IsNothing(Names(I)) AndAlso Names(I).ToUpper = Name.ToUpper Then Return I
+                        Next
+                    End If
+                    Return -1
+                End Function
+
+                ''' <summary>
+                ''' A region's group value at a timestep (a temperature from Temps, a source from
+                ''' Heats), found by name at Level among the groups, then among the submodels.
+                ''' Nothing when the data set holds no such region.
+                ''' </summary>
+                Private Function RegionValue(ByVal DataSet As tarpDataSetCollection.tarpDataSet, ByVal Name As String, ByVal Level As Integer, ByVal TimeStep As Integer) As String
+                    Dim I As Integer
+                    If Not IsNothing(DataSet.LocalGroupList) And Not IsNothing(DataSet.LocalGroupLevel) Then
+                        For I = 0 To DataSet.LocalGroupList.GetUpperBound(0)
+                            If DataSet.LocalGroupList(I) = Name And DataSet.LocalGroupLevel(I) = Level - 1 Then Return CStr(DataSet.LocalGroupData(I, TimeStep))
+                        Next
+                    End If
+                    If Not IsNothing(DataSet.LocalSubmodelList) Then
+                        For I = 0 To DataSet.LocalSubmodelList.GetUpperBound(0)
+                            If DataSet.LocalSubmodelList(I) = Name Then Return CStr(DataSet.LocalSubmodelData(I, TimeStep))
+                        Next
+                    End If
+                    Return Nothing
+                End Function
+
+                ''' <summary>
+                ''' Lists the flows of region Region with every other region of Names, one row per
+                ''' region and link type ("L", "R", "Rk") that has conductance at an output step,
+                ''' in the layout SetHeatFlowDataNetwork gives a node: rows 0 to 6 hold the step
+                ''' names, the region's temperature and source, the four totals and the column
+                ''' kinds; data rows start at 7 with the other region in column 3 and the type in
+                ''' column 4, then Temp j, Cond j and Heat j for each output step as shown. Heat j
+                ''' is the heat into Region from the other region. Rows are sorted by type, then
+                ''' by SortByValue at the first step.
+                ''' </summary>
+                Private Sub SetRegionHeatFlowData(ByVal Region As String, ByVal Names() As String, ByVal Flows(,,,) As Single, ByVal Level As Integer, ByVal SortByValue As String, ByVal MinHeat As Single, ByVal DataView As Byte)
+                    Dim LinkType() As String = {"L", "R", "Rk"}
+                    Dim I As Integer, J As Integer, K As Integer, S As Integer, Col As Integer, Row As Integer, P As Integer
+                    Dim StepCount As Integer, PerStep As Integer, RowCount As Integer, Q As Single, Keep As Boolean
+                    Dim StepIndex() As Integer, RowRegion() As Integer, RowType() As Integer, KeyNum() As Single, KeyStr() As String
+                    Dim SwapI As Integer, SwapS As String
+
+                    On Error GoTo ErrorHandler
+                    HeatFlowData = Nothing
+                    I = RegionIndex(Region, Names)
+                    If I = -1 Or IsNothing(Flows) Then Exit Sub
+                    If DataView > 1 Then
+                        SetRegionHeatFlowMatrix(Names, DataView)
+                        Exit Sub
+                    End If
+
+                    ' The tables hold the output steps in order, so table step S is the S-th flagged step.
+                    ReDim StepIndex(Temps.NoTimesteps - 1)
+                    For S = 0 To Temps.NoTimesteps - 1
+                        If Temps.OutputTimeStepsBool(S) And StepCount <= Flows.GetUpperBound(1) Then
+                            StepIndex(StepCount) = S
+                            StepCount += 1
+                        End If
+                    Next
+                    PerStep = If(ShowTemperatures, 1, 0) + If(ShowConductances, 1, 0) + If(ShowHeatFlows, 1, 0)
+
+                    ReDim RowRegion((Names.GetUpperBound(0) + 1) * 3), RowType((Names.GetUpperBound(0) + 1) * 3)
+                    ReDim KeyNum(RowRegion.GetUpperBound(0)), KeyStr(RowRegion.GetUpperBound(0))
+                    For K = 0 To 2
+                        For J = 0 To Names.GetUpperBound(0)
+                            Keep = False
+                            For S = 0 To StepCount - 1
+                                If J <> I And Flows(2 * K, S, I, J) <> 0 Then Keep = True
+                            Next
+                            If Keep And StepCount > 0 Then
+                                RowRegion(RowCount) = J
+                                RowType(RowCount) = K
+                                KeyStr(RowCount) = Names(J)
+                                Select Case SortByValue
+                                    Case "Type then Temp" : KeyNum(RowCount) = Val(RegionValue(Temps, Names(J), Level, StepIndex(0)))
+                                    Case "Type then Cond" : KeyNum(RowCount) = Flows(2 * K, 0, I, J)
+                                    Case Else : KeyNum(RowCount) = Flows(2 * K + 1, 0, I, J)
+                                End Select
+                                ' Insertion keeps the rows ordered by type, then by key.
+                                For P = RowCount To 1 Step -1
+                                    If RowType(P - 1) < RowType(P) Then Exit For
+                                    If SortByValue = "Type then Node" Then
+                                        If String.CompareOrdinal(KeyStr(P - 1), KeyStr(P)) <= 0 Then Exit For
+                                    ElseIf KeyNum(P - 1) <= KeyNum(P) Then
+                                        Exit For
+                                    End If
+                                    SwapI = RowRegion(P) : RowRegion(P) = RowRegion(P - 1) : RowRegion(P - 1) = SwapI
+                                    SwapI = RowType(P) : RowType(P) = RowType(P - 1) : RowType(P - 1) = SwapI
+                                    Q = KeyNum(P) : KeyNum(P) = KeyNum(P - 1) : KeyNum(P - 1) = Q
+                                    SwapS = KeyStr(P) : KeyStr(P) = KeyStr(P - 1) : KeyStr(P - 1) = SwapS
+                                Next
+                                RowCount += 1
+                            End If
+                        Next
+                    Next
+
+                    ReDim HeatFlowData(RowCount + 6, 4 + StepCount * PerStep)
+                    HeatFlowData(0, 0) = Names(I)
+                    HeatFlowData(0, 1) = Names(I)
+                    HeatFlowData(0, 2) = Names(I)
+                    HeatFlowData(6, 1) = "Plot"
+                    HeatFlowData(6, 2) = "Plot"
+                    HeatFlowData(1, 3) = "Temp/Source:"
+                    HeatFlowData(2, 3) = "Lin Heat In:"
+                    HeatFlowData(3, 3) = "Lin Heat Out:"
+                    HeatFlowData(4, 3) = "Rad Heat In:"
+                    HeatFlowData(5, 3) = "Rad Heat Out:"
+                    Col = 5
+                    For S = 0 To StepCount - 1
+                        If ShowTemperatures Then
+                            HeatFlowData(0, Col) = Temps.TimeSteps(StepIndex(S))
+                            HeatFlowData(1, Col) = RegionValue(Temps, Names(I), Level, StepIndex(S))
+                            HeatFlowData(6, Col) = "Temp j"
+                            For Row = 0 To RowCount - 1
+                                HeatFlowData(Row + 7, Col) = RegionValue(Temps, Names(RowRegion(Row)), Level, StepIndex(S))
+                            Next
+                            Col += 1
+                        End If
+                        If ShowConductances Then
+                            HeatFlowData(0, Col) = Temps.TimeSteps(StepIndex(S))
+                            HeatFlowData(6, Col) = "Cond j"
+                            For Row = 0 To RowCount - 1
+                                HeatFlowData(Row + 7, Col) = CStr(Flows(2 * RowType(Row), S, I, RowRegion(Row)))
+                            Next
+                            Col += 1
+                        End If
+                        If ShowHeatFlows Then
+                            HeatFlowData(0, Col) = Temps.TimeSteps(StepIndex(S))
+                            HeatFlowData(1, Col) = RegionValue(Heats, Names(I), Level, StepIndex(S))
+                            HeatFlowData(6, Col) = "Heat j"
+                            For P = 2 To 5
+                                HeatFlowData(P, Col) = "0"
+                            Next
+                            For Row = 0 To RowCount - 1
+                                Q = Flows(2 * RowType(Row) + 1, S, I, RowRegion(Row))
+                                HeatFlowData(Row + 7, Col) = CStr(Q)
+                                ' Totals keep only flows above Abs(MinHeat); "Rk" links are shown but not summed.
+                                If Abs(Q) > Abs(MinHeat) And RowType(Row) < 2 Then
+                                    P = 2 + 2 * RowType(Row) + If(Q < 0, 1, 0)
+                                    HeatFlowData(P, Col) = CStr(CSng(HeatFlowData(P, Col)) + Q)
+                                End If
+                            Next
+                            Col += 1
+                        End If
+                    Next
+                    For Row = 0 To RowCount - 1
+                        HeatFlowData(Row + 7, 0) = (Row + 1).ToString
+                        HeatFlowData(Row + 7, 1) = "T"
+                        HeatFlowData(Row + 7, 2) = "Q"
+                        HeatFlowData(Row + 7, 3) = Names(RowRegion(Row))
+                        HeatFlowData(Row + 7, 4) = LinkType(RowType(Row))
+                    Next
+                    Exit Sub
+ErrorHandler:
+                    MsgBox("Error in SetHeatFlowData: " & Err.Description)
+                End Sub
+
+                ''' <summary>
+                ''' Builds the region matrix of DataView 2 to 8 from HeatFlowMatrix, for the regions
+                ''' of Names. The regions head columns 2 on (names in row 9) and rows 10 on (names
+                ''' in column 1), so column c and row c + 8 are the same region. A cell holds the
+                ''' heat into the column's region from the row's region (all links, or "L", "R" or
+                ''' "Rk" alone for DataView 2 to 5), or their conductance ("L", "R", "Rk" for 6 to
+                ''' 8). Rows 1 to 6 of a column total the linear, radiative and radk heat into and
+                ''' out of its region; rows 5 and 6 stay empty for a region without radk links.
+                ''' </summary>
+                Private Sub SetRegionHeatFlowMatrix(ByVal Names() As String, ByVal DataView As Byte)
+                    Dim Labels() As String = {"Source", "Lin Heat In", "Lin Heat Out", "Rad Heat In", "Rad Heat Out", "Rdk Heat In", "Rdk Heat Out", "Balance", "Temp", ""}
+                    Dim N As Integer = Names.GetUpperBound(0), I As Integer, J As Integer, K As Integer, Row As Integer
+                    Dim Q(2) As Single, G(2) As Single, Cell As Single, Sign As Integer, Into As Integer, From As Integer
+
+                    ReDim HeatFlowData(N + 10, N + 2)
+                    For K = 0 To 9
+                        HeatFlowData(K, 1) = Labels(K)
+                    Next
+                    For K = 0 To N
+                        HeatFlowData(9, K + 2) = Names(K)
+                        HeatFlowData(K + 10, 1) = Names(K)
+                        For Row = 1 To 4
+                            HeatFlowData(Row, K + 2) = "0"
+                        Next
+                    Next
+                    If IsNothing(HeatFlowMatrix) Then Exit Sub
+                    For Row = 0 To HeatFlowMatrix.GetUpperBound(1)
+                        I = RegionIndex(HeatFlowMatrix(0, Row), Names)
+                        J = RegionIndex(HeatFlowMatrix(1, Row), Names)
+                        If I <> -1 And J <> -1 Then
+                            ' Columns 2, 3 and 6 hold the heat into I from J by "L", "R" and "Rk",
+                            ' columns 4, 5 and 7 the conductances.
+                            Q(0) = CSng(HeatFlowMatrix(2, Row)) : Q(1) = CSng(HeatFlowMatrix(3, Row)) : Q(2) = CSng(HeatFlowMatrix(6, Row))
+                            G(0) = CSng(HeatFlowMatrix(4, Row)) : G(1) = CSng(HeatFlowMatrix(5, Row)) : G(2) = CSng(HeatFlowMatrix(7, Row))
+                            For Sign = 1 To -1 Step -2
+                                Into = If(Sign = 1, I, J)
+                                From = If(Sign = 1, J, I)
+                                Select Case DataView
+                                    Case 2 : Cell = Sign * (Q(0) + Q(1) + Q(2))
+                                    Case 3, 4, 5 : Cell = Sign * Q(DataView - 3)
+                                    Case Else : Cell = G(Math.Min(DataView - 6, 2))
+                                End Select
+                                HeatFlowData(From + 10, Into + 2) = CStr(Cell)
+                                For K = 0 To 2
+                                    If G(K) <> 0 Or Q(K) <> 0 Then
+                                        If K = 2 And IsNothing(HeatFlowData(5, Into + 2)) Then HeatFlowData(5, Into + 2) = "0" : HeatFlowData(6, Into + 2) = "0"
+                                        Cell = Sign * Q(K)
+                                        HeatFlowData(1 + 2 * K + If(Cell < 0, 1, 0), Into + 2) = CStr(CSng(HeatFlowData(1 + 2 * K + If(Cell < 0, 1, 0), Into + 2)) + Cell)
+                                    End If
+                                Next
+                            Next
+                        End If
+                    Next
+                End Sub
+
             End Class
         End Class
     End Class

@@ -532,6 +532,194 @@ Partial Public Class tarpSession
 
     End Sub
 
+    ''' <summary>
+    ''' Reads the "Key: value" lines that SavePreferences writes back into the preferences they
+    ''' name; the last line of a key wins and unknown keys are skipped. True/False become 1/0 and
+    ''' Prompt becomes 2. Each [PlotSeries] section adds one default series after element 0. A
+    ''' missing file leaves the defaults.
+    ''' </summary>
+    Sub LoadPreferences()
+
+      'DIM LOCAL VARIABLES
+      Dim tText As StreamReader, tLine As String, tKey As String, tValue As String
+      Dim tParts() As String, tSeries As Integer = 0
+
+      'ESTABLISH FILE SYSTEM OBJECT
+      Dim tFSO As New FSO2
+
+      On Error GoTo LoadError
+
+      ReDim DefaultSeriesCharacteristics(0)
+      DefaultSeriesCharacteristics(0) = New tarpPlotCollection.tarpPlotSeries
+      If Not tFSO.FileExists(Me.PreferenceFile) Then Exit Sub
+
+      tText = New StreamReader(Me.PreferenceFile)
+      Do
+        tLine = tText.ReadLine
+        If IsNothing(tLine) Then Exit Do
+        If tLine.Trim = "[PlotSeries]" Then
+          tSeries = DefaultSeriesCharacteristics.GetUpperBound(0) + 1
+          ReDim Preserve DefaultSeriesCharacteristics(tSeries)
+          DefaultSeriesCharacteristics(tSeries) = New tarpPlotCollection.tarpPlotSeries
+        End If
+        ' Keys hold no colon, values may (C:\...), so the line splits at its first colon.
+        If tLine.IndexOf(":") < 1 Then Continue Do
+        tKey = tLine.Substring(0, tLine.IndexOf(":")).Trim
+        tValue = tLine.Substring(tLine.IndexOf(":") + 1).Trim
+
+        Select Case tKey
+          Case "EULA" : Me.EULA = PrefByte(tValue)
+          '[GUI]
+          Case "DebugGUI" : Me.DebugGUI = PrefByte(tValue)
+          Case "StartupFolderInp" : Me.StartupFolderInp = tValue
+          Case "StartupFolderExcel" : Me.StartupFolderExcel = tValue
+          Case "StartupFolderSession" : Me.StartupFolderSession = tValue
+          Case "StartupFolderLimit" : Me.StartupFolderLimit = tValue
+          Case "StartupFolderWeighting" : Me.StartupFolderWeighting = tValue
+          Case "StartupFolderTD" : Me.StartupFolderTD = tValue
+          Case "ExcelPath" : Me.ExcelPath = tValue
+          Case "PowerPointPath" : Me.PowerPointPath = tValue
+          Case "TextEditorPath" : Me.TextEditorPath = tValue
+          Case "SinapsXNetPath" : Me.SinapsXNetPath = tValue
+          Case "MostRecentlyUsed1" : Me.MRU1 = tValue
+          Case "MostRecentlyUsed2" : Me.MRU2 = tValue
+          Case "MostRecentlyUsed3" : Me.MRU3 = tValue
+          Case "MostRecentlyUsed4" : Me.MRU4 = tValue
+          Case "ShowNodesInWorkingNodeList" : Me.ShowNodesinWNL = PrefByte(tValue)
+          Case "ShowGroupsInWorkingNodeList" : Me.ShowGroupsinWNL = PrefByte(tValue)
+          Case "ShowParametersInWorkingNodeList" : Me.ShowParametersinWNL = PrefByte(tValue)
+          Case "MaxNodesInWorkingNodeList" : Me.MaxNodesinWNL = CLng(tValue)
+          Case "AddSelectedNodesToNewObject" : Me.AddSelectedNodesToNewObject = PrefByte(tValue)
+          '[DataSets]
+          Case "StartupFolderOut" : Me.StartupFolderOut = tValue
+          Case "DebugDataset" : Me.DebugDataset = PrefByte(tValue)
+          Case "IncludeSINDA85" : Me.IncludeSINDA85 = PrefByte(tValue)
+          Case "IncludeFluint" : Me.IncludeFluint = PrefByte(tValue)
+          Case "IncludeSindaG" : Me.IncludeSindaG = PrefByte(tValue)
+          Case "IncludeCOVeR" : Me.IncludeCOVeR = PrefByte(tValue)
+          Case "IncludeESABLK" : Me.IncludeESABLK = PrefByte(tValue)
+          Case "IncludeESATBL" : Me.IncludeESATBL = PrefByte(tValue)
+          Case "IncludeTAK" : Me.IncludeTAK = PrefByte(tValue)
+          Case "IncludeTMG" : Me.IncludeTMG = PrefByte(tValue)
+          Case "IncludeTSS" : Me.IncludeTSS = PrefByte(tValue)
+          Case "IncludeDesktop" : Me.IncludeDesktop = PrefByte(tValue)
+          Case "IncludeMisc" : Me.IncludeMisc = PrefByte(tValue)
+          Case "DefaultTimeUnits" : Me.DefaultTimeUnits = CByte(tValue)
+          Case "DefaultTempUnits" : Me.DefaultTempUnits = CByte(tValue)
+          Case "DefaultHeatUnits" : Me.DefaultHeatUnits = CByte(tValue)
+          Case "DefaultAreaUnits" : Me.DefaultAreaUnits = CByte(tValue)
+          Case "DefaultCondUnits" : Me.DefaultCondUnits = CByte(tValue)
+          Case "DefaultCapUnits" : Me.DefaultCapUnits = CByte(tValue)
+          Case "SheetNameSameAsFileName" : Me.SheetNameSameAsFileName = PrefByte(tValue)
+          Case "OutputResultForUnitconversionInsteadOfFormula" : Me.OutputResultForUnitConversionInsteadOfFormula = PrefByte(tValue)
+          Case "UseAlternateGReadMethod" : Me.UseAlternateGReadMethod = PrefByte(tValue)
+          Case "FreezePanes" : Me.FreezePanes = PrefByte(tValue)
+          '[Plot] and [PlotSeries]
+          Case "DebugPlot" : Me.DebugPlot = PrefByte(tValue)
+          Case "RemoveNodeFromListAfterAddingToPlot" : Me.RemoveNodeFromListAfterAddingToPlot = PrefByte(tValue)
+          Case "Line"
+            tParts = tValue.Split(","c)
+            With Me.DefaultSeriesCharacteristics(tSeries)
+              .Linetype = tParts(0)
+              .Color = tParts(1)
+              .Weight = tParts(2)
+            End With
+          Case "Marker"
+            tParts = tValue.Split(","c)
+            With Me.DefaultSeriesCharacteristics(tSeries)
+              .MarkerType = tParts(0)
+              .MarkerForeColor = tParts(1)
+              .MarkerBackColor = tParts(2)
+              .MarkerSize = CByte(tParts(3))
+              .MarkerShadow = (tParts(4) = "Shadow")
+              .MarkerFrequency = CByte(tParts(5))
+            End With
+          '[Table]
+          Case "DebugTable" : Me.DebugTable = PrefByte(tValue)
+          Case "RemoveNodeFromListAfterAddingToTable" : Me.RemoveNodeFromListAfterAddingToTable = PrefByte(tValue)
+          Case "Repeat Headers on each Page" : Me.RepeatHeaders = PrefByte(tValue)
+          Case "SheetsOnTop/ParamsOnBottom" : Me.SheetsOnTop = PrefByte(tValue)
+          Case "Automatically Format Borders" : Me.FormatBorders = PrefByte(tValue)
+          Case "Conditionals Formats Are Bold" : Me.ConditionalsAreBold = PrefByte(tValue)
+          '[Groups]
+          Case "RemoveNodeFromListAfterAddingToGroup" : Me.RemoveNodeFromListAfterAddingToGroup = PrefByte(tValue)
+          Case "ShowNodesInChildGroups" : Me.ShowNodesInChildGroups = PrefByte(tValue)
+          Case "PromoteSubGroupUponDelete" : Me.PromoteSubGroupUponDelete = PrefByte(tValue)
+          Case "ReturnUnweightedForZeroWeightingSum" : Me.ReturnUnweightedForZeroWeightingSum = PrefByte(tValue)
+          Case "RemoveDuplicateNodesFromSubsequentGroups" : Me.RemoveDuplicateNodesFromSubsequentGroups = PrefByte(tValue)
+          Case "PropagateGroupLimitsToNodes" : Me.PropagateGroupLimitsToNodes = PrefByte(tValue)
+          '[Misc]
+          Case "DebugThermalModel" : Me.DebugThermalModel = PrefByte(tValue)
+          Case "DebugExcel" : Me.DebugExcel = PrefByte(tValue)
+          Case "DeleteLogFile" : Me.DeleteLogFile = PrefByte(tValue)
+          Case "XL Row Character" : Me.RowChar = tValue
+          Case "XL Column Character" : Me.ColChar = tValue
+          Case "ShowFullPath" : Me.ShowFullPath = PrefByte(tValue)
+          Case "RunInSeparateThread" : Me.RunInSeparateThread = PrefByte(tValue)
+          Case "RunAsLowPriority" : Me.RunAsLowPriority = PrefByte(tValue)
+          Case "HideExcelWorkbook" : Me.HideExcelWorkbook = PrefByte(tValue)
+          Case "CheckForLargeSortedBlockForConds" : Me.CheckForLargeSortedBlockForConds = PrefByte(tValue)
+          Case "OpenMultipleExcelInstances" : Me.OpenMultipleExcelInstances = PrefByte(tValue)
+          Case "UseMergeSort" : Me.UseMergeSort = PrefByte(tValue)
+          '[TD]
+          Case "ProcessAllEntities" : Me.TDProcessAllEntities = PrefByte(tValue)
+          Case "DoNotShowLoadWarning" : Me.TDDoNotShowLoadWarning = PrefByte(tValue)
+          Case "SaveMLISurfaceHandlesIfLoaded" : Me.TDSaveMLISurfaceHandlesIfLoaded = PrefByte(tValue)
+          Case "IgnoreMLINodesInSelection" : Me.TDIgnoreMLINodesInSelection = PrefByte(tValue)
+          '[COVeR]
+          Case "StefanBoltzman" : Me.StefanBoltzman = tValue
+          Case "DecimalFormat" : Me.DecimalFormat = tValue
+          Case "TimeUnits" : Me.TimeUnits = tValue
+          Case "TempUnits" : Me.TempUnits = tValue
+          Case "HeatUnits" : Me.HeatUnits = tValue
+          Case "CapUnits" : Me.CapUnits = tValue
+          Case "LinCondUnits" : Me.LinCondUnits = tValue
+          Case "RadCondUnits" : Me.RadCondUnits = tValue
+          Case "DisplayTimeUnits" : Me.DisplayTimeUnits = tValue
+          Case "DisplayTempUnits" : Me.DisplayTempUnits = tValue
+          Case "DisplayHeatUnits" : Me.DisplayHeatUnits = tValue
+          Case "DisplayCapUnits" : Me.DisplayCapUnits = tValue
+          Case "DisplayLinCondUnits" : Me.DisplayLinCondUnits = tValue
+          Case "DisplayRadCondUnits" : Me.DisplayRadCondUnits = tValue
+          Case "IncludeTemperatures" : Me.IncludeTemperatures = PrefByte(tValue)
+          Case "IncludeHeats" : Me.IncludeHeats = PrefByte(tValue)
+          Case "IncludeEnvHeats" : Me.IncludeEnvHeats = PrefByte(tValue)
+          Case "IncludeBackloads" : Me.IncludeBackloads = PrefByte(tValue)
+          Case "IncludeSinks" : Me.IncludeSinks = PrefByte(tValue)
+          Case "IncludeCaps" : Me.IncludeCaps = PrefByte(tValue)
+          'Graphics
+          Case "GraphicsFontSize" : Me.GraphicsFontSize = CInt(tValue)
+          Case "GraphicsFont" : Me.GraphicsFont = tValue
+          Case "ShowMatrixHeatFlows" : Me.ShowMatrixHeatFlows = CByte(tValue)
+          Case "LinkGroupSelection" : Me.LinkGroupSelection = PrefByte(tValue)
+          Case "SaveUndoActions" : Me.SaveUndoActions = PrefByte(tValue)
+          Case "HighlightVisisbleConnectors" : Me.HighlightVisibleConnectors = PrefByte(tValue)
+          Case "DrawCompoundConnectors" : Me.DrawCompoundConnectors = PrefByte(tValue)
+          Case "ProcessHeatFlowsWithThreads" : Me.ProcessHeatFlowsWithThreads = PrefByte(tValue)
+          Case "AutoSaveInterval" : Me.AutoSaveInterval = CByte(tValue)
+          Case "CompactToolTip" : Me.CompactToolTip = PrefByte(tValue)
+          Case "RemoveEnvFromHeatToSpace" : Me.RemoveEnvFromHeatToSpace = PrefByte(tValue)
+          Case "DrawSpecialHeatToSpace" : Me.DrawSpecialHeatToSpace = PrefByte(tValue)
+          Case "CombineStructureAndInsulationBoxes" : Me.CombineStructureAndInsulationBoxes = PrefByte(tValue)
+        End Select
+      Loop
+      tText.Close()
+
+      If tarpDebug Then MsgBox("Preferences Loaded")
+      Exit Sub
+
+LoadError:
+      MsgBox("Error in LoadPreferences method: " & Err.Description & vbCrLf & "Line: " & tLine & vbCrLf & Me.PreferenceFile)
+    End Sub
+
+    ''' <summary>
+    ''' A saved flag as its Byte: True is 1, False is 0 and Prompt is 2.
+    ''' </summary>
+    Private Shared Function PrefByte(ByVal Value As String) As Byte
+      If Value = "Prompt" Then Return 2
+      Return IIf(CBool(Value), 1, 0)
+    End Function
+
   End Class 'END CLASS DEFINITION tarpPreferences
 
 End Class

@@ -189,5 +189,14 @@ Partial Public Class tarpSession
     ''' </summary>
     Public Delegate Sub SetToCancelDelegate()
     Public Delegate Sub SetToMakeXLDelegate()
+
+    ''' <summary>
+    ''' The main window's callbacks, handed in by New: CreateWorkbook turns its button to Cancel
+    ''' and back, and adds or removes the data sets it makes on the tree's thread.
+    ''' </summary>
+    Private _SetToCancel As SetToCancelDelegate
+    Private _SetToMakeXL As SetToMakeXLDelegate
+    Private _AddDataset As AddDatasetDelegate
+    Private _RemoveDataset As RemoveDatasetDelegate
 End Class
 End Namespace

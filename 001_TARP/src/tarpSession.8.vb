@@ -58,7 +58,7 @@ Partial Public Class tarpSession
 
         PercentComplete = 2
         ' Returns before any logging or sheet changes when the dataset has no output nodes.
-        If tarpDataSets(DataSetIndex).NoOutputNodes = 0 Then Exit Sub
+        If tarpMinMaxDataSets(DataSetIndex).MinDataSet.NoOutputNodes = 0 Then Exit Sub
 
         LimitCount = 0
 

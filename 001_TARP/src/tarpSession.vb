@@ -25,7 +25,43 @@ Partial Public Class tarpSession
     Public Shared tarpBinaryHeatmaps As tarpBinaryHeatMapCollection
     Public Shared tarpStaticHeatmaps As tarpStaticHeatMapCollection
 
+    Public Shared tarpPreferences As tarpPreference
+
     Public Shared SessionFilename As String
+
+    ''' <summary>
+    ''' Creates the preferences, the files and workbook properties and an empty collection of each
+    ''' kind, and keeps the tree and the main window callbacks the session updates.
+    ''' </summary>
+    Public Sub New(ByVal TreeView As TreeView, ByVal SetToCancel As SetToCancelDelegate, ByVal SetToMakeXL As SetToMakeXLDelegate, ByVal AddDataset As AddDatasetDelegate, ByVal RemoveDataset As RemoveDatasetDelegate)
+        MyBase.New()
+        TreeViewControl = TreeView
+        _SetToCancel = SetToCancel
+        _SetToMakeXL = SetToMakeXL
+        _AddDataset = AddDataset
+        _RemoveDataset = RemoveDataset
+
+        tarpPreferences = New tarpPreference
+        AdditionalFiles = New tarpAdditionalFiles
+        tarpWorkBookProperties = New tarpWorkBookProperty
+        tarpDataSets = New tarpDataSetCollection
+        tarpDerivedDataSets = New tarpDerivedDataSetCollection
+        tarpMinMaxDataSets = New tarpMinMaxDataSetCollection
+        tarpUserDataSets = New tarpUserDataSetCollection
+        tarpGroups = New tarpGroupCollection
+        tarpGroupAlbums = New tarpGroupAlbumCollection
+        tarpParameters = New tarpParameterCollection
+        tarpPlots = New tarpPlotCollection
+        tarpDynamicPlots = New tarpDynamicPlotCollection
+        tarpStripCharts = New tarpStripChartCollection
+        tarpTables = New tarpTableCollection
+        tarpGraphicalTables = New tarpGraphicalTableCollection
+        tarpRadkManipulations = New tarpRadkManipulationCollection
+        tarpRadkCompares = New tarpRadkCompareCollection
+        tarpBackloads = New tarpBackloadCollection
+        tarpBinaryHeatmaps = New tarpBinaryHeatMapCollection
+        tarpStaticHeatmaps = New tarpStaticHeatMapCollection
+    End Sub
 
     ''' <summary>
     ''' Writes the whole session to SessionFile as text, replacing any existing file. A runtime

@@ -11,6 +11,76 @@ Partial Public Class tarpSession
     Inherits Control
 
     ''' <summary>
+    ''' The Excel instance, workbook and sheet a workbook run drives, and the version number read
+    ''' from xlApp.Version. NoOpen keeps the finished workbook from being opened afterwards.
+    ''' </summary>
+    Public Shared xlApp As Excel.Application, xlAppFirst As Excel.Application
+    Public Shared xlBook As Excel.Workbook, xlSheet As Excel.Worksheet
+    Public Shared ExcelVer As Single
+    Public Shared NoOpen As Boolean
+
+    ''' <summary>
+    ''' Name to Excel constant lookups for the sheet writers: column 0 holds the name shown in the
+    ''' dialogs, column 1 the constant as text. Each is sorted on column 0 for BinarySearch.
+    ''' </summary>
+    Public Shared xlColors(,) As String, xlLineTypes(,) As String, xlSymbols(,) As String, xlWeights(,) As String
+
+    ''' <summary>
+    ''' Column a radk compare sorts its differing conductors by (tarpRadkCompare.SortBy).
+    ''' </summary>
+    Public Enum apCol
+        Delta = 0
+        PercentDelta = 1
+        DeltaTimesPercent = 2
+    End Enum
+
+    ''' <summary>
+    ''' Fills the four lookups once, before the session is first used.
+    ''' </summary>
+    Shared Sub New()
+        Dim Names() As String, Codes() As String, i As Integer
+        Names = Split("Black,White,Red,Bright Green,Blue,Yellow,Pink,Turquoise,Dark Red,Green,Dark Blue,Dark Yellow,Violet,Teal,Gray 25,Gray 50,Sky Blue,Light Turquoise,Light Green,Light Yellow,Pale Blue,Rose,Lavender,Tan,Light Blue,Aqua,Lime,Gold,Light Orange,Orange,Blue Gray,Dark Teal,Sea Green,Dark Green,Olive Green,Brown,Plum,Indigo,None,Default", ",")
+        Codes = Split("1,2,3,4,5,6,7,8,9,10,11,12,13,14,15,16,33,34,35,36,37,38,39,40,41,42,43,44,45,46,47,49,50,51,52,53,54,55,-4142,-4105", ",")
+        ReDim xlColors(Names.GetUpperBound(0), 1)
+        For i = 0 To Names.GetUpperBound(0)
+            xlColors(i, 0) = Names(i) : xlColors(i, 1) = Codes(i)
+        Next i
+        QuickSort(xlColors, 0, xlColors.GetUpperBound(0), True, Common.CompareOptions.LongThenString, Nothing, Nothing, Nothing, Nothing, 0, True, "Unknown")
+
+        ReDim xlLineTypes(7, 1)
+        xlLineTypes(0, 0) = "Solid" : xlLineTypes(0, 1) = CInt(Excel.XlLineStyle.xlContinuous).ToString
+        xlLineTypes(1, 0) = "Dashed" : xlLineTypes(1, 1) = CInt(Excel.XlLineStyle.xlDash).ToString
+        xlLineTypes(2, 0) = "Dotted" : xlLineTypes(2, 1) = CInt(Excel.XlLineStyle.xlDot).ToString
+        xlLineTypes(3, 0) = "Dash-Dot" : xlLineTypes(3, 1) = CInt(Excel.XlLineStyle.xlDashDot).ToString
+        xlLineTypes(4, 0) = "Dash-Dot-Dot" : xlLineTypes(4, 1) = CInt(Excel.XlLineStyle.xlDashDotDot).ToString
+        xlLineTypes(5, 0) = "Med Density" : xlLineTypes(5, 1) = "6"
+        xlLineTypes(6, 0) = "High Density" : xlLineTypes(6, 1) = "7"
+        xlLineTypes(7, 0) = "Low Density" : xlLineTypes(7, 1) = "8"
+        QuickSort(xlLineTypes, 0, 7, True, Common.CompareOptions.LongThenString, Nothing, Nothing, Nothing, Nothing, 0, True, "Unknown")
+
+        ReDim xlSymbols(10, 1)
+        xlSymbols(0, 0) = "Square" : xlSymbols(0, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleSquare).ToString
+        xlSymbols(1, 0) = "Diamond" : xlSymbols(1, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleDiamond).ToString
+        xlSymbols(2, 0) = "Triangle" : xlSymbols(2, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleTriangle).ToString
+        xlSymbols(3, 0) = "X" : xlSymbols(3, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleX).ToString
+        xlSymbols(4, 0) = "Star" : xlSymbols(4, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleStar).ToString
+        xlSymbols(5, 0) = "Dot" : xlSymbols(5, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleDot).ToString
+        xlSymbols(6, 0) = "Dash" : xlSymbols(6, 1) = CInt(Excel.XlLineStyle.xlDash).ToString
+        xlSymbols(7, 0) = "Circle" : xlSymbols(7, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleCircle).ToString
+        xlSymbols(8, 0) = "Plus" : xlSymbols(8, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStylePlus).ToString
+        xlSymbols(9, 0) = "None" : xlSymbols(9, 1) = CInt(Excel.XlLineStyle.xlLineStyleNone).ToString
+        xlSymbols(10, 0) = "Default" : xlSymbols(10, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleAutomatic).ToString
+        QuickSort(xlSymbols, 0, 10, True, Common.CompareOptions.LongThenString, Nothing, Nothing, Nothing, Nothing, 0, True, "Unknown")
+
+        ReDim xlWeights(3, 1)
+        xlWeights(0, 0) = "Hairline" : xlWeights(0, 1) = "1"
+        xlWeights(1, 0) = "Thin" : xlWeights(1, 1) = "2"
+        xlWeights(2, 0) = "Medium" : xlWeights(2, 1) = "3"
+        xlWeights(3, 0) = "Thick" : xlWeights(3, 1) = "4"
+        QuickSort(xlWeights, 0, 3, True, Common.CompareOptions.LongThenString, Nothing, Nothing, Nothing, Nothing, 0, True, "Unknown")
+    End Sub
+
+    ''' <summary>
     ''' Builds the Excel report for the whole session. It checks the output name, toggles the run
     ''' state, opens the log, loads every dataset kind, writes sheets, plots and tables, then saves
     ''' and closes Excel. Most steps call Application.DoEvents and then test tarpGlobals.IsRunning,
@@ -2094,6 +2164,111 @@ CleanUp:
             Progress.Visible = False
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Adds the NodeInfo sheet that the sheet writers look nodes up in. Row 1 holds the
+    ''' headings and each node of the data sets follows from row 2: the model's description of
+    ''' it (column A), the description file's text (B), the node (C), its groups by level (D to
+    ''' H), its weighting (column 10, LeftColumnCount + 4 for the six left columns of a run) and
+    ''' the limit file's values from column 11 on. AdditionalFiles.NoNodes becomes the node
+    ''' count.
+    ''' </summary>
+    Public Sub CreateNodeInfoSheet(ByRef XLBook As Excel.Workbook, ByVal SteadyState As ThermalModel, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As StatusBar = Nothing, Optional ByVal Progress As ProgressBar = Nothing)
+        Const WeightColumn As Integer = 10
+        Dim Nodes As New SortedSet(Of String), NodeArray() As String, Sheet As Object
+        Dim Descriptions As New Dictionary(Of String, String), Limits As New Dictionary(Of String, String())
+        Dim LimitNames() As String = Nothing, Fields() As String, FieldCount As Integer, GroupNames() As String
+        Dim Reader As Common.StreamReaderPlus, LineIn As String, Group As tarpGroupCollection.tarpGroup
+        Dim i As Integer, j As Integer, k As Integer, Row As Integer, Index As Integer, Name As String
+        Dim Sets As New List(Of tarpDataSetCollection.tarpDataSet)
+
+        If FormOutput Then Status.Panels(0).Text = "Creating NodeInfo Sheet"
+        For i = 0 To tarpDataSets.Count - 1 : Sets.Add(tarpDataSets(i)) : Next i
+        For i = 0 To tarpDerivedDataSets.Count - 1 : Sets.Add(tarpDerivedDataSets(i)) : Next i
+        For i = 0 To tarpMinMaxDataSets.Count - 1 : Sets.Add(tarpMinMaxDataSets(i).MaxDataSet) : Next i
+        For i = 0 To tarpUserDataSets.Count - 1 : Sets.Add(tarpUserDataSets(i)) : Next i
+        For Each DataSet As tarpDataSetCollection.tarpDataSet In Sets
+            If IsNothing(DataSet) OrElse IsNothing(DataSet.NodeList) Then Continue For
+            For i = 0 To Math.Min(DataSet.NoNodes, DataSet.NodeList.Length) - 1
+                If Not IsNothing(DataSet.NodeList(i)) Then Nodes.Add(DataSet.NodeList(i).TrimStart("-"c))
+            Next i
+        Next
+        NodeArray = Nodes.ToArray
+        QuickSort(NodeArray, 0, NodeArray.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "CreateNodeInfoSheet", False)
+
+        If Not IsNothing(SteadyState) Then
+            For i = 0 To SteadyState.tmmNodes.Count - 1
+                With SteadyState.tmmNodes(i)
+                    Descriptions(.NodeID) = IIf(Trim(.TrailingComment) <> "", Trim(.TrailingComment), Trim(.PreceedingComment))
+                End With
+            Next i
+        End If
+        ' The limit file's first line names the limits after the node column.
+        If Not IsNothing(AdditionalFiles.LimitFile) AndAlso AdditionalFiles.LimitFile.Trim <> "" AndAlso IO.File.Exists(AdditionalFiles.LimitFile) Then
+            Reader = OpenStreamReader(AdditionalFiles.LimitFile, True, True, True)
+            LineIn = Reader.ReadLine
+            If Not IsNothing(LineIn) Then LimitNames = Common.ParseString(LineIn, ",", FieldCount, True)
+            Do While Not IsNothing(LineIn)
+                LineIn = Reader.ReadLine
+                If IsNothing(LineIn) Then Exit Do
+                Fields = Common.ParseString(LineIn, ",", FieldCount, True)
+                If FieldCount > 1 Then Limits(Fields(0)) = Fields
+            Loop
+            Reader.Close()
+        End If
+
+        Sheet = XLBook.Worksheets.Add
+        Sheet.Name = "NodeInfo"
+        Fields = New String() {"Model Description", "Description", "Node", "MajorGroup", "MinorGroup", "SubGroup", "Sub2Group", "Sub3Group"}
+        For j = 0 To Fields.GetUpperBound(0)
+            Sheet.Cells(1, j + 1).Value2 = Fields(j)
+        Next j
+        Sheet.Cells(1, WeightColumn).Value2 = "Weighting"
+        If Not IsNothing(LimitNames) Then
+            For j = 1 To LimitNames.GetUpperBound(0)
+                Sheet.Cells(1, WeightColumn + j).Value2 = LimitNames(j)
+            Next j
+        End If
+
+        For i = 0 To NodeArray.GetUpperBound(0)
+            Name = NodeArray(i)
+            Row = i + 2
+            If Descriptions.ContainsKey(Name) Then Sheet.Cells(Row, 1).Value2 = Descriptions(Name)
+            If Not IsNothing(AdditionalFiles.DescriptionNodes) AndAlso AdditionalFiles.DescriptionNodes(0) <> "*" Then
+                Index = Common.BinarySearch(Name, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1)
+                If Index <> -1 Then Sheet.Cells(Row, 2).Value2 = AdditionalFiles.DescriptionValues(Index)
+            End If
+            Sheet.Cells(Row, 3).Value2 = Name
+            ' A node takes the first group at each level that holds it, and the parents of that
+            ' group fill the levels above.
+            ReDim GroupNames(5)
+            For k = 0 To tarpGroups.Count - 1
+                Group = tarpGroups(k)
+                If Array.IndexOf(Group.NodesInGroup, Name, 1) = -1 Then Continue For
+                Do While Group.GroupLevel >= 1 AndAlso Group.GroupLevel <= 5
+                    If GroupNames(Group.GroupLevel) = "" Then GroupNames(Group.GroupLevel) = Group.GroupName
+                    If Group.GroupLevel = 1 OrElse Not tarpGroups(Group.ParentGroup, True) Then Exit Do
+                    Group = tarpGroups(Group.ParentGroup)
+                Loop
+            Next k
+            For k = 1 To 5
+                If GroupNames(k) <> "" Then Sheet.Cells(Row, 3 + k).Value2 = GroupNames(k)
+            Next k
+            If IsNothing(AdditionalFiles.WeightingNodes) OrElse AdditionalFiles.WeightingNodes(0) = "*" Then
+                Sheet.Cells(Row, WeightColumn).Value2 = 1
+            Else
+                Index = Common.BinarySearch(Name, AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                Sheet.Cells(Row, WeightColumn).Value2 = IIf(Index = -1, 0, AdditionalFiles.WeightingValues(Math.Max(Index, 0)))
+            End If
+            If Limits.ContainsKey(Name) Then
+                For j = 1 To Limits(Name).GetUpperBound(0)
+                    If IsNumericPlus(Limits(Name)(j)) Then Sheet.Cells(Row, WeightColumn + j).Value2 = CDbl(Limits(Name)(j))
+                Next j
+            End If
+        Next i
+        AdditionalFiles.NoNodes = NodeArray.GetUpperBound(0) + 1
+        If FormOutput Then Status.Panels(0).Text = ""
     End Sub
 
 End Class

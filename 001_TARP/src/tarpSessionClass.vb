@@ -5,37 +5,35 @@ Imports System.Runtime.InteropServices
 Namespace TARP
 Partial Public Class tarpSession
     Inherits Control
+    ''' <summary>
+    ''' The reader OpenStreamReader hands out. It is a Common.StreamReaderPlus, so either name can
+    ''' hold it.
+    ''' </summary>
     Public Class StreamReaderPlus
-        Inherits System.IO.StreamReader
-        Public Filename As String
+        Inherits Common.StreamReaderPlus
         Public Sub New(ByRef Path As String)
             ' FileShare.ReadWrite lets the file be read while another program still has it open
             ' for writing. FileMode.Open throws if the file does not exist. Doubled backslashes
             ' are collapsed before opening, and Filename keeps the collapsed path.
-            MyBase.New(New System.IO.FileStream(Path.Replace("\\", "\"), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite))
-            Filename = Path.Replace("\\", "\")
+            MyBase.New(Path.Replace("\\", "\"))
         End Sub
     End Class
 
 
     ''' <summary>
     ''' Doubled backslashes in the path are collapsed, and Filename keeps the collapsed path.
-    ''' Without Append, an existing file is overwritten.
+    ''' Without Append, an existing file is overwritten. OpenStreamWriter hands out this writer;
+    ''' it is a Common.StreamWriterPlus, so either name can hold it.
     ''' </summary>
     Public Class StreamWriterPlus
-        Inherits System.IO.StreamWriter
-#Region "Variables"
-        Public Filename As String
-#End Region
+        Inherits Common.StreamWriterPlus
 #Region "Constructors"
         Public Sub New(ByRef Path As String)
-            MyBase.New(Path.Replace("\\", "\"))
-            Filename = Path.Replace("\\", "\")
+            MyBase.New(Path.Replace("\\", "\"), True)
         End Sub
 
         Public Sub New(ByRef Path As String, ByVal Append As Boolean)
-            MyBase.New(Path.Replace("\\", "\"), Append)
-            Filename = Path.Replace("\\", "\")
+            MyBase.New(Path.Replace("\\", "\"), Not Append)
         End Sub
 
 #End Region

@@ -464,7 +464,7 @@ Exit_here:
 		eventArgs.Cancel = Cancel
 	End Sub
 
-	Private Sub Apply_Axes_to_All_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub Apply_Axes_to_All_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Apply_Axes_to_All.Click
 		Dim I As Integer
 
 		SavePlot()

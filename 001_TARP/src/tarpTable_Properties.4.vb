@@ -356,5 +356,102 @@ Partial Class tarpTable_Properties
 
     End Sub
 
+    ''' <summary>
+    ''' Appends one column built from the operation, sheet, parameter and timestep or limit
+    ''' choices, in the forms the workbook reads: "TS(n)" for output timestep n, "NodeInfo" with
+    ''' the limit name for a limit, "Min(S1;S2)" or "Max(S1;S2)" over several sheets, and
+    ''' "A - B" with "P1 - P2" for a difference. A double-click in any of the choice lists adds the
+    ''' same way. Nothing is added while a choice is missing.
+    ''' </summary>
+    Private Sub Add_To_Table_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Add_To_Table.Click, _
+            Limits1.DoubleClick, Limits2.DoubleClick, Parameters1.DoubleClick, Parameters2.DoubleClick,
+            Sheets_NonMulti1.DoubleClick, Sheets_NonMulti2.DoubleClick, Timesteps1.DoubleClick, Timesteps2.DoubleClick
+        Dim i, u As Integer
+        Dim Operation, Sheet, Param, Sheet2, Param2 As String
+
+        If IsNothing(Operation_List.SelectedItem) Then Operation = "Value" Else Operation = Operation_List.SelectedItem.ToString
+        If Operation = "Min of Sheets" Or Operation = "Max of Sheets" Then
+            If Sheets_Multi1.SelectedItems.Count = 0 Then Exit Sub
+            Sheet = Operation.Substring(0, 3) & "("
+            For i = 0 To Sheets_Multi1.SelectedItems.Count - 1
+                Sheet = Sheet & IIf(i = 0, "", ";") & Sheets_Multi1.SelectedItems(i).ToString
+            Next
+            Sheet = Sheet & ")"
+        Else
+            If IsNothing(Sheets_NonMulti1.SelectedItem) Then Exit Sub
+            Sheet = Sheets_NonMulti1.SelectedItem.ToString
+        End If
+        Param = TableColumnParameter(Parameters1, Timesteps1, Limits1, Sheet)
+        If Param = "" Then Exit Sub
+
+        If Operation = "Difference" Then
+            If IsNothing(Sheets_NonMulti2.SelectedItem) Then Exit Sub
+            Sheet2 = Sheets_NonMulti2.SelectedItem.ToString
+            Param2 = TableColumnParameter(Parameters2, Timesteps2, Limits2, Sheet2)
+            If Param2 = "" Then Exit Sub
+            Sheet = Sheet & " - " & Sheet2
+            Param = Param & " - " & Param2
+        End If
+
+        With CurrentTable
+            u = .Parameters.GetUpperBound(0) + 1
+            ReDim Preserve .Parameters(u)
+            ReDim Preserve .SourceSheets(u)
+            ReDim Preserve .Conditional1(u)
+            ReDim Preserve .Conditional2(u)
+            ReDim Preserve .Conditional3(u)
+            .SourceSheets(u) = Sheet
+            .Parameters(u) = Param
+            .Conditional1(u) = ""
+            .Conditional2(u) = ""
+            .Conditional3(u) = ""
+        End With
+        ' A limit column feeds the condition limit lists, as the predefined tables do.
+        If Sheet = "NodeInfo" Then
+            Condition1_Limit.Items.Add(Param)
+            Condition2_Limit.Items.Add(Param)
+            Condition3_Limit.Items.Add(Param)
+        End If
+        TableChanged = True
+        DisplayTablePreview()
+    End Sub
+
+    ''' <summary>
+    ''' The stored parameter for one side of a column, or "" when a choice is missing. A limit
+    ''' turns Sheet into "NodeInfo". A min/max data set sheet becomes its "Min" or "Max" sheet,
+    ''' picked by the parameter.
+    ''' </summary>
+    Private Function TableColumnParameter(ByVal Parameters As ListBox, ByVal Timesteps As ListBox, ByVal Limits As ListBox, ByRef Sheet As String) As String
+        Dim i As Integer
+        Dim Param As String
+
+        If IsNothing(Parameters.SelectedItem) Then Return ""
+        Param = Parameters.SelectedItem.ToString
+        Select Case Param
+            Case "Timestep"
+                If Timesteps.SelectedIndex = -1 Then Return ""
+                Return "TS(" & Timesteps.SelectedIndex & ")"
+            Case "Limit"
+                If IsNothing(Limits.SelectedItem) Then Return ""
+                Sheet = "NodeInfo"
+                Return Limits.SelectedItem.ToString
+            Case "TimeToHighLim", "TimeToLowLim", "TimeAboveHigh", "TimeBelowLow"
+                If IsNothing(Limits.SelectedItem) Then Return ""
+                Select Case Param
+                    Case "TimeAboveHigh" : Param = "Time>High"
+                    Case "TimeBelowLow" : Param = "Time<Low"
+                End Select
+                Return Param & " " & Limits.SelectedItem.ToString
+            Case "TimeToHiOrLow"
+                ' The high limit is the first chosen and the low limit the second.
+                If Limits.SelectedItems.Count < 2 Then Return ""
+                Return "TimeTo " & Limits.SelectedItems(0).ToString & "|" & Limits.SelectedItems(1).ToString
+        End Select
+        For i = 0 To tarpSession.tarpMinMaxDataSets.Count - 1
+            If Sheet = tarpSession.tarpMinMaxDataSets(i).SheetName Then Sheet = IIf(Param Like "Min*", "Min", "Max") & Sheet
+        Next
+        Return Param
+    End Function
+
 End Class
 End Namespace

@@ -1,3 +1,5 @@
+Imports TARP.tarpSession
+
 Namespace TARP
 Partial Friend Class tarpTable_Properties
     Inherits System.Windows.Forms.Form

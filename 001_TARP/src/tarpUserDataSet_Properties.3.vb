@@ -436,7 +436,7 @@ ErrorHandler:
             .InputFile = InputFile.Text
             .EnvHeatFile = EnvHeatFile.Text
             .RadkFile = RadkFile.Text
-            .SourceFile = OutputFile.Text
+            .SourceFile = OutputFile.Tag
             .Sigma = txtSigma.Text
             .Toffset = txtToffset.Text
 
@@ -512,6 +512,277 @@ ErrorHandler:
         tarpGlobals.MainForm.Working_Node_List.Items.Clear()
         Dim e As New System.EventArgs
         tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, e)
+    End Sub
+
+    ''' <summary>
+    ''' One handler for the four Browse buttons, told apart by the sender's Name. A cancelled
+    ''' dialog leaves the boxes as they were.
+    ''' </summary>
+    Private Sub FileBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InputFileBrowse.Click, OutputFileBrowse.Click, EnvHeatFileBrowse.Click, RadkFileBrowse.Click
+        Dim FSO As New Common.FSO2
+
+        With FileOpen
+            .Filter = "All Files (*.*)|*.*"
+            Select Case sender.Name
+                Case "InputFileBrowse"
+                    .Filter &= "|TMM Input Files (*.inp;*.s85;*.dat;*.sin;*.esa;*.d;*.tak)|*.inp;*.s85;*.sin;*.dat;*.esa;*.d;*.tak"
+                    .Title = "Please select Thermal Model Input File"
+                Case "OutputFileBrowse"
+                    .Filter &= "|Output Files (*.out,*.sot)|*.out;*.sot"
+                    .Title = "Please select Thermal Model Output File"
+                Case "EnvHeatFileBrowse"
+                    .Filter &= "|Heatrate Output Files (*.h,*.hr,*.hrt,*.hra,*.uv,*.ir,*.flx)|*.h;*.hr;*.hrt;*.hra;*.uv;*.ir;*.flx"
+                    .Title = "Please select Env Heat File"
+                Case "RadkFileBrowse"
+                    .Filter &= "|Radk Files (*.rdk;*.rad;*.radk;*.rks;*.rk;*.k)|*.rdk;*.rad;*.radk;*.rks;*.rk;*.k"
+                    .Title = "Please select Radk File"
+            End Select
+            .FilterIndex = 2
+            .FileName = ""
+            .ShowDialog()
+            If .FileName = "" Or Not FSO.FileExists(.FileName) Then Exit Sub
+            Select Case sender.Name
+                Case "InputFileBrowse" : InputFile.Text = .FileName
+                Case "EnvHeatFileBrowse" : EnvHeatFile.Text = .FileName
+                Case "RadkFileBrowse" : RadkFile.Text = .FileName
+                Case "OutputFileBrowse"
+                    ' Tag holds the full path; the box shows it all only when ShowFullPath is set.
+                    OutputFile.Tag = .FileName
+                    If tarpSession.tarpPreference.ShowFullPath Then OutputFile.Text = .FileName Else OutputFile.Text = FSO.GetFileName(.FileName)
+            End Select
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The file named by the box beside the button opens in the preferred text editor.
+    ''' </summary>
+    Private Sub FileView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InputFileView.Click, OutputFileView.Click, EnvHeatFileView.Click, RadkFileView.Click
+        Dim FileName As String = ""
+
+        Select Case sender.Name
+            Case "InputFileView" : FileName = InputFile.Text
+            Case "OutputFileView" : FileName = OutputFile.Tag
+            Case "EnvHeatFileView" : FileName = EnvHeatFile.Text
+            Case "RadkFileView" : FileName = RadkFile.Text
+        End Select
+        OpenInProgram(FileName, tarpSession.tarpPreference.TextEditorPath, "")
+    End Sub
+
+    ''' <summary>
+    ''' Offers only the data the named files can give, as UserDataSet.Calculate reads them:
+    ''' temperatures, heat loads, capacitances and GL/GR conductances from the output file, heat
+    ''' flows also need the input file's network, ENV the env heat file, GK, HFK and BL the radk
+    ''' file, and SINK both. As in the COVeR plot builder, a node has no Min or Max temperature and a
+    ''' submodel no backload or sink. Only the I to J data (heat flows and conductances) take a
+    ''' Node/Group J.
+    ''' </summary>
+    Private Sub DataChoice_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+            InputFile.TextChanged, OutputFile.TextChanged, EnvHeatFile.TextChanged, RadkFile.TextChanged,
+            Nodal.CheckedChanged, Submodel.CheckedChanged, Group.CheckedChanged,
+            Temperature.CheckedChanged, MinTemp.CheckedChanged, MaxTemp.CheckedChanged, Heat.CheckedChanged,
+            EnvHeat.CheckedChanged, SinkTemp.CheckedChanged, Backload.CheckedChanged, Capacitance.CheckedChanged,
+            TotHeatFlow.CheckedChanged, LinHeatFlow.CheckedChanged, RadHeatFlow.CheckedChanged, RadkHeatFlow.CheckedChanged,
+            LinCond.CheckedChanged, RadCond.CheckedChanged, RadkCond.CheckedChanged
+        Dim FSO As New Common.FSO2
+        Dim HaveOutput, HaveInput, HaveEnv, HaveRadk As Boolean
+
+        ' A full path typed in the box becomes the file, as Browse does.
+        If sender Is OutputFile AndAlso FSO.FileExists(OutputFile.Text) Then OutputFile.Tag = OutputFile.Text
+        HaveOutput = FSO.FileExists(OutputFile.Tag)
+        HaveInput = FSO.FileExists(InputFile.Text)
+        HaveEnv = FSO.FileExists(EnvHeatFile.Text)
+        HaveRadk = FSO.FileExists(RadkFile.Text)
+
+        Temperature.Enabled = HaveOutput
+        MinTemp.Enabled = HaveOutput And Not Nodal.Checked
+        MaxTemp.Enabled = HaveOutput And Not Nodal.Checked
+        Heat.Enabled = HaveOutput
+        Capacitance.Enabled = HaveOutput
+        LinCond.Enabled = HaveOutput
+        RadCond.Enabled = HaveOutput
+        TotHeatFlow.Enabled = HaveOutput And HaveInput
+        LinHeatFlow.Enabled = HaveOutput And HaveInput
+        RadHeatFlow.Enabled = HaveOutput And HaveInput
+        RadkHeatFlow.Enabled = HaveOutput And HaveInput And HaveRadk
+        RadkCond.Enabled = HaveOutput And HaveRadk
+        EnvHeat.Enabled = HaveEnv
+        Backload.Enabled = HaveOutput And HaveRadk And Not Submodel.Checked
+        SinkTemp.Enabled = HaveOutput And HaveEnv And HaveRadk And Not Submodel.Checked
+
+        lblNodeGroupJ.Enabled = TotHeatFlow.Checked Or LinHeatFlow.Checked Or RadHeatFlow.Checked Or RadkHeatFlow.Checked Or LinCond.Checked Or RadCond.Checked Or RadkCond.Checked
+        NodeGroupJ.Enabled = lblNodeGroupJ.Enabled
+        AddNodeGroupJ.Enabled = lblNodeGroupJ.Enabled
+    End Sub
+
+    ''' <summary>
+    ''' Copies the group or submodel chosen in the tree, or for a node the one chosen in the main
+    ''' window's node list, into the I or J box.
+    ''' </summary>
+    Private Sub AddNodeGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddNodeGroupI.Click, AddNodeGroupJ.Click
+        Dim Name As String = ""
+
+        If Nodal.Checked Then
+            If Not IsNothing(tarpGlobals.MainForm.Working_Node_List.SelectedItem) Then Name = tarpGlobals.MainForm.Working_Node_List.SelectedItem.ToString
+        ElseIf Not IsNothing(GroupTree.SelectedNode) AndAlso Not IsNothing(GroupTree.SelectedNode.Parent) Then
+            Name = GroupTree.SelectedNode.Text
+        End If
+        If Name = "" Then Exit Sub
+        If sender.Name = "AddNodeGroupI" Then NodeGroupI.Text = Name Else NodeGroupJ.Text = Name
+    End Sub
+
+    ''' <summary>
+    ''' Adds one row in the form Calculate reads: level, ":", data code, then the node or group in
+    ''' brackets, with "|" before J for the I to J data, e.g. "NOD:HF(A|B)" or "GRP:TEMP(G1)". The
+    ''' codes are the text before ":" on the chosen buttons.
+    ''' </summary>
+    Private Sub AddToList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddToList.Click
+        Dim Row As String = ""
+        Dim Choice As RadioButton
+
+        If NodeGroupI.Text.Trim = "" Or (NodeGroupJ.Enabled And NodeGroupJ.Text.Trim = "") Then Exit Sub
+        For Each Choice In GroupBox1.Controls
+            If Choice.Checked Then Row = Choice.Text.Substring(0, Choice.Text.IndexOf(":"))
+        Next
+        For Each Choice In GroupBox2.Controls.OfType(Of RadioButton)()
+            If Choice.Checked And Choice.Enabled Then Row = Row & ":" & Choice.Text.Substring(0, Choice.Text.IndexOf(":"))
+        Next
+        If Row.IndexOf(":") = -1 Then Exit Sub
+        Row = Row & "(" & NodeGroupI.Text.Trim
+        If NodeGroupJ.Enabled Then Row = Row & "|" & NodeGroupJ.Text.Trim
+        DataList.Items.Add(Row & ")")
+    End Sub
+
+    Private Sub AddToListUser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddToListUser.Click
+        If UserInput.Text.Trim <> "" Then DataList.Items.Add(UserInput.Text.Trim)
+    End Sub
+
+    ''' <summary>
+    ''' Delete removes the chosen rows. The loop walks backwards so RemoveAt does not shift rows
+    ''' still to be checked.
+    ''' </summary>
+    Private Sub DataList_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataList.KeyUp
+        Dim i As Integer
+        If e.KeyCode = Keys.Delete Then
+            For i = DataList.Items.Count - 1 To 0 Step -1
+                If DataList.GetSelected(i) Then DataList.Items.RemoveAt(i)
+            Next
+        End If
+    End Sub
+
+    Private Sub UserFormat_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UserFormat.SelectedIndexChanged
+        If Initializing Then Exit Sub
+        CurrentDataSet.SourceFormat = UserFormat.Text
+    End Sub
+
+    ''' <summary>
+    ''' The name is rejected if it contains ":", "\" or "*", or if it matches, ignoring case, a
+    ''' data set, another user data set, a plot, a table or a graphical table. A rejected name is
+    ''' replaced with the stored one and keeps the focus.
+    ''' </summary>
+    Private Sub UserSheetName_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles UserSheetName.Validating
+        Dim Count As Integer
+        Dim NewSheetName As String = UserSheetName.Text
+        Dim InUse As String = ""
+
+        If Initializing Then Exit Sub
+        If InStr(1, NewSheetName, ":") Or InStr(1, NewSheetName, "\") Or InStr(1, NewSheetName, "*") Then
+            MsgBox("Characters "":"", ""\"" and ""*"" are not allowed in Sheet names or Group/Parameter names")
+            UserSheetName.Text = CurrentDataSet.SheetName
+            eventArgs.Cancel = True
+            Exit Sub
+        End If
+        For Count = 0 To tarpSession.tarpDataSets.Count - 1
+            If tarpSession.tarpDataSets.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper Then InUse = "DataSet"
+        Next Count
+        For Count = 0 To tarpSession.tarpUserDataSets.Count - 1
+            If tarpSession.tarpUserDataSets.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper And tarpSession.tarpUserDataSets.Item(Count).SheetName.ToUpper <> CurrentSheetName.ToUpper Then InUse = "UserDataSet"
+        Next Count
+        For Count = 0 To tarpSession.tarpPlots.Count - 1
+            If tarpSession.tarpPlots.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper Then InUse = "Plot"
+        Next Count
+        For Count = 0 To tarpSession.tarpTables.Count - 1
+            If tarpSession.tarpTables.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper Then InUse = "Table"
+        Next Count
+        For Count = 0 To tarpSession.tarpGraphicalTables.Count - 1
+            If tarpSession.tarpGraphicalTables.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper Then InUse = "GraphicalTable"
+        Next Count
+        If InUse <> "" Then
+            MsgBox(UserSheetName.Text & " is already in use as a " & InUse)
+            UserSheetName.Text = CurrentDataSet.SheetName
+            eventArgs.Cancel = True
+        Else
+            CurrentDataSet.SheetName = UserSheetName.Text
+            TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds Last_Orbit_Definition on every selection change, so last-cycle rows stay a subset
+    ''' of the output rows, and stores the selection as OutputTimeStepsBool with NoTimesteps
+    ''' entries.
+    ''' </summary>
+    Private Sub Timestep_List_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timestep_List.SelectedIndexChanged
+        Dim i As Integer
+        Dim Selected() As Boolean
+
+        If Pattern Or Initializing Then Exit Sub
+        If CurrentDataSet.NoTimesteps <> Timestep_List.Items.Count Then Exit Sub
+        ReDim Selected(CurrentDataSet.NoTimesteps - 1)
+        Last_Orbit_Definition.Items.Clear()
+        For i = 0 To CurrentDataSet.NoTimesteps - 1
+            Selected(i) = Timestep_List.GetSelected(i)
+            Last_Orbit_Definition.Items.Add(Timestep_List.Items(i))
+            If i >= CurrentDataSet.LastCycleStart And i <= CurrentDataSet.LastCycleEnd And Selected(i) Then Last_Orbit_Definition.SetSelected(i, True)
+        Next i
+        CurrentDataSet.OutputTimeStepsBool = Selected
+        Last_Orbit_Definition.TopIndex = Timestep_List.TopIndex
+        lblTimestepCount.Text = "Total Number of Timesteps: " & Timestep_List.Items.Count
+        lblOutputTimestepCount.Text = "Total Number of Output Timesteps: " & Timestep_List.SelectedItems.Count
+        lblLastCycleTimestepCount.Text = "Total Number of Timesteps in Last Cycle: " & Last_Orbit_Definition.SelectedItems.Count
+    End Sub
+
+    ''' <summary>
+    ''' A last-cycle row stays selected only while the same output row is selected.
+    ''' </summary>
+    Private Sub Last_Orbit_Definition_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Last_Orbit_Definition.SelectedIndexChanged
+        Dim i As Integer
+        For i = 0 To Last_Orbit_Definition.Items.Count - 1
+            If Last_Orbit_Definition.GetSelected(i) And Not Timestep_List.GetSelected(i) Then Last_Orbit_Definition.SetSelected(i, False)
+        Next i
+        lblLastCycleTimestepCount.Text = "Total Number of Timesteps in Last Cycle: " & Last_Orbit_Definition.SelectedItems.Count
+    End Sub
+
+    ''' <summary>
+    ''' The first and last selected last-cycle rows become LastCycleStart and LastCycleEnd, as
+    ''' Closed reads them.
+    ''' </summary>
+    Private Sub Last_Orbit_Definition_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Last_Orbit_Definition.Validating
+        Dim i As Integer
+        Dim First As Integer = -1
+
+        For i = 0 To Last_Orbit_Definition.Items.Count - 1
+            If Last_Orbit_Definition.GetSelected(i) And Timestep_List.GetSelected(i) Then
+                If First = -1 Then First = i
+                CurrentDataSet.LastCycleEnd = i
+            End If
+        Next i
+        If First <> -1 Then CurrentDataSet.LastCycleStart = First
+    End Sub
+
+    ''' <summary>
+    ''' Selects IncludeCount timesteps, then skips SkipCount, repeating. For example, Include 2 and
+    ''' Skip 1 over 7 timesteps select indexes 0, 1, 3, 4 and 6.
+    ''' </summary>
+    Private Sub IncludeCount_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles IncludeCount.ValueChanged, SkipCount.ValueChanged
+        Dim i As Integer
+        If Initializing Then Exit Sub
+
+        Pattern = True
+        For i = 0 To Timestep_List.Items.Count - 1
+            Timestep_List.SetSelected(i, i Mod (IncludeCount.Value + SkipCount.Value) < IncludeCount.Value)
+        Next
+        Pattern = False
+        Timestep_List_SelectedIndexChanged(Timestep_List, New EventArgs)
     End Sub
 End Class
 End Namespace

@@ -1,0 +1,255 @@
+Imports System.IO
+Imports TARP
+
+''' <summary>
+''' Shared start for the data core tests: the main window as the program creates it (it makes the
+''' session), an empty session and a scratch folder holding copies of the hand-made solver outputs
+''' in data/data (two submodels PANEL and BOX, times 0 and 10; twosub2.out differs in some
+''' temperatures).
+''' </summary>
+Public Module DataTestRun
+    Public Function NewRun() As String
+        If tarpGlobals.MainForm Is Nothing Then
+            Dim Main As New tarpMain()
+        End If
+        tarpGlobals.MainForm.NewSession()
+        tarpSession.NoOpen = True
+        tarpGlobals.ValidLicense = False
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "DataTests", Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        For Each DataFile As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "data"))
+            File.Copy(DataFile, Path.Combine(Folder, Path.GetFileName(DataFile)))
+        Next
+        If Not File.Exists(tarpSession.tarpPreferences.PreferenceFile) Then tarpSession.tarpPreferences.SavePreferences()
+        Directory.SetCurrentDirectory(Folder)
+        Return Folder
+    End Function
+
+    ''' <summary>
+    ''' Runs the workbook as the main window's Make Workbook button does and reads back the text
+    ''' the Excel stand-in saved: sheet name to rows of tab-separated cells.
+    ''' </summary>
+    Public Function MakeWorkbook(ByVal Folder As String) As Dictionary(Of String, List(Of String()))
+        tarpSession.AdditionalFiles.ExcelOutputFile = "run.xlsx"
+        tarpGlobals.SessionChanged = False
+        tarpGlobals.CurSession.CreateWorkbook()
+        Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
+        For Each Line As String In File.ReadAllLines(Path.Combine(Folder, "run.xlsx"))
+            If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
+                Sheet = New List(Of String())
+                Book(Line.Substring(1, Line.Length - 2)) = Sheet
+            ElseIf Sheet IsNot Nothing Then
+                Sheet.Add(Line.Split(ControlChars.Tab))
+            End If
+        Next
+        Return Book
+    End Function
+
+    ''' <summary>
+    ''' The cells after Name in the first row of the sheet that holds it, read as numbers.
+    ''' </summary>
+    Public Function RowValues(ByVal Sheet As List(Of String()), ByVal Name As String, ByVal Count As Integer) As Double()
+        For Each Row As String() In Sheet
+            Dim i As Integer = Array.FindIndex(Row, Function(Cell) Cell.Trim = Name)
+            If i <> -1 Then Return Row.Skip(i + 1).Take(Count).Select(Function(Cell) CDbl(Cell.TrimStart("="c))).ToArray
+        Next
+        Throw New Xunit.Sdk.XunitException(Name & " not found in sheet")
+    End Function
+
+    Public Function ReadOutput(ByVal Folder As String, ByVal FileName As String, ByVal Parameter As String) As tarpSession.tarpDataSetCollection.tarpDataSet
+        Dim Result As New tarpSession.tarpDataSetCollection.tarpDataSet
+        Result.SourceFile = Path.Combine(Folder, FileName)
+        Result.SourceFormat = "C&R_OUT"
+        Result.SourceParameter = Parameter
+        Result.GetCSVData()
+        Return Result
+    End Function
+End Module
+
+''' <summary>
+''' One run of each data job through CreateWorkbook, read back from the saved workbook.
+''' </summary>
+<Collection("TARP session")>
+Public Class DataJobTests
+    <Fact>
+    Public Sub DataSetSheetHoldsTheSolverValuesAndTheLogTheSession()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpDataSets.Add("Temps")
+        With tarpSession.tarpDataSets("Temps")
+            .SourceFile = Path.Combine(Folder, "twosub.out") : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+        End With
+        Dim Book = MakeWorkbook(Folder)
+        Assert.Equal(New Double() {20, 22}, RowValues(Book("Temps"), "PANEL.1", 2))
+        Assert.Equal(New Double() {30, 30}, RowValues(Book("Temps"), "PANEL.2", 2))
+        Assert.Equal(New Double() {50, 55}, RowValues(Book("Temps"), "BOX.10", 2))
+        ' The log, session first, is kept in the workbook's hidden TARP_LOG sheet.
+        Dim Log As String = String.Join(vbLf, Book("TARP_LOG").Select(Function(Row) String.Join(" ", Row)))
+        Assert.Contains("[DataSet]", Log)
+        Assert.Contains("SheetName = Temps", Log)
+    End Sub
+
+    <Fact>
+    Public Sub DerivedDataSetsSubtractAndDifferentiate()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpDerivedDataSets.Add("Diff")
+        With tarpSession.tarpDerivedDataSets("Diff")
+            .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
+            .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+        tarpSession.tarpDerivedDataSets.Add("Rate")
+        With tarpSession.tarpDerivedDataSets("Rate")
+            .DerivedType = "dT/dt" : .SourceFileA = Path.Combine(Folder, "twosub.out")
+        End With
+        Dim Book = MakeWorkbook(Folder)
+        Assert.Equal(New Double() {-4, 1}, RowValues(Book("Diff"), "PANEL.1", 2))
+        Assert.Equal(New Double() {5, -4}, RowValues(Book("Diff"), "PANEL.3", 2))
+        Assert.Equal(0.2, RowValues(Book("Rate"), "PANEL.1", 2)(1), 5)
+        Assert.Equal(0.5, RowValues(Book("Rate"), "BOX.10", 2)(1), 5)
+    End Sub
+
+    <Fact>
+    Public Sub MinMaxDataSetIsTheEnvelopeOverTheOutputFiles()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpMinMaxDataSets.Add("Temps")
+        tarpSession.tarpMinMaxDataSets("Temps").SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
+        Dim Book = MakeWorkbook(Folder)
+        Assert.Equal(New Double() {22, 24}, RowValues(Book("MaxTemps"), "PANEL.1", 2))
+        Assert.Equal(New Double() {20, 21}, RowValues(Book("MinTemps"), "PANEL.1", 2))
+        Assert.Equal(New Double() {43, 47}, RowValues(Book("MaxTemps"), "PANEL.3", 2))
+    End Sub
+End Class
+
+''' <summary>
+''' The rules the data jobs rest on: format detection, the readers, derived arithmetic and the
+''' group and parameter values.
+''' </summary>
+<Collection("TARP session")>
+Public Class DataRuleTests
+    <Fact>
+    Public Sub FormatIsDetectedFromTheFileBanner()
+        Dim Folder As String = NewRun()
+        Assert.Equal("C&R_OUT-T", Common.AutoDetermineFormat(Path.Combine(Folder, "twosub.out")))
+        File.WriteAllLines(Path.Combine(Folder, "heat.hrt"), {"C ***************** HEATRATE ARRAY DATA *****************"})
+        Assert.Equal("TSS-Q", Common.AutoDetermineFormat(Path.Combine(Folder, "heat.hrt")))
+        File.WriteAllLines(Path.Combine(Folder, "other.txt"), {"nothing here"})
+        Assert.Equal("-", Common.AutoDetermineFormat(Path.Combine(Folder, "other.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub SolverOutputReadsEachParameterWithConstantAndVaryingNodes()
+        Dim Folder As String = NewRun()
+        Dim Temps = ReadOutput(Folder, "twosub.out", "T"), Caps = ReadOutput(Folder, "twosub.out", "C"), Conds = ReadOutput(Folder, "twosub.out", "G")
+        Assert.Equal(5, Temps.NoNodes)
+        Assert.Equal(2, Temps.NoTimesteps)
+        Assert.Equal(New String() {"0", "10"}, Temps.TimeSteps.Take(2).ToArray)
+        Assert.Equal(43.0F, Temps.GetDataPoint(Temps.GetNodeIndex("PANEL.3"), 1))
+        Assert.Equal(30.0F, Temps.GetDataPoint(Temps.GetNodeIndex("PANEL.2"), 1))
+        Assert.Contains("PANEL.2", Temps.ConstantNodeList)
+        Assert.Equal(5, Caps.ConstantNodeList.Length)
+        Assert.Equal(60.0F, Caps.GetDataPoint(Caps.GetNodeIndex("BOX.11"), 1))
+        Assert.Equal(0.9F, Conds.GetDataPoint(Conds.GetNodeIndex("PANEL.2"), 1))
+        Assert.Equal("L", Conds.NodeTypeList(Array.IndexOf(Conds.NodeList, "BOX.10")))
+    End Sub
+
+    <Fact>
+    Public Sub TablesAndBackloadFilesReadBack()
+        Dim Folder As String = NewRun()
+        File.WriteAllLines(Path.Combine(Folder, "t.csv"), {"Node,0,10", "A.1,1.5,=2.5", "A.2,3"})
+        File.WriteAllLines(Path.Combine(Folder, "t.tr"), {"Time" & vbTab & "A.1" & vbTab & "A.2", "0" & vbTab & "1.5" & vbTab & "3", "10" & vbTab & "2.5" & vbTab & "0"})
+        Dim Table As New tarpSession.tarpDataSetCollection.tarpDataSet, Transposed As New tarpSession.tarpDataSetCollection.tarpDataSet
+        Table.SourceFile = Path.Combine(Folder, "t.csv") : Table.SourceFormat = "CSV" : Table.SourceParameter = "T"
+        Transposed.SourceFile = Path.Combine(Folder, "t.tr") : Transposed.SourceFormat = "TAB_TR" : Transposed.SourceParameter = "T"
+        Table.GetCSVData() : Transposed.GetCSVData()
+        For Each Read In {Table, Transposed}
+            Assert.Equal(New String() {"0", "10"}, Read.TimeSteps)
+            Assert.Equal(2.5F, Read.GetDataPoint(Read.GetNodeIndex("A.1"), 1))
+            Assert.Equal(0.0F, Read.GetDataPoint(Read.GetNodeIndex("A.2"), 1))
+        Next
+
+        ' A backload file as OutputBackload writes it: steady values, the time array, node arrays
+        ' and heat rate arrays that are not backloads.
+        Dim Lines As New List(Of String)
+        Lines.Add("C Backloads generated by TARP")
+        Lines.Add(Common.FormatArray(New Object() {"0.0", "10.0", Nothing}, 2, 100, "Backload Time Array"))
+        Lines.Add(Common.FormatArray(New Object() {1.25, 2.5}, 2, 101, "Backload Array for Node PANEL.1"))
+        Lines.Add(Common.FormatArray(New Object() {7.0, 8.0}, 2, 102, "Heat1 Array for Node PANEL.1"))
+        Lines.Add("M     IF(NSOL.LE.1) THEN    $ Steady State Backloads")
+        Lines.Add("C Steady State Backloads from Radk File: x.rdk")
+        Lines.Add("M       PANEL.Q1 = 3.75")
+        Lines.Add("M       BOX.Q10 = 0.5")
+        Lines.Add("M     ELSE                  $ Transient Backloads")
+        Lines.Add("M       CALL DA11MC(10, TIMEN, A100, A101, 1.0, PANEL.Q1)")
+        File.WriteAllLines(Path.Combine(Folder, "run.bl"), Lines)
+        Dim Backloads As New tarpSession.tarpDataSetCollection.tarpDataSet
+        Backloads.SourceFile = Path.Combine(Folder, "run.bl") : Backloads.SourceFormat = "TARP" : Backloads.SourceParameter = "BL"
+        Backloads.GetCSVData()
+        Assert.Equal(New String() {"SS", "0.00", "10.00"}, Backloads.TimeSteps)
+        Assert.Equal(New Single() {3.75F, 1.25F, 2.5F}, Enumerable.Range(0, 3).Select(Function(t) Backloads.GetDataPoint(Backloads.GetNodeIndex("PANEL.1"), t)).ToArray)
+        Assert.Equal(New Single() {0.5F, 0, 0}, Enumerable.Range(0, 3).Select(Function(t) Backloads.GetDataPoint(Backloads.GetNodeIndex("BOX.10"), t)).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub OutputTimestepSelectionSurvivesARereadAndFiltersTheSheetRows()
+        Dim Folder As String = NewRun()
+        Dim Temps = ReadOutput(Folder, "twosub.out", "T")
+        Temps.OutputTimeStepsBool(0) = False
+        Temps.FilterOutput = True
+        Temps.FilterCriteria = "BOX.*"
+        Temps.GetCSVData()
+        Assert.False(Temps.OutputTimeStepsBool(0))
+        Temps.WriteDataToCSVFile(Path.Combine(Folder, "out.csv"))
+        ' With a timestep left out the values are written as conversion formulas.
+        Assert.Equal(New String() {"Node#,10", "BOX.10,=55 * 1 + 0", "BOX.11,=61 * 1 + 0"}, File.ReadAllLines(Path.Combine(Folder, "out.csv")))
+    End Sub
+
+    <Fact>
+    Public Sub DerivedArithmeticWorksOnEveryNode()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpDerivedDataSets.Add("Shift")
+        With tarpSession.tarpDerivedDataSets("Shift")
+            .DerivedType = "T(t) - T(0)" : .SourceFileA = Path.Combine(Folder, "twosub.out") : .LastCycleStart = 0
+            .DeriveData(False, Nothing, Nothing)
+            Assert.Equal(New Single() {0, 3}, { .GetDataPoint(.GetNodeIndex("PANEL.3"), 0), .GetDataPoint(.GetNodeIndex("PANEL.3"), 1)})
+        End With
+        tarpSession.tarpDerivedDataSets.Add("Mean")
+        With tarpSession.tarpDerivedDataSets("Mean")
+            .DerivedType = "T(t) - T(Avg)" : .SourceFileA = Path.Combine(Folder, "twosub.out")
+            .DeriveData(False, Nothing, Nothing)
+            Assert.Equal(New Single() {-2.5, 2.5}, { .GetDataPoint(.GetNodeIndex("BOX.10"), 0), .GetDataPoint(.GetNodeIndex("BOX.10"), 1)})
+        End With
+    End Sub
+
+    <Fact>
+    Public Sub GroupsAverageTheirNodesTheNodesBelowAndTheNodesTheirFilterTakes()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpDataSets.Add("Temps")
+        Dim Temps = tarpSession.tarpDataSets("Temps")
+        Temps.SourceFile = Path.Combine(Folder, "twosub.out") : Temps.SourceFormat = "C&R_OUT" : Temps.SourceParameter = "T"
+        Temps.GetCSVData()
+        tarpSession.tarpGroups.Add("Panel")
+        tarpSession.tarpGroups("Panel").NodesInGroup = New String() {"", "PANEL.1"}
+        tarpSession.tarpGroups.Add("Hot", "Panel")
+        tarpSession.tarpGroups("Hot").NodesInGroup = New String() {"", "PANEL.3"}
+        tarpSession.tarpGroups.Add("Boxes")
+        tarpSession.tarpGroups("Boxes").Filter = "BOX.*"
+        tarpGlobals.CurSession.ResolveGroupFilterDefinitions()
+        tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
+        tarpSession.tarpParameters("Spread").NodesInParameter = New String() {"", "PANEL.3", "PANEL.1"}
+        tarpSession.tarpParameters.Add("Top", tarpSession.ParameterTypes.MaxGroup)
+        tarpSession.tarpParameters("Top").NodesInParameter = New String() {"", "Panel"}
+        Temps.LocalGroups = tarpSession.tarpGroups.Clone
+        Temps.LocalParameters = tarpSession.tarpParameters
+        Temps.LastCycleStart = 0 : Temps.LastCycleEnd = 1
+        Temps.CalculateLocalGroupsAndParameters(False, Nothing, Nothing)
+        ' Panel takes levels 0 to 4 (the first with Hot's node too), Hot levels 1 to 4, Boxes 0 to 4.
+        Assert.Equal(New String() {"Panel", "Panel", "Panel", "Panel", "Panel", "Hot", "Hot", "Hot", "Hot", "Boxes", "Boxes", "Boxes", "Boxes", "Boxes"}, Temps.LocalGroupList)
+        Assert.Equal(New Byte() {0, 1, 2, 3, 4, 1, 2, 3, 4, 0, 1, 2, 3, 4}, Temps.LocalGroupLevel)
+        Assert.Equal(New Single() {30, 32.5, 31.25}, {Temps.LocalGroupData(0, 0), Temps.LocalGroupData(0, 1), Temps.LocalGroupData(0, 2)})
+        Assert.Equal(20.0F, Temps.LocalGroupData(1, 0))
+        Assert.Equal(43.0F, Temps.LocalGroupData(5, 1))
+        Assert.Equal(New Single() {55, 58}, {Temps.LocalGroupData(9, 0), Temps.LocalGroupData(9, 1)})
+        Assert.Equal(New Single() {20, 21}, {Temps.LocalParameterData(0, 0), Temps.LocalParameterData(0, 1)})
+        Assert.Equal(New Single() {40, 43}, {Temps.LocalParameterData(1, 0), Temps.LocalParameterData(1, 1)})
+    End Sub
+End Class

@@ -1,0 +1,463 @@
+Imports System.ComponentModel
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TARP
+
+''' <summary>
+''' The properties dialogs: each is opened on a new item of the main window's session as the main
+''' window opens it, set as a user would and closed, and the item is checked; then the rules behind
+''' the events the dialogs join. Dialogs that are Friend in TARP are created through reflection and
+''' their controls found by name; events a user raises by keyboard or focus go through the
+''' control's own On... method.
+''' </summary>
+Public Class DialogsTests
+
+    Private Shared Function StartMain() As tarpMain
+        Dim Main As New tarpMain
+        tarpSession.tarpPreference.DebugGUI = 0
+        tarpSession.tarpPreference.DebugDataset = 0
+        Return Main
+    End Function
+
+    Private Shared Function Open(DialogName As String, ParamArray Args() As Object) As Form
+        Dim Dialog As Form = CType(Activator.CreateInstance(GetType(tarpMain).Assembly.GetType("TARP." & DialogName), Args), Form)
+        Dialog.Show()
+        Application.DoEvents()
+        Return Dialog
+    End Function
+
+    Private Shared Function Ctl(Of T As Control)(w As Control, name As String) As T
+        Return DirectCast(w.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>
+    ''' Raises a control event the way a key press or a focus change does, e.g. "OnKeyUp".
+    ''' </summary>
+    Private Shared Sub Raise(c As Control, OnEvent As String, e As EventArgs)
+        GetType(Control).GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
+    End Sub
+
+    Private Shared Function TempFile(Name As String) As String
+        Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & "_" & Name)
+        IO.File.WriteAllText(File, "x")
+        Return File
+    End Function
+
+    ''' <summary>
+    ''' A data set with timesteps 0, 10, 20 ... as a read would leave it, every one an output step.
+    ''' </summary>
+    Private Shared Sub GiveTimesteps(DataSet As tarpSession.tarpDataSetCollection.tarpDataSet, Count As Integer)
+        DataSet.NoTimesteps = Count
+        DataSet.NoOutputTimeSteps = Count
+        ReDim DataSet.TimeSteps(Count - 1)
+        ReDim DataSet.OutputTimeStepsBool(Count - 1)
+        For i As Integer = 0 To Count - 1
+            DataSet.TimeSteps(i) = CStr(10 * i)
+            DataSet.OutputTimeStepsBool(i) = True
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DataSetDialog_WritesItsChoicesIntoTheDataSetAndTheSession()
+        Dim Main As tarpMain = StartMain()
+        Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & ".trp")
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        Dim Dialog As Form = Open("tarpDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Ctl(Of ComboBox)(Dialog, "UserSheetName").Text = "Orbit1"
+        Ctl(Of ListBox)(Dialog, "Additional_Parameters").SetSelected(2, True)
+        Ctl(Of CheckBox)(Dialog, "Filter_Output").Checked = True
+        Ctl(Of TextBox)(Dialog, "Filter_Criteria").Text = "MAIN.1-10"
+        Dialog.Close()
+
+        Assert.Equal("Orbit1", DataSet.SheetName)
+        Assert.True(DataSet.IncludeMax)
+        Assert.True(DataSet.FilterOutput)
+        Assert.Equal("MAIN.1-10", DataSet.FilterCriteria)
+        Main.SaveSession(File)
+        Assert.Contains("Orbit1", IO.File.ReadAllText(File))
+        Main.Dispose()
+        IO.File.Delete(File)
+    End Sub
+
+    <Fact>
+    Public Sub DerivedDataSetDialog_WritesItsChoicesIntoTheDataSet()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpDerivedDataSets(Main.AddItem("DerivedDataSets"))
+        Dim Dialog As Form = Open("tarpDerivedDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Ctl(Of ComboBox)(Dialog, "UserSheetName").Text = "Delta1"
+        Ctl(Of TextBox)(Dialog, "txtTimeIncrement").Text = "60"
+        Dialog.Close()
+
+        Assert.Equal("Delta1", DataSet.SheetName)
+        Assert.Equal("60", CStr(DataSet.TimeIncrement))
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub MinMaxDataSetDialog_WritesItsTimeWindowIntoTheDataSet()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpMinMaxDataSets(Main.AddItem("MinMaxDataSets"))
+        Dim Dialog As Form = Open("tarpMinMaxDataSet_Properties_New", DataSet, tarpSession.tarpPreferences)
+        Ctl(Of CheckBox)(Dialog, "ProcessAllTimesteps").Checked = False
+        Ctl(Of TextBox)(Dialog, "StartTime").Text = "100"
+        Ctl(Of TextBox)(Dialog, "EndTime").Text = "200"
+        Dialog.Close()
+
+        Assert.False(DataSet.ProcessAllTimesteps)
+        Assert.Equal("100", DataSet.StartTime)
+        Assert.Equal("200", DataSet.EndTime)
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub UserDataSetDialog_WritesItsFilesAndRowsIntoTheDataSetAndTheSession()
+        Dim Main As tarpMain = StartMain()
+        Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & ".trp")
+        Dim Output As String = TempFile("model.out"), Input As String = TempFile("model.inp")
+        Dim DataSet = tarpSession.tarpUserDataSets(Main.AddItem("UserDataSets"))
+        Dim Dialog As Form = Open("tarpUserDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Ctl(Of TextBox)(Dialog, "OutputFile").Text = Output
+        Ctl(Of TextBox)(Dialog, "InputFile").Text = Input
+        Ctl(Of RadioButton)(Dialog, "TotHeatFlow").Checked = True
+        Ctl(Of TextBox)(Dialog, "NodeGroupI").Text = "MAIN.1"
+        Ctl(Of TextBox)(Dialog, "NodeGroupJ").Text = "MAIN.2"
+        Ctl(Of Button)(Dialog, "AddToList").PerformClick()
+        Ctl(Of TextBox)(Dialog, "UserInput").Text = "SUB:TMAX(MAIN)"
+        Ctl(Of Button)(Dialog, "AddToListUser").PerformClick()
+        Dialog.Close()
+
+        Assert.Equal(Output, DataSet.SourceFile)
+        Assert.Equal(Input, DataSet.InputFile)
+        Assert.Equal({"NOD:HF(MAIN.1|MAIN.2)", "SUB:TMAX(MAIN)"}, DataSet.UserRows.Skip(1).ToArray)
+        Main.SaveSession(File)
+        Assert.Contains("UserRow = NOD:HF(MAIN.1|MAIN.2)", IO.File.ReadAllText(File))
+        Main.Dispose()
+        IO.File.Delete(File)
+    End Sub
+
+    <Fact>
+    Public Sub GroupDialog_AppliesEveryRowsFilter()
+        Dim Main As tarpMain = StartMain()
+        Dim First As String = Main.AddItem("Groups"), Second As String = Main.AddItem("Groups")
+        Dim Dialog As New tarpGroup_Properties(tarpSession.tarpGroups)
+        Dialog.Show()
+        Dim Grid As DataGridView = Ctl(Of DataGridView)(Dialog, "GroupFilters")
+        Grid.Rows(0).Cells(0).Value = "MAIN.1-10"
+        Grid.Rows(1).Cells(0).Value = "MAIN.11-20"
+        Ctl(Of Button)(Dialog, "Apply").PerformClick()
+
+        Assert.Equal("MAIN.1-10", tarpSession.tarpGroups(First).Filter)
+        Assert.Equal("MAIN.11-20", tarpSession.tarpGroups(Second).Filter)
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub GroupAlbumDialog_RenamesItsAlbum()
+        Dim Main As tarpMain = StartMain()
+        Dim Album = tarpSession.tarpGroupAlbums(Main.AddItem("GroupAlbums"))
+        Dim Dialog As New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Ctl(Of TextBox)(Dialog, "txtAlbumName").Text = "Views"
+        Dialog.Close()
+
+        Assert.Equal("Views", Album.AlbumName)
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub PlotDialogs_SaveTheirTitleOnOK()
+        Dim Main As tarpMain = StartMain()
+        Dim Plot = tarpSession.tarpPlots(Main.AddItem("Plots"))
+        Dim DynamicPlot = tarpSession.tarpDynamicPlots(Main.AddItem("DynamicPlots"))
+        Dim StripChart = tarpSession.tarpStripCharts(Main.AddItem("StripCharts"))
+        Dim Dialogs() As Form = {Open("tarpPlot_Properties", Plot), Open("tarpDynamicPlot_Properties", DynamicPlot), Open("tarpStripChart_Properties", StripChart)}
+        For Each Dialog As Form In Dialogs
+            Ctl(Of TextBox)(Dialog, "Plot_Title").Text = "Orbit temperatures"
+            Ctl(Of Button)(Dialog, "OK").PerformClick()
+        Next
+
+        Assert.Equal("Orbit temperatures", Plot.Title)
+        Assert.Equal("Orbit temperatures", DynamicPlot.Title)
+        Assert.Equal("Orbit temperatures", StripChart.Title)
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub TableDialog_AddsTheChosenColumnAndSavesItOnOK()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        DataSet.IncludeMax = True
+        Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
+        Dim Dialog As Form = Open("tarpTable_Properties", Table)
+        Ctl(Of ListBox)(Dialog, "Operation_List").SelectedItem = "Value"
+        Ctl(Of ListBox)(Dialog, "Sheets_NonMulti1").SelectedItem = DataSet.SheetName
+        Ctl(Of ListBox)(Dialog, "Parameters1").SelectedItem = "Max"
+        Ctl(Of Button)(Dialog, "Add_To_Table").PerformClick()
+        Ctl(Of Button)(Dialog, "OK").PerformClick()
+
+        Assert.Equal(1, Table.Parameters.GetUpperBound(0))
+        Assert.Equal(DataSet.SheetName, Table.SourceSheets(1))
+        Assert.Equal("Max", Table.Parameters(1))
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub GraphicalTableDialog_StoresAUserPointByOutputTimestep()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        GiveTimesteps(DataSet, 3)
+        Dim Table = tarpSession.tarpGraphicalTables(Main.AddItem("GraphicalTables"))
+        Dim Dialog As New tarpGraphicalTable_Properties(Table)
+        Dialog.Show()
+        Ctl(Of ComboBox)(Dialog, "UP1_Sheet").SelectedIndex = 0
+        Ctl(Of ComboBox)(Dialog, "UP1_Timestep").SelectedIndex = 2
+        Ctl(Of ComboBox)(Dialog, "UP1_Symbol").SelectedIndex = 1
+        Ctl(Of ComboBox)(Dialog, "UP1_ForeColor").SelectedIndex = 3
+        Ctl(Of ComboBox)(Dialog, "UP1_BackColor").SelectedIndex = 3
+        Dialog.Close()
+
+        Assert.Equal(DataSet.SheetName, Table.UserPoint1.SheetName)
+        Assert.Equal("TS(2)", Table.UserPoint1.TimeStep)
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub RadkDialogs_WriteTheirFilesAndSettings()
+        Dim Main As tarpMain = StartMain()
+        Dim Manipulation = tarpSession.tarpRadkManipulations(Main.AddItem("RadkManipulations"))
+        Dim Compare = tarpSession.tarpRadkCompares(Main.AddItem("RadkCompares"))
+        Dim ManipulationDialog As New tarpRadkManipulation_Properties(Manipulation)
+        ManipulationDialog.Show()
+        Ctl(Of TextBox)(ManipulationDialog, "InputFile").Text = "model.rdk"
+        ManipulationDialog.Close()
+        Dim CompareDialog As New tarpRadkCompare_Properties(Compare)
+        CompareDialog.Show()
+        Ctl(Of TextBox)(CompareDialog, "RadkFileA").Text = "a.rdk"
+        Ctl(Of TextBox)(CompareDialog, "MaxDelta").Text = "0.5"
+        Ctl(Of RadioButton)(CompareDialog, "SortByMaxPercentDelta").Checked = True
+        CompareDialog.Close()
+
+        Assert.Equal("model.rdk", Manipulation.InputRadkFile)
+        Assert.Equal("model.rdk", Manipulation.OutputRadkFile)
+        Assert.Equal("a.rdk", Compare.RadkFilenameA)
+        Assert.Equal(0.5F, Compare.AllowableDelta)
+        Assert.Equal(1, CInt(Compare.SortBy))
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub HeatMapDialog_WritesItsConstantsAndBoundaries()
+        Dim Main As tarpMain = StartMain()
+        Dim HeatMap = tarpSession.tarpBinaryHeatmaps(Main.AddItem("BinaryHeatMaps"))
+        Dim Dialog As New tarpBinaryHeatmapFile_Properties(HeatMap)
+        Dialog.Show()
+        Ctl(Of TextBox)(Dialog, "TempOffset").Text = "273.15"
+        Dim Boundaries As ListBox = Ctl(Of ListBox)(Dialog, "Boundaries")
+        Boundaries.Items.AddRange({"SPACE.1", "SPACE.9999"})
+        Boundaries.SetSelected(0, True)
+        ' Delete in the boundary list removes the chosen boundary, as Delete in the node filter does.
+        Raise(Boundaries, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Dialog.Close()
+
+        Assert.Equal(273.15F, HeatMap.LocalToffset)
+        Assert.Equal({"SPACE.9999"}, HeatMap.BoundaryNodes.Skip(1).ToArray)
+        Main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub EULADialog_RecordsAgreement()
+        Dim OldEULA As Byte = tarpSession.tarpPreference.EULA
+        Dim Dialog As New tarpEULA(tarpSession.tarpPreferences)
+        Dialog.Show()
+        Ctl(Of Button)(Dialog, "EULAAgree").PerformClick()
+        Assert.Equal(CByte(1), tarpSession.tarpPreference.EULA)
+        tarpSession.tarpPreference.EULA = OldEULA
+    End Sub
+
+    ''' <summary>
+    ''' The user data set offers only the data its files can give, per level; only I to J data
+    ''' take a J, rows are built in the form Calculate reads, and Delete removes rows.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetDialog_OffersTheDataItsFilesGiveAndBuildsRows()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpUserDataSets(Main.AddItem("UserDataSets"))
+        Dim Dialog As Form = Open("tarpUserDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Dim Choice = Function(Name As String) Ctl(Of RadioButton)(Dialog, Name)
+        Assert.False(Choice("Temperature").Enabled)
+
+        Ctl(Of TextBox)(Dialog, "OutputFile").Text = TempFile("model.out")
+        Assert.True(Choice("Temperature").Enabled)
+        Assert.True(Choice("LinCond").Enabled)
+        Assert.False(Choice("MinTemp").Enabled)
+        Assert.False(Choice("TotHeatFlow").Enabled)
+        Assert.False(Choice("EnvHeat").Enabled)
+        Choice("Group").Checked = True
+        Assert.True(Choice("MinTemp").Enabled)
+        Ctl(Of TextBox)(Dialog, "RadkFile").Text = TempFile("model.rdk")
+        Assert.True(Choice("Backload").Enabled)
+        Assert.False(Choice("RadkHeatFlow").Enabled)
+        Assert.False(Choice("SinkTemp").Enabled)
+        Choice("Submodel").Checked = True
+        Assert.False(Choice("Backload").Enabled)
+
+        Choice("RadkCond").Checked = True
+        Assert.True(Ctl(Of TextBox)(Dialog, "NodeGroupJ").Enabled)
+        Ctl(Of TextBox)(Dialog, "NodeGroupI").Text = "MAIN"
+        Ctl(Of Button)(Dialog, "AddToList").PerformClick()
+        Choice("Temperature").Checked = True
+        Assert.False(Ctl(Of TextBox)(Dialog, "NodeGroupJ").Enabled)
+        Ctl(Of Button)(Dialog, "AddToList").PerformClick()
+        Dim Rows As ListBox = Ctl(Of ListBox)(Dialog, "DataList")
+        Assert.Equal({"SUB:TEMP(MAIN)"}, Rows.Items.Cast(Of String).ToArray)
+
+        Rows.SetSelected(0, True)
+        Raise(Rows, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Assert.Empty(Rows.Items)
+        Dialog.Close()
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Include/skip counts pick the output timesteps, the last cycle stays inside them, and an
+    ''' accepted sheet name reaches the data set and the main window.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetDialog_PicksTimestepsAndAcceptsAFreeName()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpUserDataSets(Main.AddItem("UserDataSets"))
+        GiveTimesteps(DataSet, 7)
+        Dim Dialog As Form = Open("tarpUserDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Ctl(Of NumericUpDown)(Dialog, "IncludeCount").Value = 2
+        Ctl(Of NumericUpDown)(Dialog, "SkipCount").Value = 1
+        Assert.Equal({True, True, False, True, True, False, True}, DataSet.OutputTimeStepsBool)
+        Dim LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
+        LastCycle.SetSelected(2, True)
+        LastCycle.SetSelected(4, True)
+        Assert.Equal({"40"}, LastCycle.SelectedItems.Cast(Of String).ToArray)
+
+        Dim SheetName As ComboBox = Ctl(Of ComboBox)(Dialog, "UserSheetName")
+        SheetName.Text = "Heat flows"
+        Raise(SheetName, "OnValidating", New CancelEventArgs)
+        Assert.Equal("Heat flows", DataSet.SheetName)
+        Assert.Equal("Heat flows", Ctl(Of TextBox)(Main, "UserSheetName").Text)
+        Dialog.Close()
+        Assert.Equal(4, DataSet.LastCycleStart)
+        Assert.Equal(4, DataSet.LastCycleEnd)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The derived data set dialog accepts a free sheet name and shows it in the main window.
+    ''' </summary>
+    <Fact>
+    Public Sub DerivedDataSetDialog_AcceptsAFreeName()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpDerivedDataSets(Main.AddItem("DerivedDataSets"))
+        Dim Dialog As Form = Open("tarpDerivedDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Dim SheetName As ComboBox = Ctl(Of ComboBox)(Dialog, "UserSheetName")
+        SheetName.Text = "Delta2"
+        Raise(SheetName, "OnValidating", New CancelEventArgs)
+        Assert.Equal("Delta2", DataSet.SheetName)
+        Assert.Equal("Delta2", Ctl(Of TextBox)(Main, "UserSheetName").Text)
+        Dialog.Close()
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Add to Table and a double-click in the lists write each column in the form the workbook
+    ''' reads; an incomplete choice adds nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub TableDialog_WritesColumnsInTheWorkbooksForms()
+        Dim Main As tarpMain = StartMain()
+        Dim Limits As String = TempFile("limits.csv")
+        IO.File.WriteAllText(Limits, "Node,Hot,Cold" & vbCrLf & "MAIN.1,100,-20" & vbCrLf)
+        tarpSession.AdditionalFiles.LimitFile = Limits
+        Dim A As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        Dim B As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        A.IncludeMax = True : B.IncludeMin = True
+        GiveTimesteps(A, 3)
+        Dim MinMax As String = Main.AddItem("MinMaxDataSets")
+        Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
+        Dim Dialog As Form = Open("tarpTable_Properties", Table)
+        Dim Operation As ListBox = Ctl(Of ListBox)(Dialog, "Operation_List")
+        Dim Sheets1 As ListBox = Ctl(Of ListBox)(Dialog, "Sheets_NonMulti1"), Sheets2 As ListBox = Ctl(Of ListBox)(Dialog, "Sheets_NonMulti2")
+        Dim Params1 As ListBox = Ctl(Of ListBox)(Dialog, "Parameters1"), Params2 As ListBox = Ctl(Of ListBox)(Dialog, "Parameters2")
+        Dim Limits1 As ListBox = Ctl(Of ListBox)(Dialog, "Limits1")
+        Dim Add As Button = Ctl(Of Button)(Dialog, "Add_To_Table")
+
+        Add.PerformClick()
+        Assert.Equal(0, Table.Parameters.GetUpperBound(0))
+
+        Operation.SelectedItem = "Difference"
+        Sheets1.SelectedItem = A.SheetName : Params1.SelectedItem = "Max"
+        Sheets2.SelectedItem = B.SheetName : Params2.SelectedItem = "Min"
+        Add.PerformClick()
+        Operation.SelectedItem = "Value"
+        Params1.SelectedItem = "Timestep"
+        Ctl(Of ListBox)(Dialog, "Timesteps1").SelectedIndex = 1
+        Add.PerformClick()
+        Params1.SelectedItem = "Limit" : Limits1.SelectedItem = "Hot"
+        Raise(Params1, "OnDoubleClick", EventArgs.Empty)
+        Params1.SelectedItem = "TimeAboveHigh"
+        Add.PerformClick()
+        Params1.SelectedItem = "TimeToHiOrLow" : Limits1.SetSelected(1, True)
+        Add.PerformClick()
+        Sheets1.SelectedItem = MinMax : Params1.SelectedItem = "MaxCase"
+        Add.PerformClick()
+        Operation.SelectedItem = "Min of Sheets"
+        Ctl(Of ListBox)(Dialog, "Sheets_Multi1").SelectedItems.Add(A.SheetName)
+        Ctl(Of ListBox)(Dialog, "Sheets_Multi1").SelectedItems.Add(B.SheetName)
+        Params1.SelectedItem = "Max"
+        Add.PerformClick()
+
+        Assert.Equal({A.SheetName & " - " & B.SheetName, A.SheetName, "NodeInfo", A.SheetName, A.SheetName, "Max" & MinMax, "Min(" & A.SheetName & ";" & B.SheetName & ")"}, Table.SourceSheets.Skip(1).ToArray)
+        Assert.Equal({"Max - Min", "TS(1)", "Hot", "Time>High Hot", "TimeTo Hot|Cold", "MaxCase", "Max"}, Table.Parameters.Skip(1).ToArray)
+        Assert.Equal({"Hot"}, Ctl(Of ComboBox)(Dialog, "Condition1_Limit").Items.Cast(Of String).ToArray)
+        Ctl(Of Button)(Dialog, "Cancel").PerformClick()
+        tarpSession.AdditionalFiles.LimitFile = ""
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A user point's timestep list holds the sheet's output timesteps, then its Min/Avg/Max;
+    ''' those three are stored by name.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphicalTableDialog_ListsOutputTimestepsThenStatistics()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        GiveTimesteps(DataSet, 3)
+        DataSet.OutputTimeStepsBool(1) = False
+        DataSet.IncludeMax = True
+        Dim Table = tarpSession.tarpGraphicalTables(Main.AddItem("GraphicalTables"))
+        Dim Dialog As New tarpGraphicalTable_Properties(Table)
+        Dialog.Show()
+        Ctl(Of ComboBox)(Dialog, "UP4_Sheet").SelectedIndex = 0
+        Assert.Equal({"0", "20", "Max"}, Ctl(Of ComboBox)(Dialog, "UP4_Timestep").Items.Cast(Of String).ToArray)
+        Ctl(Of ComboBox)(Dialog, "UP4_Timestep").SelectedItem = "Max"
+        Ctl(Of ComboBox)(Dialog, "UP4_Symbol").SelectedIndex = 1
+        Ctl(Of ComboBox)(Dialog, "UP4_ForeColor").SelectedIndex = 3
+        Ctl(Of ComboBox)(Dialog, "UP4_BackColor").SelectedIndex = 3
+        Dialog.Close()
+        Assert.Equal("Max", Table.UserPoint4.TimeStep)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Apply Axes to All copies the strip chart's X axis to the other strip charts.
+    ''' </summary>
+    <Fact>
+    Public Sub StripChartDialog_AppliesItsAxisToTheOthers()
+        Dim Main As tarpMain = StartMain()
+        Dim First = tarpSession.tarpStripCharts(Main.AddItem("StripCharts"))
+        Dim Second = tarpSession.tarpStripCharts(Main.AddItem("StripCharts"))
+        Dim Dialog As Form = Open("tarpStripChart_Properties", First)
+        Ctl(Of TextBox)(Dialog, "XMajor").Text = "500"
+        Ctl(Of Button)(Dialog, "Apply_Axes_to_All").PerformClick()
+        Ctl(Of Button)(Dialog, "OK").PerformClick()
+        Assert.Equal(500.0F, Second.XAxis.MajorDivision)
+        Main.Dispose()
+    End Sub
+End Class
