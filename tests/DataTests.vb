@@ -34,7 +34,7 @@ Public Module DataTestRun
         tarpGlobals.SessionChanged = False
         tarpGlobals.CurSession.CreateWorkbook()
         Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
-        For Each Line As String In File.ReadAllLines(Path.Combine(Folder, "run.xlsx"))
+        For Each Line As String In File.ReadAllLines(Path.Combine(Folder, tarpSession.AdditionalFiles.ExcelOutputFile))
             If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
                 Sheet = New List(Of String())
                 Book(Line.Substring(1, Line.Length - 2)) = Sheet
@@ -56,6 +56,17 @@ Public Module DataTestRun
         Throw New Xunit.Sdk.XunitException(Name & " not found in sheet")
     End Function
 
+    ''' <summary>
+    ''' Adds a temperature data set as its dialog does: the file's nodes and timesteps are read
+    ''' when it is chosen.
+    ''' </summary>
+    Public Function AddDataSet(ByVal SheetName As String, ByVal FileName As String) As tarpSession.tarpDataSetCollection.tarpDataSet
+        tarpSession.tarpDataSets.Add(SheetName)
+        AddDataSet = tarpSession.tarpDataSets(SheetName)
+        AddDataSet.SourceFile = FileName : AddDataSet.SourceFormat = "C&R_OUT" : AddDataSet.SourceParameter = "T"
+        AddDataSet.GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+    End Function
+
     Public Function ReadOutput(ByVal Folder As String, ByVal FileName As String, ByVal Parameter As String) As tarpSession.tarpDataSetCollection.tarpDataSet
         Dim Result As New tarpSession.tarpDataSetCollection.tarpDataSet
         Result.SourceFile = Path.Combine(Folder, FileName)
@@ -74,10 +85,7 @@ Public Class DataJobTests
     <Fact>
     Public Sub DataSetSheetHoldsTheSolverValuesAndTheLogTheSession()
         Dim Folder As String = NewRun()
-        tarpSession.tarpDataSets.Add("Temps")
-        With tarpSession.tarpDataSets("Temps")
-            .SourceFile = Path.Combine(Folder, "twosub.out") : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
-        End With
+        AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
         Dim Book = MakeWorkbook(Folder)
         Assert.Equal(New Double() {20, 22}, RowValues(Book("Temps"), "PANEL.1", 2))
         Assert.Equal(New Double() {30, 30}, RowValues(Book("Temps"), "PANEL.2", 2))
@@ -109,10 +117,40 @@ Public Class DataJobTests
     End Sub
 
     <Fact>
+    Public Sub ParameterRowsAndTheNodeInfoSheetFollowTheGroups()
+        Dim Folder As String = NewRun()
+        Dim Config As String = InstallTemplate(Folder)
+        Try
+            AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+            tarpSession.tarpGroups.Add("Panel")
+            tarpSession.tarpGroups("Panel").NodesInGroup = New String() {"", "PANEL.1"}
+            tarpSession.tarpGroups.Add("Hot", "Panel")
+            tarpSession.tarpGroups("Hot").NodesInGroup = New String() {"", "PANEL.3"}
+            tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
+            tarpSession.tarpParameters("Spread").NodesInParameter = New String() {"", "PANEL.3", "PANEL.1"}
+            tarpSession.tarpParameters.Add("Top", tarpSession.ParameterTypes.MaxGroup)
+            tarpSession.tarpParameters("Top").NodesInParameter = New String() {"", "Panel"}
+            Dim Book = MakeWorkbook(Folder)
+            ' The parameter rows come after the group rows; Top takes the largest node of Panel
+            ' and the group below it.
+            Assert.Equal(New Double() {40, 43}, RowValues(Book("Temps"), "Top", 2))
+            Assert.Equal(New Double() {20, 21}, RowValues(Book("Temps"), "Spread", 2))
+            Assert.Equal({"Panel", "Hot"}, Book("NodeInfo").First(Function(Row) Row(2) = "PANEL.3").Skip(3).Take(2))
+            Assert.Equal("1", Book("NodeInfo").First(Function(Row) Row(2) = "PANEL.3")(9))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MinMaxDataSetIsTheEnvelopeOverTheOutputFiles()
         Dim Folder As String = NewRun()
         tarpSession.tarpMinMaxDataSets.Add("Temps")
-        tarpSession.tarpMinMaxDataSets("Temps").SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
+        With tarpSession.tarpMinMaxDataSets("Temps")
+            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
+            .SourceFile = .SourceFiles(0)
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
         Dim Book = MakeWorkbook(Folder)
         Assert.Equal(New Double() {22, 24}, RowValues(Book("MaxTemps"), "PANEL.1", 2))
         Assert.Equal(New Double() {20, 21}, RowValues(Book("MinTemps"), "PANEL.1", 2))

@@ -12,6 +12,9 @@ Imports TARP
 ''' </summary>
 Public Class DialogsTests
 
+    ''' <summary>
+    ''' Creates the main window as the program's start does, with a new session.
+    ''' </summary>
     Private Shared Function StartMain() As tarpMain
         Dim Main As New tarpMain
         tarpSession.tarpPreference.DebugGUI = 0
@@ -387,6 +390,7 @@ Public Class DialogsTests
         Dim Limits1 As ListBox = Ctl(Of ListBox)(Dialog, "Limits1")
         Dim Add As Button = Ctl(Of Button)(Dialog, "Add_To_Table")
 
+        Params1.SelectedItem = "Timestep"
         Add.PerformClick()
         Assert.Equal(0, Table.Parameters.GetUpperBound(0))
 
@@ -430,7 +434,7 @@ Public Class DialogsTests
         Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
         GiveTimesteps(DataSet, 3)
         DataSet.OutputTimeStepsBool(1) = False
-        DataSet.IncludeMax = True
+        DataSet.IncludeMin = False : DataSet.IncludeAvg = False
         Dim Table = tarpSession.tarpGraphicalTables(Main.AddItem("GraphicalTables"))
         Dim Dialog As New tarpGraphicalTable_Properties(Table)
         Dialog.Show()

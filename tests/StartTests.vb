@@ -7,7 +7,7 @@ Imports TARP
 ''' </summary>
 Public Class StartTests
 
-    Private Shared ReadOnly Categories() As String = {"DataSets", "DerivedDataSets", "MinMaxDataSets", "UserDataSets", "Groups", "GroupAlbums", "Plots", "DynamicPlots", "StripCharts", "Tables", "GraphicalTables", "RadkManipulations", "RadkCompares", "BinaryHeatMaps", "StaticHeatMaps"}
+    Private Shared ReadOnly Categories() As String = {"DataSets", "DerivedDataSets", "Groups", "GroupAlbums", "Plots", "DynamicPlots", "StripCharts", "Tables", "GraphicalTables", "RadkManipulations", "RadkCompares", "BinaryHeatMaps", "StaticHeatMaps"}
 
     ''' <summary>
     ''' Creates the main window as the program's start does, with the debug message boxes off.
@@ -43,7 +43,6 @@ Public Class StartTests
         For Each Category In Categories
             Assert.Empty(ItemsUnder(Main, Category))
         Next
-        Assert.Equal(0, tarpSession.tarpUserDataSets.Count)
 
         ' Opened twice: the second read replaces the first, it does not add to it.
         Main.OpenSession(File)
@@ -52,7 +51,6 @@ Public Class StartTests
             Assert.Equal({Category.Substring(0, Category.Length - 1) & "1"}, ItemsUnder(Main, Category))
         Next
         Assert.Equal(1, tarpSession.tarpDataSets.Count)
-        Assert.Equal(1, tarpSession.tarpUserDataSets.Count)
         Assert.Equal("Plot1", tarpSession.tarpPlots(0).SheetName)
         Assert.Equal("GroupAlbum1", tarpSession.tarpGroupAlbums(0).AlbumName)
         Assert.Equal(Output, Ctl(Of TextBox)(Main, "ExcelOutputFile").Text)

@@ -470,7 +470,7 @@ Partial Public Class ThermalModel
             StatusListBox.Refresh()
         End If
 
-        Dim srFltr As New StreamWriterPlus("C:\Temp\FilterCheck.log")
+        Dim srFltr As New StreamWriterPlus(tarpGlobals.TARPScratchDirectory & "\FilterCheck.log")
         If IsNothing(SortedTempList) = False Then
             For Index = 0 To SortedTempList.GetUpperBound(0)
                 ' The conversion is done in place, so after this loop SortedTempList holds

@@ -49,7 +49,7 @@ Partial Public Class coverDataObject
     ''' Runs after results are loaded. It first starts link sorting in the background, then defines
     ''' groups: from GroupFilename when that file exists, otherwise from the model's submodels.
     ''' Either way Groups is cleaned against Temps.NodeListSorted before tarpGroups takes its clone,
-    ''' so tarpGroups holds the cleaned set.
+    ''' so tarpGroups holds the cleaned set. Last it starts the submodel calculations.
     ''' </summary>
     Public Sub LaunchPostLoadCalculations()
         Dim F2 As New Common.FSO2
@@ -88,6 +88,17 @@ Partial Public Class coverDataObject
             ' Only the submodel path adds groups to CoverForm.TempTree here.
             Groups.AddGroupsToTree(CoverForm.TempTree, "Groups", True)
         End If
+
+        ' Each submodel is also a group of its own nodes, from which the submodel plots and
+        ' submodel heat flows are calculated. The submodel values are calculated here, on this
+        ' thread, because they add their parameters to the session tree.
+        Submodels.MakeGroupsFromSubmodels(Temps)
+        Temps.LocalSubmodelGroups = Submodels.Clone
+        Temps.CalculateLocalSubmodelsAndParameters()
+        If IsNothing(Heats) = False Then Heats.LocalSubmodelGroups = Submodels.Clone : Heats.CalculateLocalSubmodelsAndParameters()
+        If IsNothing(Caps) = False Then Caps.LocalSubmodelGroups = Submodels.Clone : Caps.CalculateLocalSubmodelsAndParameters()
+        If IsNothing(EnvHeats) = False Then EnvHeats.LocalSubmodelGroups = Submodels.Clone : EnvHeats.CalculateLocalSubmodelsAndParameters()
+        StartMakeSubmodelHeatFlows()
 
     End Sub
 

@@ -169,8 +169,8 @@ Public Class coverDataSelection
     ''' With an output file the .cvr file is built from the files given (CoverFile names it; empty
     ''' puts it beside the output file), otherwise CoverFile is the .cvr file to open. The data are
     ''' then loaded into a new CoverData, which the plot reads from; the heat flows of nodes,
-    ''' submodels and groups are calculated when the file holds a network. Returns True when a
-    ''' file was loaded.
+    ''' submodels and groups are calculated when the file holds a network, and the dialog waits
+    ''' for these calculations. Returns True when a file was loaded.
     ''' </summary>
     Public Function LoadCoverFile(ByVal OutputFile As String, ByVal InputFile As String, ByVal EnvHeatFile As String, ByVal RadkFile As String, ByVal GroupFile As String, ByVal CoverFile As String) As Boolean
         Dim FSO As New Common.FSO2
@@ -217,6 +217,10 @@ Public Class coverDataSelection
             HFCalculateSubmodels = HFCalculateNodes
             HFCalculateGroups = HFCalculateNodes
             .LaunchPostLoadCalculations()
+            Do While .QueryThreads <> 0
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            Loop
         End With
         If IsNothing(CoverPlot) Then CoverPlot = New Plotting(CoverData) Else CoverPlot.CoverData = CoverData
         CoverFilename = NewData.CoverFilename

@@ -397,7 +397,7 @@ Partial Friend Class tarpDataSet_Properties
             If .ConvertParam1From = -1 Then
                 Param1_From.Enabled = False
                 Param1_To.Enabled = False
-            Else
+            ElseIf Param1_From.Items.Count > 0 Then
                 Param1_From.SelectedIndex = .ConvertParam1From
                 Param1_To.SelectedIndex = .ConvertParam1To
             End If

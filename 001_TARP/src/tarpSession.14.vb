@@ -815,6 +815,8 @@ On Error GoTo ErrorHandler
                     If .InputRadkFile = .OutputRadkFile Then
                         'Backup the original file
                         FSO.CopyFile(.InputRadkFile, FSO.GetParentFolderName(.InputRadkFile) & "\" & FSO.GetBaseName(.InputRadkFile) & ".bak", True)
+                        ' The manipulated copy then takes the input's name.
+                        FSO.CopyFile(.InputRadkFile & "bak", .InputRadkFile, True)
                         'Delete the newly created radk file from the current directory, but keep radk.bak naming structure
                         FSO.DeleteFile(.InputRadkFile & "bak")
                     End If

@@ -745,6 +745,16 @@ ErrTrap:
                             OutputTimeStepsBool(i) = SavedOutput(i)
                         Next i
                     End If
+                    ' OutputTimeSteps lists the flagged timesteps in order, as the session load
+                    ' builds it.
+                    NoOutputTimeSteps = 0
+                    ReDim OutputTimeSteps(Math.Max(NoTimesteps - 1, 0))
+                    For i = 0 To NoTimesteps - 1
+                        If OutputTimeStepsBool(i) Then
+                            OutputTimeSteps(NoOutputTimeSteps) = TimeSteps(i)
+                            NoOutputTimeSteps += 1
+                        End If
+                    Next i
                 End Sub
 
                 ''' <summary>
@@ -899,7 +909,8 @@ ErrTrap:
                 ''' VaryingNodeList maps to it through VaryingNodeIndexes.
                 ''' </summary>
                 Private Sub StoreNodeTable(ByVal Names() As String, ByVal Times() As String, ByVal Values(,) As Single)
-                    Dim i As Integer, j As Integer, Submodels As New List(Of String), Submodel() As String
+                    ' SubmodelList keeps slot 0 blank, as ReadDataAlternate and the binary readers do.
+                    Dim i As Integer, j As Integer, Submodels As New List(Of String) From {""}, Submodel() As String
 
                     NoNodes = Names.GetUpperBound(0) + 1
                     NoTimesteps = Times.GetUpperBound(0) + 1

@@ -195,13 +195,13 @@ Partial Public Class tarpSession
 
                 For j = 1 To NoNodesB + NoNodesA
                     If j <= NoNodesA Then
-                        ' Submodel numbers are 1-based indexes into SubmodelList. Number 0 points
-                        ' at the empty slot 0, and Trim then fails into L0.
-                        NodeList(j - 1) = SubmodelList(SubmodelNumberA(j)).Trim & "." & IDNumberA(j).ToString 'Combine Submodels with nodes ex: MB_1.206
-                        NodeListSorted(j - 1) = SubmodelList(SubmodelNumberA(j)).Trim & "." & IDNumberA(j).ToString
+                        ' Submodel numbers are 0-based positions in the name list, which fills
+                        ' SubmodelList from slot 1, as ReadDataFromBINFile reads them.
+                        NodeList(j - 1) = SubmodelList(SubmodelNumberA(j) + 1).Trim & "." & IDNumberA(j).ToString 'Combine Submodels with nodes ex: MB_1.206
+                        NodeListSorted(j - 1) = SubmodelList(SubmodelNumberA(j) + 1).Trim & "." & IDNumberA(j).ToString
                     Else
-                        NodeList(j - 1) = SubmodelList(SubmodelNumberB(j - NoNodesA)).Trim & "." & IDNumberB(j - NoNodesA).ToString
-                        NodeListSorted(j - 1) = SubmodelList(SubmodelNumberB(j - NoNodesA)).Trim & "." & IDNumberB(j - NoNodesA).ToString
+                        NodeList(j - 1) = SubmodelList(SubmodelNumberB(j - NoNodesA) + 1).Trim & "." & IDNumberB(j - NoNodesA).ToString
+                        NodeListSorted(j - 1) = SubmodelList(SubmodelNumberB(j - NoNodesA) + 1).Trim & "." & IDNumberB(j - NoNodesA).ToString
                     End If
                 Next
 

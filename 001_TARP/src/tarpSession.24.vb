@@ -538,6 +538,14 @@ errhandler:
                 If IsNothing(Groups) Then Groups = New tarpGroupCollection
 
                 For i = 0 To Groups.Count - 1
+                    ' Each group also gets the sorted copy of its nodes (slot 0 left out) that the
+                    ' sheet writers read; a group without nodes gets one empty entry.
+                    With Groups(i)
+                        ReDim .SortedNodesInGroup(Math.Max(.NodesInGroup.GetUpperBound(0) - 1, 0))
+                        .SortedNodesInGroup(0) = ""
+                        Array.Copy(.NodesInGroup, 1, .SortedNodesInGroup, 0, .NodesInGroup.GetUpperBound(0))
+                        QuickSort(.SortedNodesInGroup, 0, .SortedNodesInGroup.GetUpperBound(0), True, CompareOptions.LongThenString, "CalculateLocalGroupsAndParameters", False)
+                    End With
                     If Groups(i).GroupLevel = 1 Then AddGroupSlots(Groups, i, Slots, Levels, Members)
                 Next i
                 For i = Slots.Count - 1 To 0 Step -1

@@ -330,7 +330,7 @@ Problem:
 
 									ws.Pictures().insert(OutputPath & "\" & GroupViews(j).GroupViewName & ".png").select()
 									' Trim down the width and height
-									For ShapeIdx = 0 To ws.Shapes.Count - 1
+									For ShapeIdx = 1 To ws.Shapes.Count
 										If ws.Shapes(ShapeIdx).name Like "Picture*" Then
 											ThisShape = ws.Shapes(ShapeIdx)
 											ThisShape.ScaleHeight(0.45, Office.MsoTriState.msoTrue, Office.MsoScaleFrom.msoScaleFromTopLeft)
@@ -360,9 +360,11 @@ Problem:
 				PowerPointApp.Quit()
 
 				' Release the COM connections, or they stay open
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(mySlide)
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(Presentation)
-				System.Runtime.InteropServices.Marshal.ReleaseComObject(PowerPointApp)
+				If System.Runtime.InteropServices.Marshal.IsComObject(PowerPointApp) Then
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(mySlide)
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(Presentation)
+					System.Runtime.InteropServices.Marshal.ReleaseComObject(PowerPointApp)
+				End If
 			End Sub
 
 

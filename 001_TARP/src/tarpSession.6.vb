@@ -460,9 +460,9 @@ Partial Public Class tarpSession
                             msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
                             LogStream.WriteLine(msg)
 
-                            ' The hierarchy lookup list is built only when it is still Nothing, so
-                            ' later calls reuse it.
-                            If IsNothing(HierarchyNodeList) Then MakeNodeGroupHierarchyList(FormOutput, Status, Progress)
+                            ' The hierarchy lookup list is built from the groups of this data set, which
+                            ' tarpGroups holds for this call.
+                            MakeNodeGroupHierarchyList(FormOutput, Status, Progress)
 
                             If FormOutput Then
                                 Progress.Value = 0

@@ -91,7 +91,12 @@ localerror:
                             HeatMapData.MakeAverageSubmodelHeatFlows()
                             ReDim Preserve HeatMapData.Temps.OutputTimeStepsBool(HeatMapData.Temps.NoTimesteps - 1)
 
+                            ' The three tables below take temperature, conductance and heat columns, so all
+                            ' three are listed whatever COVeR shows; COVeR's choice is restored after.
+                            Dim tShow() As Boolean = {ShowTemperatures, ShowConductances, ShowHeatFlows}
+                            ShowTemperatures = True : ShowConductances = True : ShowHeatFlows = True
                             HeatMapData.SetHeatFlowData(tProdGroup, "", tConsGroup, tSubNetworkLevel, "Type then Heat", 0.0F, True, 0)
+                            ShowTemperatures = tShow(0) : ShowConductances = tShow(1) : ShowHeatFlows = tShow(2)
 
                             Dim nsheet As Microsoft.Office.Interop.Excel.Worksheet = CType(XLBook.Worksheets.Add(), Microsoft.Office.Interop.Excel.Worksheet)
                             ' Excel limits sheet names to 31 characters. The prompt repeats until

@@ -407,8 +407,8 @@ Partial Public Class tarpSession
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
                         tarpGlobals.LogStream.WriteLine(Temp)
 
-                        ' The hierarchy list is built on first use only.
-                        If IsNothing(HierarchyNodeList) Then MakeNodeGroupHierarchyList(False, Nothing, Nothing)
+                        ' The hierarchy list is built from the groups tarpGroups holds for this call.
+                        MakeNodeGroupHierarchyList(False, Nothing, Nothing)
                         For m = 0 To .OutputNodeList.GetUpperBound(0)
                             ' BinarySearch requires HierarchyNodeList to be sorted and returns -1
                             ' when the name is absent.

@@ -492,8 +492,8 @@ Partial Public Class tarpSession
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
                                 LogStream.WriteLine(strHierarchy)
 
-                                ' The hierarchy list is built on first use only.
-                                If IsNothing(HierarchyNodeList) Then MakeNodeGroupHierarchyList(False, Nothing, Nothing)
+                                ' The hierarchy list is built from the groups tarpGroups holds for this call.
+                                MakeNodeGroupHierarchyList(False, Nothing, Nothing)
                                 For i = 0 To .OutputNodeList.GetUpperBound(0)
                                     ' Replace removes every hyphen in the name, not only a leading
                                     ' one.

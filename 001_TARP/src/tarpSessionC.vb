@@ -495,10 +495,10 @@ Partial Public Class tarpSession
                         AdditionalFiles.ExcelOutputFile = AdditionalFiles.ExcelOutputFile.ToString.Replace(".xlsx", ".xlsm")
                     End If
                 End If
-                ' Any name containing a backslash is used as given. A bare name is placed in the
-                ' current directory. Example: "Run7.xlsx" with current directory C:\Runs becomes
-                ' C:\Runs\Run7.xlsx.
-                If AdditionalFiles.ExcelOutputFile.ToString Like "*\*.xls*" Then
+                ' Any name containing a folder separator (\ or /) is used as given. A bare name is
+                ' placed in the current directory. Example: "Run7.xlsx" with current directory
+                ' C:\Runs becomes C:\Runs\Run7.xlsx.
+                If AdditionalFiles.ExcelOutputFile.ToString Like "*[\/]*.xls*" Then
                     ' Already has a fully qualified folder name
                     SWriteLine = AdditionalFiles.ExcelOutputFile.ToString
                 Else
@@ -1902,7 +1902,7 @@ LASTTable:
                     If Not AdditionalFiles.ExcelOutputFile.ToString Like "*.xls*" Then
                         AdditionalFiles.ExcelOutputFile = AdditionalFiles.ExcelOutputFile.ToString & ".xlsx"
                     End If
-                    If AdditionalFiles.ExcelOutputFile.ToString Like "*\*.xls*" Then
+                    If AdditionalFiles.ExcelOutputFile.ToString Like "*[\/]*.xls*" Then
                         SWriteLine = AdditionalFiles.ExcelOutputFile.ToString
                     Else
                         SWriteLine = IIf(CurDir() Like "*\", CurDir(), CurDir() & "\") & AdditionalFiles.ExcelOutputFile.ToString

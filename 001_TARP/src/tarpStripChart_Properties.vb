@@ -326,7 +326,7 @@ Friend Class tarpStripChart_Properties
 
 		' Only the rows recorded in Series_List.Tag are written back. Series that were never
 		' selected keep their stored values.
-		If SeriesPropertyChanged Then
+		If SeriesPropertyChanged And Not IsNothing(Series_List.Tag) Then
             Dim argString1 As String = Series_List.Tag.ToString
             Dim argc As Boolean = True
             Parts = Common.ParseString(argString1, ",", K, argc)

@@ -695,7 +695,7 @@ ErrorHandler:
             If tarpSession.tarpDataSets.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper Then InUse = "DataSet"
         Next Count
         For Count = 0 To tarpSession.tarpUserDataSets.Count - 1
-            If tarpSession.tarpUserDataSets.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper And tarpSession.tarpUserDataSets.Item(Count).SheetName.ToUpper <> CurrentSheetName.ToUpper Then InUse = "UserDataSet"
+            If tarpSession.tarpUserDataSets.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper And tarpSession.tarpUserDataSets.Item(Count) IsNot CurrentDataSet Then InUse = "UserDataSet"
         Next Count
         For Count = 0 To tarpSession.tarpPlots.Count - 1
             If tarpSession.tarpPlots.Item(Count).SheetName.ToUpper = NewSheetName.ToUpper Then InUse = "Plot"

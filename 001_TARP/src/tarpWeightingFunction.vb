@@ -152,7 +152,7 @@ WrapUp:     '
                 msg = msg & vbCrLf & "StreamWriter Opened"
                 UnitNumber.WriteLine("Node,Weighting")
                 msg = msg & vbCrLf & "Writing Data"
-                For idx = 1 To WeightingFactors.Rows.Count() - 1
+                For idx = 0 To WeightingFactors.Rows.Count() - 1
                     UnitNumber.WriteLine(WeightingFactors.Rows(idx).Cells(0).Value & "," & _
                                             WeightingFactors.Rows(idx).Cells(1).Value)
                 Next idx 'WeightingFactors

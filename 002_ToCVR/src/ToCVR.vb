@@ -636,9 +636,9 @@ Module ToCVR
                 IsRunning = True
                 .TempDataSet.GetCSVData(tarpDataSet.ValidData.NodesAndTimestepsOnly, True, "")
                 IsRunning = False
-                ReDim .BLNodes(.TempDataSet.NoNodes - 1)
+                ReDim .BLNodes(.TempDataSet.NoNodes)
                 For i = 0 To .TempDataSet.NoNodes - 1
-                    .BLNodes(i) = .TempDataSet.NodeListSorted(i)
+                    .BLNodes(i + 1) = .TempDataSet.NodeListSorted(i)
                 Next
                 .RadkFilename = RadkFile
                 .RadkFormat = "Desktop"

@@ -607,9 +607,10 @@ ErrorHandler:
             Common.QuickSort(TempNodeList, 0, .NoNodes - 1, True, 0, TempIndexList, Nothing, Nothing, Nothing, -1, False)
 
             '+=+=+=+=+=+=+=+=+=+=     Get Start, Finish and SS Indices for Temperature Array
-            If Not (SSIndex <> -1 Or LastCycleStart <> -1 And LastCycleEnd <> -1) Then
-                ' Runs only when SSIndex is -1 and at least one cycle bound is -1. It scans
-                ' backwards for the last transient cycle and any steady-state step before it.
+            If Not (.SSIndex <> -1 Or .LastCycleStart <> -1 And .LastCycleEnd <> -1) Then
+                ' Runs only when the data set's SSIndex is -1 and at least one cycle bound is -1.
+                ' It scans backwards for the last transient cycle and any steady-state step before
+                ' it, and hands the result to the data set, which the output routines read.
                 SSIndex = -1
                 LastCycleStart = -1
                 LastCycleEnd = -1
@@ -661,6 +662,7 @@ ErrorHandler:
                         End If
                     End If
                 Next
+                .SSIndex = SSIndex : .LastCycleStart = LastCycleStart : .LastCycleEnd = LastCycleEnd
             End If
 
             'Declare Timesteps not including SS and previous cycle for output

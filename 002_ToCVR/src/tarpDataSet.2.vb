@@ -330,13 +330,13 @@ Partial Public Class tarpDataSet
                 ' ends in the error handler.
                 CurrentNode = ConstantNodeList(j).Substring(0, ConstantNodeList(j).IndexOf(".")).Replace("-", "")
                 ' The lookup runs on the sorted copy, and TempSubmodelListX then turns the hit
-                ' back into the name's position in SubmodelList, which is its position in the name
-                ' list written above.
+                ' back into the name's position in SubmodelList. The names were written from
+                ' SubmodelList(1), so one less is its position in the name list written above.
                 SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, 0, -1, 0)
                 If SubmodelIndex = -1 Then
                     Stop
                 End If
-                SubmodelIndex = TempSubmodelListX(SubmodelIndex)
+                SubmodelIndex = TempSubmodelListX(SubmodelIndex) - 1
                 bw.Write(CType(SubmodelIndex, Byte))
                 bw.Write(CType(ConstantNodeList(j).Substring(ConstantNodeList(j).IndexOf(".") + 1), Integer))
             Next
@@ -349,7 +349,7 @@ Partial Public Class tarpDataSet
                     If SubmodelIndex = -1 Then
                         Stop
                     End If
-                    SubmodelIndex = TempSubmodelListX(SubmodelIndex)
+                    SubmodelIndex = TempSubmodelListX(SubmodelIndex) - 1
                     bw.Write(CType(SubmodelIndex, Byte))
                     bw.Write(CType(VaryingNodeList(j).Substring(VaryingNodeList(j).IndexOf(".") + 1), Integer))
                 End If

@@ -74,6 +74,41 @@ Partial Public Class tarpDataSet
         Return tmpTDS
     End Function
     ''' <summary>
+    ''' Reads SourceFile through TARP's data set reader (tarpDataSet.GetCSVData) and takes over
+    ''' the node lists, timesteps and data it read. ToCVR's "SINDA85" is the reader's "C&amp;R_OUT".
+    ''' ToDataFile and FileHeader are kept for the callers' form; the reader writes no file.
+    ''' </summary>
+    Public Sub GetCSVData(Optional ByVal DataToGet As ValidData = ValidData.AllData, Optional ByVal ToDataFile As Boolean = True, Optional ByVal FileHeader As String = "")
+        Dim Reader As New TARP.tarpSession.tarpDataSetCollection.tarpDataSet
+
+        Reader.SourceFile = SourceFile
+        Reader.SourceFormat = If(SourceFormat = "SINDA85", "C&R_OUT", SourceFormat)
+        Reader.SourceParameter = SourceParameter
+        Reader.SheetName = SheetName
+        Reader.GetCSVData(CType(DataToGet, TARP.tarpSession.tarpDataSetCollection.tarpDataSet.ValidData))
+        SourceParameter = Reader.SourceParameter
+        TimeSteps = Reader.TimeSteps
+        NodeList = Reader.NodeList
+        NodeTypeList = Reader.NodeTypeList
+        NodeListSorted = Reader.NodeListSorted
+        OutputTimeStepsBool = Reader.OutputTimeStepsBool
+        NodeNosI = Reader.NodeNosI
+        NodeSubmodelsI = Reader.NodeSubmodelsI
+        NodeTypes = Reader.NodeTypes
+        SubmodelList = Reader.SubmodelList
+        ConstantNodeList = Reader.ConstantNodeList
+        ConstantNodeIndexes = Reader.ConstantNodeIndexes
+        ConstantData = Reader.ConstantData
+        VaryingNodeList = Reader.VaryingNodeList
+        VaryingNodeIndexes = Reader.VaryingNodeIndexes
+        VaryingData = Reader.VaryingData
+        NoTimesteps = Reader.NoTimesteps
+        NoNodes = Reader.NoNodes
+        SSIndex = Reader.SSIndex
+        LastCycleStart = Reader.LastCycleStart
+        LastCycleEnd = Reader.LastCycleEnd
+    End Sub
+    ''' <summary>
     ''' No member has the value 0, so an unassigned ValidData variable matches none of these names.
     ''' </summary>
     Public Enum ValidData

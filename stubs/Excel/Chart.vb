@@ -208,7 +208,6 @@ Namespace Microsoft.Office.Interop.Excel
             Owner.Legend.LegendEntries.Items.Add(New LegendEntry(Owner.Legend.LegendEntries))
             Return s
         End Function
-
     End Class
 
     Public Class Series
@@ -384,7 +383,6 @@ Namespace Microsoft.Office.Interop.Excel
                 Return Owner.PointAt(i)
             End Get
         End Property
-
     End Class
 
     Public Class Point
@@ -439,7 +437,6 @@ Namespace Microsoft.Office.Interop.Excel
                 Return Items.Count
             End Get
         End Property
-
     End Class
 
     Public Class Axis
@@ -521,7 +518,6 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-
         Public Function [Select]() As Object
             If Chart IsNot Nothing Then Chart.Application.Selection = Me
             Return True
@@ -586,7 +582,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function Count() As Integer
             Return Items.Count
         End Function
-
     End Class
 
     Public Class LegendEntry
@@ -649,7 +644,6 @@ Namespace Microsoft.Office.Interop.Excel
                 Return Math.Max(Items.Count, 1)
             End Get
         End Property
-
     End Class
 
     Public Class ChartGroup
@@ -702,7 +696,6 @@ Namespace Microsoft.Office.Interop.Excel
             Items.Clear()
             Return True
         End Function
-
     End Class
 
     Public Class ChartObject
@@ -778,7 +771,6 @@ Namespace Microsoft.Office.Interop.Excel
             Items.Add(s)
             Return s
         End Function
-
     End Class
 
     Public Class Shape
@@ -845,7 +837,7 @@ Namespace Microsoft.Office.Interop.Excel
             If Not File.Exists(Filename) Then Throw New COMException("Unable to get the Insert property of the Pictures class", &H800A03EC)
             Dim s As Shape = Sheet.Shapes.AddShape("Picture")
             s.PictureFile = Filename
-            Using img As Drawing.Image = Drawing.Image.FromFile(Filename)
+            Using fs As New FileStream(Filename, FileMode.Open, FileAccess.Read), img As Drawing.Image = Drawing.Image.FromStream(fs)
                 s.SetSize(img.Width * 72.0 / 96.0, img.Height * 72.0 / 96.0)
             End Using
             Return s

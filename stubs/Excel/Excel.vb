@@ -136,7 +136,6 @@ Namespace Microsoft.Office.Interop.Excel
             Items.Remove(b)
             If App.ActiveWorkbook Is b Then App.ActiveWorkbook = If(Items.Count > 0, Items(Items.Count - 1), Nothing)
         End Sub
-
     End Class
 
     Public Class Workbook
@@ -465,7 +464,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function Add(Optional ByVal Before As Object = Nothing, Optional ByVal After As Object = Nothing, Optional ByVal Count As Object = Nothing, Optional ByVal Type As Object = Nothing) As Object
             Return Book.AddSheet(Type IsNot Nothing AndAlso CInt(Type) = -4109, Before, After, Count)
         End Function
-
     End Class
 
     Public Class Worksheets
@@ -490,7 +488,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function Add(Optional ByVal Before As Object = Nothing, Optional ByVal After As Object = Nothing, Optional ByVal Count As Object = Nothing, Optional ByVal Type As Object = Nothing) As Object
             Return Book.AddSheet(False, Before, After, Count)
         End Function
-
     End Class
 
     Public Class Charts
@@ -515,7 +512,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function Add(Optional ByVal Before As Object = Nothing, Optional ByVal After As Object = Nothing, Optional ByVal Count As Object = Nothing) As Object
             Return Book.AddSheet(True, Before, After, Count)
         End Function
-
     End Class
 
     ''' <summary>The workbook's windows: one window, whose settings are kept.</summary>
@@ -591,7 +587,6 @@ Namespace Microsoft.Office.Interop.Excel
             Items.Add(n)
             Return n
         End Function
-
     End Class
 
     Public Class Name

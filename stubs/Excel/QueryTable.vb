@@ -39,7 +39,6 @@ Namespace Microsoft.Office.Interop.Excel
             Items.Add(q)
             Return q
         End Function
-
     End Class
 
     Public Class QueryTable

@@ -214,8 +214,8 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ''' <summary>The formula of the top left cell as written (or its value as text). Setting a
-        ''' formula on several cells writes it to each, A1 relative references moved along.</summary>
+        ''' <summary>The formula of the top left cell in A1 form (or its value as text). Setting a
+        ''' formula on several cells writes it to each, relative references moved along.</summary>
         Public Property Formula As Object
             Get
                 Dim f As String = Sheet.GetFormula(R1, C1)
@@ -243,7 +243,9 @@ Namespace Microsoft.Office.Interop.Excel
             End If
             ForEachCell(Sub(r, c)
                             Dim v As Object = value
-                            If Not R1C1 AndAlso TypeOf v Is String AndAlso CStr(v).StartsWith("=") Then v = ShiftA1(CStr(v), r - R1, c - C1)
+                            If TypeOf v Is String AndAlso CStr(v).StartsWith("=") Then
+                                v = If(R1C1, R1C1ToA1(CStr(v), r, c), ShiftA1(CStr(v), r - R1, c - C1))
+                            End If
                             Sheet.SetCell(r, c, v)
                         End Sub)
         End Sub
@@ -473,7 +475,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
 
         ''' <summary>Moves the relative A1 references of a formula by (dRow, dCol), leaving texts in
-        ''' quotes, function names and $-fixed parts alone. R1C1 formulas need no change.</summary>
+        ''' quotes, function names and $-fixed parts alone.</summary>
         Friend Shared Function ShiftA1(ByVal Formula As String, ByVal dRow As Integer, ByVal dCol As Integer) As String
             If dRow = 0 AndAlso dCol = 0 Then Return Formula
             Dim parts() As String = Formula.Split(""""c)
@@ -486,6 +488,24 @@ Namespace Microsoft.Office.Interop.Excel
                         If m.Groups(3).Value = "" Then r += dRow
                         If r < 1 OrElse c < 1 Then Return "#REF!"
                         Return m.Groups(1).Value & Worksheet.ColumnLetters(c) & m.Groups(3).Value & r
+                    End Function)
+            Next
+            Return String.Join("""", parts)
+        End Function
+
+        ''' <summary>An R1C1 formula written into cell (Row, Col) in A1 form, which is how the stand-in
+        ''' keeps formulas: "R[1]C" and "RC[-2]" are relative, "R2C8" absolute ("$H$2").</summary>
+        Friend Shared Function R1C1ToA1(ByVal Formula As String, ByVal Row As Integer, ByVal Col As Integer) As String
+            Dim parts() As String = Formula.Split(""""c)
+            For i As Integer = 0 To parts.Length - 1 Step 2
+                parts(i) = Regex.Replace(parts(i), "(?<![A-Za-z0-9_.$])[Rr](\[-?[0-9]+\]|[0-9]+)?[Cc](\[-?[0-9]+\]|[0-9]+)?(?![A-Za-z0-9_(])",
+                    Function(m)
+                        Dim rAbs As Boolean = m.Groups(1).Success AndAlso Not m.Groups(1).Value.StartsWith("[")
+                        Dim cAbs As Boolean = m.Groups(2).Success AndAlso Not m.Groups(2).Value.StartsWith("[")
+                        Dim r As Integer = If(Not m.Groups(1).Success, Row, If(rAbs, CInt(m.Groups(1).Value), Row + CInt(m.Groups(1).Value.Trim("["c, "]"c))))
+                        Dim c As Integer = If(Not m.Groups(2).Success, Col, If(cAbs, CInt(m.Groups(2).Value), Col + CInt(m.Groups(2).Value.Trim("["c, "]"c))))
+                        If r < 1 OrElse c < 1 Then Return "#REF!"
+                        Return If(cAbs, "$", "") & Worksheet.ColumnLetters(c) & If(rAbs, "$", "") & r
                     End Function)
             Next
             Return String.Join("""", parts)
@@ -540,7 +560,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         ''' <summary>Deletes the cells, moving the cells below up (whole rows, or xlShiftUp) or the
-        ''' cells to the right leftwards (whole columns, or xlShiftToLeft).</summary>
+        ''' cells to the right leftwards (whole columns, or any other Shift).</summary>
         Public Function Delete(Optional ByVal Shift As Object = Nothing) As Object
             ClearContents()
             If DownOrUp(Shift, XlDeleteShiftDirection.xlShiftUp) Then
@@ -585,7 +605,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function Calculate() As Object
             Return True
         End Function
-
 
         Private Sub ForEachCell(ByVal Action As Action(Of Integer, Integer))
             For r As Integer = R1 To R2

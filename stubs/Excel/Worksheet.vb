@@ -1,6 +1,7 @@
 ' Stand-in for Microsoft Excel's interop library (Microsoft.Office.Interop.Excel): the worksheet and
-' its cell store. A cell keeps the value or formula the code writes (formulas are kept as text, not
-' computed); number formats, fonts, borders and other formatting are plain settings kept per range.
+' its cell store. A cell keeps the value or formula the code writes (formulas as A1 text, R1C1 ones
+' turned to A1; nothing is computed); number formats, fonts, borders and other formatting are plain
+' settings kept per range.
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
 
@@ -405,7 +406,6 @@ Namespace Microsoft.Office.Interop.Excel
                 SetAll(Sub(b) b.ColorIndex = value)
             End Set
         End Property
-
     End Class
 
     ''' <summary>A cell comment. The code sets its text late-bound as Comment.Text(Text:=...), a
@@ -497,7 +497,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Sub Delete()
             Items.Clear()
         End Sub
-
     End Class
 
     Public Class FormatCondition

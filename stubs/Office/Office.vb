@@ -5,15 +5,11 @@ Namespace Microsoft.Office.Core
     Public Enum MsoTriState
         msoTrue = -1
         msoFalse = 0
-        msoCTrue = 1
-        msoTriStateToggle = -3
         msoTriStateMixed = -2
     End Enum
 
     Public Enum MsoTextOrientation
         msoTextOrientationHorizontal = 1
-        msoTextOrientationUpward = 2
-        msoTextOrientationDownward = 3
     End Enum
 
     Public Enum MsoAutoShapeType
@@ -22,8 +18,6 @@ Namespace Microsoft.Office.Core
 
     Public Enum MsoScaleFrom
         msoScaleFromTopLeft = 0
-        msoScaleFromMiddle = 1
-        msoScaleFromBottomRight = 2
     End Enum
 
 End Namespace

@@ -623,7 +623,9 @@ Namespace OpenTDv63
                 Using g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
                     g.Clear(Drawing.Color.White)
                 End Using
-                bmp.Save(Path.Combine(dir, name), Drawing.Imaging.ImageFormat.Png)
+                Using fs As New FileStream(Path.Combine(dir, name), FileMode.Create)
+                    bmp.Save(fs, Drawing.Imaging.ImageFormat.Png)
+                End Using
             End Using
             Return name
         End Function

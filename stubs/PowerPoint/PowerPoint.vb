@@ -8,16 +8,11 @@ Imports Microsoft.Office.Core
 Namespace Microsoft.Office.Interop.PowerPoint
 
     Public Enum PpSlideLayout
-        ppLayoutTitle = 1
-        ppLayoutText = 2
-        ppLayoutTitleOnly = 11
         ppLayoutBlank = 12
     End Enum
 
     Public Enum PpSaveAsFileType
-        ppSaveAsPresentation = 1
         ppSaveAsDefault = 11
-        ppSaveAsOpenXMLPresentation = 24
     End Enum
 
     <ProgId("PowerPoint.Application")>
@@ -56,7 +51,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Items.Add(p)
             Return p
         End Function
-
     End Class
 
     Public Class Presentation
@@ -119,7 +113,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Items.Insert(Index - 1, s)
             Return s
         End Function
-
     End Class
 
     ''' <summary>A set of slide shapes; the notes page of a slide is one too.</summary>
@@ -204,7 +197,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                                    Optional ByVal Width As Single = -1, Optional ByVal Height As Single = -1) As Shape
             If Not File.Exists(FileName) Then Throw New FileNotFoundException("The specified file wasn't found.", FileName)
             If Width = -1 OrElse Height = -1 Then
-                Using img As Drawing.Image = Drawing.Image.FromFile(FileName)
+                Using fs As New FileStream(FileName, FileMode.Open, FileAccess.Read), img As Drawing.Image = Drawing.Image.FromStream(fs)
                     If Width = -1 Then Width = CSng(img.Width * 72.0 / 96.0)
                     If Height = -1 Then Height = CSng(img.Height * 72.0 / 96.0)
                 End Using
@@ -213,7 +206,6 @@ Namespace Microsoft.Office.Interop.PowerPoint
             s.PictureFile = FileName
             Return s
         End Function
-
     End Class
 
     Public Class Shape

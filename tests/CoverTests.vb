@@ -1,0 +1,283 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TARP
+
+''' <summary>
+''' Opens COVeR as the main window does and loads the .cvr its data selection dialog builds from
+''' the small model in data/cover: model.out (submodels PANEL, BOX, SPACE and the RADK
+''' conductors; times 0 and 50), model.inp with its INSERTed model.rdk, and groups.grp (STRUCTURE
+''' holding PANELS and BOXES, and SPACE). The dialog is answered from a timer, as a user would.
+''' </summary>
+Public Module CoverTestRun
+    Public Function OpenCover(ByRef Folder As String) As COVeR
+        If tarpGlobals.MainForm Is Nothing Then
+            Dim Main As New tarpMain()
+        End If
+        tarpSession.NoOpen = True
+        Folder = Path.Combine(Path.GetTempPath(), "CoverTests", Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        For Each DataFile As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover"))
+            File.Copy(DataFile, Path.Combine(Folder, Path.GetFileName(DataFile)))
+        Next
+        If Not File.Exists(tarpSession.tarpPreferences.PreferenceFile) Then tarpSession.tarpPreferences.SavePreferences()
+        Directory.SetCurrentDirectory(Folder)
+
+        Dim Cover As New COVeR, Answer As New Timer With {.Interval = 200}, Dir As String = Folder
+        coverGlobals.CoverForm = Cover
+        coverGlobals.CoverPlot = New Plotting
+        AddHandler Answer.Tick, Sub()
+                                    If coverGlobals.LoadForm Is Nothing OrElse Not coverGlobals.LoadForm.Visible Then Exit Sub
+                                    Answer.Stop()
+                                    coverGlobals.LoadForm.LoadCoverFile(Path.Combine(Dir, "model.out"), Path.Combine(Dir, "model.inp"), "", Path.Combine(Dir, "model.rdk"), Path.Combine(Dir, "groups.grp"), "")
+                                    coverGlobals.LoadForm.Close()
+                                End Sub
+        Answer.Start()
+        Cover.Show()
+        Return Cover
+    End Function
+
+    ''' <summary>
+    ''' Closes COVeR and empties the session collections its data object filled outside the
+    ''' session tree (its BHF heat map, data sets and groups), so a later New Session has nothing
+    ''' to look for in the tree.
+    ''' </summary>
+    Public Sub CloseCover(ByVal Cover As COVeR)
+        Cover.Close()
+        tarpSession.tarpBinaryHeatmaps.Clear()
+        tarpSession.tarpDataSets.Clear()
+        tarpSession.tarpGroups.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' A control of the form by its designer name.
+    ''' </summary>
+    Public Function CoverControl(ByVal Cover As COVeR, ByVal Name As String) As Object
+        Return GetType(COVeR).GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Cover)
+    End Function
+
+    ''' <summary>
+    ''' Selects the tree entry at Path ("Nodes\BOX") as a click on it does.
+    ''' </summary>
+    Public Sub SelectEntry(ByVal Cover As COVeR, ByVal EntryPath As String)
+        Dim Tree As MSTreeView = CoverControl(Cover, "TempTree"), Entry As TreeNode = Nothing, Entries As TreeNodeCollection
+        Tree.ExpandAll()
+        Entries = Tree.Nodes
+        For Each Part As String In EntryPath.Split("\"c)
+            Entry = Entries.Cast(Of TreeNode).First(Function(n) n.Text = Part)
+            Entries = Entry.Nodes
+        Next
+        Tree.SelectedNodes = {Entry}
+        Tree.SelectedNode = Entry
+        Application.DoEvents()
+    End Sub
+
+    Public Function GridCell(ByVal Grid As DataGridView, ByVal Row As Integer, ByVal Column As Integer) As String
+        Return CStr(Grid.Rows(Row).Cells(Column).Value)
+    End Function
+
+    ''' <summary>
+    ''' The heat flow grid row (from row 7) whose node column and type column match.
+    ''' </summary>
+    Public Function FlowRow(ByVal Grid As DataGridView, ByVal Name As String, ByVal Type As String) As Integer
+        For Row As Integer = 7 To Grid.Rows.Count - 1
+            If GridCell(Grid, Row, 3) = Name And GridCell(Grid, Row, 4) = Type Then Return Row
+        Next
+        Return -1
+    End Function
+End Module
+
+<Collection("TARP session")>
+Public Class CoverTests
+
+    ''' <summary>
+    ''' The .cvr built from the output and the model input loads back with the output's values,
+    ''' the model's conductors and the group file's groups, and the tree lists them.
+    ''' </summary>
+    <Fact>
+    Public Sub BuildsAndLoadsCoverFile()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            Assert.True(File.Exists(Path.Combine(Folder, "model.cvr")))
+            Assert.Equal(Path.Combine(Folder, "model.cvr"), coverGlobals.CoverFilename.Replace("\", "/"))
+            With coverGlobals.CoverData
+                Assert.Equal(5, .Temps.NoNodes)
+                Assert.Equal(22.0!, .Temps.GetDataPoint(.Temps.GetNodeIndex("PANEL.10"), 1))
+                Assert.Equal(2.0!, .Heats.GetDataPoint(.Heats.GetNodeIndex("BOX.20"), 0))
+                Assert.Equal(8, .BHF.TMMNetwork.tmmConductors.Count)
+                Assert.Equal({"STRUCTURE", "SPACE", "PANELS", "BOXES"}, .Groups.Cast(Of tarpSession.tarpGroupCollection.tarpGroup).Select(Function(g) g.GroupName).ToArray)
+            End With
+            Dim Tree As MSTreeView = CoverControl(Cover, "TempTree")
+            Assert.Equal({"SPACE", "BOX", "PANEL"}, Tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray)
+            Assert.Equal("STRUCTURE", Tree.Nodes(1).Nodes(0).Text)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Selecting a submodel, one of its nodes and a group plots their temperatures and heats and
+    ''' fills the heat flow grid with the flows to their neighbours.
+    ''' </summary>
+    <Fact>
+    Public Sub BrowsesSubmodelNodeAndGroup()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            Dim Flows As DataGridView = CoverControl(Cover, "HeatFlowGrid"), Row As Integer
+            SelectEntry(Cover, "Nodes\BOX")
+            Assert.Equal({"32.5000", "33.5000", "33.0000"}, coverGlobals.CoverPlot.Series(0).YData)
+            Row = FlowRow(Flows, "PANEL", "L")
+            ' BOX.10 (30) to PANEL.10 (20) over G = 0.25 at time 0.
+            Assert.Equal(-2.5, CDbl(GridCell(Flows, Row, 7)), 3)
+
+            CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
+            SelectEntry(Cover, "Nodes\BOX\20")
+            Assert.Equal("BOX.20", coverGlobals.CurNodeOrGroup)
+            Assert.Equal({"35.0000", "36.0000"}, coverGlobals.CoverPlot.Series(0).YData.Take(2).ToArray)
+
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Assert.Equal(3, coverGlobals.CurSelectionType)
+            Assert.Equal({"22.5000", "24.5000", "23.5000"}, coverGlobals.CoverPlot.Series(0).YData)
+            Assert.Equal({"9.0000", "10.0000", "9.5000"}, coverGlobals.CoverPlot.Series(3).YData)
+            Row = FlowRow(Flows, "SPACE", "Rk")
+            Assert.True(Row > 0)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A group canvas gets a box per group and connectors with the group heat flows; a layout
+    ''' saved after moving a box brings the box back there on a new canvas, and undo restores the
+    ''' canvas before the move.
+    ''' </summary>
+    <Fact>
+    Public Sub CanvasLayoutSavesLoadsAndUndoes()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Canvas As GraphicalHMObjects = coverGlobals.CurrentGHM
+            Assert.Same(coverGlobals.MinorGHM, Canvas)
+            Assert.Equal(22.5!, Canvas.HMBoxes.Item("PANELS").Temperature)
+            Assert.Equal(2.5!, Canvas.HMConnectors.Item("PANELS-STRUCTURE").LinHeatFlow)
+
+            Dim Box As GraphicalHMObjects.HMBoxCollection.HMBox = Canvas.HMBoxes.Item("PANELS")
+            Dim Left As Single = Box.Left
+            Box.Left += 40 : Box.Right += 40
+            Cover.UpdateUndoList()
+            Canvas.SaveLayout(Path.Combine(Folder, "model.clo"))
+
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Assert.Equal(Left, coverGlobals.CurrentGHM.HMBoxes.Item("PANELS").Left)
+            coverGlobals.CurrentGHM.LoadLayout(Path.Combine(Folder, "model.clo"), True)
+            Assert.Equal(Left + 40, coverGlobals.CurrentGHM.HMBoxes.Item("PANELS").Left)
+
+            Cover.UpdateUndoList()
+            coverGlobals.MinorGHM.HMBoxes.Item("PANELS").Left = 0
+            Cover.UpdateUndoList()
+            Cover.RestoreUndo()
+            Assert.Equal(Left + 40, coverGlobals.MinorGHM.HMBoxes.Item("PANELS").Left)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Export to a text file writes the plot data and the heat flow grid of the selection; export
+    ''' to Excel puts them on a data sheet and a heat map sheet named after the selection.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportsSelectionToTextAndExcel()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            With coverGlobals.CoverData.OutputProperties
+                .WhereToOutput = coverDataObject.OutputDocumentProperties.coverWhereToOutput.OutputToTextFile
+                .TextFileName = Path.Combine(Folder, "export.txt")
+                .OutputPlotData = True
+                .OutputHeatFlows = True
+            End With
+            coverGlobals.CoverData.OutputData(False)
+            Dim Lines() As String = File.ReadAllLines(Path.Combine(Folder, "export.txt"))
+            Assert.StartsWith("PLOT DATA", Lines(0))
+            Assert.Contains("1,50,24.5000,22.0000,27.0000,10.0000,,,,", Lines)
+            Assert.Contains(Lines, Function(l) l.StartsWith("STRUCTURE,L,27.5,0.25,2.5,"))
+
+            With coverGlobals.CoverData.OutputProperties
+                .WhereToOutput = coverDataObject.OutputDocumentProperties.coverWhereToOutput.OutputToExcel
+                .ExcelFileName = Path.Combine(Folder, "export.xlsx")
+                .SheetBaseName = "PANELS"
+            End With
+            coverGlobals.CoverData.OutputData(False)
+            Dim Book As String = File.ReadAllText(Path.Combine(Folder, "export.xlsx"))
+            Assert.Contains("[Data_PANELS]", Book)
+            Assert.Contains("[HeatMap_PANELS]", Book)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The box and connector dialogs show only what they are told: the unselected box, and the
+    ''' connectors not between the two chosen boxes, are hidden.
+    ''' </summary>
+    <Fact>
+    Public Sub BoxAndConnectorDialogsFilterCanvas()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Canvas As GraphicalHMObjects = coverGlobals.CurrentGHM
+            Dim Boxes As New coverBoxes, Connectors As New coverConnectors
+            Boxes.Show() : Connectors.Show()
+            Dim List As ListBox = GetType(coverBoxes).GetProperty("VisibleBoxes", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Boxes)
+            For i As Integer = 0 To Canvas.HMBoxes.Count - 1
+                List.Items.Add(Canvas.HMBoxes.Item(i).Name)
+                List.SetSelected(i, Canvas.HMBoxes.Item(i).Name <> "SPACE")
+            Next
+            CType(GetType(coverBoxes).GetProperty("OK", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Boxes), Button).PerformClick()
+            Assert.False(Canvas.HMBoxes.Item("SPACE").Visible)
+            Assert.True(Canvas.HMBoxes.Item("PANELS").Visible)
+
+            CType(GetType(coverConnectors).GetProperty("cmbConnectedToI", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), ComboBox).Text = "STRUCTURE"
+            CType(GetType(coverConnectors).GetProperty("cmbConnectedToJ", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), ComboBox).Text = "*"
+            CType(GetType(coverConnectors).GetProperty("OK", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), Button).PerformClick()
+            Assert.True(Canvas.HMConnectors.Item("PANELS-STRUCTURE").Visible)
+            Assert.False(Canvas.HMConnectors.Item("BOXES-PANELS").Visible)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The rules the displays rest on: the display units come from Unit_Conversion.csv (°C to °F
+    ''' is 1.8 and 32 and shows in the plot), and a group's heat flow rows add up to the group's
+    ''' linear and radiative totals in the grid header.
+    ''' </summary>
+    <Fact>
+    Public Sub UnitConversionAndHeatFlowSums()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Dim Flows As DataGridView = CoverControl(Cover, "HeatFlowGrid"), Row As Integer, Linear As Double, Radiative As Double
+            For Row = 7 To Flows.Rows.Count - 1
+                If GridCell(Flows, Row, 4) = "L" Then Linear += CDbl(GridCell(Flows, Row, 7))
+                If GridCell(Flows, Row, 4) = "Rk" Then Radiative += CDbl(GridCell(Flows, Row, 7))
+            Next
+            Assert.Equal(2.5, Linear, 3)
+            Assert.Equal(CDbl(GridCell(Flows, 2, 7)) - CDbl(GridCell(Flows, 3, 7)), Linear, 1)
+            Assert.Equal(-23.76329 + 0.06320245 + 0.120254, Radiative, 1)
+
+            CType(CoverControl(Cover, "TempUnitsTo"), ComboBox).Text = "°F"
+            Assert.Equal(1.8!, coverGlobals.TemperatureMultiplier)
+            Assert.Equal(32.0!, coverGlobals.TemperatureOffset)
+            SelectEntry(Cover, "Groups\STRUCTURE\BOXES")
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Assert.Equal("72.5000", coverGlobals.CoverPlot.Series(0).YData(0))
+            CType(CoverControl(Cover, "TempUnitsTo"), ComboBox).Text = "°C"
+            Assert.Equal(1.0!, coverGlobals.TemperatureMultiplier)
+            Assert.Equal(0.0!, coverGlobals.TemperatureOffset)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+End Class

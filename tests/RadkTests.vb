@@ -1,0 +1,354 @@
+Imports System.Globalization
+Imports System.Windows.Forms
+Imports TARP
+
+''' <summary>
+''' The radk tools, backloads and sinks, heat maps, group album, weighting factors and the model
+''' readers. Each job is set up in a session file (data/radk/*.trp, %DIR% the data folder, %WORK%
+''' a scratch folder) that the main window opens, and made by Make Workbook, so it runs the code
+''' the workbook run calls; the written files and the workbook the Excel stand-in saves are read
+''' back. The rules behind them follow.
+''' </summary>
+Public Class RadkTests
+
+    Private Shared ReadOnly DataDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
+    Private Const Sigma As Double = 0.0000000567, Toffset As Double = 273.15
+
+    ''' <summary>
+    ''' A scratch folder holding copies of the test files, and the session Name.trp in it.
+    ''' </summary>
+    Private Shared Function NewWork(ByVal Name As String) As String
+        Dim Work As String = Path.Combine(Path.GetTempPath(), "RadkTests_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Work)
+        For Each f In Directory.GetFiles(DataDir)
+            File.Copy(f, Path.Combine(Work, Path.GetFileName(f)))
+        Next
+        If Name <> "" Then File.WriteAllText(Path.Combine(Work, Name & ".trp"), File.ReadAllText(Path.Combine(DataDir, Name & ".trp")).Replace("%DIR%", DataDir).Replace("%WORK%", Work))
+        Return Work
+    End Function
+
+    ''' <summary>
+    ''' Starts the main window, shown as the program shows it, with the debug message boxes off,
+    ''' and opens the session when one is named.
+    ''' </summary>
+    Private Shared Function StartMain(Optional ByVal Work As String = "", Optional ByVal Name As String = "") As tarpMain
+        Dim Main As New tarpMain
+        tarpSession.tarpPreference.DebugGUI = 0
+        tarpSession.tarpPreference.DebugDataset = 0
+        tarpSession.tarpPreference.DebugTable = 0
+        Main.Show()
+        Application.DoEvents()
+        If Name <> "" Then Main.OpenSession(Path.Combine(Work, Name & ".trp"))
+        Return Main
+    End Function
+
+    ''' <summary>
+    ''' Make Workbook, with the TARP.xlsm and HeatMap.xlsm templates a run opens installed in a
+    ''' scratch application data folder. Returns the saved workbook, sheet by sheet (none when the
+    ''' session has nothing to put in a workbook).
+    ''' </summary>
+    Private Shared Function MakeWorkbook(ByVal Work As String) As Dictionary(Of String, List(Of String()))
+        Dim Config As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Work, "config"))
+        Try
+            Directory.CreateDirectory(Path.Combine(Work, "config", "BRIRENEX"))
+            File.WriteAllLines(Path.Combine(Work, "config", "BRIRENEX", "TARP.xlsm"), {"[Sheet1]"})
+            File.WriteAllLines(Path.Combine(Work, "config", "BRIRENEX", "HeatMap.xlsm"), {"[Map1]", "[Map2]"})
+            tarpGlobals.SessionChanged = False
+            tarpGlobals.CurSession.CreateWorkbook()
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+        Assert.False(tarpGlobals.ErrorEncountered)
+        If Not File.Exists(tarpSession.AdditionalFiles.ExcelOutputFile) Then Return Book
+        For Each Line As String In File.ReadAllLines(tarpSession.AdditionalFiles.ExcelOutputFile)
+            If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
+                Sheet = New List(Of String())
+                Book(Line.Substring(1, Line.Length - 2)) = Sheet
+            ElseIf Sheet IsNot Nothing Then
+                Sheet.Add(Line.Split(ControlChars.Tab))
+            End If
+        Next
+        Return Book
+    End Function
+
+    ''' <summary>Row (from 1) of a saved sheet, its cells from column First (from 1) on.</summary>
+    Private Shared Function Cells(ByVal Sheet As List(Of String()), ByVal Row As Integer, ByVal First As Integer, ByVal Count As Integer) As String()
+        Return Enumerable.Range(First - 1, Count).Select(Function(c) If(c < Sheet(Row - 1).Length, Sheet(Row - 1)(c), "")).ToArray
+    End Function
+
+    ''' <summary>The values on the line after "$ Title" in a backload or sink file.</summary>
+    Private Shared Function ArrayAfter(ByVal FileName As String, ByVal Title As String) As Double()
+        Dim Lines() As String = File.ReadAllLines(FileName)
+        Dim i As Integer = Array.FindIndex(Lines, Function(l) l.EndsWith("$ " & Title))
+        Assert.True(i >= 0, Title & " not in " & FileName)
+        Return Lines(i + 1).Split(","c).Select(Function(v) Double.Parse(v.Trim, CultureInfo.InvariantCulture)).ToArray
+    End Function
+
+    ''' <summary>sigma * G * (T + offset)^4, the radiation a backload node gets from one far node.</summary>
+    Private Shared Function Rad(ByVal G As Double, ByVal T As Double) As Double
+        Return Sigma * G * (T + Toffset) ^ 4
+    End Function
+
+    Private Shared Function SinkOf(ByVal Q As Double, ByVal CondSum As Double) As Double
+        Return (Q / CondSum / Sigma) ^ 0.25 - Toffset
+    End Function
+
+#Region "Jobs"
+    <Fact>
+    Public Sub RadkManipulation_ScalesAndRenumbersTheRadkFile()
+        Dim Work As String = NewWork("radk"), Main As tarpMain = StartMain(Work, "radk")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "out.rdk"))
+        Assert.Equal("C    SCALE BY 2 for all conductors where Node I/J is in range: PANEL.10 and Node J/I is in range: *", Lines(1))
+        Assert.Equal({"   -500, PANEL.10,   BOX.10, 0.0020 * 2",
+                      "   -501, PANEL.10,  SPACE.1, 0.0300 * 2$ panel to space",
+                      "   -502, PANEL.20,   BOX.20, 0.0010",
+                      "   -503, PANEL.20,  SPACE.1, 0.0250",
+                      "   -504,   BOX.10,   BOX.20, 0.0005"}, Lines.Skip(Array.IndexOf(Lines, "HEADER CONDUCTOR DATA, RADK") + 1))
+    End Sub
+
+    ''' <summary>
+    ''' A conductor written J,I in one file matches its I,J twin; equal values are not listed.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkCompare_ListsOnlyAndDifferingConductors()
+        Dim Work As String = NewWork("compare"), Main As tarpMain = StartMain(Work, "compare")
+        Dim Sheet = MakeWorkbook(Work)("Compare")
+        Main.Dispose()
+        Assert.Equal(Path.Combine(DataDir, "model.rdk"), Cells(Sheet, 1, 2, 1)(0))
+        Assert.Equal({"-1004", "PANEL.20", "SPACE.1", "0.025"}, Cells(Sheet, 6, 1, 4))
+        Assert.Equal({"-2006", "BOX.20", "SPACE.1", "0.01"}, Cells(Sheet, 6, 6, 4))
+        Assert.Equal({"-1002", "-2002", "PANEL.10", "SPACE.1", "0.03", "0.04"}, Cells(Sheet, 6, 11, 6))
+        Assert.Equal(6, Sheet.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Backload_WritesBackloadAndSinkFilesAndTheBackloadSheet()
+        Dim Work As String = NewWork("backload"), Main As tarpMain = StartMain(Work, "backload")
+        Dim Book = MakeWorkbook(Work)
+        Main.Dispose()
+        ' PANEL.10 sees BOX.10 (0.002, 30 then 31 C) and SPACE.1 (0.03, -270 C); its heat rate
+        ' is 2 and 4 at the two times.
+        Dim BL() As Double = {Rad(0.002, 30) + Rad(0.03, -270), Rad(0.002, 31) + Rad(0.03, -270)}
+        Dim Backload() As Double = ArrayAfter(Path.Combine(Work, "case.bl"), "Backload Array for Node PANEL.10")
+        Assert.Equal(BL(0), Backload(0), 5)
+        Assert.Equal(BL(1), Backload(1), 5)
+        Assert.Equal({0.0, 50.0}, ArrayAfter(Path.Combine(Work, "case.bl"), "Backload Time Array"))
+        Dim Sink() As Double = ArrayAfter(Path.Combine(Work, "case.snk"), "Eq Sink Array for Node PANEL.10")
+        Assert.Equal(SinkOf(BL(0) + 2, 0.032), Sink(0), 2)
+        Assert.Equal(SinkOf(BL(1) + 4, 0.032), Sink(1), 2)
+        Assert.Contains("M     PANEL.Q10 = PANEL.Q10 + HT5", File.ReadAllLines(Path.Combine(Work, "case.bl")))
+        Dim Row = Book("Panel_BL").First(Function(r) r.Contains("PANEL.10"))
+        Assert.Equal(BL(0), Double.Parse(Row(7), CultureInfo.InvariantCulture), 5)
+    End Sub
+
+    ''' <summary>
+    ''' The .bhf holds temperatures, heats, conductances and the network, and reads back.
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryHeatMap_WritesAHeatMapFileThatReadsBack()
+        Dim Work As String = NewWork("bhf"), Main As tarpMain = StartMain(Work, "bhf")
+        Dim Book = MakeWorkbook(Work)
+        Main.Dispose()
+        Assert.Empty(Book("Map1"))
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Path.Combine(Work, "model.bhf"))
+        Assert.Equal(22.0F, Map.Temps.GetDataPoint(Map.Temps.GetNodeIndex("PANEL.10"), 1))
+        Assert.Equal(2.0F, Map.Heats.GetDataPoint(Map.Heats.GetNodeIndex("BOX.20"), 0))
+        Assert.Equal(0.03F, Map.Conds.GetDataPoint(Map.Conds.GetNodeIndex("RADK.1002"), 0))
+        Dim Links = Enumerable.Range(0, Map.TMMNetwork.tmmConductors.Count).Select(Function(i) Map.TMMNetwork.tmmConductors(i)) _
+            .Select(Function(c) c.Submodel & c.CondNo & " " & c.SubmodelI & c.NodeI & "-" & c.SubmodelJ & c.NodeJ & " " & c.CondType).ToArray
+        Assert.Equal(8, Links.Length)
+        Assert.Contains("BOX.2 BOX.10-PANEL.10 L", Links)
+        Assert.Contains("RADK.-1002 PANEL.10-SPACE.1 R", Links)
+    End Sub
+
+    ''' <summary>
+    ''' Heat, temperature and conductance tables of the Panel group's links, heat into Panel.
+    ''' </summary>
+    <Fact>
+    Public Sub StaticHeatMap_TablesTheGroupsLinksOnItsSheet()
+        Dim Work As String = NewWork("heatmap"), Main As tarpMain = StartMain(Work, "heatmap")
+        Dim Sheet = MakeWorkbook(Work)("HM_Panel")
+        Main.Dispose()
+        Dim Panel10 As Double = Rad(0.03, 20) - Rad(0.03, -270), Panel20 As Double = Rad(0.025, 25) - Rad(0.025, -270)
+        Assert.Equal({"Temp/Source:", "", "9", "10"}, Cells(Sheet, 2, 1, 4))
+        Assert.Equal({"Box", "L", "2.5", "2.25"}, Cells(Sheet, 8, 1, 4))
+        Assert.Equal({"Space", "R"}, Cells(Sheet, 9, 1, 2))
+        Assert.Equal(-(Panel10 + Panel20), Double.Parse(Cells(Sheet, 9, 3, 1)(0), CultureInfo.InvariantCulture), 3)
+        Dim Temps As Integer = Sheet.FindIndex(Function(r) r.Contains("Temp j")) + 1
+        Assert.Equal({"Box", "L", "32.5", "33.5"}, Cells(Sheet, Temps + 1, 1, 4))
+        Dim Conds As Integer = Sheet.FindIndex(Function(r) r.Contains("Cond j")) + 1
+        Assert.Equal({"Space", "R", "0.055", "0.055"}, Cells(Sheet, Conds + 2, 1, 4))
+    End Sub
+
+    ''' <summary>
+    ''' Each view is shown in the Thermal Desktop stand-in and captured; the album gets a slide per
+    ''' view with its picture, and the camera and groups in the notes.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupAlbum_MakesSlidesAndPicturesOfTheViews()
+        Dim Work As String = NewWork("album"), Main As tarpMain = StartMain(Work, "album")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Slides() As String = File.ReadAllLines(Path.Combine(Work, "Views.pptx"))
+        Assert.Equal("[Slide 1]", Slides(0))
+        Assert.Equal("Text" & vbTab & "PanelOnly", Slides(1))
+        Assert.Contains("Notes" & vbTab & "Text" & vbTab & "Camera:0.0000, 10.0000, 5.0000 | Target:0.0000, 0.0000, 0.0000 | Twist:15.0000 | Size:4.0000 | Groups:Panel,Box,", Slides)
+        Assert.Contains("Picture" & vbTab & Work & "\Both.png", Slides)
+        Assert.True(File.Exists(Path.Combine(Work, "Both.png")))
+    End Sub
+
+    ''' <summary>
+    ''' The weighting window as the main window opens it: a user file fills the grid sorted by
+    ''' node, and closing it makes that file the session's weighting file.
+    ''' </summary>
+    <Fact>
+    Public Sub WeightingFactors_ReadAUserFileIntoTheSession()
+        Dim Main As tarpMain = StartMain()
+        Dim Weights As New tarpWeightingFunction(tarpSession.AdditionalFiles.WeightingFile)
+        Weights.Show()
+        Weights.Controls.Find("UserFilename", True)(0).Text = Path.Combine(DataDir, "weights.csv")
+        Dim Grid As DataGridView = DirectCast(Weights.Controls.Find("WeightingFactors", True)(0), DataGridView)
+        Assert.Equal({"BOX.10=0.5", "PANEL.10=1.5", "PANEL.20=2.0"}, Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value & "=" & r.Cells(1).Value))
+        Weights.Close()
+        Assert.Equal(Path.Combine(DataDir, "weights.csv"), tarpSession.AdditionalFiles.WeightingFile)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The model input as COVeR reads it: both submodels and the inserted radk file, the
+    ''' conductors' nodes from the sorted node list, a binary round trip, and the radk file's
+    ''' conductance sums per node.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelInput_ReadsNodesConductorsAndRadks()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        Dim Model As New ThermalModel With {.FileName = Path.Combine(Work, "model.inp"), .FileType = "C&R_OUT"}
+        tarpGlobals.IsRunning = True
+        Model.ReadModel(True, True)
+        Assert.Equal({"BOX.10", "BOX.20", "PANEL.10", "PANEL.20", "SPACE.1"}, tarpGlobals.tmmNodeList)
+        Assert.Equal("B", Model.tmmNodes("SPACE.1").NodeType)
+        Model.SortOnNodeIJ()
+        File.WriteAllBytes(Path.Combine(Work, "model.cvr"), {})
+        Model.WriteToBinaryFile(Path.Combine(Work, "model.cvr"), 0)
+        Dim Copy As New ThermalModel
+        Copy.ReadFromBinaryFile(Path.Combine(Work, "model.cvr"), 0)
+        tarpGlobals.IsRunning = False
+        For Each M As ThermalModel In {Model, Copy}
+            Dim Links = Enumerable.Range(0, M.tmmConductors.Count).Select(Function(i) M.tmmConductors(i)) _
+                .Select(Function(c) c.Submodel & c.CondNo & " " & c.SubmodelI & c.NodeI & "-" & c.SubmodelJ & c.NodeJ & " " & c.CondType).ToArray
+            Assert.Equal({"BOX.1 BOX.10-BOX.20 L", "BOX.2 BOX.10-PANEL.10 L", "PANEL.1 PANEL.10-PANEL.20 L", "RADK.-1001 PANEL.10-BOX.10 R",
+                          "RADK.-1002 PANEL.10-SPACE.1 R", "RADK.-1003 PANEL.20-BOX.20 R", "RADK.-1004 PANEL.20-SPACE.1 R", "RADK.-1005 BOX.10-BOX.20 R"}, Links.OrderBy(Function(l) l, StringComparer.Ordinal))
+        Next
+        Dim Radks As New ThermalModel With {.FileName = Path.Combine(Work, "model.rdk"), .FileType = "C&R_OUT"}
+        Radks.ReadRadkFile()
+        Assert.Equal(0.032F, Radks.tmmNodes("PANEL.10").CapValue, 5)
+        Assert.Equal(0.0015F, Radks.tmmNodes("BOX.20").CapValue, 5)
+        Assert.Equal("PANEL.20 BOX.20 K", Radks.tmmConductors(2).SubmodelI & Radks.tmmConductors(2).NodeI & " " & Radks.tmmConductors(2).SubmodelJ & Radks.tmmConductors(2).NodeJ & " " & Radks.tmmConductors(2).CondType)
+        Main.Dispose()
+    End Sub
+#End Region
+
+#Region "Rules"
+    ''' <summary>
+    ''' Actions run in order on each conductor line: a delete drops it, a comment keeps it behind
+    ''' a "C", a listed conductor goes to the sheet, substitutions from the .nod file are noted in
+    ''' the comment, and the sum of what reaches it is written at the end. An in-place edit keeps
+    ''' the original as .bak and the edited radk under its own name.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkActions_ApplyInOrderAndInPlace()
+        Dim Work As String = NewWork("actions"), Main As tarpMain = StartMain(Work, "actions")
+        File.Copy(Path.Combine(Work, "model.rdk"), Path.Combine(Work, "copy.rdk"))
+        Dim Sheet = MakeWorkbook(Work)("Panel")
+        Main.Dispose()
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "edits.rdk"))
+        Assert.Equal({"  -1001,  PANEL.110,     BOX.10, 0.0020  $ PANEL.10 replaced with PANEL.110",
+                      "  -1002,  PANEL.110,    SPACE.1, 0.0300  $ PANEL.10 replaced with PANEL.110",
+                      "  -1003,   PANEL.20,    BOX.120, 0.0010  $ BOX.20 replaced with BOX.120",
+                      "C  -1005,    BOX.10,     BOX.20, 0.0005",
+                      "C   Sum of Radks where Node I/J is in range PANEL.10-20 and Node J/I is in range * is 0.001"}, Lines.Skip(Array.IndexOf(Lines, "HEADER CONDUCTOR DATA, RADK") + 1))
+        Assert.Equal({"CondNo", "Node I", "Node J", "CondVal"}, Sheet(0))
+        Assert.Equal({"-1001", "PANEL.10", "BOX.10", "0.002"}, Sheet(1))
+        Assert.Equal({"-1002", "PANEL.10", "SPACE.1", "0.03"}, Sheet(2))
+        Assert.Contains("  -1004,         20,          1, 0.0250", File.ReadAllLines(Path.Combine(Work, "copy.rdk")))
+        Assert.Equal(File.ReadAllText(Path.Combine(Work, "model.rdk")), File.ReadAllText(Path.Combine(Work, "copy.bak")))
+        Assert.False(File.Exists(Path.Combine(Work, "copy.rdkbak")))
+    End Sub
+
+    ''' <summary>
+    ''' The sink is (sum of backload and heat over sigma times the conductor sum)^1/4; ignored
+    ''' nodes leave both the backload and the sum, and a degraded emissivity takes the node's own
+    ''' radiation back out: T^4 = (Tsink^4 + (e - 1) Tnode^4) / e.
+    ''' </summary>
+    <Fact>
+    Public Sub SinkTemperatures_FollowIgnoredNodesAndEmissivity()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        Dim Sinks As New List(Of Double())
+        tarpGlobals.IsRunning = True
+        For Each Setting In {"", "Ignore", "Emissivity"}
+            Dim BL As New tarpSession.tarpBackloadCollection.tarpBackload With {
+                .BLNodes = {Nothing, "PANEL.10"}, .RadkFilename = Path.Combine(Work, "model.rdk"), .RadkFormat = "C&R_OUT",
+                .TempFilename = Path.Combine(Work, "model.out"), .TempFormat = "C&R_OUT", .OutputFilename = Path.Combine(Work, Setting & "case.out"),
+                .HeatRateFilename1 = Path.Combine(Work, "heat.csv"), .HeatRateFormat1 = "CSV"}
+            If Setting = "Ignore" Then BL.IgnoreNodes = {Nothing, "SPACE.1"}
+            If Setting = "Emissivity" Then BL.DegradedEmissivity = 0.8
+            BL.Calculate()
+            BL.OutputEqSinks()
+            Assert.Equal(If(Setting = "Ignore", 0.002F, 0.032F), BL.CondSums(0), 6)
+            Sinks.Add(ArrayAfter(Path.Combine(Work, Setting & "case.snk"), "Eq Sink Array for Node PANEL.10"))
+        Next
+        tarpGlobals.IsRunning = False
+        Main.Dispose()
+        Dim Full As Double = SinkOf(Rad(0.002, 30) + Rad(0.03, -270) + 2, 0.032)
+        Assert.Equal(Full, Sinks(0)(0), 2)
+        Assert.Equal(SinkOf(Rad(0.002, 30) + 2, 0.002), Sinks(1)(0), 2)
+        Assert.Equal(((1 / 0.8) * ((Full + Toffset) ^ 4 + (0.8 - 1) * (20 + Toffset) ^ 4)) ^ 0.25 - Toffset, Sinks(2)(0), 2)
+    End Sub
+
+    ''' <summary>
+    ''' COVeR's heat-flow grid of a group: one row per other group and link type, sorted by type,
+    ''' heat into the group and its totals; the matrix views hold heat into the column's group from
+    ''' the row's (so row and column swap sign) and conductances symmetric.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatFlowData_ListsAndMatricesTheGroupFlows()
+        Dim Work As String = NewWork("heatmap"), Main As tarpMain = StartMain(Work, "heatmap")
+        Dim Map = tarpSession.tarpStaticHeatmaps(0).HeatMapData, Shown() As Boolean = {coverGlobals.ShowTemperatures, coverGlobals.ShowConductances, coverGlobals.ShowHeatFlows}
+        tarpGlobals.IsRunning = True
+        Map.LoadData(True, tarpGlobals.CurSession.Status, tarpGlobals.CurSession.Progress)
+        Map.MakeCondLinks(True)
+        Map.MakeGroupHeatFlows()
+        Map.Temps.CalculateLocalGroupsAndParameters(False, Nothing, Nothing)
+        tarpGlobals.IsRunning = False
+        Try
+            coverGlobals.ShowTemperatures = False : coverGlobals.ShowConductances = True : coverGlobals.ShowHeatFlows = True
+            Map.SetHeatFlowData("", "", "Box", 1, "Type then Node", 0, True, 0)
+            Dim H(,) As String = Map.HeatFlowData
+            Assert.Equal({"Cond j", "Heat j", "Cond j", "Heat j"}, {H(6, 5), H(6, 6), H(6, 7), H(6, 8)})
+            Assert.Equal({"Panel", "L", "0.25", "-2.5"}, {H(7, 3), H(7, 4), H(7, 5), H(7, 6)})
+            Assert.Equal({"Panel", "R", "0.003"}, {H(8, 3), H(8, 4), H(8, 5)})
+            Assert.Equal(8, H.GetUpperBound(0))
+            Assert.Equal({"0", "-2.5"}, {H(2, 6), H(3, 6)})
+            Map.MakeHeatFlowMatrix(1, 1)
+            Map.SetHeatFlowData("", "", "Panel", 1, "Type then Heat", 0, True, 2)
+            H = Map.HeatFlowData
+            Dim Box As Integer = Enumerable.Range(2, H.GetUpperBound(1) - 1).First(Function(c) H(9, c) = "Box")
+            Dim Panel As Integer = Enumerable.Range(2, H.GetUpperBound(1) - 1).First(Function(c) H(9, c) = "Panel")
+            Assert.Equal("Panel", H(Panel + 8, 1))
+            Assert.Equal(2.25 + Rad(0.002, 31) - Rad(0.002, 22) + Rad(0.001, 36) - Rad(0.001, 27), CDbl(H(Box + 8, Panel)), 4)
+            Assert.Equal(-CDbl(H(Box + 8, Panel)), CDbl(H(Panel + 8, Box)), 5)
+            Assert.Equal("2.25", H(1, Panel))
+            Map.SetHeatFlowData("", "", "Panel", 1, "Type then Heat", 0, True, 7)
+            Assert.Equal({"0.003", "0.003"}, {Map.HeatFlowData(Box + 8, Panel), Map.HeatFlowData(Panel + 8, Box)})
+        Finally
+            coverGlobals.ShowTemperatures = Shown(0) : coverGlobals.ShowConductances = Shown(1) : coverGlobals.ShowHeatFlows = Shown(2)
+        End Try
+        Main.Dispose()
+    End Sub
+#End Region
+End Class

@@ -1,0 +1,363 @@
+Imports System.IO
+Imports TARP
+
+''' <summary>
+''' Shared steps of the sheet writer tests: a temperature data set on the hand-made solver output
+''' (data/data/twosub.out) as its dialog leaves it, the workbook run as Make Workbook starts it,
+''' and the workbook the Excel stand-in saved, read back by sheet ("Chart: Name" for chart sheets).
+''' </summary>
+Public Module SheetsTestRun
+    ''' <summary>
+    ''' The dialog reads the file's nodes and time steps and keeps the chosen last cycle (both time
+    ''' steps here).
+    ''' </summary>
+    Public Function AddTemps(ByVal Folder As String) As tarpSession.tarpDataSetCollection.tarpDataSet
+        tarpSession.tarpDataSets.Add("Temps")
+        With tarpSession.tarpDataSets("Temps")
+            .SourceFile = Path.Combine(Folder, "twosub.out") : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+            .LastCycleStart = 0 : .LastCycleEnd = 1
+        End With
+        Return tarpSession.tarpDataSets("Temps")
+    End Function
+
+    Public Function Series(ByVal Sheet As String, ByVal Node As String, Optional ByVal Location As Byte = 0) As tarpSession.tarpPlotCollection.tarpPlotSeries
+        Return New tarpSession.tarpPlotCollection.tarpPlotSeries With {.SourceSheetName = Sheet, .NodeNo = Node, .PrimaryAxis = True, .ChartLocation = Location}
+    End Function
+
+    ''' <summary>
+    ''' A run with groups opens the installed TARP.xlsm template and saves run.xlsm; without, a new
+    ''' workbook is saved as run.xlsx.
+    ''' </summary>
+    Public Function RunWorkbook(ByVal Folder As String) As Dictionary(Of String, List(Of String()))
+        tarpSession.AdditionalFiles.ExcelOutputFile = "run.xlsx"
+        tarpGlobals.SessionChanged = False
+        tarpGlobals.CurSession.CreateWorkbook()
+        Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
+        For Each Line As String In File.ReadAllLines(Path.Combine(Folder, tarpSession.AdditionalFiles.ExcelOutputFile))
+            If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
+                Sheet = New List(Of String())
+                Book(Line.Substring(1, Line.Length - 2)) = Sheet
+            ElseIf Sheet IsNot Nothing Then
+                Sheet.Add(Line.Split(ControlChars.Tab))
+            End If
+        Next
+        Return Book
+    End Function
+
+    ''' <summary>
+    ''' Group and parameter runs open the TARP.xlsm template installed in the application data
+    ''' folder; a one-sheet workbook stands for it in a scratch one. Returns the setting to restore.
+    ''' </summary>
+    Public Function InstallTemplate(ByVal Folder As String) As String
+        Dim Config As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Folder, "config"))
+        Directory.CreateDirectory(Path.Combine(Folder, "config", "BRIRENEX"))
+        File.WriteAllLines(Path.Combine(Folder, "config", "BRIRENEX", "TARP.xlsm"), {"[Sheet1]"})
+        Return Config
+    End Function
+
+    ''' <summary>The saved text of the cell at Row, Col (both from 1); "" when empty.</summary>
+    Public Function Cell(ByVal Sheet As List(Of String()), ByVal Row As Integer, ByVal Col As Integer) As String
+        If Row > Sheet.Count OrElse Col > Sheet(Row - 1).Length Then Return ""
+        Return Sheet(Row - 1)(Col - 1)
+    End Function
+
+    ''' <summary>The row (from 1) of the first cell holding Text.</summary>
+    Public Function RowOf(ByVal Sheet As List(Of String()), ByVal Text As String) As Integer
+        For r As Integer = 0 To Sheet.Count - 1
+            If Array.IndexOf(Sheet(r), Text) <> -1 Then Return r + 1
+        Next
+        Throw New Xunit.Sdk.XunitException(Text & " not found in sheet")
+    End Function
+
+    ''' <summary>The column (from 1) of Text in the data set sheet's header row 2.</summary>
+    Public Function ColOf(ByVal Sheet As List(Of String()), ByVal Text As String) As Integer
+        Return Array.IndexOf(Sheet(1), Text) + 1
+    End Function
+
+    ''' <summary>A column of rows FirstRow to LastRow on a sheet, as formulas refer to it ("'Temps'!$G$3:$G$9").</summary>
+    Public Function Column(ByVal Sheet As String, ByVal Col As Integer, ByVal FirstRow As Integer, ByVal LastRow As Integer) As String
+        Dim Letter As String = ChrW(AscW("A"c) + Col - 1)
+        Return "'" & Sheet & "'!$" & Letter & "$" & FirstRow & ":$" & Letter & "$" & LastRow
+    End Function
+
+    ''' <summary>The Series lines of a chart: name, x values, values.</summary>
+    Public Function ChartSeries(ByVal Chart As List(Of String())) As String()()
+        Return Chart.Where(Function(Row) Row(0) = "Series").Select(Function(Row) Row.Skip(1).ToArray).ToArray
+    End Function
+
+    ''' <summary>The R1C1 reference to columns From:To of Row on a sheet, as the writers build it.</summary>
+    Public Function Ref(ByVal Sheet As String, ByVal Row As Integer, ByVal FromCol As Integer, ByVal ToCol As Integer) As String
+        Return "='" & Sheet & "'!R" & Row & "C" & FromCol & ":R" & Row & "C" & ToCol
+    End Function
+End Module
+
+''' <summary>
+''' One run of each sheet writer job through CreateWorkbook, read back from the saved workbook.
+''' </summary>
+<Collection("TARP session")>
+Public Class SheetJobTests
+    <Fact>
+    Public Sub PlotSeriesReadTheirNodeRowsOverTheLastCycle()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpPlots.Add("Plot1")
+        tarpSession.tarpPlots("Plot1").Title = "Panel and box"
+        tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("Temps", "PANEL.3"), Series("Temps", "BOX.10")}
+        tarpSession.tarpPlots("Plot1").SeriesData(2).PrimaryAxis = False
+        tarpSession.tarpPlots("Plot1").SeriesData(2).LabelText = "Box"
+        Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+        Dim T0 As Integer = ColOf(Temps, "0"), T1 As Integer = ColOf(Temps, "10")
+        Assert.Equal({"Panel and box"}, Book("Chart: Plot1").Where(Function(Row) Row(0) = "Title").Select(Function(Row) Row(1)))
+        Assert.Equal({"Temps:PANEL.3", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "PANEL.3"), T0, T1)}, ChartSeries(Book("Chart: Plot1"))(0))
+        Assert.Equal({"Box", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.10"), T0, T1)}, ChartSeries(Book("Chart: Plot1"))(1))
+        Assert.Equal("43", Cell(Temps, RowOf(Temps, "PANEL.3"), T1))
+    End Sub
+
+    <Fact>
+    Public Sub TableColumnsLookUpTheChosenStatisticOfEachNode()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpTables.Add("Table1")
+        With tarpSession.tarpTables("Table1")
+            .NodeNos = {"", "PANEL.1", "BOX.10"}
+            .Parameters = {"", "Max", "Min"}
+            .SourceSheets = {"", "Temps", "Temps"}
+            .Conditional1 = {"", "", ""} : .Conditional2 = {"", "", ""} : .Conditional3 = {"", "", ""}
+        End With
+        Dim Book = RunWorkbook(Folder), Temps = Book("Temps"), Table = Book("Table1")
+        Dim NodeCol As Integer = ColOf(Temps, "Node#"), MaxCol As Integer = ColOf(Temps, "Max"), MinCol As Integer = ColOf(Temps, "Min")
+        ' Equal sheet names over neighbouring columns are merged, so only the first keeps its text.
+        Assert.Equal({"Sheet: ", "Temps", ""}, {Cell(Table, 1, 1), Cell(Table, 1, 2), Cell(Table, 1, 3)})
+        Assert.Equal({"Parameter: ", "Max", "Min"}, Table(1).Take(3))
+        Assert.Equal({"PANEL.1", "BOX.10"}, {Cell(Table, 4, 1), Cell(Table, 5, 1)})
+        ' Each column sums the value column of rows whose node column holds the row's node.
+        Assert.StartsWith("=(SUMIF(" & Column("Temps", NodeCol, 3, 431072) & ",", Cell(Table, 4, 2))
+        Assert.EndsWith("," & Column("Temps", MaxCol, 3, 431072) & "))", Cell(Table, 4, 2))
+        Assert.EndsWith("," & Column("Temps", MinCol, 3, 431072) & "))", Cell(Table, 4, 3))
+    End Sub
+
+    <Fact>
+    Public Sub GraphicalTableBarsSpanTheNodesMinimumToMaximum()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpGraphicalTables.Add("Ranges")
+        With tarpSession.tarpGraphicalTables("Ranges")
+            .Title = "Temperature ranges"
+            .NodeNos = {"", "PANEL.1", "BOX.10"}
+            .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
+        End With
+        Dim Book = RunWorkbook(Folder), Temps = Book("Temps"), Data = Book("GraphicalTableData")
+        Assert.Equal({"PANEL.1", "BOX.10"}, {Cell(Data, 2, 2), Cell(Data, 3, 2)})
+        Assert.Equal({"Minimum Temperature", "Maximum Temperature"}, {Cell(Data, 1, 5), Cell(Data, 1, 6)})
+        Assert.StartsWith("=MIN(SUMIF(" & Column("Temps", ColOf(Temps, "Node#"), 3, 431072), Cell(Data, 2, 5))
+        Assert.EndsWith(Column("Temps", ColOf(Temps, "Min"), 3, 431072) & "))", Cell(Data, 2, 5))
+        Assert.EndsWith(Column("Temps", ColOf(Temps, "Max"), 3, 213072) & "))", Cell(Data, 2, 6))
+        ' Sixteen stacked bars from columns N to AC; the first takes column A's descriptions as
+        ' its categories.
+        Dim Bars = ChartSeries(Book("Chart: Ranges"))
+        Assert.Equal(16, Bars.Length)
+        Assert.Equal({"='GraphicalTableData'!$A$2:$A$3", "='GraphicalTableData'!$N$2:$N$3"}, Bars(0).Skip(1))
+        Assert.Equal("='GraphicalTableData'!$AC$2:$AC$3", Bars(15)(2))
+    End Sub
+
+    <Fact>
+    Public Sub StripChartStacksOneChartPerLocation()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpStripCharts.Add("Strips")
+        tarpSession.tarpStripCharts("Strips").Title = "Panel over box"
+        tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Temps", "PANEL.3", 1), Series("Temps", "BOX.10", 2)}
+        Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+        Dim T0 As Integer = ColOf(Temps, "0"), T1 As Integer = ColOf(Temps, "10")
+        Assert.Equal("Panel over box", Cell(Book("Strips"), 1, 1))
+        Dim Charts = Book.Keys.Where(Function(Name) Name.StartsWith("ChartObject: ") AndAlso Name.EndsWith(" on Strips")).ToArray
+        Assert.Equal(2, Charts.Length)
+        Assert.Equal({"Temps:PANEL.3", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "PANEL.3"), T0, T1)}, ChartSeries(Book(Charts(0))).Single)
+        Assert.Equal({"Temps:BOX.10", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.10"), T0, T1)}, ChartSeries(Book(Charts(1))).Single)
+    End Sub
+
+    <Fact>
+    Public Sub DynamicPlotDrawsWhatItsDataSheetLooksUp()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpDynamicPlots.Add("Dyn")
+        tarpSession.tarpDynamicPlots("Dyn").SeriesData = {Nothing, Series("Temps", "PANEL.3")}
+        tarpSession.tarpDynamicPlots("Dyn").SeriesData(1).Color = "Red"
+        Dim Book = RunWorkbook(Folder), Data = Book("Dyn_Data")
+        ' The input block holds the series' sheet and node; row 10 hands them to the lookups.
+        Assert.Equal({"1", "Temps", "PANEL.3"}, Data(2).Take(3))
+        Assert.Equal({"=B3", "=C3"}, Data(9).Take(2))
+        Assert.Equal("=MATCH(""Node#"",INDIRECT(""'"" & A$10 & ""'!2:2"",TRUE),0)", Cell(Data, 12, 1))
+        ' Nine series always, each named by row 13 and drawn from its column pair below row 14.
+        Dim Lines = ChartSeries(Book("Chart: Dyn"))
+        Assert.Equal(9, Lines.Length)
+        Assert.Equal({"='Dyn_Data'!A13", "='Dyn_Data'!A15:A20000", "='Dyn_Data'!B15:B20000"}, Lines(0))
+        Assert.Equal({"='Dyn_Data'!Q13", "='Dyn_Data'!Q15:Q20000", "='Dyn_Data'!R15:R20000"}, Lines(8))
+        Assert.Equal("=IF(E3<>"""",E3,B3 & "":"" & C3)", Cell(Data, 13, 1))
+        ' The 20000 filled rows make a large workbook text.
+        File.Delete(Path.Combine(Folder, "run.xlsx"))
+    End Sub
+
+    ''' <summary>
+    ''' Groups (one by its filter, one below another) get the node's group columns and one row per
+    ''' level with their values, below the node rows.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupRowsFollowTheNodesWithTheirHierarchyAndValues()
+        Dim Folder As String = NewRun()
+        Dim Config As String = InstallTemplate(Folder)
+        Try
+            AddTemps(Folder)
+            tarpSession.tarpGroups.Add("Panel")
+            tarpSession.tarpGroups("Panel").NodesInGroup = {Nothing, "PANEL.1"}
+            tarpSession.tarpGroups.Add("Hot", "Panel")
+            tarpSession.tarpGroups("Hot").NodesInGroup = {Nothing, "PANEL.3"}
+            tarpSession.tarpGroups.Add("Boxes")
+            tarpSession.tarpGroups("Boxes").Filter = "BOX.*"
+            tarpGlobals.CurSession.ResolveGroupFilterDefinitions()
+            Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+            Assert.Equal("run.xlsm", tarpSession.AdditionalFiles.ExcelOutputFile)
+            Dim NodeCol As Integer = ColOf(Temps, "Node#")
+            Assert.Equal({"MajorGroup", "MinorGroup", "SubGroup", "Sub2Group", "Sub3Group", "Weighting"}, Temps(1).Take(6))
+            Assert.Equal({"Panel", "Hot", "Hot", "Hot", "Hot", "1"}, Temps(RowOf(Temps, "PANEL.3") - 1).Take(6))
+            Assert.Equal({"Boxes", "Boxes", "Boxes", "Boxes", "Boxes", "1"}, Temps(RowOf(Temps, "BOX.11") - 1).Take(6))
+            ' Below the five node rows, each group takes a row per level from its own down.
+            Dim Rows = Temps.Skip(7).Select(Function(Row) String.Join("|", Row.Skip(NodeCol - 2).Take(4))).ToArray
+            Assert.Equal({"Major|PANEL|30|32.5", "Minor|  PANEL|20|22", "Sub|    PANEL|20|22", "Sub2|      PANEL|20|22", "Sub3|        PANEL|20|22",
+                          "Minor|  HOT|40|43", "Sub|    HOT|40|43", "Sub2|      HOT|40|43", "Sub3|        HOT|40|43",
+                          "Major|BOXES|55|58", "Minor|  BOXES|55|58", "Sub|    BOXES|55|58", "Sub2|      BOXES|55|58", "Sub3|        BOXES|55|58"}, Rows)
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' The rules the sheet writers rest on: axis limits and lookups of plot series, the formula shapes
+''' of table columns, user points of graphical tables and parameter rows below the groups.
+''' </summary>
+<Collection("TARP session")>
+Public Class SheetRuleTests
+    ''' <summary>
+    ''' The primary axis is snapped outward to its major division (40..43 by 5 gives 35..45), and
+    ''' an event line is drawn at its time over those limits.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotEventLinesSpanTheSnappedPrimaryAxis()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpPlots.Add("Plot1")
+        With tarpSession.tarpPlots("Plot1")
+            .SeriesData = {Nothing, Series("Temps", "PANEL.3")}
+            .EventData = {Nothing, New tarpSession.tarpPlotCollection.tarpPlotSeries With {.LabelText = "Switch", .NodeNo = "5"}}
+        End With
+        Dim Book = RunWorkbook(Folder)
+        Assert.Equal({"Switch", "={5,5}", "={35,45}"}, ChartSeries(Book("Chart: Plot1"))(1))
+    End Sub
+
+    ''' <summary>
+    ''' A series named "DerivedDataSet:Name" is looked up among the derived data sets and drawn from
+    ''' that sheet; the plot keeps the prefixed name.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotSeriesOfADerivedDataSetReadTheDerivedSheet()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpDerivedDataSets.Add("Diff")
+        With tarpSession.tarpDerivedDataSets("Diff")
+            .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
+            .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+            .LastCycleStart = 0 : .LastCycleEnd = 1
+        End With
+        tarpSession.tarpPlots.Add("Plot1")
+        tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("DerivedDataSet:Diff", "PANEL.3")}
+        Dim Book = RunWorkbook(Folder), Diff = Book("Diff")
+        Dim T0 As Integer = ColOf(Diff, "0"), T1 As Integer = ColOf(Diff, "10")
+        Assert.Equal({"Diff:PANEL.3", Ref("Diff", 2, T0, T1), Ref("Diff", RowOf(Diff, "PANEL.3"), T0, T1)}, ChartSeries(Book("Chart: Plot1")).Single)
+        Assert.Equal("DerivedDataSet:Diff", tarpSession.tarpPlots("Plot1").SeriesData(1).SourceSheetName)
+    End Sub
+
+    ''' <summary>
+    ''' "Min(A;B)" takes the smaller of the sheets' lookups, "A - B" with "Max - Max" their difference;
+    ''' a "--- name ---" entry becomes a heading row above the nodes after it.
+    ''' </summary>
+    <Fact>
+    Public Sub TableColumnsCombineSheetsAndHeadingsBecomeRows()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        tarpSession.tarpDataSets.Add("Temps2")
+        With tarpSession.tarpDataSets("Temps2")
+            .SourceFile = Path.Combine(Folder, "twosub2.out") : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+            .LastCycleStart = 0 : .LastCycleEnd = 1
+        End With
+        tarpSession.tarpTables.Add("Table1")
+        With tarpSession.tarpTables("Table1")
+            .NodeNos = {"", "--- Panels ---", "PANEL.1", "PANEL.3"}
+            .Parameters = {"", "Max", "Max - Max"}
+            .SourceSheets = {"", "Min(Temps;Temps2)", "Temps - Temps2"}
+            .Conditional1 = {"", "", ""} : .Conditional2 = {"", "", ""} : .Conditional3 = {"", "", ""}
+        End With
+        Dim Book = RunWorkbook(Folder), Table = Book("Table1")
+        Dim Max As String = Column("", ColOf(Book("Temps"), "Max"), 3, 431072).Substring(1) & ")"
+        Assert.Equal({"Panels", "PANEL.1", "PANEL.3"}, {Cell(Table, 4, 1), Cell(Table, 5, 1), Cell(Table, 6, 1)})
+        Dim MinOf As String = Cell(Table, 5, 2), DiffOf As String = Cell(Table, 5, 3)
+        Assert.StartsWith("=MIN(SUMIF('Temps'!", MinOf)
+        Assert.Contains("'Temps" & Max & ",SUMIF('Temps2'!", MinOf)
+        Assert.EndsWith("'Temps2" & Max & ")", MinOf)
+        Assert.StartsWith("=(SUMIF('Temps'!", DiffOf)
+        Assert.Contains("'Temps" & Max & "-SUMIF('Temps2'!", DiffOf)
+        Assert.EndsWith("'Temps2" & Max & ")", DiffOf)
+    End Sub
+
+    ''' <summary>
+    ''' Parameters get rows below the groups, differences last; the nodes' group columns follow
+    ''' the groups of this run (the group job test gives PANEL.3 another group).
+    ''' </summary>
+    <Fact>
+    Public Sub ParameterRowsFollowTheGroupRows()
+        Dim Folder As String = NewRun()
+        Dim Config As String = InstallTemplate(Folder)
+        Try
+            AddTemps(Folder)
+            tarpSession.tarpGroups.Add("Panel")
+            tarpSession.tarpGroups("Panel").NodesInGroup = {Nothing, "PANEL.1", "PANEL.3"}
+            tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
+            tarpSession.tarpParameters("Spread").NodesInParameter = {"", "PANEL.3", "PANEL.1"}
+            tarpSession.tarpParameters.Add("Top", tarpSession.ParameterTypes.MaxGroup)
+            tarpSession.tarpParameters("Top").NodesInParameter = {"", "Panel"}
+            Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+            Dim NodeCol As Integer = ColOf(Temps, "Node#")
+            Assert.Equal({"Panel", "Panel", "Panel", "Panel", "Panel"}, Temps(RowOf(Temps, "PANEL.3") - 1).Take(5))
+            Dim Rows = Temps.Skip(12).Select(Function(Row) String.Join("|", Row.Skip(NodeCol - 2).Take(4))).ToArray
+            Assert.Equal({"MaxGroup(Panel)|Top|40|43", "Difference(PANEL.3,PANEL.1)|Spread|20|21"}, Rows)
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A user point at time step TS(n) sums the node's value in that time step's column and adds
+    ''' a marker series over the bars.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphicalTableUserPointsReadTheirTimeStep()
+        Dim Folder As String = NewRun()
+        Dim Temps = AddTemps(Folder)
+        tarpSession.tarpGraphicalTables.Add("Ranges")
+        With tarpSession.tarpGraphicalTables("Ranges")
+            .NodeNos = {"", "PANEL.1", "BOX.10"}
+            .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
+            .UserPoint1.SheetName = "Temps" : .UserPoint1.TimeStep = "TS(2)" : .UserPoint1.Description = "End" : .UserPoint1.Symbol = "Circle"
+        End With
+        Dim Book = RunWorkbook(Folder), Data = Book("GraphicalTableData")
+        Dim T1 As Integer = ColOf(Book("Temps"), "10")
+        Assert.StartsWith("=SUMIF(" & Column("Temps", ColOf(Book("Temps"), "Node#"), 3, 213072), Cell(Data, 2, 32))
+        Assert.EndsWith("," & Column("Temps", T1, 3, 213072) & ")", Cell(Data, 2, 32))
+        Dim Points = ChartSeries(Book("Chart: Ranges"))
+        Assert.Equal(17, Points.Length)
+        Assert.Equal({"=""End""", "=GraphicalTableData!R2C32:R3C32", "=GraphicalTableData!R2C31:R3C31"}, Points(16))
+    End Sub
+End Class
