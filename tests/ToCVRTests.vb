@@ -76,9 +76,9 @@ Public Class ToCVRTests
             .TempDataSet.SourceFormat = Temps.SourceFormat
             .TempDataSet.SourceParameter = "T"
             .TempDataSet.GetCSVData(ToCVR.tarpDataSet.ValidData.NodesAndTimestepsOnly, True, "")
-            ReDim .BLNodes(.TempDataSet.NoNodes - 1)
+            ReDim .BLNodes(.TempDataSet.NoNodes)
             For i As Integer = 0 To .TempDataSet.NoNodes - 1
-                .BLNodes(i) = .TempDataSet.NodeListSorted(i)
+                .BLNodes(i + 1) = .TempDataSet.NodeListSorted(i)
             Next
             .RadkFilename = Path.Combine(Folder, "model.rdk")
             .RadkFormat = "Desktop"

@@ -825,11 +825,13 @@ ErrTrap:
                 ''' time array, one array per node ("... Array for Node SUB.12") and the steady
                 ''' state lines of the IF(NSOL.LE.1) block, which become a first "SS" timestep.
                 ''' Heat rate arrays in the file are skipped, and a node without a value reads 0.
+                ''' A sink file's conductor sums become the nodes' weights (NodeWeighting).
                 ''' </summary>
                 Private Sub ReadTARPArrayFile()
                     Dim Reader As StreamReaderPlus, LineIn As String, Prefix As String, Comment As String
                     Dim TimeList As New List(Of String), Steady As New Dictionary(Of String, Single), Arrays As New Dictionary(Of String, List(Of Single))
                     Dim NodeOrder As New List(Of String), Current As List(Of Single) = Nothing, InSteady As Boolean, InTimes As Boolean
+                    Dim Sums As New Dictionary(Of String, Single), InSums As Boolean, Fields() As String
                     Dim Item As String, NodeName As String, i As Integer, j As Integer, Offset As Integer
                     Dim Names() As String, Times() As String, Values(,) As Single
 
@@ -844,6 +846,7 @@ ErrTrap:
                         If IsNothing(LineIn) Then Exit Do
                         If LineIn.StartsWith("C") Or LineIn.StartsWith("M") Then
                             Current = Nothing : InTimes = False
+                            InSums = LineIn.StartsWith("C Eq Sink Conductor Sums")
                             If LineIn.StartsWith("C Steady State " & Prefix) Then InSteady = True
                             If LineIn.StartsWith("C Steady State HeatRates") Or LineIn Like "M*ELSE*" Then InSteady = False
                             If InSteady And LineIn.StartsWith("M") And LineIn.IndexOf("=") <> -1 Then
@@ -874,6 +877,10 @@ ErrTrap:
                                 Arrays(NodeName) = Current
                                 If Not NodeOrder.Contains(NodeName) Then NodeOrder.Add(NodeName)
                             End If
+                        ElseIf InSums Then
+                            ' "-n, n, SUB.12, G": the conductor sum of the node's sink, its weight.
+                            Fields = LineIn.Split(New Char() {","c, " "c}, StringSplitOptions.RemoveEmptyEntries)
+                            If Fields.Length >= 4 AndAlso IsNumericPlus(Fields(3)) Then Sums(Fields(2)) = CSng(Fields(3))
                         Else
                             For Each Item In LineIn.Split(New Char() {","c, " "c}, StringSplitOptions.RemoveEmptyEntries)
                                 If IsNumericPlus(Item) Then
@@ -901,6 +908,12 @@ ErrTrap:
                         End If
                     Next i
                     StoreNodeTable(Names, Times, Values)
+                    ' Sink weights follow VaryingNodeList, as the binary writer and the group
+                    ' calculation take them.
+                    ReDim NodeWeighting(Math.Max(NoNodes - 1, 0))
+                    For i = 0 To NoNodes - 1
+                        If Sums.ContainsKey(VaryingNodeList(i)) Then NodeWeighting(i) = Sums(VaryingNodeList(i))
+                    Next i
                 End Sub
 
                 ''' <summary>

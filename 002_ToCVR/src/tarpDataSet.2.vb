@@ -339,6 +339,8 @@ Partial Public Class tarpDataSet
                 SubmodelIndex = TempSubmodelListX(SubmodelIndex) - 1
                 bw.Write(CType(SubmodelIndex, Byte))
                 bw.Write(CType(ConstantNodeList(j).Substring(ConstantNodeList(j).IndexOf(".") + 1), Integer))
+                ' Sink records carry the node's weight, constant nodes' first in NodeWeighting.
+                If ParameterIndex = 15 Then bw.Write(NodeWeighting(j))
             Next
 
             For j = 0 To VaryingNodeList.GetUpperBound(0)
@@ -352,6 +354,7 @@ Partial Public Class tarpDataSet
                     SubmodelIndex = TempSubmodelListX(SubmodelIndex) - 1
                     bw.Write(CType(SubmodelIndex, Byte))
                     bw.Write(CType(VaryingNodeList(j).Substring(VaryingNodeList(j).IndexOf(".") + 1), Integer))
+                    If ParameterIndex = 15 Then bw.Write(NodeWeighting(j + ConstantNodeList.GetUpperBound(0) + 1))
                 End If
             Next
         Else

@@ -102,6 +102,7 @@ Partial Public Class tarpDataSet
         VaryingNodeList = Reader.VaryingNodeList
         VaryingNodeIndexes = Reader.VaryingNodeIndexes
         VaryingData = Reader.VaryingData
+        NodeWeighting = Reader.NodeWeighting
         NoTimesteps = Reader.NoTimesteps
         NoNodes = Reader.NoNodes
         SSIndex = Reader.SSIndex

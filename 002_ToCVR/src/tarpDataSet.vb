@@ -44,6 +44,7 @@ Partial Public Class tarpDataSet
     Public VaryingNodeIndexes(0) As Integer
     Public VaryingData(0, 0) As Single
     Public MaxOverLastCycle() As Single
+    Public NodeWeighting() As Single
     Public MinOverLastCycle() As Single
     Public NodeStrIndexes() As String
     Public LocalGroupList() As String
