@@ -399,17 +399,17 @@ Partial Public Class tarpSession
                 MessageText = MessageText & vbCrLf & "Time to calculate heat flows:" & DateDiff(DateInterval.Second, ClockTime, Now)
 
                 ClockTime = Now
-                ' PopulateHFMatrixUp runs on its own thread while this thread runs
-                ' PopulateHFSuperMatrixUp. Join keeps the averaging from starting until both are
-                ' done. ApartmentState has to be set before Start.
+                ' PopulateHFMatrixUp runs on its own thread. PopulateHFSuperMatrixUp reads the
+                ' Sub2/Sub1 group flows it fills, so Join comes first. ApartmentState has to be
+                ' set before Start.
                 coverGlobals.FirstGroupHFThread = New Threading.Thread(AddressOf PopulateHFMatrixUp)
                 coverGlobals.FirstGroupHFThread.Priority = ThreadPriority.Highest
                 coverGlobals.FirstGroupHFThread.ApartmentState = ApartmentState.STA
 
                 Thread.BeginThreadAffinity()
                 coverGlobals.FirstGroupHFThread.Start()
-                PopulateHFSuperMatrixUp("")
                 coverGlobals.FirstGroupHFThread.Join()
+                PopulateHFSuperMatrixUp("")
                 MessageText = MessageText & vbCrLf & "Time to propagate heat flows:" & DateDiff(DateInterval.Second, ClockTime, Now)
                 ClockTime = Now
                 MakeAverageGroupHeatFlows()

@@ -33,12 +33,14 @@ Partial Public Class tarpSession : Inherits Control
                         Next j
                     End If
                     If IsNothing(Me(i).SortedNodesInGroup) Then
-                        ' A missing sorted list is filled from NodesInGroup in its stored order.
-                        ' The copy then always has SortedNodesInGroup, but that array is not
-                        ' necessarily sorted.
-                        ReDim .SortedNodesInGroup(Me(i).NodesInGroup.GetUpperBound(0))
-                        For j = 0 To Me(i).NodesInGroup.GetUpperBound(0)
-                            .SortedNodesInGroup(j) = Me(i).NodesInGroup(j)
+                        ' A missing sorted list is filled from NodesInGroup (slots 1 up) in its
+                        ' stored order, from slot 0; an empty group gets one "" entry. The copy
+                        ' then always has SortedNodesInGroup, but that array is not necessarily
+                        ' sorted.
+                        ReDim .SortedNodesInGroup(Math.Max(Me(i).NodesInGroup.GetUpperBound(0) - 1, 0))
+                        .SortedNodesInGroup(0) = ""
+                        For j = 1 To Me(i).NodesInGroup.GetUpperBound(0)
+                            .SortedNodesInGroup(j - 1) = Me(i).NodesInGroup(j)
                         Next j
                     Else
                         ReDim .SortedNodesInGroup(Me(i).SortedNodesInGroup.GetUpperBound(0))
@@ -77,7 +79,7 @@ Partial Public Class tarpSession : Inherits Control
             '
             For i = 0 To tarpSession.tarpGroups.Count - 1
                 '
-                For j = 0 To tarpSession.tarpGroups(i).NodesInGroup.GetUpperBound(0)
+                For j = 1 To tarpSession.tarpGroups(i).NodesInGroup.GetUpperBound(0)
                     ' CompleteSortedNodelist must be sorted for the binary search. A node not
                     ' found there (result -1) is marked "DELETE" and removed by the compaction
                     ' below.

@@ -689,6 +689,8 @@ Namespace Microsoft.Office.Interop.Excel
             Dim o As New ChartObject(Me, c) With {.Name = "Chart " & (Items.Count + 1)}
             c.Holder = o
             Items.Add(o)
+            ' An embedded chart is also one of the sheet's shapes.
+            Sheet.Shapes.AddShape("Chart")
             Return o
         End Function
 
