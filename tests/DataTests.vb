@@ -9,7 +9,8 @@ Imports TARP
 ''' </summary>
 Public Module DataTestRun
     Public Function NewRun() As String
-        If tarpGlobals.MainForm Is Nothing Then
+        ' A window another test closed is replaced, as its tree is gone.
+        If tarpGlobals.MainForm Is Nothing OrElse tarpGlobals.MainForm.IsDisposed Then
             Dim Main As New tarpMain()
         End If
         tarpGlobals.MainForm.NewSession()
@@ -156,6 +157,42 @@ Public Class DataJobTests
         Assert.Equal(New Double() {20, 21}, RowValues(Book("MinTemps"), "PANEL.1", 2))
         Assert.Equal(New Double() {43, 47}, RowValues(Book("MaxTemps"), "PANEL.3", 2))
     End Sub
+
+    ''' <summary>
+    ''' Each file is cut to the chosen timesteps, both the files read on the workbook's thread and
+    ''' those read on the second one: by a time window, or by a selection of one flag per
+    ''' timestep as a session keeps it. A node a file lacks leaves its cell blank.
+    ''' </summary>
+    <Fact>
+    Public Sub MinMaxDataSetKeepsTheChosenTimestepsOfEveryFile()
+        Dim Folder As String = NewRun()
+        Dim Short2 = File.ReadAllLines(Path.Combine(Folder, "twosub2.out")).Select(Function(Line) If(Line.Contains("T    10="), Line.Substring(0, Line.IndexOf("     T    11")), Line))
+        File.WriteAllLines(Path.Combine(Folder, "few.out"), Short2)
+        File.WriteAllLines(Path.Combine(Folder, "few2.out"), Short2)
+        tarpSession.tarpMinMaxDataSets.Add("Temps")
+        With tarpSession.tarpMinMaxDataSets("Temps")
+            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "few.out"), Path.Combine(Folder, "few2.out")}
+            .SourceFile = .SourceFiles(0)
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+            .StartTime = "5"
+        End With
+        Dim Book = MakeWorkbook(Folder)
+        Assert.Equal(New Double() {22, 21, 21}, RowValues(Book("MinTemps"), "PANEL.1", 3))
+        Assert.Equal(New String() {"61", "", ""}, Book("MaxTemps").First(Function(Row) Row.Contains("BOX.11")).Skip(7).Take(3))
+
+        Folder = NewRun()
+        tarpSession.tarpMinMaxDataSets.Add("Temps")
+        With tarpSession.tarpMinMaxDataSets("Temps")
+            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
+            .SourceFile = .SourceFiles(0)
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+            .OutputTimeStepsBool = New Boolean() {False, True}
+            .OutputTimeSteps = New String() {"10"}
+            .NoOutputTimeSteps = 1
+        End With
+        Book = MakeWorkbook(Folder)
+        Assert.Equal(New Double() {22, 21}, RowValues(Book("MaxTemps"), "PANEL.1", 2))
+    End Sub
 End Class
 
 ''' <summary>
@@ -184,6 +221,8 @@ Public Class DataRuleTests
         Assert.Equal(43.0F, Temps.GetDataPoint(Temps.GetNodeIndex("PANEL.3"), 1))
         Assert.Equal(30.0F, Temps.GetDataPoint(Temps.GetNodeIndex("PANEL.2"), 1))
         Assert.Contains("PANEL.2", Temps.ConstantNodeList)
+        ' Without a steady state row the whole run is the last cycle.
+        Assert.Equal(New Integer() {-1, 0, 1}, {Temps.SSIndex, Temps.LastCycleStart, Temps.LastCycleEnd})
         Assert.Equal(5, Caps.ConstantNodeList.Length)
         Assert.Equal(60.0F, Caps.GetDataPoint(Caps.GetNodeIndex("BOX.11"), 1))
         Assert.Equal(0.9F, Conds.GetDataPoint(Conds.GetNodeIndex("PANEL.2"), 1))
@@ -225,6 +264,7 @@ Public Class DataRuleTests
         Assert.Equal(New String() {"SS", "0.00", "10.00"}, Backloads.TimeSteps)
         Assert.Equal(New Single() {3.75F, 1.25F, 2.5F}, Enumerable.Range(0, 3).Select(Function(t) Backloads.GetDataPoint(Backloads.GetNodeIndex("PANEL.1"), t)).ToArray)
         Assert.Equal(New Single() {0.5F, 0, 0}, Enumerable.Range(0, 3).Select(Function(t) Backloads.GetDataPoint(Backloads.GetNodeIndex("BOX.10"), t)).ToArray)
+        Assert.Equal(New Integer() {0, 1, 2}, {Backloads.SSIndex, Backloads.LastCycleStart, Backloads.LastCycleEnd})
     End Sub
 
     <Fact>
@@ -234,8 +274,10 @@ Public Class DataRuleTests
         Temps.OutputTimeStepsBool(0) = False
         Temps.FilterOutput = True
         Temps.FilterCriteria = "BOX.*"
+        Temps.LastCycleStart = 1
         Temps.GetCSVData()
         Assert.False(Temps.OutputTimeStepsBool(0))
+        Assert.Equal(New Integer() {1, 1}, {Temps.LastCycleStart, Temps.LastCycleEnd})
         Temps.WriteDataToCSVFile(Path.Combine(Folder, "out.csv"))
         ' With a timestep left out the values are written as conversion formulas.
         Assert.Equal(New String() {"Node#,10", "BOX.10,=55 * 1 + 0", "BOX.11,=61 * 1 + 0"}, File.ReadAllLines(Path.Combine(Folder, "out.csv")))
@@ -289,5 +331,114 @@ Public Class DataRuleTests
         Assert.Equal(New Single() {55, 58}, {Temps.LocalGroupData(9, 0), Temps.LocalGroupData(9, 1)})
         Assert.Equal(New Single() {20, 21}, {Temps.LocalParameterData(0, 0), Temps.LocalParameterData(0, 1)})
         Assert.Equal(New Single() {40, 43}, {Temps.LocalParameterData(1, 0), Temps.LocalParameterData(1, 1)})
+
+        ' A data set that holds nothing, as COVeR makes one for a block its file lacks, gets the
+        ' group lists on the calculation's own thread, without a message.
+        Dim Empty As New tarpSession.tarpDataSetCollection.tarpDataSet With {.LocalGroups = tarpSession.tarpGroups.Clone}
+        Dim Calc As New Threading.Thread(AddressOf Empty.CalculateLocalGroupsAndParameters) With {.IsBackground = True}
+        Calc.Start()
+        Assert.True(Calc.Join(10000))
+        Assert.Equal(Temps.LocalGroupList, Empty.LocalGroupList)
+    End Sub
+
+    ''' <summary>
+    ''' A run that has nothing to put in a workbook still closes its log, so the next run can
+    ''' write the session into it; a min/max set stored without files reads back with one empty
+    ''' entry, which opening the session looks at.
+    ''' </summary>
+    <Fact>
+    Public Sub ARunClosesItsLogAndAMinMaxSetWithoutFilesReadsBack()
+        Dim Folder As String = NewRun()
+        tarpSession.AdditionalFiles.ExcelOutputFile = "run.xlsx"
+        tarpGlobals.CurSession.CreateWorkbook()
+        Assert.Null(tarpGlobals.LogStream)
+
+        File.WriteAllLines(Path.Combine(Folder, "minmax.trp"), {"  SourceFiles=", "  SheetName = Temps", ""})
+        Dim Reader As New tarpSession.StreamReaderPlus(Path.Combine(Folder, "minmax.trp"))
+        Dim MinMax As New tarpSession.tarpMinMaxDataSetCollection.tarpMinMaxDataSet
+        MinMax.ReadFromSession(Reader)
+        Reader.Close()
+        Assert.Equal(New String() {Nothing}, MinMax.SourceFiles)
+    End Sub
+End Class
+
+''' <summary>
+''' The user data set job on the small model in data/cover (model.out at times 0 and 50, model.inp
+''' with its INSERTed model.rdk): rows set in the data set's dialog as the main window opens it,
+''' the heat flows calculated through COVeR's data object and read back from the workbook.
+''' Calculate lies behind the licence check, which the job test passes for its own run only.
+''' </summary>
+<Collection("TARP session")>
+Public Class UserDataSetTests
+    ''' <summary>
+    ''' Radiation from a to b over G with the dialog's Sigma and the offset for Celsius.
+    ''' </summary>
+    Private Shared Function Rad(ByVal G As Double, ByVal Ta As Double, ByVal Tb As Double) As Double
+        Return 0.0000000567 * G * ((Ta + 273.15) ^ 4 - (Tb + 273.15) ^ 4)
+    End Function
+
+    <Fact>
+    Public Sub UserDataSetSheetHoldsTheHeatFlowsBetweenNodesSubmodelsAndGroups()
+        Dim Folder As String = NewRun(), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover")
+        tarpSession.SessionFilename = Path.Combine(Folder, "flows.trp")
+        tarpSession.tarpGroups.Add("PANELS")
+        tarpSession.tarpGroups("PANELS").NodesInGroup = New String() {"", "PANEL.10", "PANEL.20"}
+        tarpSession.tarpGroups.Add("BOXES")
+        tarpSession.tarpGroups("BOXES").NodesInGroup = New String() {"", "BOX.10", "BOX.20"}
+        Dim DataSet = tarpSession.tarpUserDataSets(tarpGlobals.MainForm.AddItem("UserDataSets"))
+        Dim Dialog As System.Windows.Forms.Form = Activator.CreateInstance(GetType(tarpMain).Assembly.GetType("TARP.tarpUserDataSet_Properties"), DataSet, tarpSession.tarpPreferences)
+        Dim Ctl = Function(Name As String) Dialog.Controls.Find(Name, True)(0)
+        Dialog.Show()
+        Ctl("OutputFile").Text = Path.Combine(Model, "model.out")
+        Ctl("InputFile").Text = Path.Combine(Model, "model.inp")
+        For Each Row As String In {"NOD:HFL(BOX.10|PANEL.10)", "NOD:HFR(BOX.10|PANEL.10)", "SUB:HFL(PANEL|BOX)", "GRP:HF(PANELS|BOXES)"}
+            Ctl("UserInput").Text = Row
+            CType(Ctl("AddToListUser"), System.Windows.Forms.Button).PerformClick()
+        Next
+        Dialog.Close()
+        Dim Book As Dictionary(Of String, List(Of String()))
+        tarpGlobals.ValidLicense = True
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            tarpGlobals.ValidLicense = False
+        End Try
+
+        ' Node and group flows are into I from J: G(Tj - Ti) over BOX.2 (G 0.25), Rad over the radk
+        ' conductors 1001 (PANEL.10-BOX.10, 0.002) and 1003 (PANEL.20-BOX.20, 0.001). Submodel
+        ' flows are written out of I.
+        Dim Sheet = Book(DataSet.SheetName)
+        Dim Expected As New Dictionary(Of String, Double()) From {
+            {"NOD:HFL(BOX.10|PANEL.10)", {0.25 * (20 - 30), 0.25 * (22 - 31)}},
+            {"NOD:HFR(BOX.10|PANEL.10)", {Rad(0.002, 20, 30), Rad(0.002, 22, 31)}},
+            {"SUB:HFL(PANEL|BOX)", {0.25 * (20 - 30), 0.25 * (22 - 31)}},
+            {"GRP:HF(PANELS|BOXES)", {0.25 * (30 - 20) + Rad(0.002, 30, 20) + Rad(0.001, 35, 25), 0.25 * (31 - 22) + Rad(0.002, 31, 22) + Rad(0.001, 36, 27)}}}
+        For Each Row In Expected
+            Dim Values As Double() = RowValues(Sheet, Row.Key, 2)
+            Assert.Equal(Row.Value(0), Values(0), 5)
+            Assert.Equal(Row.Value(1), Values(1), 5)
+        Next
+        ' The session's tree is joined again after the calculation.
+        Assert.NotNull(tarpSession.TreeView)
+    End Sub
+
+    ''' <summary>
+    ''' A new user data set leaves the session's data sets and heat maps alone, and is written to
+    ''' the session before its dialog has given it rows, with the dialog's radiation constants.
+    ''' </summary>
+    <Fact>
+    Public Sub ANewUserDataSetKeepsTheSessionAndIsWrittenWithoutRows()
+        Dim Folder As String = NewRun()
+        AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+        Dim DataSet = tarpSession.tarpUserDataSets(tarpGlobals.MainForm.AddItem("UserDataSets"))
+        Assert.Equal(1, tarpSession.tarpDataSets.Count)
+        Assert.Equal(0, tarpSession.tarpBinaryHeatmaps.Count)
+        Dim Text As New MemoryStream, Writer As New StreamWriter(Text)
+        DataSet.WriteToSession(Writer)
+        Writer.Flush()
+        Dim Written As String = System.Text.Encoding.UTF8.GetString(Text.ToArray)
+        Assert.Contains("Sigma = 5.67E-8", Written)
+        Assert.Contains("Toffset = 273.15", Written)
+        Assert.DoesNotContain("UserRow", Written)
     End Sub
 End Class

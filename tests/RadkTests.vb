@@ -143,6 +143,11 @@ Public Class RadkTests
         Assert.Contains("M     PANEL.Q10 = PANEL.Q10 + HT5", File.ReadAllLines(Path.Combine(Work, "case.bl")))
         Dim Row = Book("Panel_BL").First(Function(r) r.Contains("PANEL.10"))
         Assert.Equal(BL(0), Double.Parse(Row(7), CultureInfo.InvariantCulture), 5)
+        ' On the sink sheet the group of both nodes takes the fourth-power mean of their sinks,
+        ' weighted by their conductor sums (0.032 and 0.026).
+        Dim Sink20() As Double = ArrayAfter(Path.Combine(Work, "case.snk"), "Eq Sink Array for Node PANEL.20")
+        Row = Book("Panel_Snk").First(Function(r) r.Length > 7 AndAlso r(5) = "Minor")
+        Assert.Equal(((0.032 * (Sink(0) + Toffset) ^ 4 + 0.026 * (Sink20(0) + Toffset) ^ 4) / 0.058) ^ 0.25 - Toffset, Double.Parse(Row(7), CultureInfo.InvariantCulture), 2)
     End Sub
 
     ''' <summary>

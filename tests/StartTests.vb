@@ -7,7 +7,7 @@ Imports TARP
 ''' </summary>
 Public Class StartTests
 
-    Private Shared ReadOnly Categories() As String = {"DataSets", "DerivedDataSets", "Groups", "GroupAlbums", "Plots", "DynamicPlots", "StripCharts", "Tables", "GraphicalTables", "RadkManipulations", "RadkCompares", "BinaryHeatMaps", "StaticHeatMaps"}
+    Private Shared ReadOnly Categories() As String = {"DataSets", "DerivedDataSets", "MinMaxDataSets", "UserDataSets", "Groups", "GroupAlbums", "Plots", "DynamicPlots", "StripCharts", "Tables", "GraphicalTables", "RadkManipulations", "RadkCompares", "BinaryHeatMaps", "StaticHeatMaps"}
 
     ''' <summary>
     ''' Creates the main window as the program's start does, with the debug message boxes off.
@@ -162,5 +162,33 @@ Public Class StartTests
         Assert.Equal("°F", DataSet.ConversionUnits(1, 1))
         Assert.Equal(212.0F, 100 * DataSet.ConversionArray(1, 0, 1, 0) + DataSet.ConversionArray(1, 0, 1, 1), 3)
         Assert.Equal(100.0F, 212 * DataSet.ConversionArray(1, 1, 0, 0) + DataSet.ConversionArray(1, 1, 0, 1), 3)
+    End Sub
+
+    ''' <summary>
+    ''' The start puts the shipped workbook templates in a user folder that lacks them, in the form
+    ''' the workbook run opens them: TARP.xlsm, and HeatMap.xlsm with the Map1 and Map2 sheets the
+    ''' heat map run writes to. A template already there is kept.
+    ''' </summary>
+    <Fact>
+    Public Sub Start_InstallsTheWorkbookTemplates()
+        Dim OldConfig As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "StartTests_" & Guid.NewGuid.ToString("N"))
+        Dim Templates As String = Path.Combine(Folder, "BRIRENEX"), Excel As New Microsoft.Office.Interop.Excel.Application
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        Try
+            StartMain().Dispose()
+            Assert.Equal(1, Excel.Workbooks.Open(Path.Combine(Templates, "TARP.xlsm")).Worksheets.Count)
+            With Excel.Workbooks.Open(Path.Combine(Templates, "HeatMap.xlsm"))
+                .Worksheets("Map1").cells(1, 1).value = ""
+                .Worksheets("Map2").cells(1, 1).value = ""
+            End With
+
+            File.WriteAllLines(Path.Combine(Templates, "TARP.xlsm"), {"[Macros]"})
+            StartMain().Dispose()
+            Assert.Equal({"[Macros]"}, File.ReadAllLines(Path.Combine(Templates, "TARP.xlsm")))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", OldConfig)
+            Directory.Delete(Folder, True)
+        End Try
     End Sub
 End Class

@@ -672,14 +672,14 @@ ErrHandler:
             Dim iStart As Integer
 
             iStart = 0
-            ' iStart is one less than the first index whose label is not Nothing, empty, "SS" or
-            ' "-99999". If no label qualifies, it stays 0.
+            ' iStart is the first index whose label is not Nothing, empty, "SS" or "-99999". If no
+            ' label qualifies, it stays 0.
             For i = 0 To CoverData.Temps.NoTimesteps
                 If Not IsNothing(CoverData.Temps.TimeSteps(i)) Then
                     If CoverData.Temps.TimeSteps(i) <> "" Then
                         If CoverData.Temps.TimeSteps(i) <> "SS" Then
                             If CoverData.Temps.TimeSteps(i) <> "-99999" Then
-                                iStart = i - 1
+                                iStart = i
                                 Exit For
                             End If
                         End If

@@ -53,7 +53,7 @@ Public Module coverGlobals
     Public CurSelectionType As Integer
     Public CurNodeOrGroup As String = ""
     Public CurTimestep As String
-    Public ShowTemperatures As Boolean, ShowConductances As Boolean, ShowHeatFlows As Boolean, ShowBij As Boolean
+    Public ShowTemperatures As Boolean = True, ShowConductances As Boolean = True, ShowHeatFlows As Boolean = True, ShowBij As Boolean = True
     Public HFCalculateGroups As Boolean, HFCalculateNodes As Boolean, HFCalculateSubmodels As Boolean
     Public PictureBoxRefreshing As Boolean
     Public StartTime As Date, EndTime As Date, LastSaveTime As Date

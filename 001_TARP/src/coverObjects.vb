@@ -104,34 +104,16 @@ Partial Public Class coverDataObject
         Else
             coverGlobals.CoverLogStream = New Common.StreamWriterPlus(IO.Path.Combine(tarpGlobals.COVeRScratchDirectory, "Cover.log"))
         End If
-        tarpSession.tarpDataSets.Clear()
-        tarpSession.tarpBinaryHeatmaps.Clear()
-        tarpSession.tarpGroups.Clear()
-        ' The tree view is detached while the collections are emptied and rebuilt, and restored
-        ' only once BHF exists.
-        Dim hold As TreeView = tarpSession.TreeView
-        tarpSession.TreeView = Nothing
-        ' Removal runs from the last index down, so removing an item never shifts one that has not
-        ' been visited yet.
-        Dim i As Integer = tarpSession.tarpDataSets.Count - 1
-        Do While i >= 0
-            tarpSession.tarpDataSets.Remove(tarpSession.tarpDataSets(i).SheetName)
-            i -= 1
-        Loop
-        i = tarpSession.tarpBinaryHeatmaps.Count - 1
-        Do While i >= 0
-            tarpSession.tarpBinaryHeatmaps.Remove(tarpSession.tarpBinaryHeatmaps(i).ObjectName)
-            i -= 1
-        Loop
-        tarpSession.tarpBinaryHeatmaps.Add("BHF")
-        BHF = tarpSession.tarpBinaryHeatmaps("BHF")
+        ' The heat map is the object's own: COVeR's data and each user data set's heat-flow data
+        ' are kept apart from the session's data sets, groups and heat maps.
+        BHF = New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        BHF.ObjectName = "BHF"
         ' These fields point at BHF's own data sets, so data loaded into BHF is what these fields
         ' read.
         Temps = BHF.Temps
         Heats = BHF.Heats
         Conds = BHF.Conds
         Caps = BHF.Caps
-        tarpSession.TreeView = hold
 
         OutputProperties = New OutputDocumentProperties
         With OutputProperties

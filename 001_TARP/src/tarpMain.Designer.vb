@@ -104,7 +104,7 @@ Partial Class tarpMain
         Me.OpenCOVeR = New System.Windows.Forms.MenuItem()
         Me.OpenSPREAD = New System.Windows.Forms.MenuItem()
         Me.OpenWeightingFunction = New System.Windows.Forms.MenuItem()
-        Me.Session_Tree = New System.Windows.Forms.TreeView()
+        Me.Session_Tree = New TARP.tarpSession.SessionTreeView()
         Me.SheetNameLabel = New System.Windows.Forms.Label()
         Me.UserSheetName = New System.Windows.Forms.TextBox()
         Me.ExcelOutputLabel = New System.Windows.Forms.Label()

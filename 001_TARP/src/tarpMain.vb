@@ -24,8 +24,12 @@ Public Class tarpMain
         tarpGlobals.TARPScratchDirectory = IO.Path.Combine(IO.Path.GetTempPath(), "TARP")
         tarpGlobals.COVeRScratchDirectory = IO.Path.Combine(tarpGlobals.TARPScratchDirectory, "COVeR")
         IO.Directory.CreateDirectory(tarpGlobals.COVeRScratchDirectory)
-        ' TARP.ini and TARP.log are written here.
-        IO.Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BRIRENEX"))
+        ' TARP.ini and TARP.log are written here, and a workbook run copies its templates from here.
+        Dim AppData As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BRIRENEX")
+        IO.Directory.CreateDirectory(AppData)
+        For Each Template As String In {"TARP.xlsm", "HeatMap.xlsm"}
+            If Not IO.File.Exists(IO.Path.Combine(AppData, Template)) Then IO.File.Copy(IO.Path.Combine(tarpGlobals.AppPath, Template), IO.Path.Combine(AppData, Template))
+        Next
         With GetType(tarpMain).Assembly.GetName().Version
             tarpGlobals.Major = .Major
             tarpGlobals.Minor = .Minor
@@ -115,6 +119,11 @@ Public Class tarpMain
     Private Sub AddItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDataSetItem.Click, AddDerivedDataSetItem.Click, AddMinMaxDataSetItem.Click, AddUserDataSetItem.Click, AddGroupItem.Click, AddGroupAlbumItem.Click, AddPlotItem.Click, AddDynamicPlotItem.Click, AddStripChartItem.Click, AddTableItem.Click, AddGraphicalTableItem.Click, AddRadkManipulationItem.Click, AddRadkCompareItem.Click, AddBinaryHeatMapItem.Click, AddStaticHeatMapItem.Click
         ' The menu item's Tag names its tree category.
         Dim Category As String = CType(sender, MenuItem).Tag
+        ' The table dialog lists the data sets' sheets and needs at least one (its Load).
+        If Category = "Tables" And tarpSession.tarpDataSets.Count + tarpSession.tarpDerivedDataSets.Count + tarpSession.tarpMinMaxDataSets.Count = 0 Then
+            MsgBox("A table needs a data set: add one first", MsgBoxStyle.OkOnly, "Add Table")
+            Exit Sub
+        End If
         Dim ItemName As String = AddItem(Category)
         EditItem(Category, ItemName)
     End Sub
@@ -339,6 +348,8 @@ Public Class tarpMain
 #Region "Tools"
     Private Sub OpenCOVeR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenCOVeR.Click
         Dim Cover As New COVeR
+        coverGlobals.CoverForm = Cover
+        coverGlobals.CoverPlot = New Plotting
         Cover.Show()
     End Sub
 

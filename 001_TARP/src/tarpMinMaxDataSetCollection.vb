@@ -69,8 +69,8 @@ Partial Public Class tarpSession
                             MinMaxDataSet.LastCycleEndFiltered = Me.LastCycleEndFiltered
                             For I = NoTimesteps - 1 To 0 Step -1
                                 MinMaxDataSet.OutputTimeStepsBool(I) = OutputTimeStepsBool(I)
-                                MinMaxDataSet.OutputTimeSteps(I) = OutputTimeSteps(I)
                             Next I
+                            MinMaxDataSet.OutputTimeSteps = OutputTimeSteps
                             MinMaxDataSet.NoOutputTimeSteps = Me.NoOutputTimeSteps
 
                         End If
@@ -156,7 +156,7 @@ Partial Public Class tarpSession
 
                                     ReDim .OutputTimeStepsBool(.NoTimesteps - 1)
                                     ReDim .OutputTimeSteps(.NoTimesteps - 1)
-                                    For I = NoTimesteps - 1 To 0 Step -1
+                                    For I = .NoTimesteps - 1 To 0 Step -1
                                         .OutputTimeStepsBool(I) = True
                                         .OutputTimeSteps(I) = .TimeSteps(I)
                                     Next I
@@ -254,12 +254,11 @@ Partial Public Class tarpSession
                         ' This uses the selection and cycle bounds set above.
                         .CalculateMaxMinOverLastCycle(False, Nothing, Nothing)
 
-                        ' Rows of MaxDataSet and MinDataSet follow MaxDataSet.NodeListSorted.
-                        ' Indexing past the end of this file's node list raises an error, which
-                        ' the handler reports.
+                        ' Rows of MaxDataSet and MinDataSet follow MaxDataSet.NodeListSorted;
+                        ' past the end of this file's node list the name lookup decides.
                         For Y = 0 To MaxDataSet.NoNodes - 1
 
-                            If .NodeListSorted(Y) <> MaxDataSet.NodeListSorted(Y) Then
+                            If Y > .NoNodes - 1 OrElse .NodeListSorted(Y) <> MaxDataSet.NodeListSorted(Y) Then
 
                                 ' A node missing from this file gets 1.0E+36 in the max column and
                                 ' -1.0E+36 in the min column in place of a value.

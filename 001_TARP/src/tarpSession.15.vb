@@ -699,7 +699,8 @@ ErrTrap:
                 ''' and their transposed "_TR" forms, one row per node after a header of
                 ''' timesteps) and every other format through ReadDataAlternate. An output
                 ''' timestep selection made before the read that still covers every timestep read
-                ''' is kept; otherwise every timestep is output. OutputToLogStream and
+                ''' is kept; otherwise every timestep is output. The steady state index and the
+                ''' last cycle are set when neither was chosen before. OutputToLogStream and
                 ''' StatusListBox are handed to the binary reader.
                 ''' </summary>
                 Public Sub GetCSVData(Optional ByVal DataToGet As ValidData = ValidData.AllData, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As StatusBar = Nothing, Optional ByVal Progress As ProgressBar = Nothing, Optional ByVal OutputToLogStream As Boolean = False, Optional ByVal FilterSubmodels As String = "", Optional ByVal StatusListBox As Object = Nothing)
@@ -755,6 +756,32 @@ ErrTrap:
                             NoOutputTimeSteps += 1
                         End If
                     Next i
+                    ' Without a steady state row or a whole cycle chosen before, both are found
+                    ' as the backload scan finds them: going back from the last numeric time to
+                    ' the first time lower than the one before it, to an SS row (the cycle starts
+                    ' after it) or to an INITIAL row (the cycle starts on it).
+                    If Not (SSIndex <> -1 Or LastCycleStart <> -1 And LastCycleEnd <> -1) Then
+                        LastCycleStart = -1 : LastCycleEnd = -1
+                        For i = NoTimesteps - 1 To 0 Step -1
+                            If LastCycleEnd = -1 Then
+                                If Not IsNumericPlus(TimeSteps(i)) Then SSIndex = i : Exit For
+                                LastCycleEnd = i
+                            ElseIf LastCycleStart = -1 AndAlso IsNumericPlus(TimeSteps(i)) Then
+                                If i = 0 OrElse Not IsNumericPlus(TimeSteps(i - 1)) Then
+                                    If i = 0 Then LastCycleStart = 0
+                                ElseIf CSng(TimeSteps(i)) < CSng(TimeSteps(i - 1)) Then
+                                    LastCycleStart = i
+                                End If
+                            ElseIf TimeSteps(i).ToUpper = "SS" Then
+                                If LastCycleStart = -1 Then LastCycleStart = i + 1
+                                SSIndex = i
+                                Exit For
+                            ElseIf TimeSteps(i).ToUpper = "INITIAL" Then
+                                If LastCycleStart = -1 Then LastCycleStart = i
+                                Exit For
+                            End If
+                        Next i
+                    End If
                 End Sub
 
                 ''' <summary>
@@ -846,7 +873,7 @@ ErrTrap:
                         If IsNothing(LineIn) Then Exit Do
                         If LineIn.StartsWith("C") Or LineIn.StartsWith("M") Then
                             Current = Nothing : InTimes = False
-                            InSums = LineIn.StartsWith("C Eq Sink Conductor Sums")
+                            InSums = LineIn.StartsWith("C Eq Sink Conductor Sums") Or (InSums And LineIn.Trim = "C")
                             If LineIn.StartsWith("C Steady State " & Prefix) Then InSteady = True
                             If LineIn.StartsWith("C Steady State HeatRates") Or LineIn Like "M*ELSE*" Then InSteady = False
                             If InSteady And LineIn.StartsWith("M") And LineIn.IndexOf("=") <> -1 Then

@@ -960,14 +960,6 @@ TroubleShoot:
         For i = tarpStaticHeatmaps.Count - 1 To 0 Step -1
             tarpStaticHeatmaps.Remove(tarpStaticHeatmaps(i).SheetName)
         Next
-
-        ' Under Mono, TreeNodeCollection.Remove takes out only nodes of that collection itself,
-        ' so the item nodes the removals above leave under the categories are cleared here.
-        If Not IsNothing(TreeViewControl) Then
-            For i = 0 To TreeViewControl.Nodes.Count - 1
-                TreeViewControl.Nodes(i).Nodes.Clear()
-            Next
-        End If
     End Sub
 End Class
 End Namespace

@@ -520,9 +520,11 @@ errhandler:
             ''' LocalGroupData gets one row per slot, a column per timestep and a last column
             ''' with the mean over LastCycleStart..LastCycleEnd: temperatures and sinks are
             ''' weighted by AdditionalFiles.WeightingValues, other parameters summed. For G, GL
-            ''' and GR only the lists are built. LocalParameterData gets one row per parameter of
-            ''' LocalParameters: Difference subtracts the later nodes from the first, Min/Max
-            ''' Nodes and Min/Max Group take the extreme over nodes or over a group's first slot.
+            ''' and GR, and for a data set that holds no timesteps (one COVeR made for a block its
+            ''' file lacks), only the lists are built. LocalParameterData gets one row per
+            ''' parameter of LocalParameters: Difference subtracts the later nodes from the first,
+            ''' Min/Max Nodes and Min/Max Group take the extreme over nodes or over a group's first
+            ''' slot.
             ''' </summary>
             Public Sub CalculateLocalGroupsAndParameters(ByVal FormOutput As Boolean, ByVal Status As StatusBar, ByVal Progress As ProgressBar)
                 Dim Groups As tarpGroupCollection, Params As tarpParameterCollection
@@ -558,7 +560,7 @@ errhandler:
                 LocalGroupList = Slots.ToArray
                 LocalGroupLevel = Levels.ToArray
 
-                If Not (SourceParameter = "G" Or SourceParameter = "GL" Or SourceParameter = "GR") Then
+                If Not (SourceParameter = "G" Or SourceParameter = "GL" Or SourceParameter = "GR") And NoTimesteps > 0 Then
                     ReDim LocalGroupData(Slots.Count - 1, NoTimesteps)
                     For l = 0 To Slots.Count - 1
                         Nodes = Common.ParseString(Members(l), "|", NodeCount, True)

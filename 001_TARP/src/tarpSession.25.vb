@@ -25,9 +25,13 @@ Partial Public Class tarpSession
             Public InputFile As String
             Public RadkFile As String
             Public EnvHeatFile As String
-            Public UserRows() As String
-            Public Sigma As String
-            Public Toffset As String
+            Public UserRows(0) As String
+            ''' <summary>
+            ''' Stefan-Boltzmann constant and temperature offset for radiation, kept as the text
+            ''' the dialog shows; a new data set starts with the dialog's values.
+            ''' </summary>
+            Public Sigma As String = "5.67E-8"
+            Public Toffset As String = "273.15"
             ''' <summary>
             ''' Each data set gets its own instances when constructed.
             ''' </summary>

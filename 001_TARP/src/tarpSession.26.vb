@@ -36,6 +36,7 @@ Namespace TARP
                     Dim TimeStep As String
                     Dim TopDataDirectory As String
                     Dim FirstPass As Boolean = False
+                    Dim Flow As Single, CondKey As String, CondIndex As Integer
 
                     Dim TC As TreeView = TreeViewControl
                     TreeViewControl = Nothing
@@ -266,7 +267,10 @@ L0:
                         HeatFlowData.CoverFilename = CoverFilename
                         ' Writes the cover file from the flags and file names set above. Those
                         ' must all be in place before this call, and the file must exist before
-                        ' LoadFile reads it.
+                        ' LoadFile reads it. CreateFile reads the group file into Groups, which
+                        ' starts empty so that a later run does not ask about the groups of the
+                        ' last one.
+                        HeatFlowData.Groups = New tarpGroupCollection
                         HeatFlowData.CreateFile(Nothing)
 
                         IsRunning = True
@@ -274,7 +278,6 @@ L0:
                         'Create the COVER Object
                         HeatFlowData.Groups = New tarpGroupCollection
 
-                        TC = TreeViewControl
                         TreeViewControl = Nothing
                         ' The group collection was replaced just above, so the groups read here
                         ' are the only ones the GRP level lookup below sees. The file is read
@@ -735,28 +738,48 @@ L0:
                                     End Select
                                     If TempLevel = -2 Then
                                         '1.  Node/Node
-                                        NodeIndex = HeatFlowData.EqSinks.GetNodeIndex(NodeName)
-                                        index2 = HeatFlowData.EqSinks.GetNodeIndex(SubNominalName)
+                                        NodeIndex = HeatFlowData.Temps.GetNodeIndex(NodeName)
+                                        index2 = HeatFlowData.Temps.GetNodeIndex(SubNominalName)
                                         If NodeIndex <> -1 And index2 <> -1 Then
-                                            For k = 0 To HeatFlowData.EqSinks.NoTimesteps - 1
-                                                VaryingData(j - 1, k) = HeatFlowData.EqSinks.GetDataPoint(NodeIndex, k)
+                                            ' Nodes have no heat flow arrays: the conductors joining the two nodes
+                                            ' are summed here as MakeGroupHeatFlows sums them for groups, only
+                                            ' those of the row's type (L, R, Rk) unless HF. GL, GR and GK sum the
+                                            ' conductances; the flows are into I from J, G(Tj - Ti) for a linear
+                                            ' and Sigma G((Tj + Toffset)^4 - (Ti + Toffset)^4) for a radiation
+                                            ' conductor.
+                                            For Each Cond As ThermalModel.tmmConductorsCollection.tmmConductor In HeatFlowData.BHF.TMMNetwork.tmmConductors
+                                                CondKey = Cond.SubmodelI & Math.Abs(Cond.NodeI) & "|" & Cond.SubmodelJ & Math.Abs(Cond.NodeJ)
+                                                If (CondKey = NodeName & "|" & SubNominalName Or CondKey = SubNominalName & "|" & NodeName) And (differentiator = -1 Or Array.IndexOf({"L", "R", "Rk"}, Cond.CondType) = differentiator \ 2) Then
+                                                    CondIndex = HeatFlowData.Conds.GetNodeIndex(Cond.Submodel & Math.Abs(Cond.CondNo))
+                                                    For k = 0 To HeatFlowData.Temps.NoTimesteps - 1
+                                                        Flow = HeatFlowData.Conds.GetDataPoint(CondIndex, IIf(k < HeatFlowData.Conds.NoTimesteps, k, 0))
+                                                        If differentiator Mod 2 <> 0 And Cond.CondType = "L" Then
+                                                            Flow = Flow * (HeatFlowData.Temps.GetDataPoint(index2, k) - HeatFlowData.Temps.GetDataPoint(NodeIndex, k))
+                                                        ElseIf differentiator Mod 2 <> 0 Then
+                                                            Flow = Flow * SigmaVal * ((HeatFlowData.Temps.GetDataPoint(index2, k) + coverGlobals.Toffset) ^ 4 - (HeatFlowData.Temps.GetDataPoint(NodeIndex, k) + coverGlobals.Toffset) ^ 4)
+                                                        End If
+                                                        VaryingData(j - 1, k) += Flow
+                                                    Next
+                                                End If
                                             Next
                                         Else
                                             MsgBox("Node: " + NodeName + " not found")
-                                            For k = 0 To HeatFlowData.EqSinks.NoTimesteps - 1
+                                            For k = 0 To HeatFlowData.Temps.NoTimesteps - 1
                                                 VaryingData(j - 1, k) = 9.9999E+36!
                                             Next
                                         End If
                                     Else
                                         If TempLevel = -1 Then
                                             '2.  Submodel
-                                            NodeIndex = Common.BinarySearch(NodeName, HeatFlowData.BHF.Temps.SubmodelList, , -1, 0, -1)
-                                            index2 = Common.BinarySearch(SubNominalName, HeatFlowData.BHF.Temps.SubmodelList, , -1, 0, -1)
+                                            ' Submodels are the top level (Major, TempLevel -1 + 1 = 0) of the
+                                            ' submodel heat flow tables, found by name in their sorted names.
+                                            NodeIndex = Common.BinarySearch(NodeName, HeatFlowData.BHF.MajorSubmodelGroupNames, , -1, HeatFlowData.BHF.MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                            index2 = Common.BinarySearch(SubNominalName, HeatFlowData.BHF.MajorSubmodelGroupNames, , -1, HeatFlowData.BHF.MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                             If NodeIndex <> -1 And index2 <> -1 Then
                                                 For k = 0 To HeatFlowData.Temps.NoTimesteps - 1
                                                     If differentiator = -1 Then
 
-                                                        Select Case CInt(TempLevel) - 1
+                                                        Select Case CInt(TempLevel) + 1
 
                                                             Case 0
 
@@ -782,7 +805,7 @@ L0:
                                                                    HeatFlowData.BHF.Sub3SubmodelGroupHeatFlows(5, k, NodeIndex, index2)
                                                         End Select
                                                     Else
-                                                        Select Case CInt(TempLevel) - 1
+                                                        Select Case CInt(TempLevel) + 1
 
                                                             Case 0
                                                                 VaryingData(j - 1, k) = HeatFlowData.BHF.MajorSubmodelGroupHeatFlows(differentiator, k, NodeIndex, index2)

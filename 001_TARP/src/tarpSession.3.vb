@@ -13,7 +13,43 @@ Partial Public Class tarpSession
 #Disable Warning IDE0044 ' Add readonly modifier
 #Enable Warning IDE0044 ' Add readonly modifier
 
-    Private Shared TreeViewControl As System.Windows.Forms.TreeView
+    Private Shared TreeViewControl As SessionTreeView
+
+    ''' <summary>
+    ''' The main window's tree as the session reaches it. The collections' Remove methods take an
+    ''' item's node out with TreeViewControl.Nodes.Remove, from whatever level it is at; under Mono
+    ''' a TreeNodeCollection removes only its own nodes, so Nodes here removes the node itself.
+    ''' </summary>
+    Public Class SessionTreeView
+        Inherits System.Windows.Forms.TreeView
+
+        Public Shadows ReadOnly Property Nodes() As SessionTreeNodes
+            Get
+                Return New SessionTreeNodes(MyBase.Nodes)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' The tree's category nodes, and Remove for a node at any level.
+    ''' </summary>
+    Public Class SessionTreeNodes
+        Private RootNodes As TreeNodeCollection
+
+        Public Sub New(ByVal Nodes As TreeNodeCollection)
+            RootNodes = Nodes
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As TreeNode
+            Get
+                Return RootNodes(Index)
+            End Get
+        End Property
+
+        Public Sub Remove(ByVal Node As TreeNode)
+            Node.Remove()
+        End Sub
+    End Class
 
     ''' <summary>
     ''' The main window's tree, whose category nodes the collections add their items under.

@@ -176,7 +176,8 @@ Partial Public Class tarpSession
       ''' <summary>
       ''' Reads "Key = value" lines following the header. It stops at the end of the stream or at
       ''' the first line with no "=", and that line is consumed. Keys that are absent or have an
-      ''' empty value leave the current field unchanged.
+      ''' empty value leave the current field unchanged, except SourceFiles, which becomes one
+      ''' empty entry.
       ''' </summary>
       Public Sub ReadFromSession(ByRef SessionTextStream As tarpSession.StreamReaderPlus)
         Dim Counter As Integer
@@ -214,7 +215,7 @@ Partial Public Class tarpSession
 
           ' This replacement applies to every value, so a stored SINDA85 always loads as C&R_OUT.
           Value = Value.Replace("SINDA85", "C&R_OUT")
-          If Value = "" Then
+          If Value = "" And Parameter <> "SourceFiles" Then
             Continue While
           End If
 

@@ -2152,6 +2152,12 @@ CleanUpErrorHandler:
             Common.OpenInProgram(SWriteLine, tarpPreference.ExcelPath, "")
         End If
 CleanUp:
+        ' A run that ends before the workbook is saved still closes its log, so the next run
+        ' can write the session into it.
+        If Not IsNothing(tarpGlobals.LogStream) Then
+            tarpGlobals.LogStream.Close()
+            tarpGlobals.LogStream = Nothing
+        End If
         tarpGlobals.IsRunning = False
         _SetToMakeXL()
         If Not IsNothing(GroupsCopy) Then

@@ -121,9 +121,8 @@ Partial Public Class tarpSession
                         'Read data from file and set timestep & source file
                         With TmpDataSet
                             ' Inside this With block, names with a leading dot belong to
-                            ' TmpDataSet. Names without one, such as OutputTimeStepsBool,
-                            ' LastCycleStart, NoTimesteps and SSIndex, belong to this min-max set
-                            ' itself.
+                            ' TmpDataSet. Names without one, such as the master filter copied
+                            ' below and StartTime, belong to this min-max set itself.
                             .SourceFile = SourceFiles(FileCNT)
                             .SourceFormat = SourceFormat
                             .SourceParameter = SourceParameter
@@ -149,52 +148,52 @@ Partial Public Class tarpSession
                                 'Apply filters to all data (as determined by the master data set)
                                 For k = NoTimesteps - 1 To 0 Step -1
                                     TmpDataSet.OutputTimeStepsBool(k) = OutputTimeStepsBool(k)
-                                    TmpDataSet.OutputTimeSteps(k) = OutputTimeSteps(k)
                                 Next k
+                                TmpDataSet.OutputTimeSteps = OutputTimeSteps
                                 TmpDataSet.NoOutputTimeSteps = NoOutputTimeSteps
                             End If
 
                             'Filter to range (Start/End), if either value is specified:
                             If StartTime.Trim <> "" And IsNumericPlus(StartTime) = True Then
-                                ' Rebuilds this set's own filter from the numeric timesteps within
+                                ' Rebuilds the file's filter from its numeric timesteps within
                                 ' the range; non-numeric ones such as SS are never kept. Example:
                                 ' timesteps SS, 0, 10, 20, 30 with StartTime 10 and EndTime 20
                                 ' keep indices 2 and 3. That gives OutputTimeSteps {"10", "20"},
                                 ' LastCycleEnd 3, LastCycleEndFiltered 1 and NoOutputTimeSteps 2.
                                 k = 0
-                                ReDim OutputTimeStepsBool(NoTimesteps - 1)
-                                ReDim OutputTimeSteps(NoTimesteps - 1)
-                                LastCycleStart = -1
-                                LastCycleEnd = -1
-                                For i = 0 To NoTimesteps - 1
-                                    If IsNumericPlus(TimeSteps(i)) AndAlso CDbl(TimeSteps(i)) >= CDbl(StartTime) Then
+                                ReDim .OutputTimeStepsBool(.NoTimesteps - 1)
+                                ReDim .OutputTimeSteps(.NoTimesteps - 1)
+                                .LastCycleStart = -1
+                                .LastCycleEnd = -1
+                                For i = 0 To .NoTimesteps - 1
+                                    If IsNumericPlus(.TimeSteps(i)) AndAlso CDbl(.TimeSteps(i)) >= CDbl(StartTime) Then
                                         If EndTime.Trim = "" Then
-                                            If LastCycleStart = -1 Then
-                                                LastCycleStart = i
-                                                LastCycleStartFiltered = k
+                                            If .LastCycleStart = -1 Then
+                                                .LastCycleStart = i
+                                                .LastCycleStartFiltered = k
                                             End If
-                                            LastCycleEnd = i
-                                            LastCycleEndFiltered = k
-                                            OutputTimeStepsBool(i) = True
-                                            OutputTimeSteps(k) = TimeSteps(i)
+                                            .LastCycleEnd = i
+                                            .LastCycleEndFiltered = k
+                                            .OutputTimeStepsBool(i) = True
+                                            .OutputTimeSteps(k) = .TimeSteps(i)
                                             k = k + 1
                                         Else
-                                            If IsNumericPlus(EndTime) = True AndAlso CDbl(TimeSteps(i)) <= CDbl(EndTime) Then
-                                                LastCycleEnd = i
-                                                LastCycleEndFiltered = k
-                                                OutputTimeStepsBool(i) = True
-                                                OutputTimeSteps(k) = TimeSteps(i)
+                                            If IsNumericPlus(EndTime) = True AndAlso CDbl(.TimeSteps(i)) <= CDbl(EndTime) Then
+                                                .LastCycleEnd = i
+                                                .LastCycleEndFiltered = k
+                                                .OutputTimeStepsBool(i) = True
+                                                .OutputTimeSteps(k) = .TimeSteps(i)
                                                 k = k + 1
                                             Else
-                                                OutputTimeStepsBool(i) = False
+                                                .OutputTimeStepsBool(i) = False
                                             End If
                                         End If
                                     End If
                                 Next i
-                                NoOutputTimeSteps = k
+                                .NoOutputTimeSteps = k
                                 ' If nothing is in range, k is 0 and this leaves OutputTimeSteps
                                 ' as an empty array.
-                                ReDim Preserve OutputTimeSteps(k - 1)
+                                ReDim Preserve .OutputTimeSteps(k - 1)
 
                             Else
                                 'Apply CYCLEx filtering
@@ -202,55 +201,55 @@ Partial Public Class tarpSession
                                     'Just use the pre-defined cycle
                                 Else
                                     ' Existing filters win: first the file's own full-length
-                                    ' filter, then cycle bounds already set on this set. The cycle
+                                    ' filter, then cycle bounds already set on the file's set. The cycle
                                     ' is searched only when neither exists.
-                                    If LastCycleStart <> -1 And LastCycleEnd <> -1 Then
+                                    If .LastCycleStart <> -1 And .LastCycleEnd <> -1 Then
                                         'Just use the pre-defined cycle
                                     Else
                                         'Set SSIndex to -1 so that no steady state problem exists...
-                                        SSIndex = -1
-                                        SSIndexFiltered = -1
+                                        .SSIndex = -1
+                                        .SSIndexFiltered = -1
 
-                                        LastCycleStart = -1
-                                        LastCycleStartFiltered = -1
-                                        LastCycleEnd = -1
-                                        LastCycleEndFiltered = -1
+                                        .LastCycleStart = -1
+                                        .LastCycleStartFiltered = -1
+                                        .LastCycleEnd = -1
+                                        .LastCycleEndFiltered = -1
 
                                         'Default to entire simulation if all filters don't exists....
-                                        ReDim OutputTimeStepsBool(NoTimesteps - 1)
-                                        ReDim OutputTimeSteps(NoTimesteps - 1)
-                                        For i = NoTimesteps - 1 To 0 Step -1
-                                            OutputTimeStepsBool(i) = True
-                                            OutputTimeSteps(i) = TimeSteps(i)
+                                        ReDim .OutputTimeStepsBool(.NoTimesteps - 1)
+                                        ReDim .OutputTimeSteps(.NoTimesteps - 1)
+                                        For i = .NoTimesteps - 1 To 0 Step -1
+                                            .OutputTimeStepsBool(i) = True
+                                            .OutputTimeSteps(i) = .TimeSteps(i)
                                         Next i
-                                        NoOutputTimeSteps = NoTimesteps
+                                        .NoOutputTimeSteps = .NoTimesteps
 
                                         'Find Last Cycle Start - End: constant intervals of numeric timesteps
-                                        For i = NoTimesteps - 1 To 0 Step -1
+                                        For i = .NoTimesteps - 1 To 0 Step -1
                                             'See if numeric timestep values exists (rather than SS, SSINI or Initial, etc...):
-                                            If LastCycleEnd = -1 Then
+                                            If .LastCycleEnd = -1 Then
                                                 ' If the last timestep is not numeric there is no
                                                 ' cycle: both bounds stay -1 and SSIndex is set to
                                                 ' FileCNT.
-                                                If IsNumericPlus(TimeSteps(i)) = True Then
-                                                    LastCycleEnd = i
-                                                    LastCycleEndFiltered = i
+                                                If IsNumericPlus(.TimeSteps(i)) = True Then
+                                                    .LastCycleEnd = i
+                                                    .LastCycleEndFiltered = i
                                                 Else
                                                     'No (known) output variation...
-                                                    LastCycleEnd = -1
-                                                    LastCycleStart = -1
-                                                    LastCycleEndFiltered = -1
-                                                    LastCycleStartFiltered = -1
+                                                    .LastCycleEnd = -1
+                                                    .LastCycleStart = -1
+                                                    .LastCycleEndFiltered = -1
+                                                    .LastCycleStartFiltered = -1
 
-                                                    SSIndex = FileCNT
-                                                    SSIndexFiltered = FileCNT
+                                                    .SSIndex = FileCNT
+                                                    .SSIndexFiltered = FileCNT
                                                     Exit For
 
                                                 End If
                                             Else
-                                                If LastCycleStart = -1 AndAlso IsNumericPlus(TimeSteps(i)) Then
+                                                If .LastCycleStart = -1 AndAlso IsNumericPlus(.TimeSteps(i)) Then
                                                     'Loop through values until a steady state value is discovered...
-                                                    If i > 0 AndAlso IsNumericPlus(TimeSteps(i - 1)) Then
+                                                    If i > 0 AndAlso IsNumericPlus(.TimeSteps(i - 1)) Then
                                                         ' The cycle start is the point where the timestep
                                                         ' value drops below the one before it, found by
                                                         ' scanning backwards from the last numeric timestep;
@@ -258,45 +257,45 @@ Partial Public Class tarpSession
                                                         ' SS, 0, 5, 10, 0, 5, 10 give LastCycleEnd 6 and
                                                         ' LastCycleStart 4, since 0 at index 4 is below 10
                                                         ' at index 3.
-                                                        If CSng(TimeSteps(i)) < CSng(TimeSteps(i - 1)) Then
-                                                            LastCycleStart = i
+                                                        If CSng(.TimeSteps(i)) < CSng(.TimeSteps(i - 1)) Then
+                                                            .LastCycleStart = i
                                                             ' Filtered and raw indices are equal here because
                                                             ' every timestep was just marked for output.
-                                                            LastCycleStartFiltered = i
+                                                            .LastCycleStartFiltered = i
                                                         End If
                                                     Else
                                                         ' Reaching index 0 with a numeric value makes the
                                                         ' whole run one cycle starting at 0.
-                                                        If i = 0 And IsNumericPlus(TimeSteps(i)) Then
-                                                            LastCycleStart = i
-                                                            LastCycleStartFiltered = i
-                                                            SSIndex = -1
-                                                            SSIndexFiltered = -1
+                                                        If i = 0 And IsNumericPlus(.TimeSteps(i)) Then
+                                                            .LastCycleStart = i
+                                                            .LastCycleStartFiltered = i
+                                                            .SSIndex = -1
+                                                            .SSIndexFiltered = -1
                                                         End If
                                                     End If
-                                                ElseIf TimeSteps(i).ToUpper = "SS" Then
+                                                ElseIf .TimeSteps(i).ToUpper = "SS" Then
                                                     ' Reaching SS before any drop makes the cycle begin
                                                     ' just after it, at i + 1, and records the SS row in
                                                     ' SSIndex.
-                                                    If LastCycleStart = -1 And LastCycleEnd <> -1 Then LastCycleStart = i + 1
+                                                    If .LastCycleStart = -1 And .LastCycleEnd <> -1 Then .LastCycleStart = i + 1
                                                     'Loop through filtered output timesteps and store the corresponding filtered index for reference....
-                                                    For k = i + 1 To OutputTimeSteps.GetUpperBound(0)
-                                                        If OutputTimeStepsBool(k) = True Then
-                                                            LastCycleStartFiltered = k
+                                                    For k = i + 1 To .OutputTimeSteps.GetUpperBound(0)
+                                                        If .OutputTimeStepsBool(k) = True Then
+                                                            .LastCycleStartFiltered = k
                                                             Exit For
                                                         End If
                                                     Next k
-                                                    SSIndex = i
-                                                    SSIndexFiltered = i
+                                                    .SSIndex = i
+                                                    .SSIndexFiltered = i
                                                     Exit For
-                                                ElseIf TimeSteps(i).ToUpper = "INITIAL" Then
+                                                ElseIf .TimeSteps(i).ToUpper = "INITIAL" Then
                                                     ' Reaching INITIAL makes the cycle begin at the
                                                     ' INITIAL row itself, and SSIndex stays -1.
-                                                    If LastCycleStart = -1 And LastCycleEnd <> -1 Then LastCycleStart = i
+                                                    If .LastCycleStart = -1 And .LastCycleEnd <> -1 Then .LastCycleStart = i
                                                     'Loop through filtered output timesteps and store the corresponding filtered index for reference....
-                                                    For k = i + 1 To OutputTimeSteps.GetUpperBound(0)
-                                                        If OutputTimeStepsBool(k) = True Then
-                                                            LastCycleStartFiltered = k
+                                                    For k = i + 1 To .OutputTimeSteps.GetUpperBound(0)
+                                                        If .OutputTimeStepsBool(k) = True Then
+                                                            .LastCycleStartFiltered = k
                                                             Exit For
                                                         End If
                                                     Next k
@@ -310,7 +309,7 @@ Partial Public Class tarpSession
                                     End If
                                     ' If no end was found, the filtered end falls back to the last
                                     ' output index, NoOutputTimeSteps - 1.
-                                    If LastCycleEndFiltered <= -1 Then LastCycleEndFiltered = NoOutputTimeSteps - 1
+                                    If .LastCycleEndFiltered <= -1 Then .LastCycleEndFiltered = .NoOutputTimeSteps - 1
                                 End If
                             End If
 
@@ -370,14 +369,13 @@ Partial Public Class tarpSession
                             'Loops through the node list and adds all keys/valid data....
                             For NodeCNT = 0 To MaxDataSet.NoNodes - 1
                                 'See if the node exists in the given datafile...
-                                If TmpDataSet.NodeListSorted(NodeCNT) <> MaxDataSet.NodeListSorted(NodeCNT) Then
+                                If NodeCNT > TmpDataSet.NoNodes - 1 OrElse TmpDataSet.NodeListSorted(NodeCNT) <> MaxDataSet.NodeListSorted(NodeCNT) Then
                                     'See if the node is really missing (not just unsorted.)
                                     If TmpDataSet.GetNodeIndex(MaxDataSet.NodeListSorted(NodeCNT)) = -1 Then
                                         ' The positional comparison is only a shortcut; the name
                                         ' lookup decides whether the node is really missing. A
                                         ' missing node gets 1E36 in the max set and -1E36 in the
-                                        ' min set. TmpDataSet.NodeListSorted must have at least
-                                        ' MaxDataSet.NoNodes entries.
+                                        ' min set, also past the end of a file with fewer nodes.
                                         MaxDataSet.VaryingData(NodeCNT, FileCNT) = 1 * 10 ^ 36
                                         MinDataSet.VaryingData(NodeCNT, FileCNT) = -1 * 10 ^ 36
                                     Else
