@@ -756,6 +756,7 @@ Err_Renamed:
             .Title = "Please Select Any File in Folder to Search..."
             .ShowDialog()
         End With
+        UserFilename_TextChanged(sender, e)
         Dim FilePath As String = Me.FileOpen.FileName
         If IsNothing(FilePath) Then Exit Sub
         If FilePath.Trim = "" Then
@@ -1178,6 +1179,7 @@ Finished:
         With Me.FileOpen
             .Title = "Please Select Output File"
             .ShowDialog()
+            UserFilename_TextChanged(sender, e)
             If Not IsNothing(.FileName) Then
                 FilesToProcess.Items.Add(.FileName)
             End If
