@@ -34,8 +34,13 @@ Public Module DataTestRun
         tarpSession.AdditionalFiles.ExcelOutputFile = "run.xlsx"
         tarpGlobals.SessionChanged = False
         tarpGlobals.CurSession.CreateWorkbook()
+        Return ReadBook(Path.Combine(Folder, tarpSession.AdditionalFiles.ExcelOutputFile))
+    End Function
+
+    ''' <summary>The text the Excel stand-in saved: sheet name to rows of tab-separated cells.</summary>
+    Public Function ReadBook(ByVal Saved As String) As Dictionary(Of String, List(Of String()))
         Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
-        For Each Line As String In File.ReadAllLines(Path.Combine(Folder, tarpSession.AdditionalFiles.ExcelOutputFile))
+        For Each Line As String In File.ReadAllLines(Saved)
             If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
                 Sheet = New List(Of String())
                 Book(Line.Substring(1, Line.Length - 2)) = Sheet

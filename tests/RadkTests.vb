@@ -49,7 +49,7 @@ Public Class RadkTests
     ''' </summary>
     Private Shared Function MakeWorkbook(ByVal Work As String) As Dictionary(Of String, List(Of String()))
         Dim Config As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
-        Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
+        Dim Book As New Dictionary(Of String, List(Of String()))
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Work, "config"))
         Try
             Directory.CreateDirectory(Path.Combine(Work, "config", "BRIRENEX"))
@@ -62,15 +62,7 @@ Public Class RadkTests
         End Try
         Assert.False(tarpGlobals.ErrorEncountered)
         If Not File.Exists(tarpSession.AdditionalFiles.ExcelOutputFile) Then Return Book
-        For Each Line As String In File.ReadAllLines(tarpSession.AdditionalFiles.ExcelOutputFile)
-            If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
-                Sheet = New List(Of String())
-                Book(Line.Substring(1, Line.Length - 2)) = Sheet
-            ElseIf Sheet IsNot Nothing Then
-                Sheet.Add(Line.Split(ControlChars.Tab))
-            End If
-        Next
-        Return Book
+        Return ReadBook(tarpSession.AdditionalFiles.ExcelOutputFile)
     End Function
 
     ''' <summary>Row (from 1) of a saved sheet, its cells from column First (from 1) on.</summary>

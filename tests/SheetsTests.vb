@@ -26,26 +26,6 @@ Public Module SheetsTestRun
     End Function
 
     ''' <summary>
-    ''' A run with groups opens the installed TARP.xlsm template and saves run.xlsm; without, a new
-    ''' workbook is saved as run.xlsx.
-    ''' </summary>
-    Public Function RunWorkbook(ByVal Folder As String) As Dictionary(Of String, List(Of String()))
-        tarpSession.AdditionalFiles.ExcelOutputFile = "run.xlsx"
-        tarpGlobals.SessionChanged = False
-        tarpGlobals.CurSession.CreateWorkbook()
-        Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
-        For Each Line As String In File.ReadAllLines(Path.Combine(Folder, tarpSession.AdditionalFiles.ExcelOutputFile))
-            If Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
-                Sheet = New List(Of String())
-                Book(Line.Substring(1, Line.Length - 2)) = Sheet
-            ElseIf Sheet IsNot Nothing Then
-                Sheet.Add(Line.Split(ControlChars.Tab))
-            End If
-        Next
-        Return Book
-    End Function
-
-    ''' <summary>
     ''' Group and parameter runs open the TARP.xlsm template installed in the application data
     ''' folder; a one-sheet workbook stands for it in a scratch one. Returns the setting to restore.
     ''' </summary>
@@ -107,7 +87,7 @@ Public Class SheetJobTests
         tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("Temps", "PANEL.3"), Series("Temps", "BOX.10")}
         tarpSession.tarpPlots("Plot1").SeriesData(2).PrimaryAxis = False
         tarpSession.tarpPlots("Plot1").SeriesData(2).LabelText = "Box"
-        Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+        Dim Book = MakeWorkbook(Folder), Temps = Book("Temps")
         Dim T0 As Integer = ColOf(Temps, "0"), T1 As Integer = ColOf(Temps, "10")
         Assert.Equal({"Panel and box"}, Book("Chart: Plot1").Where(Function(Row) Row(0) = "Title").Select(Function(Row) Row(1)))
         Assert.Equal({"Temps:PANEL.3", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "PANEL.3"), T0, T1)}, ChartSeries(Book("Chart: Plot1"))(0))
@@ -126,7 +106,7 @@ Public Class SheetJobTests
             .SourceSheets = {"", "Temps", "Temps"}
             .Conditional1 = {"", "", ""} : .Conditional2 = {"", "", ""} : .Conditional3 = {"", "", ""}
         End With
-        Dim Book = RunWorkbook(Folder), Temps = Book("Temps"), Table = Book("Table1")
+        Dim Book = MakeWorkbook(Folder), Temps = Book("Temps"), Table = Book("Table1")
         Dim NodeCol As Integer = ColOf(Temps, "Node#"), MaxCol As Integer = ColOf(Temps, "Max"), MinCol As Integer = ColOf(Temps, "Min")
         ' Equal sheet names over neighbouring columns are merged, so only the first keeps its text.
         Assert.Equal({"Sheet: ", "Temps", ""}, {Cell(Table, 1, 1), Cell(Table, 1, 2), Cell(Table, 1, 3)})
@@ -148,7 +128,7 @@ Public Class SheetJobTests
             .NodeNos = {"", "PANEL.1", "BOX.10"}
             .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
         End With
-        Dim Book = RunWorkbook(Folder), Temps = Book("Temps"), Data = Book("GraphicalTableData")
+        Dim Book = MakeWorkbook(Folder), Temps = Book("Temps"), Data = Book("GraphicalTableData")
         Assert.Equal({"PANEL.1", "BOX.10"}, {Cell(Data, 2, 2), Cell(Data, 3, 2)})
         Assert.Equal({"Minimum Temperature", "Maximum Temperature"}, {Cell(Data, 1, 5), Cell(Data, 1, 6)})
         Assert.StartsWith("=MIN(SUMIF(" & Column("Temps", ColOf(Temps, "Node#"), 3, 431072), Cell(Data, 2, 5))
@@ -169,7 +149,7 @@ Public Class SheetJobTests
         tarpSession.tarpStripCharts.Add("Strips")
         tarpSession.tarpStripCharts("Strips").Title = "Panel over box"
         tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Temps", "PANEL.3", 1), Series("Temps", "BOX.10", 2)}
-        Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+        Dim Book = MakeWorkbook(Folder), Temps = Book("Temps")
         Dim T0 As Integer = ColOf(Temps, "0"), T1 As Integer = ColOf(Temps, "10")
         Assert.Equal("Panel over box", Cell(Book("Strips"), 1, 1))
         Dim Charts = Book.Keys.Where(Function(Name) Name.StartsWith("ChartObject: ") AndAlso Name.EndsWith(" on Strips")).ToArray
@@ -185,7 +165,7 @@ Public Class SheetJobTests
         tarpSession.tarpDynamicPlots.Add("Dyn")
         tarpSession.tarpDynamicPlots("Dyn").SeriesData = {Nothing, Series("Temps", "PANEL.3")}
         tarpSession.tarpDynamicPlots("Dyn").SeriesData(1).Color = "Red"
-        Dim Book = RunWorkbook(Folder), Data = Book("Dyn_Data")
+        Dim Book = MakeWorkbook(Folder), Data = Book("Dyn_Data")
         ' The input block holds the series' sheet and node; row 10 hands them to the lookups.
         Assert.Equal({"1", "Temps", "PANEL.3"}, Data(2).Take(3))
         Assert.Equal({"=B3", "=C3"}, Data(9).Take(2))
@@ -217,7 +197,7 @@ Public Class SheetJobTests
             tarpSession.tarpGroups.Add("Boxes")
             tarpSession.tarpGroups("Boxes").Filter = "BOX.*"
             tarpGlobals.CurSession.ResolveGroupFilterDefinitions()
-            Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+            Dim Book = MakeWorkbook(Folder), Temps = Book("Temps")
             Assert.Equal("run.xlsm", tarpSession.AdditionalFiles.ExcelOutputFile)
             Dim NodeCol As Integer = ColOf(Temps, "Node#")
             Assert.Equal({"MajorGroup", "MinorGroup", "SubGroup", "Sub2Group", "Sub3Group", "Weighting"}, Temps(1).Take(6))
@@ -253,7 +233,7 @@ Public Class SheetRuleTests
             .SeriesData = {Nothing, Series("Temps", "PANEL.3")}
             .EventData = {Nothing, New tarpSession.tarpPlotCollection.tarpPlotSeries With {.LabelText = "Switch", .NodeNo = "5"}}
         End With
-        Dim Book = RunWorkbook(Folder)
+        Dim Book = MakeWorkbook(Folder)
         Assert.Equal({"Switch", "={5,5}", "={35,45}"}, ChartSeries(Book("Chart: Plot1"))(1))
     End Sub
 
@@ -273,7 +253,7 @@ Public Class SheetRuleTests
         End With
         tarpSession.tarpPlots.Add("Plot1")
         tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("DerivedDataSet:Diff", "PANEL.3")}
-        Dim Book = RunWorkbook(Folder), Diff = Book("Diff")
+        Dim Book = MakeWorkbook(Folder), Diff = Book("Diff")
         Dim T0 As Integer = ColOf(Diff, "0"), T1 As Integer = ColOf(Diff, "10")
         Assert.Equal({"Diff:PANEL.3", Ref("Diff", 2, T0, T1), Ref("Diff", RowOf(Diff, "PANEL.3"), T0, T1)}, ChartSeries(Book("Chart: Plot1")).Single)
         Assert.Equal("DerivedDataSet:Diff", tarpSession.tarpPlots("Plot1").SeriesData(1).SourceSheetName)
@@ -300,7 +280,7 @@ Public Class SheetRuleTests
             .SourceSheets = {"", "Min(Temps;Temps2)", "Temps - Temps2"}
             .Conditional1 = {"", "", ""} : .Conditional2 = {"", "", ""} : .Conditional3 = {"", "", ""}
         End With
-        Dim Book = RunWorkbook(Folder), Table = Book("Table1")
+        Dim Book = MakeWorkbook(Folder), Table = Book("Table1")
         Dim Max As String = Column("", ColOf(Book("Temps"), "Max"), 3, 431072).Substring(1) & ")"
         Assert.Equal({"Panels", "PANEL.1", "PANEL.3"}, {Cell(Table, 4, 1), Cell(Table, 5, 1), Cell(Table, 6, 1)})
         Dim MinOf As String = Cell(Table, 5, 2), DiffOf As String = Cell(Table, 5, 3)
@@ -328,7 +308,7 @@ Public Class SheetRuleTests
             tarpSession.tarpParameters("Spread").NodesInParameter = {"", "PANEL.3", "PANEL.1"}
             tarpSession.tarpParameters.Add("Top", tarpSession.ParameterTypes.MaxGroup)
             tarpSession.tarpParameters("Top").NodesInParameter = {"", "Panel"}
-            Dim Book = RunWorkbook(Folder), Temps = Book("Temps")
+            Dim Book = MakeWorkbook(Folder), Temps = Book("Temps")
             Dim NodeCol As Integer = ColOf(Temps, "Node#")
             Assert.Equal({"Panel", "Panel", "Panel", "Panel", "Panel"}, Temps(RowOf(Temps, "PANEL.3") - 1).Take(5))
             Dim Rows = Temps.Skip(12).Select(Function(Row) String.Join("|", Row.Skip(NodeCol - 2).Take(4))).ToArray
@@ -352,7 +332,7 @@ Public Class SheetRuleTests
             .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
             .UserPoint1.SheetName = "Temps" : .UserPoint1.TimeStep = "TS(2)" : .UserPoint1.Description = "End" : .UserPoint1.Symbol = "Circle"
         End With
-        Dim Book = RunWorkbook(Folder), Data = Book("GraphicalTableData")
+        Dim Book = MakeWorkbook(Folder), Data = Book("GraphicalTableData")
         Dim T1 As Integer = ColOf(Book("Temps"), "10")
         Assert.StartsWith("=SUMIF(" & Column("Temps", ColOf(Book("Temps"), "Node#"), 3, 213072), Cell(Data, 2, 32))
         Assert.EndsWith("," & Column("Temps", T1, 3, 213072) & ")", Cell(Data, 2, 32))
