@@ -712,8 +712,8 @@ ErrTrap:
                     End If
                     Select Case SourceFormat.ToUpper
                         Case "COVER"
-                            ' Blocks follow one another; the type byte of each is read first, and a
-                            ' byte above 16 (the trailer) ends the walk.
+                            ' Blocks follow one another; the type byte of each is read first, a
+                            ' network block is stepped over and a byte above 16 ends the walk.
                             Wanted = SourceParameter
                             fs = New IO.FileStream(SourceFile, IO.FileMode.Open, IO.FileAccess.Read)
                             FileLength = fs.Length
@@ -724,6 +724,10 @@ ErrTrap:
                                 BlockType = fs.ReadByte
                                 fs.Close()
                                 If BlockType < 0 Or BlockType > 16 Then Exit Do
+                                If BlockType = BFDataId.BF_Network Or BlockType = BFDataId.BF_Macros Then
+                                    Location += New ThermalModel().ReadHeaderFromBinaryFile(SourceFile, Location)
+                                    Continue Do
+                                End If
                                 ReadHeaderFromBINFile(SourceFile, Location)
                                 If SourceParameter = Wanted Then
                                     ReadDataFromBINFile(SourceFile, Location, FormOutput, Status, Progress, OutputToLogStream, StatusListBox)
