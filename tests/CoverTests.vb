@@ -85,6 +85,56 @@ Public Module CoverTestRun
         Next
         Return -1
     End Function
+
+    Public Messages As New List(Of String)
+
+    ''' <summary>
+    ''' Answers the dialogs a job opens from a timer, as a user would: a message box is closed and
+    ''' its text kept in Messages; any other form but COVeR is handed to Answer, which returns True
+    ''' once it has dealt with it. Stop the timer when the job is done.
+    ''' </summary>
+    Public Function AnswerDialogs(ByVal Answer As Func(Of Form, Boolean)) As Timer
+        Dim Watch As New Timer With {.Interval = 200}
+        Messages.Clear()
+        AddHandler Watch.Tick, Sub()
+                                   Watch.Stop()
+                                   For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                       If Dialog.GetType.Name = "MessageBoxForm" Then
+                                           Messages.Add(CStr(Dialog.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog)))
+                                           Dialog.Close()
+                                       End If
+                                   Next
+                                   For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                       If Not TypeOf Dialog Is COVeR AndAlso Dialog.Visible AndAlso Answer(Dialog) Then Exit For
+                                   Next
+                                   Watch.Start()
+                               End Sub
+        Watch.Start()
+        Return Watch
+    End Function
+
+    ''' <summary>
+    ''' A member of a form that its class keeps to itself, by name.
+    ''' </summary>
+    Public Function Member(ByVal Owner As Object, ByVal Name As String) As Object
+        Dim Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+        If Owner.GetType.GetProperty(Name, Flags) IsNot Nothing Then Return Owner.GetType.GetProperty(Name, Flags).GetValue(Owner)
+        Return Owner.GetType.GetField(Name, Flags).GetValue(Owner)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the toolbar button of that name.
+    ''' </summary>
+    Public Sub ClickToolBar(ByVal Cover As COVeR, ByVal Name As String)
+        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(CoverControl(Cover, "ToolBar1"), {New ToolBarButtonClickEventArgs(CoverControl(Cover, Name))})
+    End Sub
+
+    ''' <summary>
+    ''' Presses ("OnMouseDown") or releases ("OnMouseUp") the left button over the picture box.
+    ''' </summary>
+    Public Sub Mouse(ByVal Cover As COVeR, ByVal Action As String, ByVal X As Integer, ByVal Y As Integer)
+        GetType(Control).GetMethod(Action, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(CoverControl(Cover, "PictureBox1"), {New MouseEventArgs(MouseButtons.Left, 1, X, Y, 0)})
+    End Sub
 End Module
 
 <Collection("TARP session")>
@@ -277,6 +327,168 @@ Public Class CoverTests
             Assert.Equal(1.0!, coverGlobals.TemperatureMultiplier)
             Assert.Equal(0.0!, coverGlobals.TemperatureOffset)
         Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A drag over the plot zooms into the dragged rectangle; the plot menu's Edit Axes dialog
+    ''' sets the limits and divisions typed into it.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotZoomAndAxesDialog()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing
+        Try
+            SelectEntry(Cover, "Nodes\BOX")
+            Cover.Refresh()
+            Dim P1() As Single = coverGlobals.CoverData.GetPlotCoords(300, 200), P2() As Single = coverGlobals.CoverData.GetPlotCoords(700, 400)
+            Mouse(Cover, "OnMouseDown", 300, 200)
+            Mouse(Cover, "OnMouseUp", 700, 400)
+            With coverGlobals.CoverPlot
+                Assert.InRange(P1(0), .XAxis.StartValue, P2(0))
+                Assert.InRange(P2(0), P1(0), .XAxis.EndValue)
+                Assert.True(.XAxis.EndValue - .XAxis.StartValue < 50)
+                Assert.InRange(P2(1), .YAxis.StartValue, P1(1))
+            End With
+
+            Answer = AnswerDialogs(Function(Dialog)
+                                       If Not TypeOf Dialog Is coverPlot_Properties Then Return False
+                                       With CType(Dialog, coverPlot_Properties)
+                                           .XMin.Text = "10" : .XMax.Text = "40" : .XMajor.Text = "10"
+                                           .YMin.Text = "30" : .YMax.Text = "40" : .YMajor.Text = "2"
+                                       End With
+                                       CType(Member(Dialog, "Apply"), Button).PerformClick()
+                                       Return True
+                                   End Function)
+            CType(CoverControl(Cover, "EditAxes"), MenuItem).PerformClick()
+            With coverGlobals.CoverPlot
+                Assert.Equal({10.0!, 40.0!, 10.0!}, {.XAxis.StartValue, .XAxis.EndValue, .XAxis.MajorDivision})
+                Assert.Equal({30.0!, 40.0!, 2.0!}, {.YAxis.StartValue, .YAxis.EndValue, .YAxis.MajorDivision})
+            End With
+            Assert.Empty(Messages)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' On a group canvas, Plot Group opens a plot window with the clicked box's Tmin, T, Tmax and
+    ''' heat, and Plot Linear Heat Flow one with a connector's end temperatures and its linear heat
+    ''' flow; the plot fills the window when it is resized.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotWindowShowsGroupAndConnector()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Box As GraphicalHMObjects.HMBoxCollection.HMBox = coverGlobals.CurrentGHM.HMBoxes.Item("PANELS")
+            Mouse(Cover, "OnMouseDown", CInt((Box.Left + Box.Right) / 2), CInt((Box.Top + Box.Bottom) / 2))
+            Mouse(Cover, "OnMouseUp", CInt((Box.Left + Box.Right) / 2), CInt((Box.Top + Box.Bottom) / 2))
+            CType(CoverControl(Cover, "PlotGroup"), MenuItem).PerformClick()
+            Dim Window As coverPlotDisplay = Application.OpenForms.OfType(Of coverPlotDisplay).Last, Plot As Plotting = Member(Window, "myPlot")
+            Assert.Equal("GroupBox: PANELS", Plot.PlotTitle)
+            Assert.Equal({"20.0000", "22.5000", "25.0000", "9.0000"}, Plot.Series.Select(Function(Series) Series.YData(0)).ToArray)
+            Window.Close()
+
+            coverGlobals.CurrentGHM.SelectedType = "Connector"
+            coverGlobals.CurrentGHM.SelectedObject = "PANELS-STRUCTURE"
+            CType(CoverControl(Cover, "PlotLinHeatFlow"), MenuItem).PerformClick()
+            Window = Application.OpenForms.OfType(Of coverPlotDisplay).Last
+            Plot = Member(Window, "myPlot")
+            Assert.Equal({"27.5000", "22.5000"}, {Plot.Series(0).YData(0), Plot.Series(1).YData(0)})
+            ' G 0.25 over the 10 degrees between BOX.10 (in STRUCTURE) and PANEL.10.
+            Assert.Equal({"HFL", "STRUCTURE->PANELS", "-2.5000"}, {Plot.Series(2).DataType, Plot.Series(2).Source, Plot.Series(2).YData(0)})
+            For Wait As Integer = 1 To 10
+                Application.DoEvents() : Threading.Thread.Sleep(50)
+            Next
+            Window.Size = New Drawing.Size(900, 600)
+            Application.DoEvents()
+            Assert.Equal(Window.ClientSize, CType(Member(Window, "PictureBox1"), PictureBox).Size)
+            Window.Close()
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The plot menu's Copy to Clipboard redraws the plot into a bitmap the size of the picture
+    ''' box, keeps it in COVeR's scratch folder and puts it on the clipboard. (Mono's clipboard
+    ''' tells that it holds an image but does not hand one back.)
+    ''' </summary>
+    <Fact>
+    Public Sub CopiesPlotImageToClipboard()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Clipboard.SetText("no image")
+            Dim Started As Date = Now.AddSeconds(-1)
+            CType(CoverControl(Cover, "CopyPlotToClipboard"), MenuItem).PerformClick()
+            Assert.True(Clipboard.ContainsImage())
+            Dim Saved As String = Directory.GetFiles(tarpGlobals.COVeRScratchDirectory, "CoverImage*.bmp").OrderBy(Function(f) File.GetLastWriteTime(f)).Last
+            Assert.True(File.GetLastWriteTime(Saved) >= Started)
+            Using Copy As New Drawing.Bitmap(Saved)
+                Assert.Equal(CType(CoverControl(Cover, "PictureBox1"), PictureBox).Size, Copy.Size)
+            End Using
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Print Preview opens the preview of a document holding the plot data, the heat flow table
+    ''' and images of the plot and the canvas. Mono draws no preview pages without an installed
+    ''' printer (it says so in a message box), so the document is checked instead of the pages.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintPreviewShowsPlotAndHeatFlows()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, Document As Drawing.Printing.PrintDocument = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Answer = AnswerDialogs(Function(Dialog)
+                                       If Not TypeOf Dialog Is PrintPreviewDialog Then Return False
+                                       Document = CType(Dialog, PrintPreviewDialog).Document
+                                       Dialog.Close()
+                                       Return True
+                                   End Function)
+            ClickToolBar(Cover, "PrintPreview")
+            Assert.IsType(Of coverDataObject.CoverPrint)(Document)
+            With CType(Document, coverDataObject.CoverPrint)
+                Assert.Equal({"Source", "0", "22.5000"}, {.PlotData(0, 1), .PlotData(6, 1), .PlotData(6, 2)})
+                Assert.Equal(coverGlobals.CoverData.BHF.HeatFlowData.Length, .HeatFlowData.Length)
+                Assert.True(File.Exists(.PlotImage) And File.Exists(.HeatMapImage))
+            End With
+            Assert.DoesNotContain(Messages, Function(Message) Message.StartsWith("Error"))
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Animate asks for the delay and redraws the canvas at each time step with that step's
+    ''' values (taken from the heat flows of the last selection), then clears the legend range.
+    ''' </summary>
+    <Fact>
+    Public Sub AnimatesCanvasOverTimeSteps()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, Frames As New List(Of String)
+        Try
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            AddHandler CType(CoverControl(Cover, "PictureBox1"), PictureBox).Paint, Sub() Frames.Add(coverGlobals.CurrentGHM.CurTimeStep & ":" & coverGlobals.CurrentGHM.HMBoxes.Item("PANELS").Temperature)
+            Answer = AnswerDialogs(Function(Dialog)
+                                       If Dialog.Text <> "Enter Delay for Animation" Then Return False
+                                       Dialog.Controls.OfType(Of TextBox).First.Text = "1"
+                                       Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                                       Return True
+                                   End Function)
+            ClickToolBar(Cover, "Animate")
+            Assert.Equal({"0:22.5", "50:24.5"}, Frames.Where(Function(f) Not f.StartsWith(":")).Distinct.ToArray)
+            Assert.Equal(0.0!, coverGlobals.CurrentGHM.LegendMax)
+            Assert.Empty(Messages)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
             CloseCover(Cover)
         End Try
     End Sub

@@ -207,7 +207,7 @@ ErrorHandler:
         CoverPlot.PlotTitle = CurNodeOrGroup
         CoverPlot.DefinePlotAxes(Pa.StartValue, Pa.EndValue, Pb.StartValue, Pb.EndValue _
                                   , Nothing _
-                                  , Nothing, Nothing, Nothing)
+                                  , Nothing, PlotXSub, PlotYSub)
         PictureBox1.Refresh()
     End Sub
 

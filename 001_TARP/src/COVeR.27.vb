@@ -169,7 +169,7 @@ Err_Handler:
 
     End Sub
 
-    Private Sub CopyToClipboard_Click(sender As Object, e As EventArgs) Handles CopyToClipboard.Click
+    Private Sub CopyToClipboard_Click(sender As Object, e As EventArgs) Handles CopyToClipboard.Click, CopyPlotToClipboard.Click
         Dim BitMapNum As Integer
 
         Dim fso As New Common.FSO2

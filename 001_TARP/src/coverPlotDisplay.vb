@@ -13,7 +13,6 @@ Public Class coverPlotDisplay
     End Sub
 
     Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox1.Paint
-        Me.SuspendLayout()
         ' e.Graphics is valid only inside this Paint handler.
         myPlot.DrawPlot(e.Graphics)
 

@@ -33,7 +33,7 @@ Public Class coverPlot_Properties
 
     ''' <summary>
     ''' Axes-only constructor. Each field of the caller's axes is copied into the Orig snapshots,
-    ''' while the Local axes keep the caller's references.
+    ''' while the Local axes keep the caller's references. The title and series are COVeR's plot's.
     ''' </summary>
     Public Sub New(ByRef XAxis As Plotting.PlotAxis, ByRef YAxis As Plotting.PlotAxis, ByRef Y2Axis As Plotting.PlotAxis)
         MyBase.New()
@@ -45,8 +45,8 @@ Public Class coverPlot_Properties
         Me.LocalXOrig = New Plotting.PlotAxis
         Me.LocalYOrig = New Plotting.PlotAxis
         Me.LocalY2Orig = New Plotting.PlotAxis
-        Me.OldPlot = New Plotting
-        Me.NewPlot = New Plotting
+        Me.OldPlot = coverGlobals.CoverPlot
+        Me.NewPlot = coverGlobals.CoverPlot.Clone
         Me.LocalX = XAxis
         Me.LocalY = YAxis
         Me.LocalY2 = Y2Axis
