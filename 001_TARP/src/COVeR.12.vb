@@ -197,7 +197,7 @@ ErrHandler:
                         Next
                     End If
 
-                    CoverData.DefineGroups(Me.FileOpen.FileName, False)
+                    CoverData.DefineGroups(Me.FileOpen.FileName, True)
                     AddGroupsToTree()
                     Me.TempTree.MakeFullNodeTree(Nothing, 0)
 

@@ -163,7 +163,7 @@ Err_Handler:
                 ' that collection.
                 Temps.LocalGroups = CoverData.Groups.Clone
                 Temps.LocalParameters = New tarpSession.tarpParameterCollection
-                Temps.LocalParameters.MakeMaxMinParameters(Temps.LocalGroups, False)
+                Temps.LocalParameters.MakeMaxMinParameters(Temps.LocalGroups, True)
 
                 If Not IsNothing(CoverData.Heats) Then CoverData.Heats.LocalGroups = CoverData.Groups.Clone
                 If Not IsNothing(CoverData.Conds) Then CoverData.Conds.LocalGroups = CoverData.Groups.Clone
@@ -274,9 +274,12 @@ Err_Handler:
         ' Groups are looked up by name here, so this must run before any other group can take the
         ' old name.
         CoverData.Groups(OldGroupNAme).GroupName = NewGroupName
+        GroupsChanged = True
 
-        'go through and update the fullgroupnames
+        'go through and update the parent and fullgroupnames
         For RecheckIndex = 0 To CoverData.Groups.Count - 1
+            If CoverData.Groups(RecheckIndex).ParentGroup = OldGroupNAme Then CoverData.Groups(RecheckIndex).ParentGroup = NewGroupName
+            If CoverData.Groups(RecheckIndex).FullGroupName = OldGroupNAme Then CoverData.Groups(RecheckIndex).FullGroupName = NewGroupName
             If CoverData.Groups(RecheckIndex).FullGroupName Like "*:" & OldGroupNAme & ":*" Then
                 CoverData.Groups(RecheckIndex).FullGroupName = CoverData.Groups(RecheckIndex).FullGroupName.Replace(":" & OldGroupNAme & ":", ":" & NewGroupName & ":")
             End If

@@ -75,7 +75,7 @@ Partial Public Class coverDataObject
         ' A group file, when present, replaces submodel-derived groups entirely. The submodel path
         ' is only the fallback.
         If F2.FileExists(GroupFilename) = True Then
-            DefineGroups(GroupFilename)
+            DefineGroups(GroupFilename, True)
             Groups.CleanUpGroups(Temps.NodeListSorted)
             ' Taken after CleanUpGroups, never before, so it reflects the cleaned groups.
             tarpGroups = Groups.Clone()
@@ -90,14 +90,17 @@ Partial Public Class coverDataObject
         End If
 
         ' Each submodel is also a group of its own nodes, from which the submodel plots and
-        ' submodel heat flows are calculated. The submodel values are calculated here, on this
-        ' thread, because they add their parameters to the session tree.
+        ' submodel heat flows are calculated. These groups and their parameters are COVeR's own,
+        ' so they are made with the session tree detached.
+        Dim hold As TreeView = tarpSession.TreeView
+        tarpSession.TreeView = Nothing
         Submodels.MakeGroupsFromSubmodels(Temps)
         Temps.LocalSubmodelGroups = Submodels.Clone
         Temps.CalculateLocalSubmodelsAndParameters()
         If IsNothing(Heats) = False Then Heats.LocalSubmodelGroups = Submodels.Clone : Heats.CalculateLocalSubmodelsAndParameters()
         If IsNothing(Caps) = False Then Caps.LocalSubmodelGroups = Submodels.Clone : Caps.CalculateLocalSubmodelsAndParameters()
         If IsNothing(EnvHeats) = False Then EnvHeats.LocalSubmodelGroups = Submodels.Clone : EnvHeats.CalculateLocalSubmodelsAndParameters()
+        tarpSession.TreeView = hold
         StartMakeSubmodelHeatFlows()
 
     End Sub
@@ -795,9 +798,9 @@ Partial Public Class coverDataObject
             ' Each data set gets its own Clone of Groups rather than a shared reference.
             Temps.LocalGroups = Groups.Clone()
             Temps.LocalParameters = New tarpParameterCollection
-            ' Parameters are built only for Temps, from Temps.LocalGroups. False is passed as
-            ' DoNotAddToTree.
-            Temps.LocalParameters.MakeMaxMinParameters(Temps.LocalGroups, False)
+            ' Parameters are built only for Temps, from Temps.LocalGroups. They are not the
+            ' session's, so they stay out of its tree.
+            Temps.LocalParameters.MakeMaxMinParameters(Temps.LocalGroups, True)
             ' Data sets that are Nothing are skipped, so any subset of them may be loaded.
             If IsNothing(Heats) = False Then Heats.LocalGroups = Groups.Clone()
             If IsNothing(Caps) = False Then Caps.LocalGroups = Groups.Clone()

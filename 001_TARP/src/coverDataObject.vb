@@ -68,9 +68,13 @@ Partial Public Class coverDataObject
 
         '   Load all Groups data
         If GroupFile <> "" Then
-            ' A missing group file leaves both Groups and GroupFilename untouched.
+            ' A missing group file leaves both Groups and GroupFilename untouched. The groups
+            ' are read with the session tree detached, since Groups is dropped at the end.
             If FSO.FileExists(GroupFile) = True Then
+                Dim hold As TreeView = tarpSession.TreeView
+                tarpSession.TreeView = Nothing
                 Groups.LoadGroupsFromFile(GroupFile)
+                tarpSession.TreeView = hold
                 GroupFilename = GroupFile
             End If
         End If

@@ -437,9 +437,9 @@ Partial Public Class tarpSession
                 gUpper = BR.ReadInt32
                 disp = BR.ReadInt32
 
-                ' The timestep dimension runs 0 to NoTimesteps - 1, exactly the number of
-                ' timesteps stored. Slots 6 and 7 of dimension 0 stay zero.
-                ReDim MajorSubmodelGroupHeatFlows(7, Temps.NoTimesteps - 1, gUpper, gUpper)
+                ' As in the group reader, the timestep dimension runs 0 to NoTimesteps: one slot
+                ' past the stored timesteps for the average. Slots 6 and 7 of dimension 0 stay zero.
+                ReDim MajorSubmodelGroupHeatFlows(7, Temps.NoTimesteps, gUpper, gUpper)
 
                 Dim i As Integer
                 Dim j As Integer
@@ -464,7 +464,7 @@ Partial Public Class tarpSession
                 gUpper = BR.ReadInt32
                 disp = BR.ReadInt32
 
-                ReDim MinorSubmodelGroupHeatFlows(7, Temps.NoTimesteps - 1, gUpper, gUpper)
+                ReDim MinorSubmodelGroupHeatFlows(7, Temps.NoTimesteps, gUpper, gUpper)
 
                 For gg = 0 To (disp - 1)
                     i = BR.ReadInt32
@@ -482,7 +482,7 @@ Partial Public Class tarpSession
                 gUpper = BR.ReadInt32
                 disp = BR.ReadInt32
 
-                ReDim SubSubmodelGroupHeatFlows(7, Temps.NoTimesteps - 1, gUpper, gUpper)
+                ReDim SubSubmodelGroupHeatFlows(7, Temps.NoTimesteps, gUpper, gUpper)
 
                 For gg = 0 To (disp - 1)
                     i = BR.ReadInt32
@@ -501,7 +501,7 @@ Partial Public Class tarpSession
                 gUpper = BR.ReadInt32
                 disp = BR.ReadInt32
 
-                ReDim Sub2SubmodelGroupHeatFlows(7, Temps.NoTimesteps - 1, gUpper, gUpper)
+                ReDim Sub2SubmodelGroupHeatFlows(7, Temps.NoTimesteps, gUpper, gUpper)
 
                 For gg = 0 To (disp - 1)
                     i = BR.ReadInt32
@@ -520,7 +520,7 @@ Partial Public Class tarpSession
                 gUpper = BR.ReadInt32
                 disp = BR.ReadInt32
 
-                ReDim Sub3SubmodelGroupHeatFlows(7, Temps.NoTimesteps - 1, gUpper, gUpper)
+                ReDim Sub3SubmodelGroupHeatFlows(7, Temps.NoTimesteps, gUpper, gUpper)
 
                 For gg = 0 To (disp - 1)
                     i = BR.ReadInt32

@@ -1,0 +1,235 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TARP
+
+''' <summary>
+''' COVeR's group editing and group loading, the heat-flow cache, the network report, the
+''' display boxes and the main window's tree after a load, run on the small model that
+''' CoverTests builds (data/cover). A dialog a command opens is answered from a timer, as a user
+''' would answer it.
+''' </summary>
+<Collection("TARP session")>
+Public Class CoverGroupTests
+
+    ''' <summary>
+    ''' Answers each modal dialog that opens while the returned timer runs: a file dialog gets the
+    ''' file name and Open, the list dialog gets the lines and OK, a message box is read into
+    ''' Messages and answered Yes (or OK).
+    ''' </summary>
+    Private Shared Function Answer(ByVal FileName As String, ByVal Messages As List(Of String), Optional ByVal Lines As String = "") As Timer
+        Dim T As New Timer With {.Interval = 200}
+        AddHandler T.Tick, Sub()
+                               For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                   If Not F.Modal Then Continue For
+                                   Dim Buttons = Controls(F).OfType(Of Button)()
+                                   If F.GetType.Name = "MessageBoxForm" Then
+                                       Messages.Add(CStr(F.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F)))
+                                       Buttons.First(Function(b) b.Text.Replace("&", "") = "Yes" OrElse b.Text = "OK").PerformClick()
+                                   ElseIf TypeOf F Is tarpAddMultiple Then
+                                       Controls(F).OfType(Of TextBox).Single.Text = Lines
+                                       Buttons.First(Function(b) b.Text = "OK").PerformClick()
+                                   ElseIf Buttons.Any(Function(b) b.Text = "Open") Then
+                                       Controls(F).OfType(Of ComboBox).First(Function(c) c.Text = "").Text = FileName
+                                       Buttons.First(Function(b) b.Text = "Open").PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
+    Private Shared Function Controls(ByVal Parent As Control) As IEnumerable(Of Control)
+        Return Parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(Controls(c)))
+    End Function
+
+    ''' <summary>
+    ''' Clicks a toolbar button as a user does.
+    ''' </summary>
+    Private Shared Sub Press(ByVal Cover As COVeR, ByVal Bar As String, ByVal Button As String)
+        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(CoverControl(Cover, Bar), {New ToolBarButtonClickEventArgs(CoverControl(Cover, Button))})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub ShowTab(ByVal Cover As COVeR, ByVal Tab As String)
+        CType(CoverControl(Cover, "TabControl1"), TabControl).SelectedTab = CoverControl(Cover, Tab)
+        Application.DoEvents()
+        Do While coverGlobals.CoverData.QueryThreads <> 0
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    Private Shared Function Names(ByVal Entries As TreeNodeCollection) As String()
+        Return Entries.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray
+    End Function
+
+    ''' <summary>
+    ''' Loading a group file from the Groups tab (removing the groups there were) puts its groups
+    ''' in the tree with their values; renaming one in the group list renames it, with its
+    ''' subgroup, in the tree and keeps its values; groups made from a list join the tree at
+    ''' their levels.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadsRenamesAndAddsGroups()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Messages As New List(Of String)
+        Dim Answering As Timer = Answer(Path.Combine(Folder, "groups2.grp"), Messages, "WARM" & vbCrLf & "  SPOT")
+        Try
+            ShowTab(Cover, "GroupTab")
+            Press(Cover, "GroupToolbar", "GTB_Load")
+            Assert.Equal({"Do you wish to remove existing groups prior to import?  No will append"}, Messages)
+            Assert.Equal({"HOT", "COOL", "EDGE"}, coverGlobals.CoverData.Groups.Cast(Of tarpSession.tarpGroupCollection.tarpGroup).Select(Function(g) g.GroupName).ToArray)
+            ShowTab(Cover, "TempTab")
+            Dim Tree As MSTreeView = CoverControl(Cover, "TempTree")
+            Assert.Equal({"HOT", "COOL"}, Names(Tree.Nodes(1).Nodes))
+            SelectEntry(Cover, "Groups\HOT")
+            Assert.Equal({"32.5000", "33.5000", "33.0000"}, coverGlobals.CoverPlot.Series(0).YData)
+
+            ShowTab(Cover, "GroupTab")
+            Dim List As TreeView = CoverControl(Cover, "GroupList")
+            Assert.Equal({"HOT", "COOL"}, Names(List.Nodes(1).Nodes))
+            List.SelectedNode = List.Nodes(1).Nodes(1)
+            GetType(TreeView).GetMethod("OnAfterLabelEdit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(List, {New NodeLabelEditEventArgs(List.SelectedNode, "COLD")})
+            ShowTab(Cover, "TempTab")
+            Assert.Equal({"HOT", "COLD"}, Names(Tree.Nodes(1).Nodes))
+            Assert.Equal("EDGE", Tree.Nodes(1).Nodes(1).Nodes(0).Text)
+            SelectEntry(Cover, "Groups\COLD\EDGE")
+            Assert.Equal({"25.0000", "27.0000", "26.0000"}, coverGlobals.CoverPlot.Series(0).YData)
+
+            ShowTab(Cover, "GroupTab")
+            List.SelectedNode = List.Nodes(0)
+            Press(Cover, "GroupToolbar", "GTB_MakeList")
+            Assert.Equal({"HOT", "COLD", "WARM"}, Names(Tree.Nodes(1).Nodes))
+            Assert.Equal("SPOT", Tree.Nodes(1).Nodes(2).Nodes(0).Text)
+            Assert.Empty(Messages.Skip(1))
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A click on the idle group (submodel) heat flow panel writes the computed heat flows to the
+    ''' .chf (Sub.chf) file; on the next load, a click while they are being computed reads them
+    ''' back instead, with the values that were written.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatFlowCacheReadsBackWrittenValues()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Messages As New List(Of String)
+        Dim Answering As Timer = Answer("", Messages), Status As StatusBar = CoverControl(Cover, "Status")
+        Dim Click = Sub(Panel As Integer) GetType(StatusBar).GetMethod("OnPanelClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Status, {New StatusBarPanelClickEventArgs(Status.Panels(Panel), MouseButtons.Left, 1, 0, 0)})
+        Dim Minor(,,,) As Single, MajorSub(,,,) As Single
+        Try
+            Assert.Equal("GrpHeatFlow", Status.Panels(19).Text)
+            Click(19)
+            Click(18)
+            Minor = coverGlobals.CoverData.BHF.MinorGroupHeatFlows.Clone
+            MajorSub = coverGlobals.CoverData.BHF.MajorSubmodelGroupHeatFlows.Clone
+            Assert.StartsWith("Calculated HeatFlows written to:", Messages(0))
+            Assert.True(File.Exists(Path.Combine(Folder, "model.chf")) And File.Exists(Path.Combine(Folder, "modelSub.chf")))
+        Finally
+            CloseCover(Cover)
+        End Try
+        Dim Written As String = Folder
+        Cover = OpenCover(Folder)
+        Status = CoverControl(Cover, "Status")
+        Try
+            File.Copy(Path.Combine(Written, "model.chf"), Path.Combine(Folder, "model.chf"))
+            File.Copy(Path.Combine(Written, "modelSub.chf"), Path.Combine(Folder, "modelSub.chf"))
+            With coverGlobals.CoverData.BHF
+                ReDim .MinorGroupHeatFlows(0, 0, 0, 0)
+                ReDim .MajorSubmodelGroupHeatFlows(0, 0, 0, 0)
+                ' While they are computed the panels show the progress.
+                Status.Panels(19).Text = "GrpHeatFlow 50%"
+                Click(19)
+                Status.Panels(18).Text = "SubHeatFlow 50%"
+                Click(18)
+                Assert.StartsWith("Calculated HeatFlows for Groups read from:", Messages(2))
+                ' The 2.5 W from BOX.10 to PANEL.10 over G = 0.25 at time 0, between BOXES and PANELS.
+                Assert.Equal(2.5!, .MinorGroupHeatFlows(1, 0, 1, 3))
+                Dim Differ As New List(Of String)
+                For Each Pair In {({Minor, .MinorGroupHeatFlows}), ({MajorSub, .MajorSubmodelGroupHeatFlows})}
+                    For c As Integer = 0 To 5 : For t As Integer = 0 To .Temps.NoTimesteps - 1 : For i As Integer = 0 To Pair(0).GetUpperBound(2) : For j As Integer = 0 To Pair(0).GetUpperBound(3)
+                        If Pair(0)(c, t, i, j) <> Pair(1)(c, t, i, j) Then Differ.Add(c & "," & t & "," & i & "," & j & ": " & Pair(0)(c, t, i, j) & " " & Pair(1)(c, t, i, j))
+                    Next : Next : Next : Next
+                Next
+                Assert.Empty(Differ)
+            End With
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The network report lists the files the .cvr was built from and the model's counts.
+    ''' </summary>
+    <Fact>
+    Public Sub NetworkReportListsFilesAndCounts()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Messages As New List(Of String)
+        Dim Answering As Timer = Answer("", Messages)
+        Try
+            Press(Cover, "ToolBar1", "ToolBarButton1")
+            Dim Report() As String = Messages.Single.Split({vbCrLf}, StringSplitOptions.None)
+            Assert.Equal({"Output File:", "  Path: " & Folder, "  File: model.out"}, Report.Take(3))
+            Assert.Contains("  File: groups.grp", Report)
+            Assert.Equal({"No Timesteps: 2", "No Nodes: 5", "No Conds: 8", "No TMM Nodes: 5", "No TMM Conds: 8", "No TMM Lin Conds: 3", "No TMM Rad Conds: 5"}, Report.Skip(Report.Length - 7))
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The heat flow grid shows the temperature columns as long as the Temperatures box is
+    ''' checked, and a new COVeR window starts with the boxes and the display agreeing.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatFlowGridFollowsShowBoxes()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Dim Header = Function() Enumerable.Range(5, CType(CoverControl(Cover, "HeatFlowGrid"), DataGridView).ColumnCount - 5).Select(Function(c) GridCell(CoverControl(Cover, "HeatFlowGrid"), 6, c)).ToArray
+        Try
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Assert.Equal({"Temp j", "Cond j", "Heat j", "Temp j", "Cond j", "Heat j"}, Header())
+            CType(CoverControl(Cover, "ShowT"), CheckBox).Checked = False
+            Assert.Equal({"Cond j", "Heat j", "Cond j", "Heat j"}, Header())
+            Assert.Equal("2.5", GridCell(CoverControl(Cover, "HeatFlowGrid"), FlowRow(CoverControl(Cover, "HeatFlowGrid"), "STRUCTURE", "L"), 6))
+        Finally
+            CloseCover(Cover)
+        End Try
+        Cover = OpenCover(Folder)
+        Try
+            Assert.True(CType(CoverControl(Cover, "ShowT"), CheckBox).Checked)
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Assert.Equal({"Temp j", "Cond j", "Heat j", "Temp j", "Cond j", "Heat j"}, Header())
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' After a load the main window's tree lists the session's groups once and none of COVeR's
+    ''' own parameters or submodel groups, so File>New leaves nothing behind.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadLeavesSessionTreeToSessionGroups()
+        If tarpGlobals.MainForm Is Nothing Then
+            Dim Main As New tarpMain()
+        End If
+        ' The tree starts empty; the other tests' windows leave their groups there.
+        Dim Tree As TreeView = GetType(tarpMain).GetProperty("Session_Tree", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(tarpGlobals.MainForm)
+        Dim Groups As TreeNode = Tree.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Groups"), Parameters As TreeNode = Tree.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Parameters")
+        Groups.Nodes.Clear()
+        Parameters.Nodes.Clear()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            Assert.Equal({"STRUCTURE", "SPACE"}, Names(Groups.Nodes))
+            Assert.Equal({"PANELS", "BOXES"}, Names(Groups.Nodes(0).Nodes))
+            Assert.Empty(Parameters.Nodes)
+            CType(tarpGlobals.MainForm, tarpMain).NewSession()
+            Assert.Empty(Groups.Nodes)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+End Class
