@@ -492,4 +492,32 @@ Public Class CoverTests
             CloseCover(Cover)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Set Average over the cycle picked in the plot grid (the step at 50) puts that step's values
+    ''' in the Avg row and keeps every output step in the heat flow grid of a later selection.
+    ''' </summary>
+    <Fact>
+    Public Sub SetAverageThenSelectShowsAveragedFlows()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing
+        Try
+            Answer = AnswerDialogs(Function(Dialog) False)
+            SelectEntry(Cover, "Nodes\BOX")
+            Dim Plot As DataGridView = CoverControl(Cover, "PlotDataGrid"), Flows As DataGridView = CoverControl(Cover, "HeatFlowGrid")
+            Plot.ClearSelection()
+            Plot.Rows(7).Cells(1).Selected = True
+            CType(CoverControl(Cover, "SetAverage"), Button).PerformClick()
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Assert.Empty(Messages)
+            Assert.Equal({"Avg", "24.5", "10"}, {GridCell(Plot, 8, 1), GridCell(Plot, 8, 2), GridCell(Plot, 8, 5)})
+            ' The BOXES-PANELS average slot takes the 2.25 at step 50, not the mean with step 0's 2.5.
+            Assert.Equal(2.25!, coverGlobals.CoverData.BHF.MinorGroupHeatFlows(1, 2, 1, 3))
+            Dim Row As Integer = FlowRow(Flows, "STRUCTURE", "L")
+            Assert.Equal({"0", "50"}, {GridCell(Flows, 0, 5), GridCell(Flows, 0, 8)})
+            Assert.Equal({"2.5", "2.3"}, {GridCell(Flows, Row, 7), GridCell(Flows, Row, 10)})
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
 End Class

@@ -135,9 +135,8 @@ Partial Public Class COVeR
     Private Sub SetAverage_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SetAverage.Click
         Dim i As Integer
         ' ReDim without Preserve keeps the size but resets every element to its default,
-        ' discarding earlier averages and flags.
+        ' discarding earlier averages.
         ReDim CoverData.AveragedData(CoverData.AveragedData.GetUpperBound(0))
-        ReDim CoverData.Temps.OutputTimeStepsBool(CoverData.Temps.OutputTimeStepsBool.GetUpperBound(0))
         Dim j As Integer
         Dim PointCounter As Integer
         'Find Current Average times?
