@@ -138,10 +138,10 @@ Public Class CoverGroupTests
             File.Copy(Path.Combine(Written, "modelSub.chf"), Path.Combine(Folder, "modelSub.chf"))
             With coverGlobals.CoverData.BHF
                 ReDim .MinorGroupHeatFlows(0, 0, 0, 0)
-                ReDim .MajorSubmodelGroupHeatFlows(0, 0, 0, 0)
                 ' While they are computed the panels show the progress.
                 Status.Panels(19).Text = "GrpHeatFlow 50%"
                 Click(19)
+                ReDim .MajorSubmodelGroupHeatFlows(0, 0, 0, 0)
                 Status.Panels(18).Text = "SubHeatFlow 50%"
                 Click(18)
                 Assert.StartsWith("Calculated HeatFlows for Groups read from:", Messages(2))

@@ -512,6 +512,8 @@ Public Class CoverTests
             Assert.Equal({"Avg", "24.5", "10"}, {GridCell(Plot, 8, 1), GridCell(Plot, 8, 2), GridCell(Plot, 8, 5)})
             ' The BOXES-PANELS average slot takes the 2.25 at step 50, not the mean with step 0's 2.5.
             Assert.Equal(2.25!, coverGlobals.CoverData.BHF.MinorGroupHeatFlows(1, 2, 1, 3))
+            ' The submodels' average slot takes the mean over the output steps, -2.5 and -2.25.
+            Assert.Equal(-2.375!, coverGlobals.CoverData.BHF.MajorSubmodelGroupHeatFlows(1, 2, 0, 1))
             Dim Row As Integer = FlowRow(Flows, "STRUCTURE", "L")
             Assert.Equal({"0", "50"}, {GridCell(Flows, 0, 5), GridCell(Flows, 0, 8)})
             Assert.Equal({"2.5", "2.3"}, {GridCell(Flows, Row, 7), GridCell(Flows, Row, 10)})

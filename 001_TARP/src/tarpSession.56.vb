@@ -225,9 +225,10 @@ Err_Renamed:
                 ' check, so they must be allocated whenever it is, each with a time upper bound of
                 ' at least NoTimesteps.
                 If IsNothing(MajorSubmodelGroupHeatFlows) Then Exit Sub
-                ' The selection flags must cover exactly NoTimesteps steps, otherwise nothing is
+                ' The selection flags must hold the NoTimesteps steps and the average slot, as the
+                ' .cvr reader sizes them (the group average tests the same), otherwise nothing is
                 ' averaged.
-                If Temps.OutputTimeStepsBool.GetUpperBound(0) <> Temps.NoTimesteps - 1 Then Exit Sub
+                If Temps.OutputTimeStepsBool.GetUpperBound(0) <> Temps.NoTimesteps Then Exit Sub
                 Dim i, d, f As Integer
                 Dim AvgN As Integer = 0
                 'HEAT FLOW-------------------------------------------------
