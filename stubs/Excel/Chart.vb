@@ -661,30 +661,6 @@ Namespace Microsoft.Office.Interop.Excel
             Sheet = Owner
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As ChartObject
-            Get
-                If TypeOf Index Is String Then
-                    Dim o As ChartObject = Items.Find(Function(x) x.Name = CStr(Index))
-                    If o Is Nothing Then Throw New COMException("Invalid index.", &H8002000B)
-                    Return o
-                End If
-                Return Items(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public Function Add(ByVal Left As Double, ByVal Top As Double, ByVal Width As Double, ByVal Height As Double) As ChartObject
-            Dim c As New Chart(Sheet.Book, "Chart " & (Items.Count + 1))
-            Dim o As ChartObject = Adopt(c)
-            o.Left = Left : o.Top = Top : o.Width = Width : o.Height = Height
-            Return o
-        End Function
-
         Friend Function Adopt(ByVal c As Chart) As ChartObject
             Dim o As New ChartObject(Me, c) With {.Name = "Chart " & (Items.Count + 1)}
             c.Holder = o
@@ -693,21 +669,12 @@ Namespace Microsoft.Office.Interop.Excel
             Sheet.Shapes.AddShape("Chart")
             Return o
         End Function
-
-        Public Function Delete() As Object
-            Items.Clear()
-            Return True
-        End Function
     End Class
 
     Public Class ChartObject
         Private ReadOnly Owner As ChartObjects
         Private ReadOnly _Chart As Chart
         Public Property Name As String
-        Public Property Left As Double
-        Public Property Top As Double
-        Public Property Width As Double = 360
-        Public Property Height As Double = 216
 
         Friend Sub New(ByVal Collection As ChartObjects, ByVal EmbeddedChart As Chart)
             Owner = Collection
@@ -723,19 +690,6 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub Remove()
             Owner.Items.Remove(Me)
         End Sub
-
-        Public Function Delete() As Object
-            Remove()
-            Return True
-        End Function
-
-        Public Function Activate() As Object
-            Return True
-        End Function
-
-        Public Function [Select](Optional ByVal Replace As Object = Nothing) As Object
-            Return True
-        End Function
     End Class
 
     ''' <summary>Shapes on a worksheet (pictures among them), 1-based.</summary>

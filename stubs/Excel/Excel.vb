@@ -50,13 +50,6 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Property ActiveWorkbook As Workbook
 
-        Public ReadOnly Property ActiveSheet As Object
-            Get
-                If ActiveWorkbook Is Nothing Then Return Nothing
-                Return ActiveWorkbook.ActiveSheet
-            End Get
-        End Property
-
         ''' <summary>No formula engine: formulas are kept as text, so there is nothing to compute.</summary>
         Public Sub Calculate()
         End Sub

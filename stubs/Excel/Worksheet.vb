@@ -101,7 +101,7 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property ChartObjects As ChartObjects
+        Friend ReadOnly Property ChartObjects As ChartObjects
             Get
                 Return _ChartObjects
             End Get
