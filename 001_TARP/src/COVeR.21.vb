@@ -6,7 +6,11 @@ Partial Public Class COVeR
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub HeatFlowGrid_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles HeatFlowGrid.KeyUp
+    ''' <summary>
+    ''' Ctrl+C or Ctrl+Insert copies the heat flow grid, or the plot data grid, to the clipboard
+    ''' as tab separated text.
+    ''' </summary>
+    Private Sub HeatFlowGrid_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles HeatFlowGrid.KeyUp, PlotDataGrid.KeyUp
 
         On Error GoTo ErrorHandler
 
@@ -36,13 +40,14 @@ ErrorHandler:
                 Dim CellContents As Object = ""
                 Dim RowIndex As Integer
                 Dim ColumnIndex As Integer
+                Dim Grid As DataGridView = sender
 
-                For RowIndex = 0 To HeatFlowGrid.Rows.Count - 1
-                    For ColumnIndex = 0 To HeatFlowGrid.Columns.Count - 1
+                For RowIndex = 0 To Grid.Rows.Count - 1
+                    For ColumnIndex = 0 To Grid.Columns.Count - 1
                         ' Every cell gets a trailing tab, including the last one in a row, before
                         ' the CRLF. A 2x2 grid of a, b, c, d gives "a TAB b TAB CRLF c TAB d TAB
                         ' CRLF".
-                        CellContents &= HeatFlowGrid.Rows(RowIndex).Cells(ColumnIndex).Value & vbTab
+                        CellContents &= Grid.Rows(RowIndex).Cells(ColumnIndex).Value & vbTab
                     Next
                     CellContents &= vbCrLf
                 Next
@@ -54,50 +59,6 @@ ErrorHandler:
         End If
     End Sub
 
-
-    ''' <summary>
-    ''' Ctrl+C or Ctrl+Insert copies the plot data grid to the clipboard as tab separated text,
-    ''' as HeatFlowGrid_KeyUp does for the heat flow grid.
-    ''' </summary>
-    Private Sub PlotDataGrid_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PlotDataGrid.KeyUp
-
-        On Error GoTo ErrorHandler
-
-        If IsNothing(CoverKeystrokeIndex) Then CoverKeystrokeIndex = 0
-        CoverKeystrokeIndex += 1
-        If CoverKeystrokeIndex > CoverKeystrokeLog.GetUpperBound(0) Then CoverKeystrokeIndex = 1
-        CoverKeystrokeLog(CoverKeystrokeIndex) = "PlotDataGrid_KeyUp: " & e.KeyValue
-
-ErrorHandler:
-        If Err.Number Then
-            MsgBox("Error in PlotDataGrid_KeyUp Method:" & Err.Description)
-        Else
-            Select Case e.KeyCode
-                Case Keys.Insert, Keys.C
-                Case Else
-                    Exit Sub
-            End Select
-
-            If e.Control Then
-                Me.Cursor = Cursors.WaitCursor
-
-                Dim CellContents As Object = ""
-                Dim RowIndex As Integer
-                Dim ColumnIndex As Integer
-
-                For RowIndex = 0 To PlotDataGrid.Rows.Count - 1
-                    For ColumnIndex = 0 To PlotDataGrid.Columns.Count - 1
-                        CellContents &= PlotDataGrid.Rows(RowIndex).Cells(ColumnIndex).Value & vbTab
-                    Next
-                    CellContents &= vbCrLf
-                Next
-
-                Clipboard.SetText(CellContents)
-
-                Me.Cursor = Cursors.Default
-            End If
-        End If
-    End Sub
 
     Private Sub Plot_Grid_Splitter_SplitterMoved(ByVal sender As Object, ByVal e As SplitterEventArgs) Handles Plot_Grid_Splitter.SplitterMoved, TreeView_Splitter.SplitterMoved, HeatFlowGrid_Splitter2.SplitterMoved, HeatFlowGrid_Splitter1.SplitterMoved
 
