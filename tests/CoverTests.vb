@@ -14,6 +14,7 @@ Public Module CoverTestRun
         If tarpGlobals.MainForm Is Nothing Then
             Dim Main As New tarpMain()
         End If
+        tarpSession.tarpPreference.DebugGUI = 0
         tarpSession.NoOpen = True
         Folder = Path.Combine(Path.GetTempPath(), "CoverTests", Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Folder)

@@ -14,6 +14,7 @@ Public Module DataTestRun
             Dim Main As New tarpMain()
         End If
         tarpGlobals.MainForm.NewSession()
+        tarpSession.tarpPreference.DebugGUI = 0
         tarpSession.NoOpen = True
         tarpGlobals.ValidLicense = False
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "DataTests", Guid.NewGuid.ToString("N"))
