@@ -112,6 +112,23 @@ Public Class SpreadTests
     End Sub
 
     <Fact>
+    Public Sub HeaterBusReloadedKeepsAlwaysEnabled()
+        Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree"), props = Ctl(Of ListView)(w, "PropertyData")
+        Answer("ComponentName=BUS28", "AlwaysEnabled=True") : Press(w, "Tree_Toolbar", "AddHeaterBus")
+        Dim file1 = Path.Combine(Path.GetTempPath(), "SpreadTests3.spd")
+        Save(file1)
+        Press(w, "MainToolStrip", "NewSession")
+        Using sr As New StreamReader(file1)
+            SpreadGlobals.SpreadData.ReadFromSession(sr)
+        End Using
+        SpreadGlobals.SpreadData.PopulateTree()
+
+        tree.SelectedNode = tree.Nodes(1).Nodes(3).Nodes(0)
+        Assert.Contains("Always Enabled|True", Rows(props))
+        w.Close()
+    End Sub
+
+    <Fact>
     Public Sub RequirementModifiedKeepsEachRevision()
         Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree")
         Answer("ComponentName=CDH", "OpHigh=40") : Press(w, "Tree_Toolbar", "AddRequirement")

@@ -170,6 +170,7 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                         ' This spelling is the key ReadFromSession matches. Keep the two in step.
                         .WriteLine("MinimiumVoltage: " & MinimumVoltage(i).ToString)
                         .WriteLine("MaximumVoltage: " & MaximumVoltage(i).ToString)
+                        .WriteLine("AlwaysEnabled: " & AlwaysEnabled(i).ToString)
                         .WriteLine("Mass: " & Mass(i).ToString)
                         .WriteLine("Cost: " & Cost(i).ToString)
                         .WriteLine("TRL: " & TRL(i).ToString)
@@ -205,7 +206,7 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
 
                     'try out validations of a few items:
                     If ReadString <> "DateEntry" AndAlso ReadString <> "DateModified" AndAlso Not (ReadString.Contains("Units")) AndAlso Not (ReadString.Contains("Name")) AndAlso Not (ReadString.Contains("Type")) AndAlso Not (ReadString.Contains("Number")) AndAlso
-                       ReadString <> "HasEmbeddedPipes" AndAlso ReadString <> "Coating" AndAlso ReadString <> "WorkingFluid" AndAlso ReadString <> "DualBore" AndAlso
+                       ReadString <> "HasEmbeddedPipes" AndAlso ReadString <> "Coating" AndAlso ReadString <> "WorkingFluid" AndAlso ReadString <> "DualBore" AndAlso ReadString <> "AlwaysEnabled" AndAlso
                        ReadString <> "Mnemonic" AndAlso ReadString <> "OuterLayer" AndAlso ReadString <> "Component" AndAlso ReadString <> "Material" AndAlso Not (ValueString.Contains("Heater")) AndAlso Not (ValueString.Contains("Control")) Then
                         If Not Common.IsNumericPlus(ValueString) Then MsgBox("Warning: Non-Numeric (" & ValueString & ") found for HeaterBus parameter " & ReadString)
                     End If
@@ -222,6 +223,7 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                             CurBus.DateModified.Add(Now)
                             CurBus.MinimumVoltage.Add(0.0)
                             CurBus.MaximumVoltage.Add(0.0)
+                            CurBus.AlwaysEnabled.Add(True)
                             CurBus.Mass.Add(0.0)
                             CurBus.Cost.Add(0.0)
                             CurBus.TRL.Add(9)
@@ -237,6 +239,8 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                             CurBus.MinimumVoltage(CurBus.MinimumVoltage.Count - 1) = CSng(ValueString)
                         Case "MaximimumVoltage", "MaximumVoltage"
                             CurBus.MaximumVoltage(CurBus.MinimumVoltage.Count - 1) = CSng(ValueString)
+                        Case "AlwaysEnabled"
+                            CurBus.AlwaysEnabled(CurBus.MinimumVoltage.Count - 1) = CBool(ValueString)
                         Case "Mass"
                             CurBus.Mass(CurBus.MinimumVoltage.Count - 1) = CSng(ValueString)
                         Case "Cost"

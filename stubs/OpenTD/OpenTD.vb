@@ -945,13 +945,13 @@ Namespace OpenTDv63.RadCAD.FEM
     Public Class QuadraticTri
         Inherits RcEntityData
         Public Sub New()
-            MyBase.New("RcQuadraticTri2")
+            MyBase.New("RcQuadraticTri")
         End Sub
     End Class
     Public Class QuadraticQuad
         Inherits RcEntityData
         Public Sub New()
-            MyBase.New("RcQuadraticQuad2")
+            MyBase.New("RcQuadraticQuad")
         End Sub
     End Class
 
@@ -992,25 +992,25 @@ Namespace OpenTDv63.RadCAD.FEM
     Public Class QuadraticBrick
         Inherits RcSolidElement
         Public Sub New()
-            MyBase.New("RcQuadraticBrick2")
+            MyBase.New("RcQuadraticBrick")
         End Sub
     End Class
     Public Class QuadraticPyramid
         Inherits RcSolidElement
         Public Sub New()
-            MyBase.New("RcQuadraticPyramid2")
+            MyBase.New("RcQuadraticPyramid")
         End Sub
     End Class
     Public Class QuadraticTet
         Inherits RcSolidElement
         Public Sub New()
-            MyBase.New("RcQuadraticTet2")
+            MyBase.New("RcQuadraticTet")
         End Sub
     End Class
     Public Class QuadraticWedge
         Inherits RcSolidElement
         Public Sub New()
-            MyBase.New("RcQuadraticWedge2")
+            MyBase.New("RcQuadraticWedge")
         End Sub
     End Class
 
