@@ -319,8 +319,9 @@ Public Class SheetRuleTests
     End Sub
 
     ''' <summary>
-    ''' A user point at time step TS(n) sums the node's value in that time step's column and adds
-    ''' a marker series over the bars.
+    ''' A user point at time step TS(n), n counting the output time steps from 0 as its dialog
+    ''' lists them, sums the node's value in that time step's column, one at Max in the Max column
+    ''' (after Min and Avg); each adds a marker series over the bars.
     ''' </summary>
     <Fact>
     Public Sub GraphicalTableUserPointsReadTheirTimeStep()
@@ -330,14 +331,36 @@ Public Class SheetRuleTests
         With tarpSession.tarpGraphicalTables("Ranges")
             .NodeNos = {"", "PANEL.1", "BOX.10"}
             .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
-            .UserPoint1.SheetName = "Temps" : .UserPoint1.TimeStep = "TS(2)" : .UserPoint1.Description = "End" : .UserPoint1.Symbol = "Circle"
+            .UserPoint1.SheetName = "Temps" : .UserPoint1.TimeStep = "TS(1)" : .UserPoint1.Description = "End" : .UserPoint1.Symbol = "Circle"
+            .UserPoint2.SheetName = "Temps" : .UserPoint2.TimeStep = "Max"
         End With
         Dim Book = MakeWorkbook(Folder), Data = Book("GraphicalTableData")
         Dim T1 As Integer = ColOf(Book("Temps"), "10")
         Assert.StartsWith("=SUMIF(" & Column("Temps", ColOf(Book("Temps"), "Node#"), 3, 213072), Cell(Data, 2, 32))
         Assert.EndsWith("," & Column("Temps", T1, 3, 213072) & ")", Cell(Data, 2, 32))
+        Assert.EndsWith("," & Column("Temps", ColOf(Book("Temps"), "Max"), 3, 213072) & ")", Cell(Data, 2, 33))
         Dim Points = ChartSeries(Book("Chart: Ranges"))
-        Assert.Equal(17, Points.Length)
+        Assert.Equal(18, Points.Length)
         Assert.Equal({"=""End""", "=GraphicalTableData!R2C32:R3C32", "=GraphicalTableData!R2C31:R3C31"}, Points(16))
+    End Sub
+
+    ''' <summary>
+    ''' A derived A - B whose B has other time steps takes B at A's times on straight lines
+    ''' between B's steps, from its first step on: B at 0 and 150 gives 10, 12 and 16 at A's 0, 50
+    ''' and 150.
+    ''' </summary>
+    <Fact>
+    Public Sub DerivedDifferenceInterpolatesBAtTheTimeStepsOfA()
+        Dim Folder As String = NewRun()
+        File.WriteAllLines(Path.Combine(Folder, "a.csv"), {"Node,0,50,150", "N.1,20,22,26"})
+        File.WriteAllLines(Path.Combine(Folder, "b.csv"), {"Node,0,150", "N.1,10,16"})
+        tarpSession.tarpDerivedDataSets.Add("Diff")
+        With tarpSession.tarpDerivedDataSets("Diff")
+            .SourceFileA = Path.Combine(Folder, "a.csv") : .SourceFileB = Path.Combine(Folder, "b.csv")
+            .SourceFormatA = "CSV" : .SourceFormatB = "CSV"
+            .SourceFile = .SourceFileA : .SourceFormat = "CSV" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+        Assert.Equal(New Double() {10, 10, 10}, RowValues(MakeWorkbook(Folder)("Diff"), "N.1", 3))
     End Sub
 End Class

@@ -304,10 +304,10 @@ Partial Public Class tarpSession
 
             Select Case tarpGraphicalTables.Item(I).UserPoint1.TimeStep
                 Case "Max", "Min", "Avg"
-                    Count = LeftColumnCount + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).NoOutputTimeSteps
+                    Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).NoOutputTimeSteps
                     If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).IncludeMin Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).IncludeAvg Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).IncludeMax Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).IncludeAvg AndAlso tarpGraphicalTables.Item(I).UserPoint1.TimeStep <> "Min" Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint1.SheetName).IncludeMax AndAlso tarpGraphicalTables.Item(I).UserPoint1.TimeStep = "Max" Then Count = Count + 1
                 Case Else
                     ' A blank time step sets Count to -1, which skips this point's formula. The
                     ' fill below still copies the blank cell down the point's column.
@@ -316,9 +316,9 @@ Partial Public Class tarpSession
                     Else
                         ' The first three characters and the last one are dropped, and the
                         ' remainder must parse as an integer, otherwise CInt raises and the build
-                        ' stops. Example: a middle part of 7 with LeftColumnCount 3 gives column
-                        ' 11.
-                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint1.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint1.TimeStep.Length - 4)) + LeftColumnCount + 1 'Strip out age
+                        ' stops. Example: TS(0), the first output time step, with LeftColumnCount
+                        ' 3 gives column 5, the one after Node#.
+                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint1.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint1.TimeStep.Length - 4)) + LeftColumnCount + 2 'Strip out age
                     End If
             End Select
             If Count <> -1 Then
@@ -331,15 +331,15 @@ Partial Public Class tarpSession
 
             Select Case tarpGraphicalTables.Item(I).UserPoint2.TimeStep
                 Case "Max", "Min", "Avg"
-                    Count = LeftColumnCount + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).NoOutputTimeSteps
+                    Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).NoOutputTimeSteps
                     If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).IncludeMin Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).IncludeAvg Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).IncludeMax Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).IncludeAvg AndAlso tarpGraphicalTables.Item(I).UserPoint2.TimeStep <> "Min" Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint2.SheetName).IncludeMax AndAlso tarpGraphicalTables.Item(I).UserPoint2.TimeStep = "Max" Then Count = Count + 1
                 Case Else
                     If tarpGraphicalTables.Item(I).UserPoint2.TimeStep.Trim = "" Then
                         Count = -1
                     Else
-                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint2.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint2.TimeStep.Length - 4)) + LeftColumnCount + 1 'Strip out age
+                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint2.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint2.TimeStep.Length - 4)) + LeftColumnCount + 2 'Strip out age
                     End If
             End Select
             If Count <> -1 Then
@@ -349,15 +349,15 @@ Partial Public Class tarpSession
 
             Select Case tarpGraphicalTables.Item(I).UserPoint3.TimeStep
                 Case "Max", "Min", "Avg"
-                    Count = LeftColumnCount + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).NoOutputTimeSteps
+                    Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).NoOutputTimeSteps
                     If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).IncludeMin Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).IncludeAvg Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).IncludeMax Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).IncludeAvg AndAlso tarpGraphicalTables.Item(I).UserPoint3.TimeStep <> "Min" Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint3.SheetName).IncludeMax AndAlso tarpGraphicalTables.Item(I).UserPoint3.TimeStep = "Max" Then Count = Count + 1
                 Case Else
                     If tarpGraphicalTables.Item(I).UserPoint3.TimeStep.Trim = "" Then
                         Count = -1
                     Else
-                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint3.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint3.TimeStep.Length - 4)) + LeftColumnCount + 1 'Strip out age
+                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint3.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint3.TimeStep.Length - 4)) + LeftColumnCount + 2 'Strip out age
                     End If
             End Select
             If Count <> -1 Then
@@ -367,15 +367,15 @@ Partial Public Class tarpSession
 
             Select Case tarpGraphicalTables.Item(I).UserPoint4.TimeStep
                 Case "Max", "Min", "Avg"
-                    Count = LeftColumnCount + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).NoOutputTimeSteps
+                    Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).NoOutputTimeSteps
                     If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).IncludeMin Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).IncludeAvg Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).IncludeMax Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).IncludeAvg AndAlso tarpGraphicalTables.Item(I).UserPoint4.TimeStep <> "Min" Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint4.SheetName).IncludeMax AndAlso tarpGraphicalTables.Item(I).UserPoint4.TimeStep = "Max" Then Count = Count + 1
                 Case Else
                     If tarpGraphicalTables.Item(I).UserPoint4.TimeStep.Trim = "" Then
                         Count = -1
                     Else
-                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint4.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint4.TimeStep.Length - 4)) + LeftColumnCount + 1 'Strip out age
+                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint4.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint4.TimeStep.Length - 4)) + LeftColumnCount + 2 'Strip out age
                     End If
             End Select
             If Count <> -1 Then
@@ -385,15 +385,15 @@ Partial Public Class tarpSession
 
             Select Case tarpGraphicalTables.Item(I).UserPoint5.TimeStep
                 Case "Max", "Min", "Avg"
-                    Count = LeftColumnCount + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).NoOutputTimeSteps
+                    Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).NoOutputTimeSteps
                     If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).IncludeMin Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).IncludeAvg Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).IncludeMax Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).IncludeAvg AndAlso tarpGraphicalTables.Item(I).UserPoint5.TimeStep <> "Min" Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint5.SheetName).IncludeMax AndAlso tarpGraphicalTables.Item(I).UserPoint5.TimeStep = "Max" Then Count = Count + 1
                 Case Else
                     If tarpGraphicalTables.Item(I).UserPoint5.TimeStep.Trim = "" Then
                         Count = -1
                     Else
-                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint5.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint5.TimeStep.Length - 4)) + LeftColumnCount + 1 'Strip out age
+                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint5.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint5.TimeStep.Length - 4)) + LeftColumnCount + 2 'Strip out age
                     End If
             End Select
             If Count <> -1 Then
@@ -403,15 +403,15 @@ Partial Public Class tarpSession
 
             Select Case tarpGraphicalTables.Item(I).UserPoint6.TimeStep
                 Case "Max", "Min", "Avg"
-                    Count = LeftColumnCount + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).NoOutputTimeSteps
+                    Count = LeftColumnCount + 1 + tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).NoOutputTimeSteps
                     If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).IncludeMin Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).IncludeAvg Then Count = Count + 1
-                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).IncludeMax Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).IncludeAvg AndAlso tarpGraphicalTables.Item(I).UserPoint6.TimeStep <> "Min" Then Count = Count + 1
+                    If tarpDataSets.Item(tarpGraphicalTables.Item(I).UserPoint6.SheetName).IncludeMax AndAlso tarpGraphicalTables.Item(I).UserPoint6.TimeStep = "Max" Then Count = Count + 1
                 Case Else
                     If tarpGraphicalTables.Item(I).UserPoint6.TimeStep.Trim = "" Then
                         Count = -1
                     Else
-                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint6.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint6.TimeStep.Length - 4)) + LeftColumnCount + 1 'Strip out age
+                        Count = CInt(tarpGraphicalTables.Item(I).UserPoint6.TimeStep.Substring(3, tarpGraphicalTables.Item(I).UserPoint6.TimeStep.Length - 4)) + LeftColumnCount + 2 'Strip out age
                     End If
             End Select
             If Count <> -1 Then

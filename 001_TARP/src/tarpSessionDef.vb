@@ -266,10 +266,10 @@ ExitFunction:
                         ' of 15 becomes 3. A time equal to the last step is not wrapped.
                         TimeValue = TimeValue Mod CSng(TimeSteps(NoTimesteps - 1))
                     End If
-                    ' Intervals start at steps 1 and 2, so step 0 is never used, and a time before
-                    ' TimeSteps(1) finds no interval. On a shared boundary the earlier interval
+                    ' The first interval runs from step 0 to step 1, or from step 1 when step 0 is
+                    ' not a number (a steady state step). On a shared boundary the earlier interval
                     ' matches first.
-                    For j = 2 To NoTimesteps - 1
+                    For j = IIf(IsNumeric(TimeSteps(0)), 1, 2) To NoTimesteps - 1
                         If CSng(TimeSteps(j - 1)) <= TimeValue And CSng(TimeSteps(j)) >= TimeValue Then
                             TimeDiff = CSng(TimeSteps(j)) - CSng(TimeSteps(j - 1))
                             DataDiff = GetDataPoint(NodeIndex, j) - GetDataPoint(NodeIndex, j - 1)
