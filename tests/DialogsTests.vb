@@ -204,6 +204,30 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A double-click on the chosen sheet, pressed as a mouse does, adds its chosen parameter,
+    ''' though under Mono each click on the selected sheet raises SelectedIndexChanged again.
+    ''' </summary>
+    <Fact>
+    Public Sub TableDialog_SheetDoubleClickAddsTheChosenColumn()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        DataSet.IncludeMax = True
+        Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
+        Dim Dialog As Form = Open("tarpTable_Properties", Table)
+        Dim Sheets1 As ListBox = Ctl(Of ListBox)(Dialog, "Sheets_NonMulti1")
+        Ctl(Of ListBox)(Dialog, "Parameters1").SelectedItem = "Max"
+        Dim Item As Drawing.Rectangle = Sheets1.GetItemRectangle(Sheets1.SelectedIndex)
+        For Clicks As Integer = 1 To 2
+            Raise(Sheets1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, Clicks, Item.X + 2, Item.Y + 2, 0))
+            Raise(Sheets1, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, Clicks, Item.X + 2, Item.Y + 2, 0))
+        Next
+
+        Assert.Equal({DataSet.SheetName}, Table.SourceSheets.Skip(1).ToArray)
+        Assert.Equal({"Max"}, Table.Parameters.Skip(1).ToArray)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub GraphicalTableDialog_StoresAUserPointByOutputTimestep()
         Dim Main As tarpMain = StartMain()

@@ -103,7 +103,8 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
-    ''' A conductor written J,I in one file matches its I,J twin; equal values are not listed.
+    ''' A conductor written J,I in one file matches its I,J twin; equal values are not listed,
+    ''' differing ones are listed largest difference first.
     ''' </summary>
     <Fact>
     Public Sub RadkCompare_ListsOnlyAndDifferingConductors()
@@ -113,8 +114,9 @@ Public Class RadkTests
         Assert.Equal(Path.Combine(DataDir, "model.rdk"), Cells(Sheet, 1, 2, 1)(0))
         Assert.Equal({"-1004", "PANEL.20", "SPACE.1", "0.025"}, Cells(Sheet, 6, 1, 4))
         Assert.Equal({"-2006", "BOX.20", "SPACE.1", "0.01"}, Cells(Sheet, 6, 6, 4))
-        Assert.Equal({"-1002", "-2002", "PANEL.10", "SPACE.1", "0.03", "0.04"}, Cells(Sheet, 6, 11, 6))
-        Assert.Equal(6, Sheet.Count)
+        Assert.Equal({"-1003", "-2003", "BOX.20", "PANEL.20", "0.001", "0.0175"}, Cells(Sheet, 6, 11, 6))
+        Assert.Equal({"-1002", "-2002", "PANEL.10", "SPACE.1", "0.03", "0.04"}, Cells(Sheet, 7, 11, 6))
+        Assert.Equal(7, Sheet.Count)
     End Sub
 
     <Fact>

@@ -60,14 +60,11 @@ Partial Module Common
         If (CompareMethod = CompareOptions.Values AndAlso
           IsNumericPlus(Value1) AndAlso
           IsNumericPlus(Value2)) OrElse (CompareMethod = CompareOptions.StringLength) Then
-            Dim N As Integer, M As Integer
+            Dim N As Double, M As Double
             If CompareMethod = CompareOptions.StringLength Then
                 N = Len(Value1)
                 M = Len(Value2)
             Else
-                ' Assigning the text to Integer rounds it, so "2.4" and "2.1" both become 2 and
-                ' ">" gives False. A value outside the Integer range raises an error and ends in
-                ' WayBad.
                 N = Value1
                 M = Value2
             End If

@@ -172,9 +172,9 @@ Partial Public Class tarpSession
                         LineArray = ParseString(LineIn, ",", numDelimited, True)
                         If numDelimited = 4 Or numDelimited = 5 Then
                             If LineArray(3) Like "*$*" Then
-                                ' A value with a "$" annotation is cut short before the "$" and
-                                ' trimmed, so IsNumericPlus sees only the leading text.
-                                LineArray(3) = LineArray(3).Substring(0, LineArray(3).IndexOf("$") - 1).Trim
+                                ' A value with a "$" annotation is cut at the "$" and trimmed, so
+                                ' IsNumericPlus sees only the leading text.
+                                LineArray(3) = LineArray(3).Substring(0, LineArray(3).IndexOf("$")).Trim
                             End If
                             ' Spaces are removed from the conductor ID only when the line had 4 or
                             ' 5 fields.
@@ -315,7 +315,7 @@ NextLine:
                         LineArray = ParseString(LineIn, ",", numDelimited, True)
                         If numDelimited = 4 Or numDelimited = 5 Then
                             If LineArray(3) Like "*$*" Then
-                                LineArray(3) = LineArray(3).Substring(0, LineArray(3).IndexOf("$") - 1).Trim
+                                LineArray(3) = LineArray(3).Substring(0, LineArray(3).IndexOf("$")).Trim
                             End If
                             LineArray(0) = LineArray(0).Replace(" ", "")
                         End If

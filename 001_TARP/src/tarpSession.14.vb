@@ -525,10 +525,7 @@ On Error GoTo ErrorHandler
                             If LineContents Like "*$*" Then
                                 'Strip off user comment
                                 Comment = LineContents.Substring(LineContents.IndexOf("$") + 1).Trim
-                                ' The character just before "$" is dropped together with the
-                                ' comment, so a separator is expected there. The line starts with
-                                ' "-", so "$" is never at position 0.
-                                LineContents = LineContents.Substring(0, LineContents.IndexOf("$") - 1).Trim
+                                LineContents = LineContents.Substring(0, LineContents.IndexOf("$")).Trim
                             End If
                             ' Removing all spaces lets node fields compare as bare strings against
                             ' ranges and substitution entries.

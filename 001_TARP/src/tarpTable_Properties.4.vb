@@ -5,12 +5,16 @@ Partial Class tarpTable_Properties
     ''' <summary>
     ''' One handler serves the operation list, both sheet lists and both parameter lists. Each list
     ''' is only refilled when it is the sender, but the visibility sections at the end run for every
-    ''' one of them.
+    ''' one of them. A sheet's parameters are refilled only when another sheet is chosen: Mono raises
+    ''' the event again on a click on the selected sheet, and a refill would drop the parameter the
+    ''' sheet's double-click adds.
     ''' </summary>
     Private Sub Operation_List_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Operation_List.SelectedIndexChanged, Sheets_NonMulti1.SelectedIndexChanged, Parameters1.SelectedIndexChanged, Parameters2.SelectedIndexChanged, Sheets_NonMulti2.SelectedIndexChanged
         Dim i As Integer
+        Static Sheet1Shown, Sheet2Shown As String
         'if parameters_list1 value is changed upon doing this the list for timesteps1 will populate
-        If sender.Name = "Sheets_NonMulti1" Then
+        If sender.Name = "Sheets_NonMulti1" AndAlso Sheets_NonMulti1.SelectedItem.ToString <> Sheet1Shown Then
+            Sheet1Shown = Sheets_NonMulti1.SelectedItem.ToString
 
             Parameters1.Items.Clear()
             ' A sheet name is checked against every collection, and each match appends its own
@@ -127,7 +131,8 @@ Partial Class tarpTable_Properties
                 Next
             End If
 
-        ElseIf sender.Name = "Sheets_NonMulti2" Then
+        ElseIf sender.Name = "Sheets_NonMulti2" AndAlso Sheets_NonMulti2.SelectedItem.ToString <> Sheet2Shown Then
+            Sheet2Shown = Sheets_NonMulti2.SelectedItem.ToString
             ' Add names and settings of limits to the Parameters_List2 and delete any other entries
             Parameters2.Items.Clear()
             ' Only regular data sets are looked up for the second sheet.
