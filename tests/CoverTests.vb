@@ -234,6 +234,23 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' A major group's box counts each node once: STRUCTURE's heat at time 0 is that of its four
+    ''' nodes (5 + 4 + 0 + 2), which its child groups PANELS and BOXES hold again.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupCountsEachNodeOnce()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            CType(CoverControl(Cover, "AddAllMajorGroups"), MenuItem).PerformClick()
+            Assert.Equal(11.0!, coverGlobals.MajorGHM.HMBoxes.Item("STRUCTURE").HeatApplied)
+        Finally
+            CloseCover(Cover)
+            ' The next COVeR's font setting would reach for the Minor canvas this one never made.
+            coverGlobals.MajorGHM = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Export to a text file writes the plot data and the heat flow grid of the selection; export
     ''' to Excel puts them on a data sheet and a heat map sheet named after the selection.
     ''' </summary>
@@ -469,13 +486,12 @@ Public Class CoverTests
 
     ''' <summary>
     ''' Animate asks for the delay and redraws the canvas at each time step with that step's
-    ''' values (taken from the heat flows of the last selection), then clears the legend range.
+    ''' values, before any tree selection too, then clears the legend range.
     ''' </summary>
     <Fact>
     Public Sub AnimatesCanvasOverTimeSteps()
         Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, Frames As New List(Of String)
         Try
-            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
             CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
             AddHandler CType(CoverControl(Cover, "PictureBox1"), PictureBox).Paint, Sub() Frames.Add(coverGlobals.CurrentGHM.CurTimeStep & ":" & coverGlobals.CurrentGHM.HMBoxes.Item("PANELS").Temperature)
             Answer = AnswerDialogs(Function(Dialog)

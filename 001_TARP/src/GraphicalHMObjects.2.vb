@@ -27,10 +27,6 @@ Partial Public Class GraphicalHMObjects
         strTemp = "Beginning Loop Through HMBoxes"
         ' With no boxes on the diagram the method does nothing.
         If HMBoxes.Count > 0 Then
-            ' Without heat flow data the method returns and nothing on the diagram is changed.
-            If IsNothing(CoverData.BHF.HeatFlowData) Then
-                Exit Sub
-            End If
             ' Levels below 5 are group diagrams, while 5 and above take the submodel path.
             If GroupLevel < 5 Then
                 strTemp = "GroupLevel < 5, Beginning Loop: GHMObjectIndex = " & CStr(heatmatrixindex)

@@ -671,11 +671,12 @@ ErrorHandler:
 
             ''' <summary>
             ''' Adds the slots of one group and, below them, those of its child groups in
-            ''' collection order. Returns the group's nodes with those of all groups below it,
-            ''' each preceded by "|", which is also what its first slot holds.
+            ''' collection order. Returns the group's nodes with those of all groups below it that
+            ''' it does not already hold, each preceded by "|", which is also what its first slot
+            ''' holds.
             ''' </summary>
             Private Function AddGroupSlots(ByVal Groups As tarpGroupCollection, ByVal GroupIndex As Integer, ByVal Slots As List(Of String), ByVal Levels As List(Of Byte), ByVal Members As List(Of String)) As String
-                Dim First As Integer = Slots.Count, i As Integer, Own As String = "", Level As Integer = Groups(GroupIndex).GroupLevel
+                Dim First As Integer = Slots.Count, i As Integer, Own As String = "", Level As Integer = Groups(GroupIndex).GroupLevel, NodeName As String
                 For i = 1 To Groups(GroupIndex).NodesInGroup.GetUpperBound(0)
                     Own &= "|" & Groups(GroupIndex).NodesInGroup(i)
                 Next i
@@ -684,7 +685,9 @@ ErrorHandler:
                 Next i
                 For i = 0 To Groups.Count - 1
                     If Level < 5 AndAlso Groups(i).GroupLevel = Level + 1 AndAlso Groups(i).ParentGroup = Groups(GroupIndex).GroupName Then
-                        Members(First) &= AddGroupSlots(Groups, i, Slots, Levels, Members)
+                        For Each NodeName In AddGroupSlots(Groups, i, Slots, Levels, Members).Split("|"c)
+                            If NodeName <> "" AndAlso Not (Members(First) & "|").Contains("|" & NodeName & "|") Then Members(First) &= "|" & NodeName
+                        Next
                     End If
                 Next i
                 Return Members(First)
