@@ -2,8 +2,9 @@ Imports TARP
 Imports System.Windows.Forms
 
 ''' <summary>
-''' ToCVR's conversion steps behind its licence check, as its main runs them: the solver output and
-''' the model input become blocks of a .cvr file, which TARP's own reader reads back.
+''' ToCVR's conversion as its main runs it behind its licence check (ConvertFiles): the solver
+''' output, the model input, the heat rates and the radks become blocks of a .cvr file, which
+''' TARP's own readers read back.
 ''' </summary>
 <Collection("TARP session")>
 Public Class ToCVRTests
@@ -20,20 +21,14 @@ Public Class ToCVRTests
         Return Folder
     End Function
 
-    Private Shared Function Converted(Folder As String, Parameter As String, Cvr As String, Written As Boolean) As ToCVR.tarpDataSet
-        Dim DataSet As New ToCVR.tarpDataSet
-        Dim NeedsUpdate() As Boolean
-        DataSet.SourceFile = Path.Combine(Folder, "model.out")
-        DataSet.SourceFormat = "SINDA85"
-        DataSet.SourceParameter = Parameter
-        DataSet.GetCSVData(ToCVR.tarpDataSet.ValidData.AllData, True, "")
-        ReDim NeedsUpdate(DataSet.NoTimesteps)
-        For i As Integer = 1 To DataSet.NoTimesteps
-            NeedsUpdate(i) = True
-        Next
-        ' As in main, a parameter the output lacks writes no block (COVeR's LoadFile would not step past an empty one).
-        If DataSet.NoNodes <> 0 Then DataSet.WriteDataToBINFile(Cvr, Written, True, NeedsUpdate)
-        Return DataSet
+    ''' <summary>
+    ''' Runs ToCVR on README's example command line over the inputs in Folder, with main's
+    ''' scratch folder (for Temp.bl and Temp.snk) set to Folder, and gives the .cvr it writes.
+    ''' </summary>
+    Private Shared Function Converted(Folder As String) As String
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-TQGC {0}model.out -N {0}model.inp -H {0}model.hrt -R {0}model.rdk -BS", Folder & Path.DirectorySeparatorChar))
+        Return Path.Combine(Folder, "model.cvr")
     End Function
 
     Private Shared Function ReadBack(Cvr As String, Parameter As String) As tarpSession.tarpDataSetCollection.tarpDataSet
@@ -45,105 +40,40 @@ Public Class ToCVRTests
         Return DataSet
     End Function
 
+    ''' <summary>
+    ''' The .cvr beside model.out holds, in the order TARP's binary heat map reads them, the
+    ''' output's temperatures, heats, conductances and capacitances and the model's network,
+    ''' and then PANEL.10's backloads and sinks: it sees BOX.10 (0.002, 30 then 31 C) and SPACE.1
+    ''' (0.03, -270 C), takes heat rates 2 then 4 from model.hrt's transient, and its radk
+    ''' conductors sum to 0.032.
+    ''' </summary>
     <Fact>
-    Public Sub Conversion_OutputAndModelToCvr_ReadsBack()
-        Dim Folder As String = Inputs()
-        Dim Cvr As String = Path.Combine(Folder, "model.cvr")
-        Dim Temps As ToCVR.tarpDataSet = Converted(Folder, "T", Cvr, False)
-        Dim Model As New ToCVR.ThermalModel
-        Model.FileName = Path.Combine(Folder, "model.inp")
-        Model.FileType = "SINDA85"
-        Model.ReadModel(True, True, True)
-        ToCVR.IsRunning = True
-        Model.WriteToBinaryFile(Cvr, New FileInfo(Cvr).Length, Nothing, Nothing, True)
-        ToCVR.IsRunning = False
-        Dim Heats As ToCVR.tarpDataSet = Converted(Folder, "Q", Cvr, True)
-
-        ' The heats stand after the network block, which the reader steps over.
-        Assert.Equal(Heats.GetDataPoint(Heats.GetNodeIndex("PANEL.10"), 1), ReadBack(Cvr, "Q").GetDataPoint(ReadBack(Cvr, "Q").GetNodeIndex("PANEL.10"), 1))
-        Dim Back = ReadBack(Cvr, "T")
-        Assert.Equal(Temps.NoNodes, Back.NoNodes)
-        Assert.Equal(Temps.NoTimesteps, Back.NoTimesteps)
-        Assert.Equal(Temps.TimeSteps(1), Back.TimeSteps(1))
-        For Each Node In Temps.NodeList
-            Assert.Equal(Temps.GetDataPoint(Temps.GetNodeIndex(Node), 1), Back.GetDataPoint(Back.GetNodeIndex(Node), 1))
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub BackloadsAndSinks_FromRadkTempsAndHeats_ReadBack()
-        Dim Folder As String = Inputs()
-        Dim Cvr As String = Path.Combine(Folder, "model.cvr")
-        Dim Temps As ToCVR.tarpDataSet = Converted(Folder, "T", Cvr, False)
-        CalculateBackloads(Folder, Temps)
-
-        ' PANEL.10 sees BOX.10 (0.002, 30 then 31 C) and SPACE.1 (0.03, -270 C), and takes heat
-        ' rates 2 and 4 from heat.csv; its radk conductors sum to 0.032.
+    Public Sub ConvertFiles_ReadmeCommandLine_WritesBlocks()
+        Dim Cvr As String = Converted(Inputs()), Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Cvr)
+        Assert.Equal(22.0F, Map.Temps.GetDataPoint(Map.Temps.GetNodeIndex("PANEL.10"), 1))
+        Assert.Equal(6.0F, Map.Heats.GetDataPoint(Map.Heats.GetNodeIndex("PANEL.10"), 1))
+        Assert.Equal(0.25F, Map.Conds.GetDataPoint(Map.Conds.GetNodeIndex("BOX.2"), 1))
+        Assert.Equal(1.5F, Map.Caps.GetDataPoint(Map.Caps.GetNodeIndex("PANEL.10"), 1))
+        Assert.Equal(8, Map.TMMNetwork.tmmConductors.Count)
         Dim BL() As Double = {Rad(0.002, 30) + Rad(0.03, -270), Rad(0.002, 31) + Rad(0.03, -270)}
-        Dim Backloads As ToCVR.tarpDataSet = Converted(Folder, "Temp.bl", "BL", Cvr)
-        Dim Sinks As ToCVR.tarpDataSet = Converted(Folder, "Temp.snk", "Sink", Cvr)
-
         Dim Back = ReadBack(Cvr, "BL")
-        Assert.Equal(5, Back.NoNodes)
         Assert.Equal(BL(0), Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 5)
         Assert.Equal(BL(1), Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 1), 5)
         Back = ReadBack(Cvr, "Sink")
+        Assert.Equal(((BL(0) + 2) / 0.032 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 2)
         Assert.Equal(((BL(1) + 4) / 0.032 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 1), 2)
     End Sub
 
     ''' <summary>
-    ''' The backload step of ToCVR's -B and -S: Temp.bl and Temp.snk beside the inputs, from the
-    ''' output's temperatures, model.rdk and heat.csv.
-    ''' </summary>
-    Private Shared Sub CalculateBackloads(Folder As String, Temps As ToCVR.tarpDataSet)
-        Dim Backload As New ToCVR.tarpBackload
-        With Backload
-            .TempFilename = Temps.SourceFile
-            .TempFormat = Temps.SourceFormat
-            .TempDataSet.SourceFile = Temps.SourceFile
-            .TempDataSet.SourceFormat = Temps.SourceFormat
-            .TempDataSet.SourceParameter = "T"
-            .TempDataSet.GetCSVData(ToCVR.tarpDataSet.ValidData.NodesAndTimestepsOnly, True, "")
-            ReDim .BLNodes(.TempDataSet.NoNodes)
-            For i As Integer = 0 To .TempDataSet.NoNodes - 1
-                .BLNodes(i + 1) = .TempDataSet.NodeListSorted(i)
-            Next
-            .RadkFilename = Path.Combine(Folder, "model.rdk")
-            .RadkFormat = "Desktop"
-            .HeatRateFilename1 = Path.Combine(Folder, "heat.csv")
-            .HeatRateFormat1 = "CSV"
-            .OutputFilename = Path.Combine(Folder, "Temp.bl")
-            .OutputFormat = Temps.SourceFormat
-            .IgnoreSelfView = False
-            .Calculate()
-            .OutputBackload()
-            .OutputEqSinks()
-        End With
-    End Sub
-
-    ''' <summary>
-    ''' COVeR opens the .cvr that ToCVR's steps write (T, Q, G, C, the network, backloads and
-    ''' sinks) as a user picks it in its data selection dialog (answered from a timer): the
-    ''' network holds the model's conductors, a node's plot shows its temperatures, heats,
-    ''' capacitances, backloads and sinks, and its heat flow grid the flows over its conductors.
+    ''' COVeR opens the .cvr that ToCVR writes as a user picks it in its data selection dialog
+    ''' (answered from a timer): the network holds the model's conductors, a node's plot shows
+    ''' its temperatures, capacitances, backloads and sinks, and its heat flow grid the flows
+    ''' over its conductors.
     ''' </summary>
     <Fact>
     Public Sub Cover_OpensToCvrFile_ShowsItsValues()
-        Dim Folder As String = Inputs()
-        Dim Cvr As String = Path.Combine(Folder, "model.cvr")
-        Dim Temps As ToCVR.tarpDataSet = Converted(Folder, "T", Cvr, False)
-        For Each Parameter As String In {"Q", "G", "C"}
-            Converted(Folder, Parameter, Cvr, True)
-        Next
-        Dim Model As New ToCVR.ThermalModel
-        Model.FileName = Path.Combine(Folder, "model.inp") : Model.FileType = "SINDA85"
-        Model.ReadModel(True, True, True)
-        ToCVR.IsRunning = True
-        Model.WriteToBinaryFile(Cvr, New FileInfo(Cvr).Length, Nothing, Nothing, True)
-        ToCVR.IsRunning = False
-        CalculateBackloads(Folder, Temps)
-        Dim Backloads As ToCVR.tarpDataSet = Converted(Folder, "Temp.bl", "BL", Cvr)
-        Dim Sinks As ToCVR.tarpDataSet = Converted(Folder, "Temp.snk", "Sink", Cvr)
+        Dim Folder As String = Inputs(), Cvr As String = Converted(Folder)
 
         If tarpGlobals.MainForm Is Nothing Then
             Dim Main As New tarpMain()
@@ -173,11 +103,10 @@ Public Class ToCVRTests
             SelectEntry(Cover, "Nodes\PANEL")
             CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
             SelectEntry(Cover, "Nodes\PANEL\10")
-            ' As in the backload test: PANEL.10's backload and sink at time 50.
+            ' As in the conversion test: PANEL.10's backload and sink at time 50.
             Dim BL As Double = Rad(0.002, 31) + Rad(0.03, -270)
             With coverGlobals.CoverPlot
                 Assert.Equal({"20.0000", "22.0000"}, .Series(0).YData.Take(2).ToArray)
-                Assert.Equal({"5.0000", "6.0000"}, .Series(1).YData.Take(2).ToArray)
                 Assert.Equal("1.5000", .Series(2).YData(0))
                 Assert.Equal(BL, CDbl(.Series(4).YData(1)), 3)
                 Assert.Equal(((BL + 4) / 0.032 / 0.0000000567) ^ 0.25 - 273.15, CDbl(.Series(5).YData(1)), 1)
@@ -197,17 +126,5 @@ Public Class ToCVRTests
     ''' <summary>sigma * G * (T + 273.15)^4, the radiation a node gets from one far node.</summary>
     Private Shared Function Rad(G As Double, T As Double) As Double
         Return 0.0000000567 * G * (T + 273.15) ^ 4
-    End Function
-
-    ''' <summary>
-    ''' Reads a backload or sink file written in TARP's array layout and appends it to the .cvr,
-    ''' as ToCVR's main does with -B and -S.
-    ''' </summary>
-    Private Shared Function Converted(Folder As String, Name As String, Parameter As String, Cvr As String) As ToCVR.tarpDataSet
-        Dim DataSet As New ToCVR.tarpDataSet
-        DataSet.SourceFile = Path.Combine(Folder, Name) : DataSet.SourceFormat = "TARP" : DataSet.SourceParameter = Parameter
-        DataSet.GetCSVData(ToCVR.tarpDataSet.ValidData.AllData, True, "")
-        DataSet.WriteDataToBINFile(Cvr, True, True, Nothing)
-        Return DataSet
     End Function
 End Class

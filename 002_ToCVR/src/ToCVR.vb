@@ -24,30 +24,9 @@ Module ToCVR
     Public Sub main()
 
         Dim tmmoutset As tarpDataSet
-        Dim tempset As tarpDataSet
-        Dim heatset As tarpDataSet
-        Dim condset As tarpDataSet
-        Dim capset As tarpDataSet
         Dim ourLicenseIsValid As Boolean
-        Dim bumpspot As Integer
-        Dim i As Integer
         Dim CMDline As String
-        Dim CVRfile As String
-        Dim TMMoutfile As String
-        Dim TMMinfile As String
-        Dim RadkFile As String
-        Dim EnvHeatFile As String
-        Dim CVRformat As String
-        Dim thisline As String
-        Dim space2 As Integer
-        Dim boolNeedsUpdate() As Boolean
-        Dim firstP As Integer
-        Dim sr As StreamReaderPlus
-        Dim FileBase As FSO2
         Dim LicenseDialog As OpenFileDialog
-
-        Dim bl As Boolean
-        Dim eqsink As Boolean
 
         Dim TMMIfile As String
 
@@ -64,7 +43,6 @@ Module ToCVR
         COVeRScratchDirectory = WorkPath
 
         tmmoutset = New tarpDataSet
-        FileBase = New FSO2
         LicenseDialog = New OpenFileDialog
 
         If True Then
@@ -113,8 +91,42 @@ Module ToCVR
             End
         End If
         Console.WriteLine("Valid License Found")
+        ConvertFiles(Command)
 
-        CMDline = Command.ToString.Trim.ToUpper
+        End
+
+    End Sub
+
+    ''' <summary>
+    ''' What main runs behind the licence check: converts the files that CommandLine names
+    ''' (as ToCVR's command line, e.g. "-TQGC x.out -N x.inp -H x.hrt -R x.rdk -BS") to a .cvr.
+    ''' </summary>
+    Public Sub ConvertFiles(ByVal CommandLine As String)
+
+        Dim tempset As tarpDataSet
+        Dim heatset As tarpDataSet
+        Dim condset As tarpDataSet
+        Dim capset As tarpDataSet
+        Dim bumpspot As Integer
+        Dim i As Integer
+        Dim CMDline As String
+        Dim CVRfile As String
+        Dim TMMoutfile As String
+        Dim TMMinfile As String
+        Dim RadkFile As String
+        Dim EnvHeatFile As String
+        Dim CVRformat As String
+        Dim thisline As String
+        Dim space2 As Integer
+        Dim boolNeedsUpdate() As Boolean
+        Dim firstP As Integer
+        Dim sr As StreamReaderPlus
+        Dim FileBase As FSO2
+        Dim bl As Boolean
+        Dim eqsink As Boolean
+        FileBase = New FSO2
+
+        CMDline = CommandLine.Trim
         CMDline = CMDline.Replace("""", "")
         If Not CMDline.ToUpper Like "TOCVR*" Then
             CMDline = "TOCVR " & CMDline
@@ -705,8 +717,6 @@ Module ToCVR
             End If
 
         End If
-
-        End
 
     End Sub
 

@@ -43,7 +43,7 @@ Partial Public Class tarpDataSet
         ' message. The caller is not told, and the file may be left partly written.
         On Error GoTo L0
 
-        TimeStepCount = TimeSteps.GetUpperBound(0) + 1
+        TimeStepCount = NoTimeSteps
 
         'Determine No of Timesteps that will be exported
         If Not IsNothing(BoolTimestepsToOutput) Then
