@@ -44,8 +44,8 @@ Public Class ToCVRTests
     ''' The .cvr beside model.out holds, in the order TARP's binary heat map reads them, the
     ''' output's temperatures, heats, conductances and capacitances and the model's network,
     ''' and then PANEL.10's backloads and sinks: it sees BOX.10 (0.002, 30 then 31 C) and SPACE.1
-    ''' (0.03, -270 C), takes heat rates 2 then 4 from model.hrt's transient, and its radk
-    ''' conductors sum to 0.032.
+    ''' (0.031, -270 C, its $ comment right after the value), takes heat rates 2 then 4 from
+    ''' model.hrt's transient, and its radk conductors sum to 0.033.
     ''' </summary>
     <Fact>
     Public Sub ConvertFiles_ReadmeCommandLine_WritesBlocks()
@@ -56,13 +56,13 @@ Public Class ToCVRTests
         Assert.Equal(0.25F, Map.Conds.GetDataPoint(Map.Conds.GetNodeIndex("BOX.2"), 1))
         Assert.Equal(1.5F, Map.Caps.GetDataPoint(Map.Caps.GetNodeIndex("PANEL.10"), 1))
         Assert.Equal(8, Map.TMMNetwork.tmmConductors.Count)
-        Dim BL() As Double = {Rad(0.002, 30) + Rad(0.03, -270), Rad(0.002, 31) + Rad(0.03, -270)}
+        Dim BL() As Double = {Rad(0.002, 30) + Rad(0.031, -270), Rad(0.002, 31) + Rad(0.031, -270)}
         Dim Back = ReadBack(Cvr, "BL")
         Assert.Equal(BL(0), Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 5)
         Assert.Equal(BL(1), Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 1), 5)
         Back = ReadBack(Cvr, "Sink")
-        Assert.Equal(((BL(0) + 2) / 0.032 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 2)
-        Assert.Equal(((BL(1) + 4) / 0.032 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 1), 2)
+        Assert.Equal(((BL(0) + 2) / 0.033 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 2)
+        Assert.Equal(((BL(1) + 4) / 0.033 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 1), 2)
     End Sub
 
     ''' <summary>
@@ -104,20 +104,20 @@ Public Class ToCVRTests
             CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
             SelectEntry(Cover, "Nodes\PANEL\10")
             ' As in the conversion test: PANEL.10's backload and sink at time 50.
-            Dim BL As Double = Rad(0.002, 31) + Rad(0.03, -270)
+            Dim BL As Double = Rad(0.002, 31) + Rad(0.031, -270)
             With coverGlobals.CoverPlot
                 Assert.Equal({"20.0000", "22.0000"}, .Series(0).YData.Take(2).ToArray)
                 Assert.Equal("1.5000", .Series(2).YData(0))
                 Assert.Equal(BL, CDbl(.Series(4).YData(1)), 3)
-                Assert.Equal(((BL + 4) / 0.032 / 0.0000000567) ^ 0.25 - 273.15, CDbl(.Series(5).YData(1)), 1)
+                Assert.Equal(((BL + 4) / 0.033 / 0.0000000567) ^ 0.25 - 273.15, CDbl(.Series(5).YData(1)), 1)
             End With
             ' The conductors from the G block and the network: BOX.2 (0.25) to BOX.10 at 30 C,
-            ' radk 1002 (0.03) to SPACE.1 at -270 C, at time 0.
+            ' radk 1002 (0.031) to SPACE.1 at -270 C, at time 0.
             Dim Flows As DataGridView = CoverControl(Cover, "HeatFlowGrid"), Row As Integer = FlowRow(Flows, "BOX.10", "L")
             Assert.Equal(2.5, CDbl(GridCell(Flows, Row, 7)), 3)
             Row = FlowRow(Flows, "SPACE.1", "R")
-            Assert.Equal(0.03, CDbl(GridCell(Flows, Row, 6)), 5)
-            Assert.Equal(Rad(0.03, -270) - Rad(0.03, 20), CDbl(GridCell(Flows, Row, 7)), 1)
+            Assert.Equal(0.031, CDbl(GridCell(Flows, Row, 6)), 5)
+            Assert.Equal(Rad(0.031, -270) - Rad(0.031, 20), CDbl(GridCell(Flows, Row, 7)), 1)
         Finally
             CloseCover(Cover)
         End Try

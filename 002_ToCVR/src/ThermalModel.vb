@@ -287,7 +287,7 @@ Public Class ThermalModel
                             SubmodelName = ""
                         End If
                     ElseIf Header = "REGISTER DATA" Then
-                        If DataStr.IndexOf("$") <> -1 Then DataStr = DataStr.Substring(0, DataStr.IndexOf("$") - 1)
+                        If DataStr.IndexOf("$") <> -1 Then DataStr = DataStr.Substring(0, DataStr.IndexOf("$"))
                         DataStr = DataStr.ToUpper.Trim
                         If DataStr.Substring(0, 4) = "INT:" Then DataStr = DataStr.Substring(4).Trim
                         If DataStr.IndexOf("=") <> -1 Then

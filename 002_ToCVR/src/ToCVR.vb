@@ -126,7 +126,8 @@ Module ToCVR
         Dim eqsink As Boolean
         FileBase = New FSO2
 
-        CMDline = CommandLine.Trim
+        ' Option letters are upper-cased; file names keep their case.
+        CMDline = System.Text.RegularExpressions.Regex.Replace(CommandLine.Trim, "(^| )-\w+", Function(m) m.Value.ToUpper)
         CMDline = CMDline.Replace("""", "")
         If Not CMDline.ToUpper Like "TOCVR*" Then
             CMDline = "TOCVR " & CMDline

@@ -546,7 +546,7 @@ ErrorHandler:
             filepos += Line.Length + 2
 
             ' "$" starts an inline comment in the Radk file.
-            If Line.IndexOf("$") <> -1 Then Line = Line.Substring(0, Line.IndexOf("$") - 1)
+            If Line.IndexOf("$") <> -1 Then Line = Line.Substring(0, Line.IndexOf("$"))
             ' Lines starting with C are comment lines.
             If Line.Substring(0, 1).ToUpper = "C" Then Continue Do
             ' Only lines with exactly three commas are parsed as conductors.
