@@ -92,6 +92,59 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' As a user goes from the main window: the data set chosen in the tree, Get Nodes, two of its
+    ''' nodes selected and the Add menu's item of the category pressed; in the dialog that opens,
+    ''' each "List=Item" of Choices is chosen and each other name pressed, then OK. Returns the
+    ''' run's folder once Check Definitions finds nothing wrong.
+    ''' </summary>
+    Private Shared Function AddWithTwoNodes(Category As String, ParamArray Choices() As String) As String
+        Dim Folder As String = NewRun(), Main As tarpMain = tarpGlobals.MainForm
+        AddTemps(Folder)
+        Main.Show()
+        Dim Tree As TreeView = Ctl(Of TreeView)(Main, "Session_Tree"), List As ListBox = Ctl(Of ListBox)(Main, "Working_Node_List"), t As New Timer With {.Interval = 50}
+        Tree.SelectedNode = Tree.Nodes(0).Nodes(0)
+        Ctl(Of Button)(Main, "Get_Nodes").PerformClick()
+        List.SetSelected(List.Items.IndexOf("BOX.10"), True)
+        List.SetSelected(List.Items.IndexOf("PANEL.3"), True)
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If Not f.Modal Then Continue For
+                                   t.Stop()
+                                   For Each c In Choices
+                                       If c.Contains("=") Then Ctl(Of ListBox)(f, c.Split("="c)(0)).SelectedItem = c.Split("="c)(1) Else Ctl(Of Button)(f, c).PerformClick()
+                                   Next
+                                   Ctl(Of Button)(f, "OK").PerformClick()
+                                   Exit Sub
+                               Next
+                           End Sub
+        t.Start()
+        Main.Menu.MenuItems(1).MenuItems.Cast(Of MenuItem).First(Function(m) m.Tag = Category).PerformClick()
+        ' An item without series or rows would stop the run on a question (True: none is asked).
+        Assert.Equal("", tarpGlobals.CurSession.CheckDefinitions(True))
+        Return Folder
+    End Function
+
+    ''' <summary>
+    ''' Each series reads its node's row of the data set sheet over the last cycle.
+    ''' </summary>
+    <Fact>
+    Public Sub AddPlot_TakesTheSelectedNodesAsItsSeries()
+        Dim Book = MakeWorkbook(AddWithTwoNodes("Plots")), Temps = Book("Temps")
+        Dim T0 As Integer = ColOf(Temps, "0"), T1 As Integer = ColOf(Temps, "10")
+        Assert.Equal({Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.10"), T0, T1)}, ChartSeries(Book("Chart: Plot1"))(0).Skip(1))
+        Assert.Equal({Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "PANEL.3"), T0, T1)}, ChartSeries(Book("Chart: Plot1"))(1).Skip(1))
+    End Sub
+
+    ''' <summary>
+    ''' The table's column is added in its dialog; its rows are the two nodes.
+    ''' </summary>
+    <Fact>
+    Public Sub AddTable_TakesTheSelectedNodesAsItsRows()
+        Dim Table = MakeWorkbook(AddWithTwoNodes("Tables", "Sheets_NonMulti1=Temps", "Parameters1=Max", "Add_To_Table"))("Table1")
+        Assert.Equal({"BOX.10", "PANEL.3"}, {Cell(Table, 4, 1), Cell(Table, 5, 1)})
+    End Sub
+
+    ''' <summary>
     ''' What SavePreferences writes, LoadPreferences reads back: flags, the Prompt state, numbers,
     ''' paths holding a colon, text and the default plot series. With no file yet the defaults
     ''' stay and a save still works.

@@ -113,8 +113,8 @@ Public Class tarpMain
 
 #Region "Items"
     ''' <summary>
-    ''' Adds an item of the menu's kind under the first free name of the form "Plot1", then opens
-    ''' its dialog on it.
+    ''' Adds an item of the menu's kind under the first free name of the form "Plot1", gives it the
+    ''' nodes selected in Working_Node_List, then opens its dialog on it.
     ''' </summary>
     Private Sub AddItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDataSetItem.Click, AddDerivedDataSetItem.Click, AddMinMaxDataSetItem.Click, AddUserDataSetItem.Click, AddGroupItem.Click, AddGroupAlbumItem.Click, AddPlotItem.Click, AddDynamicPlotItem.Click, AddStripChartItem.Click, AddTableItem.Click, AddGraphicalTableItem.Click, AddRadkManipulationItem.Click, AddRadkCompareItem.Click, AddBinaryHeatMapItem.Click, AddStaticHeatMapItem.Click
         ' The menu item's Tag names its tree category.
@@ -125,7 +125,41 @@ Public Class tarpMain
             Exit Sub
         End If
         Dim ItemName As String = AddItem(Category)
+        AddSelectedNodes(Category, ItemName)
         EditItem(Category, ItemName)
+    End Sub
+
+    ''' <summary>
+    ''' As tarpPreference.AddSelectedNodesToNewObject says (1 adds, 2 asks, 0 does not), the names
+    ''' selected in Working_Node_List become the series of a new plot, dynamic plot or strip chart,
+    ''' read from the sheet of the data set last chosen and drawn as DefaultSeriesCharacteristics
+    ''' holds where it has them, or the node rows of a new table or graphical table.
+    ''' </summary>
+    Private Sub AddSelectedNodes(ByVal Category As String, ByVal ItemName As String)
+        Dim Item As Object, Series() As tarpSession.tarpPlotCollection.tarpPlotSeries, NodeNos() As String, Source As String, n As Integer = Working_Node_List.SelectedItems.Count, i As Integer
+        If n = 0 Or tarpSession.tarpPreference.AddSelectedNodesToNewObject = 0 Then Exit Sub
+        If tarpSession.tarpPreference.AddSelectedNodesToNewObject = 2 AndAlso MsgBox("Add the selected nodes to " & ItemName & "?", MsgBoxStyle.YesNo, "Add Nodes") = MsgBoxResult.No Then Exit Sub
+        ' Plots name a derived data set's sheet with its kind, e.g. "DerivedDataSet:Diff".
+        Source = IIf(Category = "Plots" And LastDataSetSelected.StartsWith("DerivedDataSet:"), LastDataSetSelected, LastDataSetSelected.Substring(LastDataSetSelected.IndexOf(":") + 1))
+        ReDim Series(n), NodeNos(n)
+        Select Case Category
+            Case "Plots" : Item = tarpSession.tarpPlots(ItemName)
+            Case "DynamicPlots" : Item = tarpSession.tarpDynamicPlots(ItemName)
+            Case "StripCharts" : Item = tarpSession.tarpStripCharts(ItemName)
+            Case "Tables" : Item = tarpSession.tarpTables(ItemName) : Item.NodeNos = NodeNos
+            Case "GraphicalTables" : Item = tarpSession.tarpGraphicalTables(ItemName) : Item.NodeNos = NodeNos
+            Case Else : Exit Sub
+        End Select
+        If Not Category.EndsWith("Tables") Then Item.SeriesData = Series
+        ' Slot 0 stays empty: series and rows are read from 1.
+        For i = 1 To n
+            NodeNos(i) = Working_Node_List.SelectedItems(i - 1)
+            Series(i) = If(i <= tarpSession.tarpPreference.DefaultSeriesCharacteristics.GetUpperBound(0), tarpSession.tarpPreference.DefaultSeriesCharacteristics(i), New tarpSession.tarpPlotCollection.tarpPlotSeries).Clone
+            Series(i).SourceSheetName = Source
+            Series(i).NodeNo = NodeNos(i)
+            Series(i).PrimaryAxis = True
+            If Category = "StripCharts" Then Series(i).ChartLocation = Item.GetNextAvailablePlot()
+        Next
     End Sub
 
     ''' <summary>
@@ -279,7 +313,8 @@ Public Class tarpMain
 
     ''' <summary>
     ''' Fills Working_Node_List with the nodes of the data set last chosen, up to
-    ''' tarpPreference.MaxNodesinWNL of them.
+    ''' tarpPreference.MaxNodesinWNL of them, then the groups and parameters whose rows its sheet
+    ''' carries when ShowGroupsinWNL and ShowParametersinWNL say so.
     ''' </summary>
     Public Sub PopulateWorkingNodeList(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Get_Nodes.Click
         Dim DataSet As tarpDataSet = Nothing, Kind As String, ItemName As String, i As Integer
@@ -296,6 +331,12 @@ Public Class tarpMain
         If IsNothing(DataSet) OrElse IsNothing(DataSet.NodeList) Then Exit Sub
         For i = 0 To Math.Min(DataSet.NodeList.GetUpperBound(0), tarpSession.tarpPreference.MaxNodesinWNL - 1)
             If DataSet.NodeList(i) <> "" Then Working_Node_List.Items.Add(DataSet.NodeList(i))
+        Next
+        For i = 0 To tarpSession.tarpGroups.Count - 1
+            If tarpSession.tarpPreference.ShowGroupsinWNL <> 0 Then Working_Node_List.Items.Add(tarpSession.tarpGroups(i).GroupName)
+        Next
+        For i = 0 To tarpSession.tarpParameters.Count - 1
+            If tarpSession.tarpPreference.ShowParametersinWNL <> 0 Then Working_Node_List.Items.Add(tarpSession.tarpParameters(i).ParameterName)
         Next
     End Sub
 #End Region
