@@ -448,3 +448,49 @@ Public Class UserDataSetTests
         Assert.DoesNotContain("UserRow", Written)
     End Sub
 End Class
+
+''' <summary>
+''' A session saved and opened again by the main window, which reads its data sets again with the
+''' window's progress bar, as Make Workbook then does. A message box on opening is closed and kept.
+''' </summary>
+<Collection("TARP session")>
+Public Class DataSessionTests
+    Private Shared Sub Reopen(ByVal Folder As String)
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        tarpSession.AdditionalFiles.ExcelOutputFile = Path.Combine(Folder, "run.xlsx")
+        Try
+            tarpGlobals.MainForm.SaveSession(Path.Combine(Folder, "run.trp"))
+            tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "run.trp"))
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+    End Sub
+
+    ''' <summary>
+    ''' A solver output written here, with LF line ends: one node a line, so the lines are short.
+    ''' </summary>
+    <Fact>
+    Public Sub ADataSetOnAnLFSolverOutputReadsWithTheProgressBar()
+        Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "lf.out")
+        File.WriteAllText(Output, String.Join(vbLf, {" TRANSIENT", " PROBLEM TIME =  0.000000     VS. TIMEND =  10.00000", " SUBMODEL NAME = PANEL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER"}.Concat(Enumerable.Range(1, 40).Select(Function(n) " T" & n.ToString.PadLeft(6) & "=   " & n & ".5"))) & vbLf)
+        AddDataSet("Temps", Output)
+        Reopen(Folder)
+        Assert.Equal(40, tarpSession.tarpDataSets("Temps").NoNodes)
+        Assert.Equal(New Double() {40.5}, RowValues(MakeWorkbook(Folder)("Temps"), "PANEL.40", 1))
+    End Sub
+
+    <Fact>
+    Public Sub AMinMaxDataSetReopensWithItsFiles()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpMinMaxDataSets.Add("Temps")
+        With tarpSession.tarpMinMaxDataSets("Temps")
+            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
+            .SourceFile = .SourceFiles(0)
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+        Reopen(Folder)
+        Assert.Equal(5, tarpSession.tarpMinMaxDataSets("Temps").NoNodes)
+        Assert.Equal(New Double() {22, 24}, RowValues(MakeWorkbook(Folder)("MaxTemps"), "PANEL.1", 2))
+    End Sub
+End Class

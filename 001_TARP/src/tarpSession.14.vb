@@ -275,9 +275,9 @@ On Error GoTo ErrorHandler
                         LineContents = InputStream.ReadLine
                         LineToPrint = LineContents
                         If IsNothing(LineContents) Then Exit Do
-                        ' Two characters are added per line for the line ending. This count only
-                        ' feeds the progress estimate.
-                        EOLPos = CLng(EOLPos + (LineContents.Length + 2.0))
+                        ' The bytes the reader has taken from the file, whatever its line ends.
+                        ' This count only feeds the progress estimate.
+                        EOLPos = InputStream.BaseStream.Position
 
                         'Determine if we are dealing with a new section
                         If LineContents Like "C*" Then

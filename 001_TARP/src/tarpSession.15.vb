@@ -157,9 +157,9 @@ Namespace TARP
                         TypeStart = Now.Ticks
                         TestString = ThisStreamReader.ReadLine : LastString = TestString
                         If IsNothing(TestString) Then Exit Do
-                        ' Adds 2 per line for the line ending. CharsRead only feeds the progress
-                        ' estimate.
-                        CharsRead += TestString.Length + 2
+                        ' The bytes the reader has taken from the file, whatever its line ends.
+                        ' CharsRead only feeds the progress estimate.
+                        CharsRead = ThisStreamReader.BaseStream.Position
                         TestString = TestString.Trim
                         'Check for and read node data first, so as to minimize number of "if data"
                         DataNext = False

@@ -232,9 +232,7 @@ Partial Public Class tarpSession
                 End If
 
                 For Counter = 0 To ValuesCount - 1
-                  ' Paths are stored upper-cased, so they will not match the case originally
-                  ' written.
-                  SourceFiles(Counter) = Values(Counter).ToUpper
+                  SourceFiles(Counter) = Values(Counter)
                 Next
               End If
             Case "Format"

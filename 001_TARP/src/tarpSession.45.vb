@@ -264,9 +264,9 @@ Partial Public Class tarpSession
                 Do While True
                     RadkLine = aRadkFile.ReadLine
                     If IsNothing(RadkLine) Then Exit Do
-                    ' Adds 2 per line for the line ending; the count only drives progress, so it
-                    ' need not be exact.
-                    CurrentRecALength += RadkLine.Length + 2
+                    ' The bytes the reader has taken from the file, whatever its line ends; the
+                    ' count only drives progress, so it need not be exact.
+                    CurrentRecALength = aRadkFile.BaseStream.Position
                     'Watch for comment:
                     If RadkLine.IndexOf("$") <> -1 Then
                         RadkLine = RadkLine.Substring(0, RadkLine.IndexOf("$"))
