@@ -7,10 +7,11 @@ Imports TARP
 ''' Opens COVeR as the main window does and loads the .cvr its data selection dialog builds from
 ''' the small model in data/cover: model.out (submodels PANEL, BOX, SPACE and the RADK
 ''' conductors; times 0 and 50), model.inp with its INSERTed model.rdk, and groups.grp (STRUCTURE
-''' holding PANELS and BOXES, and SPACE). The dialog is answered from a timer, as a user would.
+''' holding PANELS and BOXES, and SPACE), or the .cvr given. The dialog is answered from a timer,
+''' as a user would.
 ''' </summary>
 Public Module CoverTestRun
-    Public Function OpenCover(ByRef Folder As String) As COVeR
+    Public Function OpenCover(ByRef Folder As String, Optional ByVal Cvr As String = "") As COVeR
         If tarpGlobals.MainForm Is Nothing Then
             Dim Main As New tarpMain()
         End If
@@ -30,7 +31,11 @@ Public Module CoverTestRun
         AddHandler Answer.Tick, Sub()
                                     If coverGlobals.LoadForm Is Nothing OrElse Not coverGlobals.LoadForm.Visible Then Exit Sub
                                     Answer.Stop()
-                                    coverGlobals.LoadForm.LoadCoverFile(Path.Combine(Dir, "model.out"), Path.Combine(Dir, "model.inp"), "", Path.Combine(Dir, "model.rdk"), Path.Combine(Dir, "groups.grp"), "")
+                                    If Cvr <> "" Then
+                                        coverGlobals.LoadForm.LoadCoverFile("", "", "", "", "", Cvr)
+                                    Else
+                                        coverGlobals.LoadForm.LoadCoverFile(Path.Combine(Dir, "model.out"), Path.Combine(Dir, "model.inp"), "", Path.Combine(Dir, "model.rdk"), Path.Combine(Dir, "groups.grp"), "")
+                                    End If
                                     coverGlobals.LoadForm.Close()
                                 End Sub
         Answer.Start()

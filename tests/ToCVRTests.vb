@@ -73,25 +73,7 @@ Public Class ToCVRTests
     ''' </summary>
     <Fact>
     Public Sub Cover_OpensToCvrFile_ShowsItsValues()
-        Dim Folder As String = Inputs(), Cvr As String = Converted(Folder)
-
-        If tarpGlobals.MainForm Is Nothing Then
-            Dim Main As New tarpMain()
-        End If
-        tarpSession.NoOpen = True
-        If Not File.Exists(tarpSession.tarpPreferences.PreferenceFile) Then tarpSession.tarpPreferences.SavePreferences()
-        Directory.SetCurrentDirectory(Folder)
-        Dim Cover As New COVeR, Answer As New Timer With {.Interval = 200}
-        coverGlobals.CoverForm = Cover
-        coverGlobals.CoverPlot = New Plotting
-        AddHandler Answer.Tick, Sub()
-                                    If coverGlobals.LoadForm Is Nothing OrElse Not coverGlobals.LoadForm.Visible Then Exit Sub
-                                    Answer.Stop()
-                                    coverGlobals.LoadForm.LoadCoverFile("", "", "", "", "", Cvr)
-                                    coverGlobals.LoadForm.Close()
-                                End Sub
-        Answer.Start()
-        Cover.Show()
+        Dim Cvr As String = Converted(Inputs()), Folder As String = Nothing, Cover As COVeR = OpenCover(Folder, Cvr)
         Try
             With coverGlobals.CoverData
                 Assert.Equal(5, .Temps.NoNodes)
