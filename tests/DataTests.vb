@@ -235,6 +235,31 @@ Public Class DataRuleTests
         Assert.Equal("L", Conds.NodeTypeList(Array.IndexOf(Conds.NodeList, "BOX.10")))
     End Sub
 
+    ''' <summary>
+    ''' An output with a single submodel: each time starts with the submodel the last one ended with.
+    ''' </summary>
+    <Fact>
+    Public Sub ASolverOutputWithOneSubmodelReadsEachTime()
+        Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "onesub.out")
+        Dim Lines As New List(Of String) From {"                     S I N D A / F L U I N T   (hand-made test output)", " TRANSIENT"}
+        For Each Time As String() In {({"0.000000", "15", "18", "12"}), ({"100.0000", "16", "20", "13"}), ({"200.0000", "17", "21", "14"})}
+            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  200.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
+                            " T     1=   " & Time(1) & ".00000     T     2=   " & Time(2) & ".00000     T     3=   " & Time(3) & ".00000"})
+        Next
+        File.WriteAllText(Output, String.Join(vbLf, Lines) & vbLf)
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False), Temps As List(Of String())
+        Try
+            AddDataSet("Temps", Output)
+            Temps = MakeWorkbook(Folder)("Temps")
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {15, 16, 17}, RowValues(Temps, "WALL.1", 3))
+        Assert.Equal(New Double() {18, 20, 21}, RowValues(Temps, "WALL.2", 3))
+        Assert.Equal(New Double() {12, 13, 14}, RowValues(Temps, "WALL.3", 3))
+    End Sub
+
     <Fact>
     Public Sub TablesAndBackloadFilesReadBack()
         Dim Folder As String = NewRun()

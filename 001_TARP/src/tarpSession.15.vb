@@ -230,11 +230,14 @@ NotANewDataSet:
                                     LastDataTime = TimeofInterest
                                     LastVSData = LocalVSPseudotime
                                     LastSolutionType = SolutionType
+                                    ' The submodel that follows starts a new block even when it is
+                                    ' the one the last timestep ended with.
+                                    LastNodeName = ""
                                 End If
 
                                 ' The switch to a new submodel slot waits for the first matching
-                                ' data line after a SUBMODEL NAME header. A submodel with no
-                                ' matching data lines therefore gets no slot.
+                                ' data line after a SUBMODEL NAME header or a new timestep. A
+                                ' submodel with no matching data lines therefore gets no slot.
                                 If LastNodeName <> NodeNameLOI And DataState = CurrentSearchCharacter Then
                                     ' During the first block, shrink the previous submodel's
                                     ' arrays to the IDs actually read. For example, 250 IDs read
@@ -412,7 +415,7 @@ NotANewDataSet:
                                         End If
                                     End If
                                     ' GlobalNodeCounter runs across all lines of one submodel and
-                                    ' is reset only when the submodel changes.
+                                    ' is reset when a submodel or a timestep starts.
                                     GlobalNodeCounter += 1
                                 Next i
                                 NodeLoopTime += (Now.Ticks - NodeLoopStart)
