@@ -310,6 +310,23 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' Heat rates from a CSV whose first column is time 0 (no SS column) count from that time on:
+    ''' HULL.1 sees WALL.1 (0.01, 40 then 45 C) and SPACE.1 (0.05, -270 C) at times 0 and 100, so
+    ''' its sinks are SinkOf(Rad(0.01, 40) + Rad(0.05, -270) + 1.5, 0.06) and the like at 100.
+    ''' </summary>
+    <Fact>
+    Public Sub SinkTemperatures_TakeHeatRatesWithoutASteadyColumn()
+        Dim Work As String = NewWork("hull")
+        File.WriteAllLines(Path.Combine(Work, "hull.csv"), {"Node,0,100", "HULL.1,1.5,2.5"})
+        Dim Main As tarpMain = StartMain(Work, "hull")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Sink() As Double = ArrayAfter(Path.Combine(Work, "sinks.snk"), "Eq Sink Array for Node HULL.1")
+        Assert.Equal(-60.5315, Sink(0), 4)
+        Assert.Equal(-50.8419, Sink(1), 4)
+    End Sub
+
+    ''' <summary>
     ''' COVeR's heat-flow grid of a group: one row per other group and link type, sorted by type,
     ''' heat into the group and its totals; the matrix views hold heat into the column's group from
     ''' the row's (so row and column swap sign) and conductances symmetric.

@@ -363,4 +363,30 @@ Public Class SheetRuleTests
         End With
         Assert.Equal(New Double() {10, 10, 10}, RowValues(MakeWorkbook(Folder)("Diff"), "N.1", 3))
     End Sub
+
+    ''' <summary>
+    ''' B's solver output starts with its steady record at time 0 (5 C everywhere), so B reads with
+    ''' times 0, 0 and 150; at A's time 0 B is its transient record at 0, not the steady one.
+    ''' </summary>
+    <Fact>
+    Public Sub DerivedDifferenceInterpolatesBPastItsSteadyRecord()
+        Dim Folder As String = NewRun(), Lines As New List(Of String)
+        For Each Rec In {"0|5|NLOOPS|5 5|5", "0|3|NLOOPT|10 20|20", "150|4|NLOOPT|16 23|23"}.Select(Function(r) r.Split("|"c))
+            For Each Submodel In {"N", "M"}
+                Lines.AddRange({" SUBMODEL NAME = " & Submodel, " PROBLEM TIME = " & Rec(0) & " VS. TIMEND = 150", " NUMBER OF ITERATIONS = " & Rec(1) & " VS. " & Rec(2) & "= 100", " DIFFUSION NODES",
+                                String.Concat(Rec(If(Submodel = "N", 3, 4)).Split(" "c).Select(Function(T, n) " T     " & (n + 1) & "=   " & T))})
+            Next
+        Next
+        File.WriteAllText(Path.Combine(Folder, "b.out"), String.Join(vbLf, Lines) & vbLf)
+        File.WriteAllLines(Path.Combine(Folder, "a.csv"), {"Node,0,50,150", "N.1,20,22,26", "N.2,30,31,33", "M.1,40,41,43"})
+        tarpSession.tarpDerivedDataSets.Add("Diff")
+        With tarpSession.tarpDerivedDataSets("Diff")
+            .SourceFileA = Path.Combine(Folder, "a.csv") : .SourceFileB = Path.Combine(Folder, "b.out")
+            .SourceFormatA = "CSV" : .SourceFormatB = "C&R_OUT"
+            .SourceFile = .SourceFileA : .SourceFormat = "CSV" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+        Dim Sheet = MakeWorkbook(Folder)("Diff")
+        Assert.Equal(New Double() {10, 10, 20}, {"N.1", "N.2", "M.1"}.Select(Function(Node) RowValues(Sheet, Node, 1)(0)))
+    End Sub
 End Class

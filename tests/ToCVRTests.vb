@@ -66,6 +66,21 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' A heat rate output whose records start at time 0 with no steady record (rack.hrt: RACK.5's
+    ''' Q 10, 12, 14 at 0, 100, 200) counts from its first record: RACK.5 sees WALL.1 (rack.rdk,
+    ''' 0.005) at 15, 16, 17 C, so its sink at 0 is ((Rad(0.005, 15) + 10) / 0.005 / sigma)^1/4
+    ''' - 273.15.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_HeatRatesWithoutASteadyRecord_GiveTheSinks()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}rack.out -H {0}rack.hrt -R {0}rack.rdk -BS", Folder))
+        Dim Sinks = ReadBack(Path.Combine(Folder, "rack.cvr"), "Sink")
+        Assert.Equal({180.002, 198.101, 214.328}, Enumerable.Range(0, 3).Select(Function(t) Math.Round(CDbl(Sinks.GetDataPoint(Sinks.GetNodeIndex("RACK.5"), t)), 3)))
+    End Sub
+
+    ''' <summary>
     ''' COVeR opens the .cvr that ToCVR writes as a user picks it in its data selection dialog
     ''' (answered from a timer): the network holds the model's conductors, a node's plot shows
     ''' its temperatures, capacitances, backloads and sinks, and its heat flow grid the flows

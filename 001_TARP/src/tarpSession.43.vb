@@ -203,10 +203,13 @@ Partial Public Class tarpSession
             ' example, with a last time of 100 and TimeValue 250, the lookup uses 50. Single
             ' precision Mod is used, so the wrapped value can carry rounding error.
             If TimeValue > CSng(.TimeSteps(.NoTimesteps - 1)) Then TimeValue = TimeValue Mod CSng(.TimeSteps(.NoTimesteps - 1))
-            For i = 2 To .NoTimesteps - 1
-              ' Both ends are inclusive. A time equal to a shared timestep matches the earlier
+            For i = IIf(IsNumeric(.TimeSteps(0)), 1, 2) To .NoTimesteps - 1
+              ' The search starts at the interval from step 0 when step 0 is a time, else from
+              ' step 1 (step 0 a steady state column), and passes over an interval whose two steps
+              ' have the same time (a steady record before the transient one at that time). Both
+              ' ends are inclusive. A time equal to a shared timestep matches the earlier
               ' interval first, and both intervals give the same value there.
-              If CSng(.TimeSteps(i - 1)) <= TimeValue And CSng(.TimeSteps(i)) >= TimeValue Then
+              If CSng(.TimeSteps(i - 1)) <= TimeValue And CSng(.TimeSteps(i)) >= TimeValue And CSng(.TimeSteps(i - 1)) < CSng(.TimeSteps(i)) Then
                 ' Straight-line fit through the two bracketing points. For example, with times 10
                 ' and 20 and heats 4 and 8, Slope is 0.4 and Intercept is 0, so time 15 gives 6.
                 Slope = (.GetDataPoint(NodeIndex, i) - .GetDataPoint(NodeIndex, i - 1)) / (CSng(.TimeSteps(i)) - CSng(.TimeSteps(i - 1)))
@@ -226,8 +229,8 @@ Partial Public Class tarpSession
             End If
             ' Same wrap rule as the first heat data set, with its own last timestep.
             If TimeValue > CSng(.TimeSteps(.NoTimesteps - 1)) Then TimeValue = TimeValue Mod CSng(.TimeSteps(.NoTimesteps - 1))
-            For i = 2 To .NoTimesteps - 1
-              If .TimeSteps(i - 1) <= TimeValue And .TimeSteps(i) >= TimeValue Then
+            For i = IIf(IsNumeric(.TimeSteps(0)), 1, 2) To .NoTimesteps - 1
+              If .TimeSteps(i - 1) <= TimeValue And .TimeSteps(i) >= TimeValue And CSng(.TimeSteps(i - 1)) < CSng(.TimeSteps(i)) Then
                 Slope = (.GetDataPoint(NodeIndex, i) - .GetDataPoint(NodeIndex, i - 1)) / (CSng(.TimeSteps(i)) - CSng(.TimeSteps(i - 1)))
                 Intercept = .GetDataPoint(NodeIndex, i) - Slope * CSng(.TimeSteps(i))
                 Return Slope * TimeValue + Intercept

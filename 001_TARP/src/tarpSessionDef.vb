@@ -267,16 +267,17 @@ ExitFunction:
                         TimeValue = TimeValue Mod CSng(TimeSteps(NoTimesteps - 1))
                     End If
                     ' The first interval runs from step 0 to step 1, or from step 1 when step 0 is
-                    ' not a number (a steady state step). On a shared boundary the earlier interval
-                    ' matches first.
+                    ' not a number (a steady state step). An interval whose two steps have the same
+                    ' time (a steady record before the transient one at that time) is passed over.
+                    ' On a shared boundary the earlier interval matches first.
                     For j = IIf(IsNumeric(TimeSteps(0)), 1, 2) To NoTimesteps - 1
-                        If CSng(TimeSteps(j - 1)) <= TimeValue And CSng(TimeSteps(j)) >= TimeValue Then
+                        If CSng(TimeSteps(j - 1)) <= TimeValue And CSng(TimeSteps(j)) >= TimeValue And CSng(TimeSteps(j - 1)) < CSng(TimeSteps(j)) Then
                             TimeDiff = CSng(TimeSteps(j)) - CSng(TimeSteps(j - 1))
                             DataDiff = GetDataPoint(NodeIndex, j) - GetDataPoint(NodeIndex, j - 1)
                             DataDiff = DataDiff / TimeDiff
                             ' Straight line through the two steps: steps at 1 and 3 with values 10
                             ' and 20 give a slope of 5 and an intercept of 5, so time 2 returns
-                            ' 15. Two steps with equal times give a TimeDiff of 0.
+                            ' 15.
                             YVal = GetDataPoint(NodeIndex, j) - DataDiff * CSng(TimeSteps(j))
                             InterpolateInArray = DataDiff * TimeValue + YVal
                             Exit For

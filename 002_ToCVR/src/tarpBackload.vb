@@ -95,10 +95,11 @@ Friend Class tarpBackload
                     TimeValue = TimeValue Mod CSng(.TimeSteps(.NoTimesteps - 1))
                 End If
 
-                ' The search starts with the pair (1, 2), so index 0 is never an end point, and a
-                ' time before TimeSteps(1) matches no pair.
-                For Timestep = 2 To .NoTimesteps - 1
-                    If CSng(.TimeSteps(Timestep - 1)) <= TimeValue And CSng(.TimeSteps(Timestep)) >= TimeValue Then
+                ' The search starts with the pair (0, 1) when index 0 is a time, else with the pair
+                ' (1, 2), and passes over a pair whose two steps have the same time (a steady
+                ' record before the transient one at that time).
+                For Timestep = IIf(IsNumeric(.TimeSteps(0)), 1, 2) To .NoTimesteps - 1
+                    If CSng(.TimeSteps(Timestep - 1)) <= TimeValue And CSng(.TimeSteps(Timestep)) >= TimeValue And CSng(.TimeSteps(Timestep - 1)) < CSng(.TimeSteps(Timestep)) Then
                         ' Example: times 10 and 20 with heats 5 and 9 give M = 0.4 and B = 9 - 0.4
                         ' * 20 = 1, so t = 15 returns 7.
                         M = (.GetDataPoint(NodeIndex, Timestep) - .GetDataPoint(NodeIndex, Timestep - 1)) / (CSng(.TimeSteps(Timestep)) - CSng(.TimeSteps(Timestep - 1)))
@@ -119,8 +120,8 @@ Friend Class tarpBackload
                     TimeValue = TimeValue Mod CSng(.TimeSteps(.NoTimesteps - 1))
                 End If
 
-                For Timestep = 2 To .NoTimesteps - 1
-                    If .TimeSteps(Timestep - 1) <= TimeValue And .TimeSteps(Timestep) >= TimeValue Then
+                For Timestep = IIf(IsNumeric(.TimeSteps(0)), 1, 2) To .NoTimesteps - 1
+                    If .TimeSteps(Timestep - 1) <= TimeValue And .TimeSteps(Timestep) >= TimeValue And CSng(.TimeSteps(Timestep - 1)) < CSng(.TimeSteps(Timestep)) Then
                         M = (.GetDataPoint(NodeIndex, Timestep) - .GetDataPoint(NodeIndex, Timestep - 1)) / (CSng(.TimeSteps(Timestep)) - CSng(.TimeSteps(Timestep - 1)))
                         B = .GetDataPoint(NodeIndex, Timestep) - M * CSng(.TimeSteps(Timestep))
                         InterpolateInHeatArray = M * TimeValue + B
