@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports TARP
 
 ''' <summary>
-''' Opens COVeR as the main window does and loads the .cvr its data selection dialog builds from
+''' Opens COVeR through the main window's Tools > COVeR and loads the .cvr its data selection dialog builds from
 ''' the small model in data/cover: model.out (submodels PANEL, BOX, SPACE and the RADK
 ''' conductors; times 0 and 50), model.inp with its INSERTed model.rdk, and groups.grp (STRUCTURE
 ''' holding PANELS and BOXES, and SPACE), or the .cvr given. The dialog is answered from a timer,
@@ -25,9 +25,7 @@ Public Module CoverTestRun
         If Not File.Exists(tarpSession.tarpPreferences.PreferenceFile) Then tarpSession.tarpPreferences.SavePreferences()
         Directory.SetCurrentDirectory(Folder)
 
-        Dim Cover As New COVeR, Answer As New Timer With {.Interval = 200}, Dir As String = Folder
-        coverGlobals.CoverForm = Cover
-        coverGlobals.CoverPlot = New Plotting
+        Dim Answer As New Timer With {.Interval = 200}, Dir As String = Folder
         AddHandler Answer.Tick, Sub()
                                     If coverGlobals.LoadForm Is Nothing OrElse Not coverGlobals.LoadForm.Visible Then Exit Sub
                                     Answer.Stop()
@@ -39,8 +37,8 @@ Public Module CoverTestRun
                                     coverGlobals.LoadForm.Close()
                                 End Sub
         Answer.Start()
-        Cover.Show()
-        Return Cover
+        CType(Member(tarpGlobals.MainForm, "OpenCOVeR"), MenuItem).PerformClick()
+        Return coverGlobals.CoverForm
     End Function
 
     ''' <summary>
@@ -250,8 +248,30 @@ Public Class CoverTests
             Assert.Equal(11.0!, coverGlobals.MajorGHM.HMBoxes.Item("STRUCTURE").HeatApplied)
         Finally
             CloseCover(Cover)
-            ' The next COVeR's font setting would reach for the Minor canvas this one never made.
-            coverGlobals.MajorGHM = Nothing
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' COVeR opened again after one that made the major group canvas starts without it: no
+    ''' message box while it is built, and All Major Groups draws its boxes on a new canvas.
+    ''' </summary>
+    <Fact>
+    Public Sub ReopenedCoverStartsWithoutEarlierCanvases()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, First As GraphicalHMObjects
+        Try
+            CType(CoverControl(Cover, "AddAllMajorGroups"), MenuItem).PerformClick()
+            First = coverGlobals.MajorGHM
+            CloseCover(Cover)
+            Answer = AnswerDialogs(Function(Dialog) False)
+            Cover = OpenCover(Folder)
+            Assert.Empty(Messages)
+            CType(CoverControl(Cover, "AddAllMajorGroups"), MenuItem).PerformClick()
+            Assert.NotSame(First, coverGlobals.MajorGHM)
+            Assert.Same(coverGlobals.MajorGHM, coverGlobals.CurrentGHM)
+            Assert.Equal(11.0!, coverGlobals.MajorGHM.HMBoxes.Item("STRUCTURE").HeatApplied)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
         End Try
     End Sub
 

@@ -388,6 +388,11 @@ Public Class tarpMain
 
 #Region "Tools"
     Private Sub OpenCOVeR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenCOVeR.Click
+        ' A new COVeR starts without the canvases and undo rows of an earlier one; its font boxes reach for them while it is built.
+        coverGlobals.CurrentGHM = Nothing : coverGlobals.MajorGHM = Nothing : coverGlobals.MinorGHM = Nothing : coverGlobals.SubGHM = Nothing
+        coverGlobals.Sub2GHM = Nothing : coverGlobals.Sub3GHM = Nothing : coverGlobals.MajorSuperGHM = Nothing : coverGlobals.MinorSuperGHM = Nothing
+        coverGlobals.SubSuperGHM = Nothing : coverGlobals.Sub2SuperGHM = Nothing : coverGlobals.Sub3SuperGHM = Nothing
+        ReDim coverGlobals.UndoGHMs(10, 5)
         Dim Cover As New COVeR
         coverGlobals.CoverForm = Cover
         coverGlobals.CoverPlot = New Plotting
