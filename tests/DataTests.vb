@@ -447,6 +447,33 @@ Public Class UserDataSetTests
         Assert.Contains("Toffset = 273.15", Written)
         Assert.DoesNotContain("UserRow", Written)
     End Sub
+
+    ''' <summary>
+    ''' A user data set read from a session file as TARP writes it, with no heat or radk file, gives
+    ''' its flows in Make Workbook with no message. The rig (data/userflows): WALL.1-WALL.2 G 0.8,
+    ''' WALL.2-RACK.5 G 0.3, radk WALL.1-RACK.5 0.005, times 0, 100 and 200.
+    ''' </summary>
+    <Fact>
+    Public Sub AUserDataSetReadFromASessionWithoutAHeatFileGivesItsFlows()
+        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        For Each Name As String In {"rig.out", "rig.inp", "rig.rdk"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "userflows", Name), Path.Combine(Folder, Name))
+        Next
+        File.WriteAllText(Path.Combine(Folder, "rig.trp"), String.Join(vbLf, {"[UserDataSet]", "  OutputFile = " & Path.Combine(Folder, "rig.out"), "  InputFile = " & Path.Combine(Folder, "rig.inp"), "  EnvHeatFile = ", "  RadkFile = ", "  Format = C&R_OUT", "  SheetName = Flows", "  Sigma = 5.67E-8", "  Toffset = 273.15", "  Output Timesteps = ", "  UserRow = NOD:HFL(WALL.1|WALL.2)", "  UserRow = NOD:HFR(WALL.1|RACK.5)", "  UserRow = SUB:HFL(WALL|RACK)", ""}))
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        tarpGlobals.ValidLicense = True
+        Try
+            tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "rig.trp"))
+            Book = MakeWorkbook(Folder)
+        Finally
+            tarpGlobals.ValidLicense = False
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {2.4, 3.2, 3.2}, RowValues(Book("Flows"), "NOD:HFL(WALL.1|WALL.2)", 3).Select(Function(V) Math.Round(V, 4)))
+        Assert.Equal(New Double() {0.7718, 0.8148, 0.7519}, RowValues(Book("Flows"), "NOD:HFR(WALL.1|RACK.5)", 3).Select(Function(V) Math.Round(V, 4)))
+        Assert.Equal(New Double() {-6.6, -6.6, -6}, RowValues(Book("Flows"), "SUB:HFL(WALL|RACK)", 3).Select(Function(V) Math.Round(V, 4)))
+    End Sub
 End Class
 
 ''' <summary>

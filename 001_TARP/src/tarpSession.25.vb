@@ -22,9 +22,9 @@ Partial Public Class tarpSession
 
         Partial Public Class tarpUserDataSet
             Inherits tarpDataSetCollection.tarpDataSet
-            Public InputFile As String
-            Public RadkFile As String
-            Public EnvHeatFile As String
+            Public InputFile As String = ""
+            Public RadkFile As String = ""
+            Public EnvHeatFile As String = ""
             Public UserRows(0) As String
             ''' <summary>
             ''' Stefan-Boltzmann constant and temperature offset for radiation, kept as the text
