@@ -74,6 +74,18 @@ Public Module DataTestRun
         AddDataSet.GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
     End Function
 
+    ''' <summary>
+    ''' Adds the min/max data set Temps over twosub.out and twosub2.out as its dialog does.
+    ''' </summary>
+    Public Sub AddMinMaxDataSet(ByVal Folder As String)
+        tarpSession.tarpMinMaxDataSets.Add("Temps")
+        With tarpSession.tarpMinMaxDataSets("Temps")
+            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
+            .SourceFile = .SourceFiles(0)
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+    End Sub
+
     Public Function ReadOutput(ByVal Folder As String, ByVal FileName As String, ByVal Parameter As String) As tarpSession.tarpDataSetCollection.tarpDataSet
         Dim Result As New tarpSession.tarpDataSetCollection.tarpDataSet
         Result.SourceFile = Path.Combine(Folder, FileName)
@@ -152,12 +164,7 @@ Public Class DataJobTests
     <Fact>
     Public Sub MinMaxDataSetIsTheEnvelopeOverTheOutputFiles()
         Dim Folder As String = NewRun()
-        tarpSession.tarpMinMaxDataSets.Add("Temps")
-        With tarpSession.tarpMinMaxDataSets("Temps")
-            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
-            .SourceFile = .SourceFiles(0)
-            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
-        End With
+        AddMinMaxDataSet(Folder)
         Dim Book = MakeWorkbook(Folder)
         Assert.Equal(New Double() {22, 24}, RowValues(Book("MaxTemps"), "PANEL.1", 2))
         Assert.Equal(New Double() {20, 21}, RowValues(Book("MinTemps"), "PANEL.1", 2))
@@ -535,12 +542,7 @@ Public Class DataSessionTests
     <Fact>
     Public Sub AMinMaxDataSetReopensWithItsFiles()
         Dim Folder As String = NewRun()
-        tarpSession.tarpMinMaxDataSets.Add("Temps")
-        With tarpSession.tarpMinMaxDataSets("Temps")
-            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out"), Path.Combine(Folder, "twosub2.out")}
-            .SourceFile = .SourceFiles(0)
-            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
-        End With
+        AddMinMaxDataSet(Folder)
         Reopen(Folder)
         Assert.Equal(5, tarpSession.tarpMinMaxDataSets("Temps").NoNodes)
         Assert.Equal(New Double() {22, 24}, RowValues(MakeWorkbook(Folder)("MaxTemps"), "PANEL.1", 2))

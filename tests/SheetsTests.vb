@@ -345,6 +345,19 @@ Public Class SheetRuleTests
     End Sub
 
     ''' <summary>
+    ''' The derived data set Diff, a.csv - B, as its dialog leaves it.
+    ''' </summary>
+    Private Shared Sub AddDifference(ByVal Folder As String, ByVal FileB As String, ByVal FormatB As String)
+        tarpSession.tarpDerivedDataSets.Add("Diff")
+        With tarpSession.tarpDerivedDataSets("Diff")
+            .SourceFileA = Path.Combine(Folder, "a.csv") : .SourceFileB = Path.Combine(Folder, FileB)
+            .SourceFormatA = "CSV" : .SourceFormatB = FormatB
+            .SourceFile = .SourceFileA : .SourceFormat = "CSV" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+    End Sub
+
+    ''' <summary>
     ''' A derived A - B whose B has other time steps takes B at A's times on straight lines
     ''' between B's steps, from its first step on: B at 0 and 150 gives 10, 12 and 16 at A's 0, 50
     ''' and 150.
@@ -354,13 +367,7 @@ Public Class SheetRuleTests
         Dim Folder As String = NewRun()
         File.WriteAllLines(Path.Combine(Folder, "a.csv"), {"Node,0,50,150", "N.1,20,22,26"})
         File.WriteAllLines(Path.Combine(Folder, "b.csv"), {"Node,0,150", "N.1,10,16"})
-        tarpSession.tarpDerivedDataSets.Add("Diff")
-        With tarpSession.tarpDerivedDataSets("Diff")
-            .SourceFileA = Path.Combine(Folder, "a.csv") : .SourceFileB = Path.Combine(Folder, "b.csv")
-            .SourceFormatA = "CSV" : .SourceFormatB = "CSV"
-            .SourceFile = .SourceFileA : .SourceFormat = "CSV" : .SourceParameter = "T"
-            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
-        End With
+        AddDifference(Folder, "b.csv", "CSV")
         Assert.Equal(New Double() {10, 10, 10}, RowValues(MakeWorkbook(Folder)("Diff"), "N.1", 3))
     End Sub
 
@@ -379,13 +386,7 @@ Public Class SheetRuleTests
         Next
         File.WriteAllText(Path.Combine(Folder, "b.out"), String.Join(vbLf, Lines) & vbLf)
         File.WriteAllLines(Path.Combine(Folder, "a.csv"), {"Node,0,50,150", "N.1,20,22,26", "N.2,30,31,33", "M.1,40,41,43"})
-        tarpSession.tarpDerivedDataSets.Add("Diff")
-        With tarpSession.tarpDerivedDataSets("Diff")
-            .SourceFileA = Path.Combine(Folder, "a.csv") : .SourceFileB = Path.Combine(Folder, "b.out")
-            .SourceFormatA = "CSV" : .SourceFormatB = "C&R_OUT"
-            .SourceFile = .SourceFileA : .SourceFormat = "CSV" : .SourceParameter = "T"
-            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
-        End With
+        AddDifference(Folder, "b.out", "C&R_OUT")
         Dim Sheet = MakeWorkbook(Folder)("Diff")
         Assert.Equal(New Double() {10, 10, 20}, {"N.1", "N.2", "M.1"}.Select(Function(Node) RowValues(Sheet, Node, 1)(0)))
     End Sub
