@@ -29,6 +29,7 @@ Partial Module Common
         Dim SortStr As Boolean
         Dim SortThirdArray, SortFourthArray, SortFifthArray As Boolean
         Dim singleTemp As Single
+        Dim ObjectTemp As Object
         Dim x1 As Single
 
         'Exit if First = last, which can occur if there is only one entry
@@ -101,23 +102,23 @@ Partial Module Common
                         SecondArray(HighIndex) = StringTemp
                     End If
                     If SortThirdArray = True Then
-                        ' The low element passes through a String temp, so it is stored back as
-                        ' its CStr form.
-                        StringTemp = CStr(ThirdArray(LowIndex))  'Store low array in temp string
+                        ' The low element passes through an Object temp, so it keeps its
+                        ' original type.
+                        ObjectTemp = ThirdArray(LowIndex)  'Store low array in temp object
                         ThirdArray(LowIndex) = ThirdArray(HighIndex) 'Store high array in low array
-                        ThirdArray(HighIndex) = StringTemp      'Store low array (now in a temp string) in the high array
+                        ThirdArray(HighIndex) = ObjectTemp      'Store low array (now in a temp object) in the high array
                     End If
 
                     If SortFourthArray = True Then
-                        StringTemp = CStr(FourthArray(LowIndex))  'Store low array in temp string
+                        ObjectTemp = FourthArray(LowIndex)  'Store low array in temp object
                         FourthArray(LowIndex) = FourthArray(HighIndex) 'Store high array in low array
-                        FourthArray(HighIndex) = StringTemp      'Store low array (now in a temp string) in the high array
+                        FourthArray(HighIndex) = ObjectTemp      'Store low array (now in a temp object) in the high array
                     End If
 
                     If SortFifthArray = True Then
-                        StringTemp = CStr(FifthArray(LowIndex))  'Store low array in temp string
+                        ObjectTemp = FifthArray(LowIndex)  'Store low array in temp object
                         FifthArray(LowIndex) = FifthArray(HighIndex) 'Store high array in low array
-                        FifthArray(HighIndex) = StringTemp      'Store low array (now in a temp string) in the high array
+                        FifthArray(HighIndex) = ObjectTemp      'Store low array (now in a temp object) in the high array
                     End If
                     
 
