@@ -27,7 +27,7 @@ Namespace TARP
             Dim tIndex As Integer
             Dim StartCol As Integer
             Dim EndCol As Integer
-            Dim EnvGroupIndex As Integer
+            Dim EnvGroupIndex As Integer = -1
             Dim NullVal As String
             Dim PlotProgress As String
             Dim GoodData As Boolean
@@ -67,7 +67,7 @@ Namespace TARP
 ' Normal flow reaches this label with Err.Number 0 and carries on. Any later error jumps back
 ' here, reports PlotProgress, clears the re-entry flag and leaves.
 ErrHandler:
-            If Err.Number <> 0 Then MsgBox("Error in TempTree_AfterSelect Method:" & vbCrLf & Err.Description & vbCrLf & "Progress:" & PlotProgress) : StillInTempTreeSelect = False : Exit Sub
+            If Err.Number <> 0 Then MsgBox("Error in TempTree_AfterSelect Method:" & vbCrLf & Err.Description & vbCrLf & "Progress:" & PlotProgress) : HeatFlowGrid.ResumeLayout() : StillInTempTreeSelect = False : Exit Sub
 
             ' Ticks are 100 ns units, so dividing by 10,000,000 gives seconds. For example,
             ' 25,000,000 ticks is 2.5 s.
@@ -272,7 +272,7 @@ ErrHandler:
                 ' No submodel plot is drawn while QueryThreads reports bit 2, 4 or 8.
                 If (CoverData.QueryThreads() And 2) = 2 _
             Or (CoverData.QueryThreads() And 4) = 4 _
-            Or (CoverData.QueryThreads() And 8) = 8 Then Exit Sub
+            Or (CoverData.QueryThreads() And 8) = 8 Then StillInTempTreeSelect = False : Exit Sub
 
                 CoverPlot.GeneratePlotData(0.001, "Type then Heat")
 
@@ -299,7 +299,7 @@ ErrHandler:
             Or (CoverData.QueryThreads() And 64) = 64 _
             And (CoverData.QueryThreads() And 128) = 128 _
             Or (CoverData.QueryThreads() And 256) = 256 _
-            Or (CoverData.QueryThreads() And 512) = 512 Then Exit Sub
+            Or (CoverData.QueryThreads() And 512) = 512 Then StillInTempTreeSelect = False : Exit Sub
 
                 CoverPlot.GeneratePlotData(0.001, "Type then Heat")
 
@@ -324,7 +324,7 @@ ErrHandler:
             Or (CoverData.QueryThreads() And 64) = 64 _
             And (CoverData.QueryThreads() And 128) = 128 _
             Or (CoverData.QueryThreads() And 256) = 256 _
-            Or (CoverData.QueryThreads() And 512) = 512 Then Exit Sub
+            Or (CoverData.QueryThreads() And 512) = 512 Then StillInTempTreeSelect = False : Exit Sub
 
                 CoverPlot.GeneratePlotData(0.001, "Type then Heat")
 
@@ -739,7 +739,7 @@ ErrHandler:
                                                 SortedTS(1, tIndex) = Format(HeatTS(1, 0), "0.0000")
                                             Else
                                                 SortedTS(0, tIndex) = CoverData.Temps.TimeSteps(tIndex)
-                                                SortedTS(1, tIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CoverData.Temps.TimeSteps(tIndex)) * HeatMultiplier, "0.0000")
+                                                SortedTS(1, tIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CoverData.Temps.TimeSteps(tIndex)), "0.0000")
                                             End If
                                         Next
                                     End If
@@ -777,7 +777,7 @@ ErrHandler:
                                             SortedTS(1, CurrentTimeIndex) = Format(HeatTS(1, 0), "0.0000")
                                         Else
                                             SortedTS(0, CurrentTimeIndex) = CurTimestep
-                                            SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)) * HeatMultiplier, "0.0000")
+                                            SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)), "0.0000")
                                         End If
                                     End If
                                 End If
@@ -817,7 +817,7 @@ ErrHandler:
                                                 SortedTS(1, CurrentTimeIndex) = Format(HeatTS(1, 0), "0.0000")
                                             Else
                                                 SortedTS(0, CurrentTimeIndex) = CurrentTimeStep
-                                                SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)) * HeatMultiplier, "0.0000")
+                                                SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)), "0.0000")
                                             End If
                                         End If
                                     End If
@@ -856,7 +856,7 @@ ErrHandler:
                                                 SortedTS(1, tIndex) = Format(HeatTS(1, 0), "0.0000")
                                             Else
                                                 SortedTS(0, tIndex) = CoverData.Temps.TimeSteps(tIndex)
-                                                SortedTS(1, tIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CoverData.Temps.TimeSteps(tIndex)) * HeatMultiplier, "0.0000")
+                                                SortedTS(1, tIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CoverData.Temps.TimeSteps(tIndex)), "0.0000")
                                             End If
                                         Next
                                     End If
@@ -893,7 +893,7 @@ ErrHandler:
                                             SortedTS(1, CurrentTimeIndex) = Format(HeatTS(1, 0), "0.0000")
                                         Else
                                             SortedTS(0, CurrentTimeIndex) = CurTimestep
-                                            SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)) * HeatMultiplier, "0.0000")
+                                            SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)), "0.0000")
                                         End If
                                     End If
                                 End If
@@ -939,7 +939,7 @@ ErrHandler:
                                                 SortedTS(1, CurrentTimeIndex) = Format(HeatTS(1, 0), "0.0000")
                                             Else
                                                 SortedTS(0, CurrentTimeIndex) = CurrentTimeStep
-                                                SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)) * HeatMultiplier, "0.0000")
+                                                SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)), "0.0000")
                                             End If
                                         End If
                                     End If
@@ -1037,7 +1037,7 @@ ErrHandler:
                                     BijHdr = CStr(CDbl(CoverData.BHF.HeatFlowData(RowIndex, ColIndex)) * TemperatureMultiplier + TemperatureOffset)
                                 ElseIf RowIndex < 8 Then
                                     BijHdr = CStr(CDbl(CoverData.BHF.HeatFlowData(RowIndex, ColIndex)) * HeatMultiplier)
-                                    If tarpSession.tarpPreference.RemoveEnvFromHeatToSpace <> 0 Then
+                                    If tarpSession.tarpPreference.RemoveEnvFromHeatToSpace <> 0 AndAlso Not VB.IsNothing(SortedTS) Then
                                         ' Env correction: row 0 is lowered by the column's env
                                         ' heat. Row 4 is raised when the column has no row-6
                                         ' label, and row 6 when it has one.
