@@ -193,7 +193,7 @@ CellValueSet2:
 
                             ' Rebuilds the heat-flow grid when the column is beyond its width or
                             ' when it is not laid out as a plot grid.
-                            If (tempRowIndex > HeatFlowGrid.ColumnCount) Or (HeatFlowGrid.Rows(6).Cells(2).Value <> "Plot") Then
+                            If (tempRowIndex >= HeatFlowGrid.ColumnCount) Or (HeatFlowGrid.Rows(6).Cells(2).Value <> "Plot") Then
                                 TempTree_AfterSelect(TempTree, Nothing)
                             End If
                             HeatFlowGrid.CurrentCell = HeatFlowGrid.Rows(7).Cells(tempRowIndex)
