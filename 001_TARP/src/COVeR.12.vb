@@ -43,10 +43,10 @@ ErrHandler:
                     'find a group number
                     iGroupIndex = 0
                     For i = 0 To CoverData.Groups.Count - 1
-                        ' Like "GROUP#" matches exactly one digit, so only Group0 to Group9 take
-                        ' part. For example, Group3 and Group7 give 7, and the new group becomes
-                        ' Group8.
-                        If CoverData.Groups(i).GroupName.ToUpper Like "GROUP#" Then
+                        ' Like "GROUP#*" matches names with a digit after GROUP, and IsInteger keeps
+                        ' only whole numbers. For example, Group3 and Group7 give 7, and the new
+                        ' group becomes Group8.
+                        If CoverData.Groups(i).GroupName.ToUpper Like "GROUP#*" Then
                             If IsInteger(CoverData.Groups(i).GroupName.Substring(5)) Then
                                 If CInt(CoverData.Groups(i).GroupName.Substring(5)) > iGroupIndex Then
                                     iGroupIndex = CInt(CoverData.Groups(i).GroupName.Substring(5))
@@ -72,7 +72,7 @@ ErrHandler:
                     'find a group number
                     iGroupIndex = 0
                     For i = 0 To CoverData.Groups.Count - 1
-                        If CoverData.Groups(i).GroupName.ToUpper Like "GROUP#" Then
+                        If CoverData.Groups(i).GroupName.ToUpper Like "GROUP#*" Then
                             If IsInteger(CoverData.Groups(i).GroupName.Substring(5)) Then
                                 If CInt(CoverData.Groups(i).GroupName.Substring(5)) > iGroupIndex Then
                                     iGroupIndex = CInt(CoverData.Groups(i).GroupName.Substring(5))
@@ -375,7 +375,7 @@ ErrHandler:
                                         strLastLevelMinus2 = .NewObjects(i).Trim
                                         .NewObjects(i) = strLastLevelMinus1 & "\" & .NewObjects(i).Trim & "\2"
                                     Else
-                                        strLastLevelMinus1 = .NewObjects(i)
+                                        strLastLevelMinus1 = .NewObjects(i).Trim
                                         .NewObjects(i) = "Root" & "\" & .NewObjects(i).Trim & "\1"
                                     End If
                                 End If
