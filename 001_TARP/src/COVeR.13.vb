@@ -100,7 +100,7 @@ ErrorHandler:
                 If Not IsNothing(CoverData.Temps) Then
                     For j = 0 To CoverData.Temps.NodeListSorted.GetUpperBound(0)
                         ' -1 means the name is in no group, so only ungrouped nodes are listed.
-                        If BinarySearch(CoverData.Temps.NodeListSorted(j), AllGroupedNodes, CompareOptions.None, -1, 0, -1) = -1 Then
+                        If BinarySearch(CoverData.Temps.NodeListSorted(j), AllGroupedNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                             NodesInGroup.Items.Add(CoverData.Temps.NodeListSorted(j))
                         End If
                     Next j
@@ -270,7 +270,7 @@ ErrorHandler:
             ' even if the pointer returns to the start.
             If oStart.Index <> oEnd.Index Then NodesInGroup_HasMoved = True
 
-            If CtrlDown = True Then
+            If CtrlDown = True And Not IsNothing(InitialSelectionState) Then
                 Dim j As Integer
                 ' Items selected before the gesture are first restored, so a sweep that passed
                 ' over them and moved away cannot leave them cleared. The start item toggles only
@@ -284,7 +284,7 @@ ErrorHandler:
                 Next j
 
                 If oStart.Index = oEnd.Index Then
-                    If NodesInGroup_HasMoved = True Then NodesInGroup.Items(oEnd.Index).Selected = Not (NodesInGroup.Items(oEnd.Index).Selected)
+                    If NodesInGroup_HasMoved = True Then NodesInGroup.Items(oEnd.Index).Selected = (Array.IndexOf(InitialSelectionState, oEnd.Index) < 0)
                     Exit Sub
                 ElseIf oStart.Index < oEnd.Index Then
                     Dim isSelected() As Boolean
@@ -385,7 +385,7 @@ ErrorHandler:
                 Next j
 
                 If oStart.Index = oEnd.Index Then
-                    If NodesInGroup_HasMoved = True Then NodesInGroup.Items(oEnd.Index).Selected = Not (NodesInGroup.Items(oEnd.Index).Selected)
+                    If NodesInGroup_HasMoved = True Then NodesInGroup.Items(oEnd.Index).Selected = (Array.IndexOf(InitialSelectionState, oEnd.Index) < 0)
                 Else
                     If oStart.Index < oEnd.Index Then
                         Dim isSelected() As Boolean
