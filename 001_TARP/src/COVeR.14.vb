@@ -55,6 +55,16 @@ ErrorHandler:
 
                     If IsNothing(oTVStart) Then Exit Sub
 
+                    ' A group cannot be moved onto itself or onto one of its own descendants.
+                    Dim oCheck As System.Windows.Forms.TreeNode = sender.selectednode
+                    Do Until IsNothing(oCheck)
+                        If oCheck Is oTVStart Then
+                            Dragging = False
+                            Exit Sub
+                        End If
+                        oCheck = oCheck.Parent
+                    Loop
+
                     ' Dropping onto the "Groups" root makes the group top level: its parent is
                     ' "Root" and its full name is just its own name.
                     If sender.selectednode.text = "Groups" Then
@@ -316,7 +326,7 @@ ErrorHandler:
                             If CoverData.Groups(iGroup).ParentGroup = "Root" Then
                                 sBranch = "Groups\" & CoverData.Groups(iGroup).GroupName.Replace(":", "\")
                             Else
-                                sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
+                                sBranch = "Groups\" & CoverData.Groups(iGroup).FullGroupName.Replace(":", "\")
                             End If
                             With GetNodeFromName(sBranch, TempTree, Nothing, False).Nodes.Add("Nodes...")
                                 ' Members are read from index 1 because slot 0 is unused.
@@ -372,7 +382,7 @@ ErrorHandler:
                 '==================================================================
                 For iGroup = 0 To CoverData.Groups.Count - 1
                     If CoverData.Groups(iGroup).GroupLevel = 1 Then
-                        TempTree.Nodes.Item(1).Nodes.Add(CoverData.Groups(iGroup).GroupName)
+                        TempTree.Nodes.Item(2).Nodes.Add(CoverData.Groups(iGroup).GroupName)
                     End If
                 Next iGroup
 
@@ -381,7 +391,7 @@ ErrorHandler:
                 '==================================================================
                 For iGroup = 0 To CoverData.Groups.Count - 1
                     If CoverData.Groups(iGroup).GroupLevel = 2 Then
-                        sBranch = "Groups\" & CoverData.Groups(iGroup).ParentGroup
+                        sBranch = TempTree.Nodes.Item(2).Text & "\" & CoverData.Groups(iGroup).ParentGroup
                         GetNodeFromName(sBranch, TempTree, Nothing, False).Nodes.Add(CoverData.Groups(iGroup).GroupName)
                     End If
                 Next iGroup
@@ -392,7 +402,7 @@ ErrorHandler:
                 For iGroup = 0 To CoverData.Groups.Count - 1
                     If CoverData.Groups(iGroup).GroupLevel = 3 Then
                         sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).ParentGroup & "\" & CoverData.Groups(iGroup).ParentGroup
-                        sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
+                        sBranch = TempTree.Nodes.Item(2).Text & "\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
                         GetNodeFromName(sBranch, TempTree, Nothing, False).Nodes.Add(CoverData.Groups(iGroup).GroupName)
                     End If
                 Next iGroup
@@ -403,7 +413,7 @@ ErrorHandler:
                 For iGroup = 0 To CoverData.Groups.Count - 1
                     If CoverData.Groups(iGroup).GroupLevel = 4 Then
                         sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).ParentGroup & "\" & CoverData.Groups(iGroup).ParentGroup
-                        sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
+                        sBranch = TempTree.Nodes.Item(2).Text & "\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
                         GetNodeFromName(sBranch, TempTree, Nothing, False).Nodes.Add(CoverData.Groups(iGroup).GroupName)
                     End If
                 Next iGroup
@@ -414,7 +424,7 @@ ErrorHandler:
                 For iGroup = 0 To CoverData.Groups.Count - 1
                     If CoverData.Groups(iGroup).GroupLevel = 5 Then
                         sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).ParentGroup & "\" & CoverData.Groups(iGroup).ParentGroup
-                        sBranch = "Groups\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
+                        sBranch = TempTree.Nodes.Item(2).Text & "\" & CoverData.Groups(CoverData.Groups(iGroup).ParentGroup).FullGroupName.Replace(":", "\")
                         GetNodeFromName(sBranch, TempTree, Nothing, False).Nodes.Add(CoverData.Groups(iGroup).GroupName)
                     End If
                 Next iGroup
