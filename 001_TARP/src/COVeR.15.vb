@@ -260,7 +260,7 @@ Err_Handler:
         NewGroupName = e.Label
         If IsNothing(NewGroupName) Then Exit Sub
         ' The "Not In Group" entry is not a real group and is never renamed.
-        If OldGroupNAme = "Not In Group" Then Exit Sub
+        If OldGroupNAme = "Not In Group" Then e.CancelEdit = True : Exit Sub
         If OldGroupNAme = NewGroupName Then Exit Sub
 
         'And make su the new group name dosen't already exist
@@ -269,7 +269,7 @@ Err_Handler:
         Next
         ' The loop ends early only on a match, so a name that already exists leaves every group
         ' unchanged.
-        If RecheckIndex <> CoverData.Groups.Count Then Exit Sub
+        If RecheckIndex <> CoverData.Groups.Count Then e.CancelEdit = True : Exit Sub
 
         ' Groups are looked up by name here, so this must run before any other group can take the
         ' old name.
@@ -287,7 +287,7 @@ Err_Handler:
                 CoverData.Groups(RecheckIndex).FullGroupName = NewGroupName & ":" & CoverData.Groups(RecheckIndex).FullGroupName.Substring(OldGroupNAme.Length + 1)
             End If
             If CoverData.Groups(RecheckIndex).FullGroupName Like "*:" & OldGroupNAme Then
-                CoverData.Groups(RecheckIndex).FullGroupName = CoverData.Groups(RecheckIndex).FullGroupName.Substring(0, CoverData.Groups(RecheckIndex).FullGroupName.IndexOf(":" & OldGroupNAme)) & ":" & NewGroupName
+                CoverData.Groups(RecheckIndex).FullGroupName = CoverData.Groups(RecheckIndex).FullGroupName.Substring(0, CoverData.Groups(RecheckIndex).FullGroupName.LastIndexOf(":" & OldGroupNAme)) & ":" & NewGroupName
             End If
         Next
     End Sub
@@ -318,10 +318,12 @@ Err_Handler:
             ' WindowP1 and WindowP2 hold "x,y" points. When either is empty there is no selection,
             ' so only the plot is drawn.
             If WindowP1 = "" Then
+                tPen.Dispose()
                 PictureBoxRefreshing = False
                 Exit Sub
             End If
             If WindowP2 = "" Then
+                tPen.Dispose()
                 PictureBoxRefreshing = False
                 Exit Sub
             End If
@@ -330,6 +332,7 @@ Err_Handler:
             If PartCount <> 2 Then Stop
             Dim p2 As String() = ParseString(WindowP2, ",", PartCount, True)
             If PartCount <> 2 Then
+                tPen.Dispose()
                 PictureBoxRefreshing = False
                 Exit Sub
             End If
@@ -366,6 +369,7 @@ Err_Handler:
             ' points as a measuring line. With Alt held, nothing is drawn. Otherwise a red 1 px
             ' rectangle is drawn.
             If CtrlDown = True Then
+                tPen.Dispose()
                 tPen = New Pen(Color.Black, 1)
                 tPen.DashStyle = Drawing2D.DashStyle.Dash
                 Dim dashValues() As Single = {6, 6}
@@ -376,6 +380,7 @@ Err_Handler:
             Else
                 e.Graphics.DrawRectangle(tPen, x, y, w, h)
             End If
+            tPen.Dispose()
             PictureBoxRefreshing = False
             Exit Sub
         Else
@@ -383,6 +388,7 @@ Err_Handler:
             If Not IsNothing(CurrentGHM) Then CurrentGHM.DrawLayout(e.Graphics)
         End If
 
+        tPen.Dispose()
         PictureBoxRefreshing = False
     End Sub
 
