@@ -48,7 +48,7 @@ ErrorHandler:
                             ' example, "plant.clo" is backed up as "plant_Backup.clo".
                             If Dir(CurrentGHM.LayoutFilename, FileAttribute.Normal) <> "" Then
                                 'Save Last Copy of file as backup
-                                CurrentGHM.SaveLayout(CurrentGHM.LayoutFilename.Replace(".clo", "_Backup.clo"))
+                                CurrentGHM.SaveLayout(Replace(CurrentGHM.LayoutFilename, ".clo", "_Backup.clo", , , CompareMethod.Text))
                             End If
                         End If
                     End If
@@ -350,39 +350,40 @@ ErrorHandler:
         ' When the panel shows its plain idle label, results are written. Otherwise a calculation
         ' is running, so it is stopped and the results are loaded from file. For example,
         ' "model.cvr" maps to "model.chf".
+        If IsNothing(CoverData) Then Exit Sub
         If e.StatusBarPanel Is sender.panels(19) Then 'Group Flux or Sensitivity Tables
             If sender.panels(19).text = "GrpHeatFlow" Then
                 CoverForm.Cursor = Cursors.WaitCursor
-                CoverData.BHF.WriteGroupHeatFlowsToBINSparse(CoverFilename.Replace(".cvr", ".chf"))
-                MsgBox("Calculated HeatFlows written to:" & vbCrLf & CoverFilename.Replace(".cvr", ".chf") & vbCrLf & "Click on Grp Heat Flow Panel to load this file while calculating in the future")
+                CoverData.BHF.WriteGroupHeatFlowsToBINSparse(Replace(CoverFilename, ".cvr", ".chf", , , CompareMethod.Text))
+                MsgBox("Calculated HeatFlows written to:" & vbCrLf & Replace(CoverFilename, ".cvr", ".chf", , , CompareMethod.Text) & vbCrLf & "Click on Grp Heat Flow Panel to load this file while calculating in the future")
                 CoverForm.Cursor = Cursors.Default
             Else
                 CoverForm.Cursor = Cursors.WaitCursor
                 ' The running group calculation thread is stopped before its results are replaced
                 ' from the file.
                 CoverData.KillGroupHeatFlowCalculationThread()
-                CoverData.BHF.ReadGroupHeatFlowsFromBINSparse(CoverFilename.Replace(".cvr", ".chf"))
+                CoverData.BHF.ReadGroupHeatFlowsFromBINSparse(Replace(CoverFilename, ".cvr", ".chf", , , CompareMethod.Text))
                 SetAverage_Click(SetAverage, e)
                 CoverForm.Cursor = Cursors.Default
-                MsgBox("Calculated HeatFlows for Groups read from:" & vbCrLf & CoverFilename.Replace(".cvr", ".chf"))
+                MsgBox("Calculated HeatFlows for Groups read from:" & vbCrLf & Replace(CoverFilename, ".cvr", ".chf", , , CompareMethod.Text))
             End If
         ElseIf e.StatusBarPanel Is sender.panels(18) Then 'Submodel Flux or Sensitivity Tables
             If sender.panels(18).text = "SubHeatFlow" Then
                 CoverForm.Cursor = Cursors.WaitCursor
                 ' Submodel results go to a separate file, for example "model.cvr" becomes
                 ' "modelSub.chf".
-                CoverData.BHF.WriteSubmodelGroupHeatFlowsToBINSparse(CoverFilename.Replace(".cvr", "Sub.chf"))
-                MsgBox("Calculated HeatFlows written to:" & vbCrLf & CoverFilename.Replace(".cvr", "Sub.chf") & vbCrLf & "Click on Sub Heat Flow Panel to load this file while calculating in the future")
+                CoverData.BHF.WriteSubmodelGroupHeatFlowsToBINSparse(Replace(CoverFilename, ".cvr", "Sub.chf", , , CompareMethod.Text))
+                MsgBox("Calculated HeatFlows written to:" & vbCrLf & Replace(CoverFilename, ".cvr", "Sub.chf", , , CompareMethod.Text) & vbCrLf & "Click on Sub Heat Flow Panel to load this file while calculating in the future")
                 CoverForm.Cursor = Cursors.Default
             Else
                 CoverForm.Cursor = Cursors.WaitCursor
                 ' The submodel calculation thread is stopped before its results are replaced from
                 ' the file.
                 CoverData.KillSubmodelHeatFlowCalculationThread()
-                CoverData.BHF.ReadSubmodelGroupHeatFlowsFromBINSparse(CoverFilename.Replace(".cvr", "Sub.chf"))
+                CoverData.BHF.ReadSubmodelGroupHeatFlowsFromBINSparse(Replace(CoverFilename, ".cvr", "Sub.chf", , , CompareMethod.Text))
                 SetAverage_Click(SetAverage, e)
                 CoverForm.Cursor = Cursors.Default
-                MsgBox("Calculated HeatFlows for Submodels read from:" & vbCrLf & CoverFilename.Replace(".cvr", "Sub.chf"))
+                MsgBox("Calculated HeatFlows for Submodels read from:" & vbCrLf & Replace(CoverFilename, ".cvr", "Sub.chf", , , CompareMethod.Text))
             End If
         End If
 
