@@ -72,6 +72,10 @@ ErrorHandler:
                 If sender.rows.count = 0 Then
                     ' Resumes layout before leaving so the SuspendLayout above stays balanced.
                     Me.ResumeLayout()
+                    GridLinespen.Dispose()
+                    fillpen.Dispose()
+                    blackPen.Dispose()
+                    If f IsNot sender.Font Then f.Dispose()
                     Exit Sub
                 End If
                 If sender.Rows(rowUser).Frozen Then
@@ -161,6 +165,10 @@ ErrorHandler:
             Next
             Me.ResumeLayout()
         End If
+        GridLinespen.Dispose()
+        fillpen.Dispose()
+        blackPen.Dispose()
+        If f IsNot sender.Font Then f.Dispose()
     End Sub
 
 #End Region
