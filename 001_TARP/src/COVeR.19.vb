@@ -198,7 +198,7 @@ Partial Public Class COVeR
                     Next i
                 End If
             Catch ex As Exception
-                MsgBox("Error detected in Canvas.MouseMove (Adjusting Connector)" & vbCrLf & ex.Message & vbCrLf & ErrLoc & vbCrLf & CurrentGHM.HMBoxes(i).Name)
+                MsgBox("Error detected in Canvas.MouseMove (Adjusting Connector)" & vbCrLf & ex.Message & vbCrLf & ErrLoc & vbCrLf & CStr(i))
             End Try
 
             ' A shown, unlocked summary forces a redraw on each move even when nothing is being
