@@ -54,7 +54,7 @@ ErrorHandler:
             Exit Function
         End If
 
-        MyBase.ProcessCmdKey(msg, keyData)
+        ProcessCmdKey = MyBase.ProcessCmdKey(msg, keyData)
 
         Dim Output As String
         Dim Logger As StreamWriterPlus
@@ -226,6 +226,7 @@ ErrorHandler:
 
                                 UpdateUndoList()
                                 PictureBox1.Refresh()
+                                Exit Function
                             End With
                         Else
                             CurrentGHM.HMBoxes.Item(CurrentGHM.SelectedObject).Visible = False
@@ -316,6 +317,7 @@ ErrorHandler:
                     If FileSysObj.FileExists(Path.Combine(COVeRScratchDirectory, "CoverImage" & i.ToString & ".bmp")) = False Then Exit For
                 Next
                 myImage.Save(Path.Combine(COVeRScratchDirectory, "CoverImage" & i.ToString & ".bmp"))
+                g.Dispose()
                 myImage.Dispose()
 
                 ' Image.FromFile keeps the file open while the image is alive, so each copy is
@@ -528,9 +530,9 @@ ErrorHandler:
                     Exit Function
                 End If
 
-            Case Keys.ShiftKey Or Keys.Shift Or Keys.Control
+            Case (Keys.ShiftKey Or Keys.Shift Or Keys.Control).ToString
 
-            Case Keys.ShiftKey Or Keys.Shift
+            Case (Keys.ShiftKey Or Keys.Shift).ToString
 
             ' Any unlisted key stops cursor movement and animation.
             Case Else
@@ -542,7 +544,6 @@ ErrorHandler:
         ' Reached only by keys whose Case did not exit. Examples are Control alone, A, B, G, K, O,
         ' R or V without a selected connector, and S with a Box selected.
         PicBoxTimer.Enabled = True
-        MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
 
