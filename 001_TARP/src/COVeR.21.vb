@@ -52,7 +52,7 @@ ErrorHandler:
                     CellContents &= vbCrLf
                 Next
 
-                Clipboard.SetText(CellContents)
+                If CellContents <> "" Then Clipboard.SetText(CellContents)
 
                 CoverForm.Cursor = Cursors.Default
             End If
@@ -146,7 +146,7 @@ ErrorHandler:
             CurCellY = HeatFlowGrid.CurrentCell.RowIndex
 
             'Move SelectedNode to User Selection in HeatFlowGrid
-            If e.Button = Windows.Forms.MouseButtons.Left And ShiftDown = False And CurCellX = 3 And tarpSession.tarpPreference.ShowMatrixHeatFlows <= 1 Then
+            If e.Button = Windows.Forms.MouseButtons.Left And ShiftDown = False And CurCellX = 3 And tarpSession.tarpPreference.ShowMatrixHeatFlows <= 1 AndAlso Convert.ToString(HeatFlowGrid.CurrentCell.Value) <> "" Then
 
                 Dim NewCellContents As String
                 NewCellContents = sender.currentcell.value
