@@ -46,6 +46,7 @@ L0:     If Err.Number Then
         Dim x As Single = 0
         Dim y As Single = 0
         Dim g As Graphics = PictureBox1.CreateGraphics
+        g.Dispose()
 
         ' The value stays at Byte.MaxValue (255) when no build caption matches, which is the Clear
         ' case. 255 fails every level test below, so no group boxes are added. Levels 0 to 4 are
@@ -784,6 +785,7 @@ L0:     If Err.Number Then
         ' groups there are five passes, one per canvas. Each pass rebuilds HeatFlowMatrix with
         ' MakeHeatFlowMatrixSuper at levels 11 to 15, always from column 0.
         For ii = 1 To 5
+            If AddGroupsLevel = Byte.MaxValue Then Exit For
             If AddGroupsLevel = 10 Then
                 CoverData.BHF.MakeHeatFlowMatrixSuper(AddGroupsLevel + ii, 0)
                 Select Case ii
@@ -930,11 +932,11 @@ L0:     If Err.Number Then
                             If TempTree.FullNodes(ii).FullPath.ToUpper = "GROUPS\" & CoverData.Temps.LocalGroups(i).FullGroupName.ToUpper.Replace(":", "\") Then
                                 TempTree.SelectedNodes = New TreeNode(1) {}
                                 TempTree.SelectedNodes(1) = TempTree.FullNodes(ii)
-                                TempTree.FullNodes(i).BackColor = SystemColors.Highlight
-                                TempTree.FullNodes(i).ForeColor = SystemColors.HighlightText
+                                TempTree.FullNodes(ii).BackColor = SystemColors.Highlight
+                                TempTree.FullNodes(ii).ForeColor = SystemColors.HighlightText
                             Else
-                                TempTree.FullNodes(i).BackColor = Color.White
-                                TempTree.FullNodes(i).ForeColor = SystemColors.ControlText
+                                TempTree.FullNodes(ii).BackColor = Color.White
+                                TempTree.FullNodes(ii).ForeColor = SystemColors.ControlText
                             End If
 
                         Next
@@ -948,11 +950,11 @@ L0:     If Err.Number Then
                             If TempTree.FullNodes(ii).FullPath.ToUpper = "GROUPS\" & CoverData.Temps.LocalGroups(i).FullGroupName.ToUpper.Replace(":", "\") Then
                                 TempTree.SelectedNodes = New TreeNode(1) {}
                                 TempTree.SelectedNodes(1) = TempTree.FullNodes(ii)
-                                TempTree.FullNodes(i).BackColor = SystemColors.Highlight
-                                TempTree.FullNodes(i).ForeColor = SystemColors.HighlightText
+                                TempTree.FullNodes(ii).BackColor = SystemColors.Highlight
+                                TempTree.FullNodes(ii).ForeColor = SystemColors.HighlightText
                             Else
-                                TempTree.FullNodes(i).BackColor = Color.White
-                                TempTree.FullNodes(i).ForeColor = SystemColors.ControlText
+                                TempTree.FullNodes(ii).BackColor = Color.White
+                                TempTree.FullNodes(ii).ForeColor = SystemColors.ControlText
                             End If
 
                         Next
