@@ -32,7 +32,7 @@ ErrorHandler:
         If CoverGUIIndex > CoverGUILog.GetUpperBound(0) Then CoverGUIIndex = 1
         CoverGUILog(CoverGUIIndex) = "AddSelectedGroup_Click: " & sender.name
 
-        NodeOrGroup = CurNodeOrGroup 'Saved here so that the error handler can restore it.
+        If Err.Number = 0 Then NodeOrGroup = CurNodeOrGroup 'Saved here so that the error handler can restore it.
 
         ' After an error, execution resumes at the label above, logs again and lands here with
         ' Err.Number set.
@@ -44,6 +44,7 @@ ErrorHandler:
 
         'Get a graphics worksheet.
         curGraphicsObject = PictureBox1.CreateGraphics
+        curGraphicsObject.Dispose()
 
 
         XPointer = 0
@@ -158,6 +159,9 @@ ErrorHandler:
         ' block and only show boxes for the selected names.
         If CurrentGHM.HMBoxes.Count <= 0 Then
             If IsNothing(CoverData.BHF.HeatFlowData) Then
+                Exit Sub
+            End If
+            If CoverData.QueryThreads() Then
                 Exit Sub
             End If
 
@@ -320,7 +324,7 @@ ErrorHandler:
                     CurrentGHM.HMBoxes.Add(CurNodeOrGroup.ToUpper)
                     With CurrentGHM.HMBoxes(CurrentGHM.HMBoxes.Count - 1)
                         .TextTop = CurNodeOrGroup
-                        .TextBot = "Q=" & Format(CoverData.Heats.LocalGroupData(BoxCounter, 1), "0.0")
+                        .TextBot = "Q=" & Format(CoverData.Heats.LocalGroupData(LocalGroupIndex(CurNodeOrGroup), 1), "0.0")
 
                         .TextFont = New System.Drawing.Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)
                         .Left = XPointer                                                        'X position of upper left corner of box in pixels.
@@ -415,6 +419,14 @@ ErrorHandler:
 
     End Sub
 
+    Private Function LocalGroupIndex(ByVal GroupName As String) As Integer
+        Dim Index As Integer
+        For Index = 0 To CoverData.Temps.LocalGroupList.GetUpperBound(0)
+            If CoverData.Temps.LocalGroupList(Index).ToUpper = GroupName.ToUpper Then Return Index
+        Next Index
+        Return -1
+    End Function
+
     ''' <summary>
     ''' Flips ShowSummary on every GHM that exists. Each one is flipped independently, so they stay
     ''' in step only if they started equal.
@@ -452,7 +464,7 @@ ErrorHandler:
             End If
 
             ' The menu check mark follows the major-group setting.
-            ShowSummary.Checked = MajorGHM.ShowSummary
+            If Not IsNothing(MajorGHM) Then ShowSummary.Checked = MajorGHM.ShowSummary
         End If
     End Sub
 
