@@ -205,6 +205,7 @@ Err_Handler:
             Next BitMapNum
 
             PlotBmp.Save(Path.Combine(COVeRScratchDirectory, "CoverImage" & BitMapNum.ToString & ".bmp"))
+            PictureBoxGraphics.Dispose()
             PlotBmp.Dispose()
             Dim MyImage As Image
             ' Image.FromFile keeps the file open while the image is alive, which is why each copy
