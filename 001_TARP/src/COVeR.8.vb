@@ -19,8 +19,10 @@ Partial Public Class COVeR
         ' Skip, shows the message and ends the load with the rest of the setup undone. On the
         ' normal path execution falls through Skip with Err.Number 0 and continues.
         On Error GoTo Skip
+        Dim sr As Common.StreamReaderPlus = Nothing
         StillInTempTreeSelect = False
 Skip:   If Err.Number <> 0 Then
+            If sr IsNot Nothing Then sr.Close()
             Dim ErrMessage As String = "Error in COVeR_Load Method:" & vbCrLf & Err.Description
             MsgBox(ErrMessage)
             Exit Sub
@@ -258,7 +260,7 @@ Skip:   If Err.Number <> 0 Then
         If System.IO.File.Exists(tarpSession.AdditionalFiles.UnitConversionFile) Then
             Dim NextLine As String
             Dim NumFields As Integer
-            Dim sr As Common.StreamReaderPlus = OpenStreamReader(tarpSession.AdditionalFiles.UnitConversionFile, True, True, True)
+            sr = OpenStreamReader(tarpSession.AdditionalFiles.UnitConversionFile, True, True, True)
             TimeUnitsTo.Items.Clear()
             TimeUnitsFrom.Items.Clear()
             TempUnitsTo.Items.Clear()
@@ -361,6 +363,7 @@ Skip:   If Err.Number <> 0 Then
                     End With
                 End If
             Loop
+            sr.Close()
 
         End If
         ' Preferences are applied after the lists are filled, so saved unit names can match the
