@@ -21,6 +21,7 @@ Partial Public Class COVeR
         Dim TextMatrix(6, 500) As String
         Dim ForceLeftAlignment() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R"}
         Dim TimeLog As String = ""
+        Dim HeatFlowLayoutSuspended As Boolean = False
 
         On Error GoTo Errorhandler
         Dim NewPref As New tarpSession.tarpPreference()
@@ -230,13 +231,13 @@ Line1:
                     LastTempTreeNodeSelection = ""
                     LastTempTreeSubmodelSelection = ""
                     LastTempTreeGroupSelection = ""
-                    LastTempTreeSuperGroupSelection = GroupSelected
+                    LastTempTreeSuperGroupSelection = SuperGroupSelected
                     LastTempTreeSuperGroupLevel = SuperGroupLevel
                     If Not IsNothing(CurrentGHM) And LinkCanvasAndTreeSelection.Checked = True Then
                         For i = 0 To CurrentGHM.HMBoxes.Count - 1
-                            If CurrentGHM.HMBoxes(i).Name.ToUpper = GroupSelected.ToUpper Then
+                            If CurrentGHM.HMBoxes(i).Name.ToUpper = SuperGroupSelected.ToUpper Then
                                 CurrentGHM.SelectedType = "Box"
-                                CurrentGHM.SelectedObject = GroupSelected.ToUpper
+                                CurrentGHM.SelectedObject = SuperGroupSelected.ToUpper
                             End If
                         Next
                     End If
@@ -569,6 +570,7 @@ line4:
 
             ' Layout is suspended while rows are rebuilt and resumed after sizing.
             HeatFlowGrid.SuspendLayout()
+            HeatFlowLayoutSuspended = True
             HeatFlowGrid.Rows.Clear()
             TimeLog &= vbNewLine & "Add HeatGrid Cols:" & (Now.Ticks - StartTime) / 10000000
             StartTime = Now.Ticks
@@ -639,6 +641,7 @@ line5:
                 End If
 
                 'determine if removing env from heat to space
+                GrpIndex = -1
                 If NewPref.RemoveEnvFromHeatToSpace <> 0 Then
 
                     'find group env index
@@ -688,7 +691,7 @@ line5:
                                             EnvData(0, j) = CoverData.Temps.TimeSteps(j)
                                             'interpolate because timestep might not be the same as h.f. timestep if network timestep change has changed it 
                                             'because thermal runaway avoidance is active.  Need to interpolate
-                                            EnvData(1, j) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CoverData.Temps.TimeSteps(j)) * HeatMultiplier, "0.0000")
+                                            EnvData(1, j) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CoverData.Temps.TimeSteps(j)), "0.0000")
                                         End If
                                     Next
                                 End If
@@ -734,7 +737,7 @@ line5:
                                             EnvData(1, k) = Format(EnvDataGrp(1, 0), "0.0000")
                                         Else
                                             EnvData(0, k) = CurTimestep
-                                            EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep) * HeatMultiplier, "0.0000")
+                                            EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep), "0.0000")
                                         End If
                                     End If
                                 End If
@@ -746,6 +749,7 @@ line5:
                                 Dim CurrMatrixRowHMBox As String
                                 For k = 2 To CoverData.BHF.HeatFlowData.GetUpperBound(1) - 1
                                     CurrMatrixRowHMBox = CoverData.BHF.HeatFlowData(9, k)
+                                    GrpIndex = -1
                                     'find group env index for single timestep
                                     Progress = "Finding Envs Index - Group"
                                     If CoverData.EnvHeats.NoTimesteps >= 0 Then
@@ -781,7 +785,7 @@ line5:
                                                 EnvData(1, k) = Format(EnvDataGrp(1, 0), "0.0000")
                                             Else
                                                 EnvData(0, k) = CurrMatrixRowHMBox
-                                                EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep) * HeatMultiplier, "0.0000")
+                                                EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep), "0.0000")
                                             End If
                                         End If
                                     End If
@@ -830,7 +834,7 @@ line5:
                                             EnvData(0, j) = CoverData.Temps.TimeSteps(j)
                                             'interpolate because timestep might not be the same as h.f. timestep if network timestep change has changed it 
                                             'because thermal runaway avoidance is active.  Need to interpolate
-                                            EnvData(1, j) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CoverData.Temps.TimeSteps(j)) * HeatMultiplier, "0.0000")
+                                            EnvData(1, j) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CoverData.Temps.TimeSteps(j)), "0.0000")
                                         End If
                                     Next
                                 End If
@@ -873,7 +877,7 @@ line5:
                                             EnvData(1, k) = Format(EnvDataGrp(1, 0), "0.0000")
                                         Else
                                             EnvData(0, k) = CurTimestep
-                                            EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep) * HeatMultiplier, "0.0000")
+                                            EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep), "0.0000")
                                         End If
                                     End If
                                 End If
@@ -882,6 +886,7 @@ line5:
                                 Dim CurrMatrixRowHMBox As String
                                 For k = 2 To CoverData.BHF.HeatFlowData.GetUpperBound(1) - 1
                                     CurrMatrixRowHMBox = CoverData.BHF.HeatFlowData(9, k)
+                                    GrpIndex = -1
                                     'find group env index for single timestep
                                     Progress = "Finding Envs Index - SuperGroup"
                                     If CoverData.EnvHeats.NoTimesteps >= 0 Then
@@ -929,7 +934,7 @@ line5:
                                                 EnvData(1, k) = Format(EnvDataGrp(1, 0), "0.0000")
                                             Else
                                                 EnvData(0, k) = CurrMatrixRowHMBox
-                                                EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep) * HeatMultiplier, "0.0000")
+                                                EnvData(1, k) = Format(PiecewiseLinearInterpolation(EnvDataGrp, CurTimestep), "0.0000")
                                             End If
                                         End If
                                     End If
@@ -974,7 +979,7 @@ line5:
                                             ' this row. Once it runs past the last EnvData column,
                                             ' the flow is shown without the environmental
                                             ' adjustment.
-                                            If CurrCol > EnvData.GetUpperBound(1) Then
+                                            If IsNothing(EnvData) OrElse CurrCol > EnvData.GetUpperBound(1) Then
                                                 'do nothing for now
                                             Else
                                                 ' The environmental heat for this column is added
@@ -1029,14 +1034,14 @@ line5:
                                     TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * TemperatureMultiplier + TemperatureOffset
                                 ElseIf i < 8 Then
                                     TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier
-                                    If NewPref.RemoveEnvFromHeatToSpace <> 0 Then
+                                    If NewPref.RemoveEnvFromHeatToSpace <> 0 AndAlso Not IsNothing(EnvData) Then
                                         If j > 1 And i = 0 Then TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier - EnvData(1, j)
                                         If j > 1 And i = 4 And IsNothing(CoverData.BHF.HeatFlowData(6, j)) = True Then TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier + EnvData(1, j)
                                         If j > 1 And i = 6 And IsNothing(CoverData.BHF.HeatFlowData(6, j)) = False Then TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier + EnvData(1, j)
                                     End If
                                 ElseIf DataView = 2 Or DataView = 3 Or DataView = 4 Or DataView = 5 Then
                                     TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier
-                                    If NewPref.RemoveEnvFromHeatToSpace And (DataView <> 3) Then
+                                    If NewPref.RemoveEnvFromHeatToSpace And (DataView <> 3) AndAlso Not IsNothing(EnvData) Then
                                         'do not process if it goes to space?!
                                         If CoverData.BHF.HeatFlowData(i, 1).ToUpper = "SPACE" Then TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier - EnvData(1, j)
                                         If CoverData.BHF.HeatFlowData(9, j).ToUpper = "SPACE" Then TempRowData = CDbl(CoverData.BHF.HeatFlowData(i, j)) * HeatMultiplier + EnvData(1, i - 8)
@@ -1268,6 +1273,7 @@ line6:
             End If
 
             HeatFlowGrid.ResumeLayout()
+            HeatFlowLayoutSuspended = False
 
 
 line7:
@@ -1298,6 +1304,7 @@ line8:
 ' cleared so the tree can select again, and whatever was already drawn or filled is left as it is.
 Errorhandler:
         MsgBox("Error in RefreshData Method:" & vbNewLine & Err.Description & vbNewLine & "Progress:" & Progress)
+        If HeatFlowLayoutSuspended Then HeatFlowGrid.ResumeLayout()
         StillInTempTreeSelect = False
         Exit Sub
 
