@@ -104,23 +104,29 @@ Partial Public Class COVeR
         ElseIf TempTree.SelectedNode.Parent.Text = "Groups" Then
             IsGroup = True
         ElseIf TempTree.SelectedNode.Parent.Text = "SuperGroups" Then
+        ElseIf IsNothing(TempTree.SelectedNode.Parent.Parent) Then
+            Exit Sub
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent) _
          And TempTree.SelectedNode.Parent.Parent.Text = "Groups" Then
             IsGroup = True
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent) _
          And TempTree.SelectedNode.Parent.Parent.Text = "SuperGroups" Then
+        ElseIf IsNothing(TempTree.SelectedNode.Parent.Parent.Parent) Then
+            Exit Sub
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent.Parent) _
          And TempTree.SelectedNode.Parent.Parent.Parent.Text = "Groups" Then
             IsGroup = True
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent.Parent) _
          And TempTree.SelectedNode.Parent.Parent.Parent.Text = "SuperGroups" Then
+        ElseIf IsNothing(TempTree.SelectedNode.Parent.Parent.Parent.Parent) Then
+            Exit Sub
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent.Parent.Parent) _
          And TempTree.SelectedNode.Parent.Parent.Parent.Parent.Text = "Groups" Then
             IsGroup = True
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent.Parent.Parent) _
          And TempTree.SelectedNode.Parent.Parent.Parent.Parent.Text = "SuperGroups" Then
         ElseIf Not IsNothing(TempTree.SelectedNode.Parent.Parent.Parent.Parent.Parent) _
-         And TempTree.SelectedNode.Parent.Parent.Parent.Parent.Parent.Text = "Groups" Then
+         AndAlso TempTree.SelectedNode.Parent.Parent.Parent.Parent.Parent.Text = "Groups" Then
             IsGroup = True
         End If
         Dim n As TreeNode = TempTree.Nodes(1)
@@ -132,13 +138,14 @@ Partial Public Class COVeR
                 ' B, then C.
                 Dim path() As String = .FullGroupName.Split(":"c)
                 For i = 0 To path.Count - 1
+                    Dim p As TreeNode = n
                     For j = 0 To n.Nodes.Count - 1
                         If n.Nodes(j).Text = path(i) Then
                             n = n.Nodes(j)
                             Exit For
                         End If
                     Next
-                    If j = n.Nodes.Count And n.Text <> TempTree.SelectedNode.Text Then
+                    If j = p.Nodes.Count And n.Text <> TempTree.SelectedNode.Text Then
                         VB.MsgBox("Group node found in Tree...this should not happen")
                         Exit For
                     End If
