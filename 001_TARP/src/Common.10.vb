@@ -342,6 +342,8 @@ ErrHand:
         If Err.Number > 0 Then
             MsgBox("Error Reading C&R CSR directory...")
         End If
+        If Not BR Is Nothing Then BR.Close()
+        If Not FS Is Nothing Then FS.Close()
         Exit Sub
     End Sub
 
@@ -374,8 +376,8 @@ ErrHand:
             If IsNumericPlus(CType(Value1, String)) And IsNumericPlus(CType(Value2, String)) And CompareMethod = CompareOptions.LongThenString Or CompareMethod = CompareOptions.StringLength Then
 
                 If CompareMethod = CompareOptions.StringLength Then
-                    Value1 = Len(Value1)
-                    Value2 = Len(Value2)
+                    Value1 = Len(CType(Value1, String))
+                    Value2 = Len(CType(Value2, String))
                 Else
                     Value1 = CType(Value1, Long)
                     Value2 = CType(Value2, Long)
