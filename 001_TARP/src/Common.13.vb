@@ -18,7 +18,7 @@ Partial Module Common
         Try
             If FSO.FolderExists(FSO.GetParentFolderName(Filename)) Then
             Else
-                Stop
+                Return Nothing
             End If
             ' The file is written afresh: an existing file is overwritten.
             Return New tarpSession.StreamWriterPlus(Filename)
@@ -151,6 +151,7 @@ Partial Module Common
                     If Not IsNothing(tarpGroups) Then
                         For s = 0 To tarpGroups.Count - 1
                             If StringSplit(i).ToUpper = tarpGroups(s).GroupName.ToUpper Then
+                                StringSplit(i) = tarpGroups(s).GroupName
                                 IsGroup = True
                                 Exit For
                             End If
@@ -185,7 +186,7 @@ Partial Module Common
                                 k += 1
                             End If
                             If z = 1 Then
-                                Nodes(j) = ">=" & Tempnode
+                                If Numberoftimes = 2 Then Nodes(j) = ">=" & Tempnode
                                 ' A range column gets only a lower bound when the item is a single
                                 ' bare number. CheckRange then matches that column by equality.
                                 RangesToCheck(0, n) = Tempnode
@@ -382,6 +383,7 @@ Partial Module Common
                             ' The linear scan runs only when neither lookup in the sorted list
                             ' finds the node. Columns tagged "*" apply to every submodel.
                             For i = 0 To RangesToCheck.GetUpperBound(1)
+                                If IsNothing(RangesToCheck(0, i)) Then Continue For
                                 If TempSubmodel = RangesToCheck(2, i) Or RangesToCheck(2, i) = "*" Or UseSubmodels = False Then
                                     If NOfileNode >= RangesToCheck(0, i) And NOfileNode <= RangesToCheck(1, i) Then
                                         CheckRange = True
