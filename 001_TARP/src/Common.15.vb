@@ -269,7 +269,7 @@ Partial Module Common
                     strTestFile = AlternateDirectories(iii) & "\" & GetFileName(FileName)
                     ' Collapses the double backslash produced when an alternate folder already
                     ' ends in "\".
-                    strTestFile = Replace(strTestFile, "\\", "\")
+                    strTestFile = Left(strTestFile, 1) & Replace(Mid(strTestFile, 2), "\\", "\")
 
                     ' On success File is left on the copy that was found, so File.FullName gives
                     ' the path actually located.
@@ -343,7 +343,7 @@ NotExists:
             Else
                 File = New FileInfo(filename)
                 ' Substring(1) drops the leading dot, so "data.csv" gives "csv".
-                GetExtensionName = File.Extension.Substring(1)
+                GetExtensionName = If(File.Extension.Length > 0, File.Extension.Substring(1), "")
             End If
         End Function
 
