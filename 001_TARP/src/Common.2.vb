@@ -45,9 +45,8 @@ Partial Module Common
             If First < 2 Then
                 If Not IsNothing(SortArray(First)) Then
                     If Not IsNothing(SortArray(Last)) Then
-                        ' Only the first and last keys are checked for a "." here; every key
-                        ' between them also needs one, because Substring(0, -1) throws before the
-                        ' error handler is in place.
+                        ' Only the first and last keys are checked for a "." here; a key between
+                        ' them without one sends the range to the normal sort below.
                         If SortArray(First).IndexOf(".") <> -1 Then
                             If SortArray(Last).IndexOf(".") <> -1 Then
                                 Dim SecondBlockStart As Integer = First
@@ -62,6 +61,13 @@ Partial Module Common
                                 ' prefix. With prefixes A,A,B,B,B the run B covers indexes 2 to 4.
                                 ' The strict ">" keeps the earliest run on a tie.
                                 For i = First + 1 To Last
+                                    ' A key without "." marks the whole range as one run, so
+                                    ' the normal sort below runs.
+                                    If SortArray(i).IndexOf(".") = -1 Then
+                                        LargestBlockStart = First
+                                        LargestBlockEnd = Last
+                                        Exit For
+                                    End If
                                     If FirstBlockValue = SortArray(i).Substring(0, SortArray(i).IndexOf(".")) Then
                                         SecondBlockEnd = SecondBlockEnd + 1
                                     Else
@@ -100,6 +106,18 @@ Partial Module Common
                                                 Exit For
                                             End If
                                         Next
+                                        ' A key outside the run that falls strictly between the
+                                        ' run's first and last keys fits on neither side of it.
+                                        If MultiStringTest Then
+                                            For i = First To Last
+                                                If (i < LargestBlockStart OrElse i > LargestBlockEnd) _
+                                                    AndAlso CompareValues(SortArray(i), SortArray(LargestBlockStart), ">", CompareOptions.LongThenString) _
+                                                    AndAlso CompareValues(SortArray(i), SortArray(LargestBlockEnd), "<", CompareOptions.LongThenString) Then
+                                                    MultiStringTest = False
+                                                    Exit For
+                                                End If
+                                            Next
+                                        End If
                                     End If
                                     If MultiStringTest Then
                                         Dim LowSortIndex As Integer = 0
@@ -139,11 +157,11 @@ Partial Module Common
                                         'Now sort each of these arrays
                                         If LowSortIndex > 0 Then
                                             ReDim Preserve TempSortedArray(LowSortIndex - 1)
-                                            QuickSort(TempSortedArray, 0, LowSortIndex - 1, SortAscending, CompareMethod)
+                                            QuickSort(TempSortedArray, 0, LowSortIndex - 1, True, CompareMethod)
                                         End If
                                         If HighSortIndex > 0 Then
                                             ReDim Preserve TempSortedArray2(HighSortIndex - 1)
-                                            QuickSort(TempSortedArray2, 0, HighSortIndex - 1, SortAscending, CompareMethod)
+                                            QuickSort(TempSortedArray2, 0, HighSortIndex - 1, True, CompareMethod)
                                         End If
                                         'Save the sorted array back to the original array
                                         If LowSortIndex = 0 Then
@@ -151,11 +169,11 @@ Partial Module Common
                                             ' overwrites an unread entry.
                                             If Not LargestBlockStart = First Then
                                                 For i = LargestBlockStart To LargestBlockEnd
-                                                    SortArray(i - LargestBlockStart) = SortArray(i)
+                                                    SortArray(First + i - LargestBlockStart) = SortArray(i)
                                                 Next
                                             End If
                                             For i = 0 To HighSortIndex - 1
-                                                SortArray(i + (LargestBlockEnd - LargestBlockStart) + 1) = TempSortedArray2(i)
+                                                SortArray(First + i + (LargestBlockEnd - LargestBlockStart) + 1) = TempSortedArray2(i)
                                             Next
                                         Else
                                             If HighSortIndex = 0 Then
@@ -167,14 +185,14 @@ Partial Module Common
                                                     Next
                                                 End If
                                                 For i = 0 To LowSortIndex - 1
-                                                    SortArray(i) = TempSortedArray(i)
+                                                    SortArray(First + i) = TempSortedArray(i)
                                                 Next
                                             Else
-                                                ' Both lists are non-empty here. When LowSortIndex >
+                                                ' Both lists are non-empty here. When First + LowSortIndex >
                                                 ' LargestBlockStart the run moves right, and the
                                                 ' high keys go to the tail first; that tail starts
                                                 ' past the run's old end, so no run key is lost.
-                                                If Not LowSortIndex - 1 < LargestBlockStart Then
+                                                If Not First + LowSortIndex - 1 < LargestBlockStart Then
                                                     Offset = SortArray.GetUpperBound(0)
                                                     For i = 0 To HighSortIndex - 1
                                                         SortArray(Offset - i) = TempSortedArray2(HighSortIndex - i - 1)
@@ -183,19 +201,19 @@ Partial Module Common
                                                     ' The run moves right, so it is copied from the top
                                                     ' down.
                                                     For i = LargestBlockEnd - LargestBlockStart To 0 Step -1
-                                                        SortArray(LowSortIndex + i) = SortArray(i + LargestBlockStart)
+                                                        SortArray(First + LowSortIndex + i) = SortArray(i + LargestBlockStart)
                                                     Next
                                                     For i = 0 To LowSortIndex - 1
-                                                        SortArray(i) = TempSortedArray(i)
+                                                        SortArray(First + i) = TempSortedArray(i)
                                                     Next
                                                 Else
                                                     ' The low keys end before LargestBlockStart, so
                                                     ' writing them first cannot touch the run.
                                                     For i = 0 To LowSortIndex - 1
-                                                        SortArray(i) = TempSortedArray(i)
+                                                        SortArray(First + i) = TempSortedArray(i)
                                                     Next
                                                     ' Offset >= 0 is how far the run shifts left.
-                                                    Offset = LargestBlockStart - LowSortIndex
+                                                    Offset = LargestBlockStart - First - LowSortIndex
                                                     For i = LargestBlockStart To LargestBlockEnd
                                                         SortArray(i - Offset) = SortArray(i)
                                                     Next
@@ -205,6 +223,7 @@ Partial Module Common
                                                 End If
                                             End If
                                         End If
+                                        If Not SortAscending Then Array.Reverse(SortArray, First, Last - First + 1)
                                         ' The fast path has produced the full result, so the
                                         ' ordinary sort below is skipped.
                                         Exit Sub
@@ -332,7 +351,7 @@ Partial Module Common
             .CallingFunction = CallingFunction
         End With
         ' The thread is always created but only started when the left part has two or more keys.
-        ' This sub does not wait for it.
+        ' This sub waits for it before returning.
         SortThread = New Thread(AddressOf ThreadData.SortString)
         ' Start a new thread only if the test is true.
         If First < High Then SortThread.Start()
@@ -342,6 +361,7 @@ Partial Module Common
             ' The right part is sorted on the current thread.
             QuickSort(SortArray, Low, Last, SortAscending, CompareMethod, CallingFunction)
         End If
+        If First < High Then SortThread.Join()
 
         Exit Sub
 
