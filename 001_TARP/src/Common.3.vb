@@ -36,9 +36,9 @@ Partial Module Common
             Dim LargerBlockPivotText As String
             Dim CenterBuildRow, LastBuildRow As Integer
             ' The fast path runs only for whole-array sorts (Last is the upper bound and First is
-            ' 0 or 1) using LongThenString, and only when the first and last entries both contain
+            ' 0) using LongThenString, and only when the first and last entries both contain
             ' a period.
-            If CompareMethod = CompareOptions.LongThenString AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso Not SortArray(First).IndexOf(".") = -1 AndAlso Not SortArray(Last).IndexOf(".") = -1 Then
+            If CompareMethod = CompareOptions.LongThenString AndAlso Last = SortArray.GetUpperBound(0) AndAlso First = 0 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso Not SortArray(First).IndexOf(".") = -1 AndAlso Not SortArray(Last).IndexOf(".") = -1 Then
                 'Set one-dimensional dummies for reevaluation.  
                 'None of the sorting will likely be done with multi-dimensional arrays in this code
                 Dim TempBuildCenter2Dim, TempBuildCenter3Dim, TempBuildCenter4Dim, TempBuildCenter5Dim As String()
@@ -67,8 +67,9 @@ Partial Module Common
                 StrPart = SortArray(First).Substring(0, SortArray(First).IndexOf(".")) 'ends up being the pivot text
                 For BuildRow = First + 1 To Last
                     ' Every entry from First to Last must contain a period, not just the two ends
-                    ' tested above. Without one, IndexOf returns -1 and Substring raises, which
-                    ' jumps to ERR_QSort and leaves the arrays part-way reordered.
+                    ' tested above. Without one, the fast path is skipped and the ordinary
+                    ' quicksort below runs.
+                    If SortArray(BuildRow).IndexOf(".") = -1 Then GoTo Larger_Sectors_Are_Sorted
                     If StrPart = SortArray(BuildRow).Substring(0, SortArray(BuildRow).IndexOf(".")) Then
                         'this is part of the bigger block
                         LastBuildRow += 1
@@ -102,7 +103,7 @@ Partial Module Common
                 ' The block is used only if its span exceeds a quarter of the range. VB "/"
                 ' divides as floating point, so with First=0 and Last=1000 the span must be over
                 ' 250.
-                If CenterBuildRow2Dim - LastBuildCount > (Last - First) / 4 Then
+                If SortAscending AndAlso CenterBuildRow2Dim - LastBuildCount > (Last - First) / 4 Then
                     SortedOnDate = True
                     For SectorItem = LastBuildCount + 1 To CenterBuildRow2Dim
                         ' The block must already be in non-decreasing LongThenString order. If any
@@ -142,10 +143,12 @@ Partial Module Common
                     'Note that during the sort, we need to maintain the StackIndex order.  In other words, in the case of positions 500 - 1500 are sorted and 1500 - 5000 are sorted, 
                     'this should always be true.   500 - 1500 = SortArray(1500) should be greater than any value that is in 1500 - 5000 sector.  Same logic should apply if only one value is different
                     For BuildRowT2B = First To LastBuildCount - 1
-                        ' Entries outside the block are classed only against the block's first
-                        ' entry. Those greater than it go to the bottom piece, which is placed
+                        ' An entry strictly between the block's first and last entries sends the
+                        ' sort to the ordinary quicksort. Entries greater than the block's first
+                        ' entry go to the bottom piece, which is placed
                         ' after the block. All others go to the center piece, which is placed
                         ' before it.
+                        If CompareValues(SortArray(BuildRowT2B), SortArray(LastBuildCount), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(BuildRowT2B), SortArray(CenterBuildRow2Dim), "<", CompareOptions.LongThenString) Then GoTo Larger_Sectors_Are_Sorted
                         If CompareValues(SortArray(BuildRowT2B), SortArray(LastBuildCount), ">", CompareOptions.LongThenString) Then
                             TempBuildOutBottom1Dim(BuildBottomCount) = SortArray(BuildRowT2B)
                             If SecondExists Then TempBuildOutBottom2Dim(BuildBottomCount) = SecondArray(BuildRowT2B)
@@ -163,6 +166,7 @@ Partial Module Common
                         End If
                     Next
                     For BuildRowT2B = CenterBuildRow2Dim + 1 To Last
+                        If CompareValues(SortArray(BuildRowT2B), SortArray(LastBuildCount), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(BuildRowT2B), SortArray(CenterBuildRow2Dim), "<", CompareOptions.LongThenString) Then GoTo Larger_Sectors_Are_Sorted
                         If CompareValues(SortArray(LastBuildCount), SortArray(BuildRowT2B), "<", CompareOptions.LongThenString) Then
                             TempBuildOutBottom1Dim(BuildBottomCount) = SortArray(BuildRowT2B)
                             If SecondExists Then TempBuildOutBottom2Dim(BuildBottomCount) = SecondArray(BuildRowT2B)
