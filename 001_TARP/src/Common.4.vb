@@ -15,6 +15,7 @@ Partial Module Common
         Dim SortLast, SortFirst As Integer
         Dim i As Integer
         Dim tempString, MiddleString As String
+        Dim tempSingle As Single
         Dim CheckSecondArray As Boolean
         Dim CheckThirdArray As Boolean
         Dim CheckFourthArray As Boolean
@@ -45,18 +46,18 @@ Partial Module Common
         If Not IsNothing(FifthArray) Then CheckFifthArray = True
 
 
-        ' The block fast path runs only when both the module switch and this call's flag are True
-        ' and the CompareOptions value is 0.
+        ' The block fast path runs only when both the module switch and this call's flag are True,
+        ' the CompareOptions value is 0 and the sort is ascending.
         If GlobalTestForLarge And TestForLargeSortedBlock Then
-            If CompareMethod = 0 Then
+            If CompareMethod = 0 And SortAscending Then
                 ' The reassembly below writes from index 0 up to GetUpperBound(0). That is why the
-                ' range must end at the array's last element and start at 0 or 1.
+                ' range must end at the array's last element and start at 0.
                 If Last = SortArray.GetUpperBound(0) Then
-                    If First < 2 Then
+                    If First = 0 Then
                         If Not IsNothing(SortArray(First)) Then
                             If Not IsNothing(SortArray(Last)) Then
                                 ' Only the two end keys are checked for a "."; the scan below
-                                ' relies on every key having one.
+                                ' takes a key without one whole as its prefix.
                                 If SortArray(First).IndexOf(".") <> -1 Then
                                     If SortArray(Last).IndexOf(".") <> -1 Then
                                         'look for abnormally large blocks of sorted items
@@ -98,10 +99,9 @@ Partial Module Common
                                         ' stretch replaces the record, so on a tie the earliest
                                         ' stretch wins.
                                         For i = First + 1 To Last
-                                            ' Every key in the range must contain "." here. For a
-                                            ' key without one, IndexOf returns -1, Substring
-                                            ' throws, and control goes to ErrorHandler.
-                                            If Middle = SortArray(i).Substring(0, SortArray(i).IndexOf(".")) Then
+                                            ' A key without "." is taken whole as its own
+                                            ' prefix.
+                                            If Middle = KeyPrefix(SortArray(i)) Then
                                                 tempLast += 1
                                             Else
                                                 If tempLast - tempFirst > tempBiggestLast - tempBiggestFirst Then
@@ -109,7 +109,7 @@ Partial Module Common
                                                     tempBiggestLast = tempLast
                                                     Middle2 = Middle
                                                 End If
-                                                Middle = SortArray(i).Substring(0, SortArray(i).IndexOf("."))
+                                                Middle = KeyPrefix(SortArray(i))
                                                 tempFirst = i
                                                 tempLast = i
                                             End If
@@ -151,6 +151,20 @@ Partial Module Common
                                                 Next i
                                             End If
 
+
+                                            If CheckAllValues Then
+                                                ' An outside item that sorts after the run's first
+                                                ' key but not after its last key cannot be placed
+                                                ' around the run, so the ordinary quicksort is used.
+                                                For i = First To Last
+                                                    If i < tempBiggestFirst Or i > tempBiggestLast Then
+                                                        If CompareValues(SortArray(i), SortArray(tempBiggestFirst), ">", CompareOptions.LongThenString) And Not CompareValues(SortArray(i), SortArray(tempBiggestLast), ">", CompareOptions.LongThenString) Then
+                                                            CheckAllValues = False
+                                                            Exit For
+                                                        End If
+                                                    End If
+                                                Next i
+                                            End If
 
                                             If CheckAllValues Then
                                                 Dim tempiAllLess As Integer = 0
@@ -417,11 +431,11 @@ Partial Module Common
                     SortArray(SortFirst) = SortArray(SortLast)
                     SortArray(SortLast) = tempString
                     If CheckSecondArray Then
-                        ' tempString is the swap buffer for every companion. With Option Strict
-                        ' Off each value is converted to String and back.
-                        tempString = SecondArray(SortFirst)
+                        ' tempString is the swap buffer for the other companions. With Option
+                        ' Strict Off each value is converted to String and back.
+                        tempSingle = SecondArray(SortFirst)
                         SecondArray(SortFirst) = SecondArray(SortLast)
-                        SecondArray(SortLast) = tempString
+                        SecondArray(SortLast) = tempSingle
                     End If
                     If CheckThirdArray Then
                         tempString = ThirdArray(SortFirst)
@@ -458,6 +472,11 @@ ErrorHandler:
         ' the caller supplied it.
         MsgBox("Error in QuickSort" & VB.Constants.vbCrLf & Err.Description & VB.Constants.vbCrLf & "at line number " & Err.Erl & VB.Constants.vbCrLf & "Please contact Example Engineering Support at support@vendor.example" & IIf(CallingFunction <> "Unknown", VB.Constants.vbCrLf & "Called from " & CallingFunction, ""))
     End Sub
+
+    Private Function KeyPrefix(ByVal Key As String) As String
+        If Key.IndexOf(".") = -1 Then Return Key
+        Return Key.Substring(0, Key.IndexOf("."))
+    End Function
 
 
 End Module
