@@ -17,6 +17,7 @@ Namespace TARP
             Dim i As Integer
             Dim pivot As String
             Dim temp As String
+            Dim tempDouble As Double
             Dim BlockOneSecondArray() As Double
             Dim BlockTwoSecondArray() As Double
             Dim BlockOneThirdArray() As String
@@ -52,6 +53,7 @@ Namespace TARP
                 GlobalTestForLarge _
                 And TestForLargeSortedBlock _
                 AndAlso CompareMethod = CompareOptions.DoubleAndString _
+                AndAlso SortAscending _
                 AndAlso Last = SortArray.GetUpperBound(0) _
                 AndAlso First < 2 _
                 AndAlso Not IsNothing(SortArray(First)) _
@@ -91,10 +93,16 @@ Namespace TARP
                 CurEnd = First
 
                 ' Fast-path precondition: every key in the range must contain a ".". A key without
-                ' one makes Substring fail, and control goes to ErrorHandler. The prefix is the
+                ' one sends the whole range to the general sort below. The prefix is the
                 ' text before the first ".", so "A.1" gives "A".
                 curStr = SortArray(First).Substring(0, SortArray(First).IndexOf("."))
                 For i = First + 1 To Last
+                    If SortArray(i).IndexOf(".") = -1 Then
+                        ' Marking the whole range as one run takes the early exit below.
+                        StartOfBlock = First
+                        EndOfBlock = Last
+                        Exit For
+                    End If
                     If curStr = SortArray(i).Substring(0, SortArray(i).IndexOf(".")) Then
                         CurEnd = CurEnd + 1
                     Else
@@ -139,6 +147,18 @@ Namespace TARP
                                 Exit For
                             End If
                         Next i
+                        ' A key outside the run that falls strictly between the run's first and
+                        ' last keys fits in neither block, so the general sort runs instead.
+                        If FlagForLargeSort Then
+                            For i = First To Last
+                                If (i < StartOfBlock OrElse i > EndOfBlock) _
+                                    AndAlso CompareValues(SortArray(i), SortArray(StartOfBlock), ">", CompareOptions.LongThenString) _
+                                    AndAlso CompareValues(SortArray(i), SortArray(EndOfBlock), "<", CompareOptions.LongThenString) Then
+                                    FlagForLargeSort = False
+                                    Exit For
+                                End If
+                            Next i
+                        End If
                     End If
 
                     If FlagForLargeSort Then
@@ -289,7 +309,7 @@ Namespace TARP
                         End If
 
                         ' Final layout is BlockOne, then the run, then BlockTwo, starting at index
-                        ' 0. Each case below moves the run with whichever copy direction avoids
+                        ' First. Each case below moves the run with whichever copy direction avoids
                         ' overlap.
                         If BlockOneCnt = 0 Then
 
@@ -297,37 +317,37 @@ Namespace TARP
                             '"well enough", so no need to do anything - does *not* need to continue thru the data set
                             'because anything already sorted should remain sorted above and below
                             If StartOfBlock <> First Then
-                                ' The run moves down to start at index 0. The target index is
+                                ' The run moves down to start at index First. The target index is
                                 ' never above the source, so a forward walk is overlap-safe.
                                 For i = StartOfBlock To EndOfBlock
-                                    SortArray(i - StartOfBlock) = SortArray(i)
+                                    SortArray(i - StartOfBlock + First) = SortArray(i)
                                     If HasSecondArray Then
-                                        SecondArray(i - StartOfBlock) = SecondArray(i)
+                                        SecondArray(i - StartOfBlock + First) = SecondArray(i)
                                     End If
                                     If HasThirdArray Then
-                                        ThirdArray(i - StartOfBlock) = ThirdArray(i)
+                                        ThirdArray(i - StartOfBlock + First) = ThirdArray(i)
                                     End If
                                     If HasFourthArray Then
-                                        FourthArray(i - StartOfBlock) = FourthArray(i)
+                                        FourthArray(i - StartOfBlock + First) = FourthArray(i)
                                     End If
                                     If HasFifthArray Then
-                                        FifthArray(i - StartOfBlock) = FifthArray(i)
+                                        FifthArray(i - StartOfBlock + First) = FifthArray(i)
                                     End If
                                 Next i
                             End If
                             For i = 0 To BlockTwoCnt - 1
-                                SortArray((i + (EndOfBlock - StartOfBlock)) + 1) = BlockTwo(i)
+                                SortArray((i + (EndOfBlock - StartOfBlock)) + 1 + First) = BlockTwo(i)
                                 If HasSecondArray Then
-                                    SecondArray((i + (EndOfBlock - StartOfBlock)) + 1) = BlockTwoSecondArray(i)
+                                    SecondArray((i + (EndOfBlock - StartOfBlock)) + 1 + First) = BlockTwoSecondArray(i)
                                 End If
                                 If HasThirdArray Then
-                                    ThirdArray((i + (EndOfBlock - StartOfBlock)) + 1) = BlockTwoThirdArray(i)
+                                    ThirdArray((i + (EndOfBlock - StartOfBlock)) + 1 + First) = BlockTwoThirdArray(i)
                                 End If
                                 If HasFourthArray Then
-                                    FourthArray((i + (EndOfBlock - StartOfBlock)) + 1) = BlockTwoFourthArray(i)
+                                    FourthArray((i + (EndOfBlock - StartOfBlock)) + 1 + First) = BlockTwoFourthArray(i)
                                 End If
                                 If HasFifthArray Then
-                                    FifthArray((i + (EndOfBlock - StartOfBlock)) + 1) = BlockTwoFifthArray(i)
+                                    FifthArray((i + (EndOfBlock - StartOfBlock)) + 1 + First) = BlockTwoFifthArray(i)
                                 End If
                             Next i
 
@@ -353,18 +373,18 @@ Namespace TARP
                                 Next i
                             End If
                             For i = 0 To BlockOneCnt - 1
-                                SortArray(i) = BlockOne(i)
+                                SortArray(First + i) = BlockOne(i)
                                 If HasSecondArray Then
-                                    SecondArray(i) = BlockOneSecondArray(i)
+                                    SecondArray(First + i) = BlockOneSecondArray(i)
                                 End If
                                 If HasThirdArray Then
-                                    ThirdArray(i) = BlockOneThirdArray(i)
+                                    ThirdArray(First + i) = BlockOneThirdArray(i)
                                 End If
                                 If HasFourthArray Then
-                                    FourthArray(i) = BlockOneFourthArray(i)
+                                    FourthArray(First + i) = BlockOneFourthArray(i)
                                 End If
                                 If HasFifthArray Then
-                                    FifthArray(i) = BlockOneFifthArray(i)
+                                    FifthArray(First + i) = BlockOneFifthArray(i)
                                 End If
                             Next i
                         Else
@@ -372,7 +392,7 @@ Namespace TARP
                             ' BlockOne's slots reach into the run's current position here, so the
                             ' order below matters: BlockTwo goes to the top first, then the run
                             ' moves up, and BlockOne is written last over the run's old slots.
-                            If BlockOneCnt - 1 >= StartOfBlock Then
+                            If First + BlockOneCnt - 1 >= StartOfBlock Then
                                 BlockArrayOffset = SortArray.GetUpperBound(0)
                                 ' BlockTwo fills the top of the array, walking down from the upper
                                 ' bound. Those slots lie above where the run sits now and above
@@ -393,62 +413,62 @@ Namespace TARP
                                     End If
                                 Next i
                                 BlockArrayOffset = SortArray.GetUpperBound(0) - EndOfBlock
-                                ' The run moves up to start at BlockOneCnt, which is above
+                                ' The run moves up to start at First + BlockOneCnt, which is above
                                 ' StartOfBlock, so copying from the top down keeps entries that
                                 ' are not yet read from being overwritten.
                                 For i = EndOfBlock - StartOfBlock To 0 Step -1
-                                    SortArray(BlockOneCnt + i) = SortArray(i + StartOfBlock)
+                                    SortArray(First + BlockOneCnt + i) = SortArray(i + StartOfBlock)
                                     If HasSecondArray Then
-                                        SecondArray(BlockOneCnt + i) = SecondArray(i + StartOfBlock)
+                                        SecondArray(First + BlockOneCnt + i) = SecondArray(i + StartOfBlock)
                                     End If
                                     If HasThirdArray Then
-                                        ThirdArray(BlockOneCnt + i) = ThirdArray(i + StartOfBlock)
+                                        ThirdArray(First + BlockOneCnt + i) = ThirdArray(i + StartOfBlock)
                                     End If
                                     If HasFourthArray Then
-                                        FourthArray(BlockOneCnt + i) = FourthArray(i + StartOfBlock)
+                                        FourthArray(First + BlockOneCnt + i) = FourthArray(i + StartOfBlock)
                                     End If
                                     If HasFifthArray Then
-                                        FifthArray(BlockOneCnt + i) = FifthArray(i + StartOfBlock)
+                                        FifthArray(First + BlockOneCnt + i) = FifthArray(i + StartOfBlock)
                                     End If
                                 Next i
                                 For i = 0 To BlockOneCnt - 1
-                                    SortArray(i) = BlockOne(i)
+                                    SortArray(First + i) = BlockOne(i)
                                     If HasSecondArray Then
-                                        SecondArray(i) = BlockOneSecondArray(i)
+                                        SecondArray(First + i) = BlockOneSecondArray(i)
                                     End If
                                     If HasThirdArray Then
-                                        ThirdArray(i) = BlockOneThirdArray(i)
+                                        ThirdArray(First + i) = BlockOneThirdArray(i)
                                     End If
                                     If HasFourthArray Then
-                                        FourthArray(i) = BlockOneFourthArray(i)
+                                        FourthArray(First + i) = BlockOneFourthArray(i)
                                     End If
                                     If HasFifthArray Then
-                                        FifthArray(i) = BlockOneFifthArray(i)
+                                        FifthArray(First + i) = BlockOneFifthArray(i)
                                     End If
                                 Next i
                             Else
                                 ' BlockOne ends below StartOfBlock, so writing it first cannot
                                 ' touch the run.
                                 For i = 0 To BlockOneCnt - 1
-                                    SortArray(i) = BlockOne(i)
+                                    SortArray(First + i) = BlockOne(i)
                                     If HasSecondArray Then
-                                        SecondArray(i) = BlockOneSecondArray(i)
+                                        SecondArray(First + i) = BlockOneSecondArray(i)
                                     End If
                                     If HasThirdArray Then
-                                        ThirdArray(i) = BlockOneThirdArray(i)
+                                        ThirdArray(First + i) = BlockOneThirdArray(i)
                                     End If
                                     If HasFourthArray Then
-                                        FourthArray(i) = BlockOneFourthArray(i)
+                                        FourthArray(First + i) = BlockOneFourthArray(i)
                                     End If
                                     If HasFifthArray Then
-                                        FifthArray(i) = BlockOneFifthArray(i)
+                                        FifthArray(First + i) = BlockOneFifthArray(i)
                                     End If
                                 Next i
-                                ' BlockOneCnt is below StartOfBlock here, so the run shifts down
-                                ' by this offset. For example, StartOfBlock 10, EndOfBlock 40 and
+                                ' First + BlockOneCnt is below StartOfBlock here, so the run shifts down
+                                ' by this offset. For example, First 0, StartOfBlock 10, EndOfBlock 40 and
                                 ' BlockOneCnt 4 give offset 6, so the run moves to 4..34 and
                                 ' BlockTwo starts at 35.
-                                BlockArrayOffset = StartOfBlock - BlockOneCnt
+                                BlockArrayOffset = StartOfBlock - BlockOneCnt - First
                                 For i = StartOfBlock To EndOfBlock
                                     SortArray(i - BlockArrayOffset) = SortArray(i)
                                     If HasSecondArray Then
@@ -538,9 +558,9 @@ Namespace TARP
                         SortArray(low) = SortArray(high)
                         SortArray(high) = temp
                         If HasSecondArray Then
-                            temp = SecondArray(low)
+                            tempDouble = SecondArray(low)
                             SecondArray(low) = SecondArray(high)
-                            SecondArray(high) = CSng(temp)
+                            SecondArray(high) = tempDouble
                         End If
                         If HasThirdArray Then
                             temp = ThirdArray(low)
