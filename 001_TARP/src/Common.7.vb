@@ -54,7 +54,7 @@ Partial Module Common
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
-        Dim Temp As String
+        Dim Temp As Object
         Dim LTempis2D As Boolean
         Dim STempis2D As Boolean
         Dim ThirdArrayIs2D As Boolean
@@ -101,12 +101,12 @@ Partial Module Common
         Dim SecondOfNumbers() As String
         Dim FirstOfSecondArray() As Integer
         Dim SecondOfSecondArray() As Integer
-        Dim FirstOfThirdArray() As String
-        Dim SecondOfThirdArray() As String
-        Dim FirstOfFourthArray() As String
-        Dim SecondOfFourthArray() As String
-        Dim FirstOfFifthArray() As String
-        Dim SecondOfFifthArray() As String
+        Dim FirstOfThirdArray() As Object
+        Dim SecondOfThirdArray() As Object
+        Dim FirstOfFourthArray() As Object
+        Dim SecondOfFourthArray() As Object
+        Dim FirstOfFifthArray() As Object
+        Dim SecondOfFifthArray() As Object
         Dim ArrayToCompare As Short
         Dim BeginningIndex As Integer
         Dim CurrentIndex As Integer
@@ -159,7 +159,7 @@ Partial Module Common
                                     ' BeginningIndex and EndIndex mark the longest one so far.
                                     MiddleVariable = SortArray(First).Substring(0, SortArray(First).IndexOf("."))
                                     For k = First + 1 To Last
-                                        If MiddleVariable = SortArray(k).Substring(0, SortArray(k).IndexOf(".")) Then
+                                        If MiddleVariable = SortArray(k).Split("."c)(0) Then
                                             CurrentIndex = CurrentIndex + 1
                                         Else
                                             ' The strict comparison keeps the earliest stretch
@@ -169,7 +169,7 @@ Partial Module Common
                                                 EndIndex = CurrentIndex
                                                 BlockVariable = MiddleVariable
                                             End If
-                                            MiddleVariable = SortArray(k).Substring(0, SortArray(k).IndexOf("."))
+                                            MiddleVariable = SortArray(k).Split("."c)(0)
                                             FirstOfIndex = k
                                             CurrentIndex = k
                                         End If
@@ -193,7 +193,7 @@ Partial Module Common
                                         ' BeginningIndex above 25, so at least 27 keys. A shorter
                                         ' run, or one not already in order, falls through to the
                                         ' general sort below.
-                                        If EndIndex - BeginningIndex > (Last - First) / 4 Then
+                                        If SortAscending = True And EndIndex - BeginningIndex > (Last - First) / 4 Then
                                             IsConsecutive = True
                                             ' The run is used only if no key in it is greater than
                                             ' the key after it under LongThenString. This check is
@@ -202,6 +202,16 @@ Partial Module Common
                                                 If CompareValues(SortArray(k - 1), SortArray(k), ">", CompareOptions.LongThenString) Then
                                                     IsConsecutive = False
                                                     Exit For
+                                                End If
+                                            Next k
+                                            ' Keys outside the run that sort strictly between its
+                                            ' first and last keys cannot go before or after it.
+                                            For k = First To Last
+                                                If k < BeginningIndex Or k > EndIndex Then
+                                                    If CompareValues(SortArray(k), SortArray(BeginningIndex), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(k), SortArray(EndIndex), "<", CompareOptions.LongThenString) Then
+                                                        IsConsecutive = False
+                                                        Exit For
+                                                    End If
                                                 End If
                                             Next k
                                         End If
@@ -245,16 +255,15 @@ Partial Module Common
                                                         SecondOfSecondArray(SecondOfIndex) = SecondArray(k)
                                                     End If
                                                     If LTempis2D = True Then
-                                                        ' Third to fifth companion values are held in String
-                                                        ' buffers through CStr, and are written back from
-                                                        ' those strings.
-                                                        SecondOfThirdArray(SecondOfIndex) = CStr(ThirdArray(k))
+                                                        ' Third to fifth companion values are held in Object
+                                                        ' buffers, so they keep their type.
+                                                        SecondOfThirdArray(SecondOfIndex) = ThirdArray(k)
                                                     End If
                                                     If ThirdArrayIs2D = True Then
-                                                        SecondOfFourthArray(SecondOfIndex) = CStr(FourthArray(k))
+                                                        SecondOfFourthArray(SecondOfIndex) = FourthArray(k)
                                                     End If
                                                     If FourthArrayIs2D = True Then
-                                                        SecondOfFifthArray(SecondOfIndex) = CStr(FifthArray(k))
+                                                        SecondOfFifthArray(SecondOfIndex) = FifthArray(k)
                                                     End If
                                                     SecondOfIndex = SecondOfIndex + 1
                                                 Else
@@ -263,13 +272,13 @@ Partial Module Common
                                                         FirstOfSecondArray(FirstOfIndex) = SecondArray(k)
                                                     End If
                                                     If LTempis2D = True Then
-                                                        FirstOfThirdArray(FirstOfIndex) = CStr(ThirdArray(k))
+                                                        FirstOfThirdArray(FirstOfIndex) = ThirdArray(k)
                                                     End If
                                                     If ThirdArrayIs2D = True Then
-                                                        FirstOfFourthArray(FirstOfIndex) = CStr(FourthArray(k))
+                                                        FirstOfFourthArray(FirstOfIndex) = FourthArray(k)
                                                     End If
                                                     If FourthArrayIs2D = True Then
-                                                        FirstOfFifthArray(FirstOfIndex) = CStr(FifthArray(k))
+                                                        FirstOfFifthArray(FirstOfIndex) = FifthArray(k)
                                                     End If
                                                     FirstOfIndex = FirstOfIndex + 1
                                                 End If
@@ -281,13 +290,13 @@ Partial Module Common
                                                         SecondOfSecondArray(SecondOfIndex) = SecondArray(k)
                                                     End If
                                                     If LTempis2D = True Then
-                                                        SecondOfThirdArray(SecondOfIndex) = CStr(ThirdArray(k))
+                                                        SecondOfThirdArray(SecondOfIndex) = ThirdArray(k)
                                                     End If
                                                     If ThirdArrayIs2D = True Then
-                                                        SecondOfFourthArray(SecondOfIndex) = CStr(FourthArray(k))
+                                                        SecondOfFourthArray(SecondOfIndex) = FourthArray(k)
                                                     End If
                                                     If FourthArrayIs2D = True Then
-                                                        SecondOfFifthArray(SecondOfIndex) = CStr(FifthArray(k))
+                                                        SecondOfFifthArray(SecondOfIndex) = FifthArray(k)
                                                     End If
                                                     SecondOfIndex = SecondOfIndex + 1
                                                 Else
@@ -296,13 +305,13 @@ Partial Module Common
                                                         FirstOfSecondArray(FirstOfIndex) = SecondArray(k)
                                                     End If
                                                     If LTempis2D = True Then
-                                                        FirstOfThirdArray(FirstOfIndex) = CStr(ThirdArray(k))
+                                                        FirstOfThirdArray(FirstOfIndex) = ThirdArray(k)
                                                     End If
                                                     If ThirdArrayIs2D = True Then
-                                                        FirstOfFourthArray(FirstOfIndex) = CStr(FourthArray(k))
+                                                        FirstOfFourthArray(FirstOfIndex) = FourthArray(k)
                                                     End If
                                                     If FourthArrayIs2D = True Then
-                                                        FirstOfFifthArray(FirstOfIndex) = CStr(FifthArray(k))
+                                                        FirstOfFifthArray(FirstOfIndex) = FifthArray(k)
                                                     End If
                                                     FirstOfIndex = FirstOfIndex + 1
                                                 End If
@@ -345,40 +354,40 @@ Partial Module Common
                                                 ' Nothing to sort at the beginning
                                                 If Not BeginningIndex = First Then
                                                     ' Nothing goes before the run, so the run moves down
-                                                    ' to start at index 0. Copying upward is sound
+                                                    ' to start at index First. Copying upward is sound
                                                     ' because each target is below its source.
                                                     For k = BeginningIndex To EndIndex
-                                                        SortArray(k - BeginningIndex) = SortArray(k)
+                                                        SortArray(k - BeginningIndex + First) = SortArray(k)
                                                         If STempis2D = True Then
-                                                            SecondArray(k - BeginningIndex) = SecondArray(k)
+                                                            SecondArray(k - BeginningIndex + First) = SecondArray(k)
                                                         End If
                                                         If LTempis2D = True Then
-                                                            ThirdArray(k - BeginningIndex) = ThirdArray(k)
+                                                            ThirdArray(k - BeginningIndex + First) = ThirdArray(k)
                                                         End If
                                                         If ThirdArrayIs2D = True Then
-                                                            FourthArray(k - BeginningIndex) = FourthArray(k)
+                                                            FourthArray(k - BeginningIndex + First) = FourthArray(k)
                                                         End If
                                                         If FourthArrayIs2D = True Then
-                                                            FifthArray(k - BeginningIndex) = FifthArray(k)
+                                                            FifthArray(k - BeginningIndex + First) = FifthArray(k)
                                                         End If
                                                     Next k
                                                 End If
                                                 ' The Second buffer fills the slots right after the
-                                                ' moved run, starting at index EndIndex -
+                                                ' moved run, starting at index First + EndIndex -
                                                 ' BeginningIndex + 1.
                                                 For k = 0 To SecondOfIndex - 1
-                                                    SortArray(k + (EndIndex - BeginningIndex) + 1) = SecondOfNumbers(k)
+                                                    SortArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfNumbers(k)
                                                     If STempis2D = True Then
-                                                        SecondArray(k + (EndIndex - BeginningIndex) + 1) = SecondOfSecondArray(k)
+                                                        SecondArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfSecondArray(k)
                                                     End If
                                                     If LTempis2D = True Then
-                                                        ThirdArray(k + (EndIndex - BeginningIndex) + 1) = SecondOfThirdArray(k)
+                                                        ThirdArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfThirdArray(k)
                                                     End If
                                                     If ThirdArrayIs2D = True Then
-                                                        FourthArray(k + (EndIndex - BeginningIndex) + 1) = SecondOfFourthArray(k)
+                                                        FourthArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfFourthArray(k)
                                                     End If
                                                     If FourthArrayIs2D = True Then
-                                                        FifthArray(k + (EndIndex - BeginningIndex) + 1) = SecondOfFifthArray(k)
+                                                        FifthArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfFifthArray(k)
                                                     End If
                                                 Next k
                                             ElseIf SecondOfIndex = 0 Then
@@ -406,23 +415,23 @@ Partial Module Common
                                                     Next k
                                                 End If
                                                 For k = 0 To FirstOfIndex - 1
-                                                    SortArray(k) = FirstOfNumbers(k)
+                                                    SortArray(k + First) = FirstOfNumbers(k)
                                                     If STempis2D = True Then
-                                                        SecondArray(k) = FirstOfSecondArray(k)
+                                                        SecondArray(k + First) = FirstOfSecondArray(k)
                                                     End If
                                                     If LTempis2D = True Then
-                                                        ThirdArray(k) = FirstOfThirdArray(k)
+                                                        ThirdArray(k + First) = FirstOfThirdArray(k)
                                                     End If
                                                     If ThirdArrayIs2D = True Then
-                                                        FourthArray(k) = FirstOfFourthArray(k)
+                                                        FourthArray(k + First) = FirstOfFourthArray(k)
                                                     End If
                                                     If FourthArrayIs2D = True Then
-                                                        FifthArray(k) = FirstOfFifthArray(k)
+                                                        FifthArray(k + First) = FirstOfFifthArray(k)
                                                     End If
                                                 Next k
                                             Else
                                                 ' to sort in both
-                                                If Not FirstOfIndex - 1 < BeginningIndex Then
+                                                If Not First + FirstOfIndex - 1 < BeginningIndex Then
                                                     'we will shuffle up and then put in
                                                     TrueIndex = SortArray.GetUpperBound(0)
                                                     ' When more keys must go before the run than now sit
@@ -440,43 +449,43 @@ Partial Module Common
                                                     Next k
                                                     TrueIndex = SortArray.GetUpperBound(0) - EndIndex
                                                     ' The run then shifts right so it starts at
-                                                    ' FirstOfIndex. Copying goes from its last key down,
+                                                    ' First + FirstOfIndex. Copying goes from its last key down,
                                                     ' so each overlapping source slot is read before it
                                                     ' is overwritten. Example: a run at 3..7 moving to
                                                     ' 5..9 copies 7 to 9 first.
                                                     For k = EndIndex - BeginningIndex To 0 Step -1
-                                                        SortArray(FirstOfIndex + k) = SortArray(k + BeginningIndex)
-                                                        If STempis2D Then SecondArray(FirstOfIndex + k) = SecondArray(k + BeginningIndex)
-                                                        If LTempis2D Then ThirdArray(FirstOfIndex + k) = ThirdArray(k + BeginningIndex)
-                                                        If ThirdArrayIs2D Then FourthArray(FirstOfIndex + k) = FourthArray(k + BeginningIndex)
-                                                        If FourthArrayIs2D Then FifthArray(FirstOfIndex + k) = FifthArray(k + BeginningIndex)
+                                                        SortArray(First + FirstOfIndex + k) = SortArray(k + BeginningIndex)
+                                                        If STempis2D Then SecondArray(First + FirstOfIndex + k) = SecondArray(k + BeginningIndex)
+                                                        If LTempis2D Then ThirdArray(First + FirstOfIndex + k) = ThirdArray(k + BeginningIndex)
+                                                        If ThirdArrayIs2D Then FourthArray(First + FirstOfIndex + k) = FourthArray(k + BeginningIndex)
+                                                        If FourthArrayIs2D Then FifthArray(First + FirstOfIndex + k) = FifthArray(k + BeginningIndex)
                                                     Next k
-                                                    ' The First buffer can only fill slots 0 to
-                                                    ' FirstOfIndex - 1 after the run has left them.
+                                                    ' The First buffer can only fill slots First to
+                                                    ' First + FirstOfIndex - 1 after the run has left them.
                                                     For k = 0 To FirstOfIndex - 1
-                                                        SortArray(k) = FirstOfNumbers(k)
-                                                        If STempis2D Then SecondArray(k) = FirstOfSecondArray(k)
-                                                        If LTempis2D Then ThirdArray(k) = FirstOfThirdArray(k)
-                                                        If ThirdArrayIs2D Then FourthArray(k) = FirstOfFourthArray(k)
-                                                        If FourthArrayIs2D Then FifthArray(k) = FirstOfFifthArray(k)
+                                                        SortArray(k + First) = FirstOfNumbers(k)
+                                                        If STempis2D Then SecondArray(k + First) = FirstOfSecondArray(k)
+                                                        If LTempis2D Then ThirdArray(k + First) = FirstOfThirdArray(k)
+                                                        If ThirdArrayIs2D Then FourthArray(k + First) = FirstOfFourthArray(k)
+                                                        If FourthArrayIs2D Then FifthArray(k + First) = FirstOfFifthArray(k)
                                                     Next k
                                                 Else
-                                                    ' Here the run moves left or stays put, so slots 0
-                                                    ' to FirstOfIndex - 1 all lie below BeginningIndex
+                                                    ' Here the run moves left or stays put, so slots First
+                                                    ' to First + FirstOfIndex - 1 all lie below BeginningIndex
                                                     ' and can be filled before the run moves.
                                                     For k = 0 To FirstOfIndex - 1
-                                                        SortArray(k) = FirstOfNumbers(k)
-                                                        If STempis2D Then SecondArray(k) = FirstOfSecondArray(k)
-                                                        If LTempis2D Then ThirdArray(k) = FirstOfThirdArray(k)
-                                                        If ThirdArrayIs2D Then FourthArray(k) = FirstOfFourthArray(k)
-                                                        If FourthArrayIs2D Then FifthArray(k) = FirstOfFifthArray(k)
+                                                        SortArray(k + First) = FirstOfNumbers(k)
+                                                        If STempis2D Then SecondArray(k + First) = FirstOfSecondArray(k)
+                                                        If LTempis2D Then ThirdArray(k + First) = FirstOfThirdArray(k)
+                                                        If ThirdArrayIs2D Then FourthArray(k + First) = FirstOfFourthArray(k)
+                                                        If FourthArrayIs2D Then FifthArray(k + First) = FirstOfFifthArray(k)
                                                     Next k
-                                                    ' TrueIndex is the leftward shift. Example:
+                                                    ' TrueIndex is the leftward shift. Example: First = 0,
                                                     ' BeginningIndex = 6 and FirstOfIndex = 2 give a
                                                     ' shift of 4, so the run's first key lands at 2.
                                                     ' Copying upward is sound because every target is
                                                     ' below its source.
-                                                    TrueIndex = BeginningIndex - FirstOfIndex
+                                                    TrueIndex = BeginningIndex - FirstOfIndex - First
                                                     For k = BeginningIndex To EndIndex
                                                         SortArray(k - TrueIndex) = SortArray(k)
                                                         If STempis2D Then SecondArray(k - TrueIndex) = SecondArray(k)
@@ -570,7 +579,7 @@ Partial Module Common
                     SortArray(j) = Temp
 
                     If STempis2D = True Then
-                        ' Temp is a String, so companion values are swapped through String, and
+                        ' Temp is an Object, so companion values keep their type, and
                         ' the SecondArray value is converted back with CInt.
                         Temp = SecondArray(i)
                         SecondArray(i) = SecondArray(j)
