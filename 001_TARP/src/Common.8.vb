@@ -18,7 +18,7 @@ Partial Module Common
         Dim UseThird, UseFourth, UseFifth, UseSecond As Boolean
         Dim Low, High As Integer
         Dim MidPoint As String  ' Point element.
-        Dim Swap As String     ' Variable used to swap 
+        Dim Swap As Object     ' Variable used to swap, so companion values keep their type
         CycleCount += 1 : On Error GoTo DoneLikeDinner
         ' A one-element range is already sorted, and returning here ends that branch of the
         ' recursion.
@@ -203,14 +203,14 @@ DoneLikeDinner:
         Dim UseThird, UseFourth, UseSecond, UseFifth As Boolean
         Dim Low, High As Integer
         Dim MidPoint As String  ' Point element.
-        Dim Swap As String      ' Variable used to swap
+        Dim Swap As Object      ' Variable used to swap, so companion values keep their type
 
 
         ' Sort the whole array or a portion of it.
         On Error GoTo DoneLikeDinner
-        ' A one-row range is already sorted. Unlike the 1D version, there is no separate check
-        ' here for an empty array.
+        ' A one-row range is already sorted. As in the 1D version, an empty array returns at once.
         If First = Last Then Exit Sub 'need to fall back one level after a noop
+        If SortArray.Length < 1 Then Exit Sub  'don't waste time on an empty array (already sorted)
         If Not IsNothing(SecondArray) Then UseSecond = True
         If Not IsNothing(ThirdArray) Then UseThird = True
         If Not IsNothing(FourthArray) Then UseFourth = True
@@ -295,7 +295,7 @@ DoneLikeDinner:
                                 SecondArray(High, i) = Swap
                             Next
                         Else
-                            If SortIndexFor2D <= UBound(SecondArray, 1) Then 'in our 2D array the first index has to be the same in all arrays
+                            If SortIndexFor2D <= UBound(SecondArray, 2) Then 'in our 2D array the first index has to be the same in all arrays
                                 Swap = SecondArray(Low, SortIndexFor2D)
                                 SecondArray(Low, SortIndexFor2D) = SecondArray(High, SortIndexFor2D)
                                 SecondArray(High, SortIndexFor2D) = Swap
@@ -317,7 +317,7 @@ DoneLikeDinner:
                                 ThirdArray(High, i) = Swap
                             Next
                         Else
-                            If SortIndexFor2D <= UBound(ThirdArray, 1) Then 'in our 2D array the first index has to be the same in all arrays
+                            If SortIndexFor2D <= UBound(ThirdArray, 2) Then 'in our 2D array the first index has to be the same in all arrays
                                 Swap = ThirdArray(Low, SortIndexFor2D)
                                 ThirdArray(Low, SortIndexFor2D) = ThirdArray(High, SortIndexFor2D)
                                 ThirdArray(High, SortIndexFor2D) = Swap
@@ -339,7 +339,7 @@ DoneLikeDinner:
                                 FourthArray(High, i) = Swap
                             Next
                         Else
-                            If SortIndexFor2D <= UBound(FourthArray, 1) Then 'in our 2D array the first index has to be the same in all arrays
+                            If SortIndexFor2D <= UBound(FourthArray, 2) Then 'in our 2D array the first index has to be the same in all arrays
                                 Swap = FourthArray(Low, SortIndexFor2D)
                                 FourthArray(Low, SortIndexFor2D) = FourthArray(High, SortIndexFor2D)
                                 FourthArray(High, SortIndexFor2D) = Swap
@@ -361,7 +361,7 @@ DoneLikeDinner:
                                 FifthArray(High, i) = Swap
                             Next
                         Else
-                            If SortIndexFor2D <= UBound(FifthArray, 1) Then 'in our 2D array the first index has to be the same in all arrays
+                            If SortIndexFor2D <= UBound(FifthArray, 2) Then 'in our 2D array the first index has to be the same in all arrays
                                 Swap = FifthArray(Low, SortIndexFor2D)
                                 FifthArray(Low, SortIndexFor2D) = FifthArray(High, SortIndexFor2D)
                                 FifthArray(High, SortIndexFor2D) = Swap
