@@ -29,6 +29,7 @@ Partial Module Common
         Dim EqualPoint As Integer
         Dim StringTemp As String
         Dim Temper As Integer
+        Dim ObjectTemp As Object
         Dim SortSecondArray As Boolean
         Dim SortThirdArray As Boolean
         Dim SortFourthArray As Boolean
@@ -92,22 +93,22 @@ Partial Module Common
                         SecondArray(Low) = SecondArray(High)
                         SecondArray(High) = StringTemp
                     End If
-                    ' The third to fifth arrays are swapped through the Integer Temper, so their
-                    ' elements must convert to Integer.
+                    ' The third to fifth arrays are swapped through an Object, so their
+                    ' elements keep their type.
                     If SortThirdArray Then
-                        Temper = ThirdArray(Low)
+                        ObjectTemp = ThirdArray(Low)
                         ThirdArray(Low) = ThirdArray(High)
-                        ThirdArray(High) = Temper
+                        ThirdArray(High) = ObjectTemp
                     End If
                     If SortFourthArray Then
-                        Temper = FourthArray(Low)
+                        ObjectTemp = FourthArray(Low)
                         FourthArray(Low) = FourthArray(High)
-                        FourthArray(High) = Temper
+                        FourthArray(High) = ObjectTemp
                     End If
                     If SortFifthArray Then
-                        Temper = FifthArray(Low)
+                        ObjectTemp = FifthArray(Low)
                         FifthArray(Low) = FifthArray(High)
-                        FifthArray(High) = Temper
+                        FifthArray(High) = ObjectTemp
                     End If
                 Else
                 End If
@@ -255,9 +256,9 @@ ErrHandler:
         ' The shortcut runs only when both the global switch and the caller's flag are set. Its
         ' recursive calls leave the flag off.
         If GlobalTestForLarge And TestForLargeSortedBlock Then
-            ' Requires CompareMethod 0, a range that ends at the array's upper bound and starts at
+            ' Requires CompareMethod 0, an ascending sort, a range that ends at the array's upper bound and starts at
             ' 0 or 1, and a "." in both end elements.
-            If CompareMethod = 0 AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso SortArray(First).IndexOf(".") <> -1 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
+            If CompareMethod = 0 AndAlso SortAscending AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso SortArray(First).IndexOf(".") <> -1 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
                 Dim i As Long
                 Dim BestFirst As Integer
                 Dim BestLast As Integer
@@ -269,14 +270,14 @@ ErrHandler:
                 BestLast = 0
                 TestForLargeMatch = First
                 BestMatch = First
-                ' Groups are keyed by the text before the first ".". Every element in the range
-                ' must be non-null and contain a ".", or Substring throws. The error handler is
-                ' not armed yet, so that exception reaches the caller.
+                ' Groups are keyed by the text before the first ".", or the whole element when it
+                ' has none. Every element in the range must be non-null. The error handler is
+                ' not armed yet, so an exception here reaches the caller.
                 BestMatchString = SortArray(First).Substring(0, SortArray(First).IndexOf("."))
                 ' Finds the longest run of adjacent elements that share one key;
                 ' BestFirst..BestLast marks it.
                 For i = First + 1 To Last
-                    If BestMatchString = SortArray(i).Substring(0, SortArray(i).IndexOf(".")) Then
+                    If BestMatchString = SortArray(i).Split("."c)(0) Then
                         BestMatch = BestMatch + 1
                     Else
                         ' Run lengths are compared with a strict ">", so on a tie the earlier run
@@ -286,7 +287,7 @@ ErrHandler:
                             BestLast = BestMatch
                             BestMatchString = BestMatchString
                         End If
-                        BestMatchString = SortArray(i).Substring(0, SortArray(i).IndexOf("."))
+                        BestMatchString = SortArray(i).Split("."c)(0)
                         TestForLargeMatch = i
                         BestMatch = i
                     End If
@@ -313,6 +314,15 @@ ErrHandler:
                         ' inversion sends the whole range to the general sort.
                         For i = BestFirst + 1 To BestLast
                             If CompareValues(SortArray(i - 1), SortArray(i), ">", CompareMethod) Then
+                                TestForLargeSortedArray = False
+                                Exit For
+                            End If
+                        Next
+                        ' Elements outside the run that sort strictly between its first and last
+                        ' elements cannot go before or after it.
+                        For i = First To Last
+                            If (i < BestFirst Or i > BestLast) AndAlso CompareValues(SortArray(i), SortArray(BestFirst), ">", CompareMethod) _
+                                AndAlso CompareValues(SortArray(i), SortArray(BestLast), "<", CompareMethod) Then
                                 TestForLargeSortedArray = False
                                 Exit For
                             End If
@@ -381,20 +391,20 @@ ErrHandler:
                             MergeSortMT(Temp2, 0, TempHigherCounter - 1, SortAscending, CompareMethod, "Unknown")
                         End If
 
-                        ' The write-back indexes from 0, so it assumes First is 0. The final
+                        ' The write-back indexes from First. The final
                         ' layout is Temp1, then the run, then Temp2.
                         If TempLower = 0 Then
                             If BestFirst <> First Then
                                 ' Moving the run toward index 0 in ascending order reads each slot
                                 ' before it is overwritten.
                                 For i = BestFirst To BestLast
-                                    SortArray(i - BestFirst) = SortArray(i)
+                                    SortArray(First + i - BestFirst) = SortArray(i)
                                 Next
                             End If
                             For i = 0 To TempHigherCounter - 1
                                 ' BestLast-BestFirst+1 is the run length, so Temp2 starts right
                                 ' after the moved run.
-                                SortArray((i + (BestLast - BestFirst)) + 1) = Temp2(i)
+                                SortArray(First + (i + (BestLast - BestFirst)) + 1) = Temp2(i)
                             Next
                         Else
                             If TempHigherCounter = 0 Then
@@ -406,16 +416,16 @@ ErrHandler:
                                     Next
                                 End If
                                 For i = 0 To TempLower - 1
-                                    SortArray(i) = Temp1(i)
+                                    SortArray(First + i) = Temp1(i)
                                 Next
                             Else
                                 Dim LowerThanStart As Integer
 
-                                ' Here TempLower > BestFirst, so the run shifts right. Temp2 fills
+                                ' Here First + TempLower > BestFirst, so the run shifts right. Temp2 fills
                                 ' the top slots first. The run's source ends below those slots,
                                 ' because TempLower + run length + TempHigherCounter equals the
-                                ' array length.
-                                If TempLower - 1 >= BestFirst Then
+                                ' range length.
+                                If First + TempLower - 1 >= BestFirst Then
                                     LowerThanStart = SortArray.GetUpperBound(0)
                                     For i = 0 To TempHigherCounter - 1
                                         SortArray(LowerThanStart - i) = Temp2(TempHigherCounter - i - 1)
@@ -424,18 +434,18 @@ ErrHandler:
                                     ' Copied downward because the target overlaps the source at
                                     ' higher indexes.
                                     For i = BestLast - BestFirst To 0 Step -1
-                                        SortArray(TempLower + i) = SortArray(i + BestFirst)
+                                        SortArray(First + TempLower + i) = SortArray(i + BestFirst)
                                     Next
                                     For i = 0 To TempLower - 1
-                                        SortArray(i) = Temp1(i)
+                                        SortArray(First + i) = Temp1(i)
                                     Next
                                 Else
-                                    ' Here TempLower <= BestFirst, so Temp1 lands only in slots
+                                    ' Here First + TempLower <= BestFirst, so Temp1 lands only in slots
                                     ' before the run and can be written first.
                                     For i = 0 To TempLower - 1
-                                        SortArray(i) = Temp1(i)
+                                        SortArray(First + i) = Temp1(i)
                                     Next
-                                    LowerThanStart = BestFirst - TempLower
+                                    LowerThanStart = BestFirst - TempLower - First
                                     ' LowerThanStart is the leftward shift. An ascending copy
                                     ' reads each slot before overwriting it.
                                     For i = BestFirst To BestLast
@@ -467,8 +477,8 @@ ErrHandler:
                 UntouchedArray(i) = SortArray(i)
             Next
         End If
-        RecursionLevel += 1
-        ScanCount += 1
+        RecursionLevel = CByte((RecursionLevel + 1) And 255)
+        ScanCount = CByte((ScanCount + 1) And 255)
 
         'Sort the array SortArray from First to Last using compare options CompareMethod and run the threads at HIGHEST priority and MTA
         On Error GoTo ErrHandler
