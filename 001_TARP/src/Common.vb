@@ -262,7 +262,7 @@ ReSearch:
                 'case for end of string may not produce literal search string
                 'see case for =T - EndChar is vacuous (blank) and is at the end of the string
                 If RegIndex = 8 Then
-                    If (RegFound + 2 + RegisterStr.Length) = NewExpression.Length Then
+                    If (RegFound + 1 + RegisterStr.Length) = NewExpression.Length Then
                         'Register at the end of the string - vacuous array entry compromised
                         'The stored pattern was not matched by the function containing the ""
                         'from the array
@@ -305,7 +305,7 @@ ReSearch:
             If RegFound <> 0 Then
                 NewExpression = NewExpression.Substring(0, RegFound + 1) & RegisterValue & EndStr
             Else
-                NewExpression = RegisterValue & EndStr
+                NewExpression = NewExpression.Substring(0, 1) & RegisterValue & EndStr
             End If
             ' The search restarts after every replacement until no pattern remains. RegisterValue
             ' must not itself contain the register between delimiters, or the loop never ends.
@@ -399,15 +399,15 @@ SearchAgain:
         Dim Recursion As Byte = 0
         Dim DebugArr(0 To 0) As String
 
-        ' The run-detection shortcut needs the module flag, the per-call flag and LongThenString
-        ' all set. Otherwise the normal sort below runs.
-        If GlobalTestForLarge And TestForLargeSortedBlock AndAlso CompareMethod = CompareOptions.LongThenString Then
+        ' The run-detection shortcut needs the module flag, the per-call flag, LongThenString
+        ' and an ascending sort all set. Otherwise the normal sort below runs.
+        If GlobalTestForLarge And TestForLargeSortedBlock AndAlso CompareMethod = CompareOptions.LongThenString AndAlso SortAscending Then
             'short circuit test if the array is already OPTMized
             'Test for the array already being sorted in a contiguous string
             'if the whole array is contigous then assume that this is the default sort and bail out of the Quicksort
             'otherwise only the material at the left of the period is sorted, and then the remainder
             'may not be sorted
-            If (Last = SortArray.GetUpperBound(0)) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) _
+            If (Last = SortArray.GetUpperBound(0)) AndAlso First < 1 AndAlso Not IsNothing(SortArray(First)) _
                 AndAlso Not IsNothing((SortArray(Last))) AndAlso SortArray(First).IndexOf(".") <> -1 _
                 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
                 'both first and last must have a delimiter
@@ -415,12 +415,11 @@ SearchAgain:
                     BestSortIdx As String = "", SortIdx As String = ""
                 startidx = First
                 Endidx = First
-                ' The group key is the text before the first period. Every element from First to
-                ' Last must contain a period, since Substring(0, -1) throws, yet only the two end
-                ' elements are checked above.
+                ' The group key is the text before the first period, or the whole element when it
+                ' has none. Only the two end elements are checked above for a period.
                 SortIdx = SortArray(First).Substring(0, SortArray(First).IndexOf("."))
                 For CurIdx = First + 1 To Last
-                    If SortIdx <> SortArray(CurIdx).Substring(0, SortArray(CurIdx).IndexOf(".")) Then
+                    If SortIdx <> Split(SortArray(CurIdx), ".")(0) Then
                         ' Endidx - startidx is the run length minus one. A later run replaces the
                         ' best one only when it is strictly longer, so ties keep the earliest run.
                         If (Endidx - startidx) > (BestSortend - BestSortStart) Then
@@ -428,7 +427,7 @@ SearchAgain:
                             BestSortend = Endidx
                             BestSortIdx = SortIdx
                         End If
-                        SortIdx = SortArray(CurIdx).Substring(0, SortArray(CurIdx).IndexOf("."))
+                        SortIdx = Split(SortArray(CurIdx), ".")(0)
                         startidx = CurIdx
                         Endidx = CurIdx
                     Else
@@ -455,6 +454,15 @@ SearchAgain:
                         ' LongThenString. One out-of-order pair sends the call to the normal sort.
                         For CurIdx = BestSortStart + 1 To BestSortend
                             If CompareValues(SortArray(CurIdx - 1), SortArray(CurIdx), ">", CompareOptions.LongThenString) Then
+                                CheckSortAscending = False
+                                Exit For
+                            End If
+                        Next
+                        ' Elements outside the run that sort strictly between its first and
+                        ' last elements cannot go before or after it.
+                        For CurIdx = First To Last
+                            If (CurIdx < BestSortStart Or CurIdx > BestSortend) AndAlso CompareValues(SortArray(CurIdx), SortArray(BestSortStart), ">", CompareOptions.LongThenString) _
+                                AndAlso CompareValues(SortArray(CurIdx), SortArray(BestSortend), "<", CompareOptions.LongThenString) Then
                                 CheckSortAscending = False
                                 Exit For
                             End If
