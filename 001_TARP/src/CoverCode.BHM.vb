@@ -409,6 +409,7 @@ Partial Public Class tarpSession
                 Thread.BeginThreadAffinity()
                 coverGlobals.FirstGroupHFThread.Start()
                 coverGlobals.FirstGroupHFThread.Join()
+                Thread.EndThreadAffinity()
                 PopulateHFSuperMatrixUp("")
                 MessageText = MessageText & vbCrLf & "Time to propagate heat flows:" & DateDiff(DateInterval.Second, ClockTime, Now)
                 ClockTime = Now
