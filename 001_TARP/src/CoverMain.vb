@@ -70,6 +70,7 @@ ErrHndlr:
         Dim ToIndex As Integer          'integer index for units to convert to
         Dim UnitType As Integer
         Dim Conversions(,,,) As Single
+        Dim UnitReader As StreamReaderPlus
 
 
         On Error GoTo ErrHndlr
@@ -83,6 +84,7 @@ ErrHndlr:
 
 ErrHndlr:
         If Err.Number <> 0 Then
+            If Not IsNothing(UnitReader) Then UnitReader.Close()
             MsgBox("Error in TimeUnits_TextChanged Method:" & Err.Description)
         Else
 
@@ -109,7 +111,6 @@ ErrHndlr:
                     Next
 
                     'now fill up the variables with data from file
-                    Dim UnitReader As StreamReaderPlus
 
                     ' The reader is closed at EndOfLoop after ReadLine returns Nothing.
                     UnitReader = Common.OpenStreamReader(AdditionalFiles.UnitConversionFile, True, True, True)
@@ -174,7 +175,8 @@ StartOFLoop:
 
                     'if not found, then add it the FromIndex value will contain the last position with "" in it
                     If Counter = 10 Then
-                        If FromIndex > UBound(Units, 2) Then
+                        If FromIndex = -1 Then
+                            UnitReader.Close()
                             MsgBox("Maximum number of units reached!  Please contact software vendor")
                             Exit Sub
                         Else
@@ -197,7 +199,8 @@ StartOFLoop:
 
                     'if not found, then add it the ToIndex value will contain the last position with "" in it
                     If Counter = 10 Then
-                        If ToIndex > UBound(Units, 2) Then
+                        If ToIndex = -1 Then
+                            UnitReader.Close()
                             MsgBox("Maximum number of units reached!  Please contact software vendor")
                             Exit Sub
                         Else
@@ -249,6 +252,8 @@ EndOfLoop:
 
             ' Display multipliers are recomputed only when a "To" combo changes. After a "From"
             ' change only the stored preference moves.
+            FromIndex = -1
+            ToIndex = -1
             Select Case sender.name
                 Case "TimeUnitsFrom"
                     tarpPreference.TimeUnits = TimeUnitsFrom.Text
