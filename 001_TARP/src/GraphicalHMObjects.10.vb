@@ -342,7 +342,7 @@ Partial Public Class GraphicalHMObjects
                 ' The lookup arrays are built once, on the first name lookup, and never rebuilt.
                 ' Connectors added after that call cannot be found by name. Keys are upper-cased
                 ' here and the searched name is upper-cased too, so this lookup ignores case.
-                If IsNothing(SortedNameList) Then
+                If IsNothing(SortedNameList) OrElse IsNothing(SortedName2List) Then
                     ReDim SortedNameList(Count - 1)
                     ReDim SortedIndexList(Count - 1)
                     ReDim SortedName2List(Count - 1)
@@ -358,9 +358,9 @@ Partial Public Class GraphicalHMObjects
                         ' A and B is also found as "B-A". A link with any other name gets "A-B" as
                         ' its alternate key.
                         If List(m).Name.toupper = (List(m).BoxStart & "-" & List(m).BoxEnd).toupper Then
-                            SortedName2List(m) = List.Item(m).BoxEnd & "-" & List.Item(m).BoxStart
+                            SortedName2List(m) = (List.Item(m).BoxEnd & "-" & List.Item(m).BoxStart).ToUpper
                         Else
-                            SortedName2List(m) = List.Item(m).BoxStart & "-" & List.Item(m).BoxEnd
+                            SortedName2List(m) = (List.Item(m).BoxStart & "-" & List.Item(m).BoxEnd).ToUpper
                         End If
                         SortedIndex2List(m) = m
                     Next m
@@ -411,7 +411,7 @@ Partial Public Class GraphicalHMObjects
                     ReDim SortedNameList(Count - 1)
                     ReDim SortedIndexList(Count - 1)
                     For m = 0 To Count - 1
-                        SortedNameList(m) = List(m).name
+                        SortedNameList(m) = List(m).name.toupper
                         SortedIndexList(m) = m
                     Next m
 
@@ -420,9 +420,9 @@ Partial Public Class GraphicalHMObjects
                     QuickSort(SortedNameList, 0, Count - 1, True, CompareOptions.LongThenString, SortedIndexList, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
                 End If
 
-                ' This search uses the name as passed and looks only at connector names, never at
+                ' This search ignores case and looks only at connector names, never at
                 ' the box-pair keys.
-                m = BinarySearch(Name, SortedNameList, 0, -1, 0, -1)
+                m = BinarySearch(Name.ToUpper, SortedNameList, 0, -1, 0, -1)
 
                 ' An unmatched name leaves the collection unchanged and shows no message.
                 If m <> -1 Then
