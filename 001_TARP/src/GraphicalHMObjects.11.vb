@@ -83,7 +83,7 @@ Partial Public Class GraphicalHMObjects
                 If (((BoxEnd = "SPACE" AndAlso hmboxes.Item(BoxStart).Visible = True) _
                     OrElse (BoxStart = "SPACE" AndAlso hmboxes.Item(BoxEnd).Visible = True)) _
                     = True And DrawSpecialToSpace = True) _
-                    And TextStr <> 0 Then
+                    AndAlso TextStr <> 0 Then
 
 
                     ' PointLocations holds the route as row 0 = x and row 1 = y, with one column
@@ -192,8 +192,8 @@ Partial Public Class GraphicalHMObjects
                         End If
                     End If
 
-                    ' Unknown colour names fall back to black. "BrightGreen" uses the same Green
-                    ' as "Green", so the two cannot be told apart on screen.
+                    ' Unknown colour names fall back to black. "BrightGreen" uses Lime so it stays
+                    ' distinct from "Green" on screen.
                     Select Case Color
                         Case "Black"
                             newpen.Color = System.Drawing.Color.Black
@@ -202,7 +202,7 @@ Partial Public Class GraphicalHMObjects
                         Case "Green"
                             newpen.Color = System.Drawing.Color.Green
                         Case "BrightGreen"
-                            newpen.Color = System.Drawing.Color.Green
+                            newpen.Color = System.Drawing.Color.Lime
                         Case "Blue"
                             newpen.Color = System.Drawing.Color.Blue
                         Case "Yellow"
@@ -1590,7 +1590,7 @@ Partial Public Class GraphicalHMObjects
                                     Else
                                         If tmpx = 255 Then
                                         ElseIf PointsPrevious.GetUpperBound(1) = 1 Then
-                                            If PointsPrevious(0, tmpx) > .Item(BoxStart).Bottom Then
+                                            If PointsPrevious(1, tmpx) > .Item(BoxStart).Bottom Then
                                                 ReDim Preserve PointsPrevious(1, PointsPrevious.GetUpperBound(1) + 1)
                                                 For cnt = PointsPrevious.GetUpperBound(1) - 1 To 0 Step -1
                                                     PointsPrevious(0, cnt + 1) = PointsPrevious(0, cnt)
@@ -1605,7 +1605,7 @@ Partial Public Class GraphicalHMObjects
                                                 PointsPrevious(1, 0) = .Item(BoxStart).Bottom
                                                 PointsPrevious(0, 1) = (.Item(BoxStart).Right + .Item(BoxStart).Left) / 2
                                             End If
-                                            If PointsPrevious(0, tmpx) > .Item(BoxEnd).Bottom Then
+                                            If PointsPrevious(1, tmpx) > .Item(BoxEnd).Bottom Then
                                                 ReDim Preserve PointsPrevious(1, PointsPrevious.GetUpperBound(1) + 1)
                                                 ' The new last point sits at the middle of the end
                                                 ' box's bottom edge, and the point before it is
@@ -1614,7 +1614,7 @@ Partial Public Class GraphicalHMObjects
                                                 PointsPrevious(1, PointsPrevious.GetUpperBound(1)) = .Item(BoxEnd).Bottom
                                                 PointsPrevious(0, PointsPrevious.GetUpperBound(1) - 1) = (.Item(BoxEnd).Right + .Item(BoxEnd).Left) / 2
                                             End If
-                                            If PointsPrevious(0, tmpx) < .Item(BoxStart).Top Then
+                                            If PointsPrevious(1, tmpx) < .Item(BoxStart).Top Then
                                                 ReDim Preserve PointsPrevious(1, PointsPrevious.GetUpperBound(1) + 1)
                                                 For cnt = PointsPrevious.GetUpperBound(1) - 1 To 0 Step -1
                                                     PointsPrevious(0, cnt + 1) = PointsPrevious(0, cnt)
@@ -1624,16 +1624,16 @@ Partial Public Class GraphicalHMObjects
                                                 PointsPrevious(1, 0) = .Item(BoxStart).Top
                                                 PointsPrevious(0, 1) = (.Item(BoxStart).Left + .Item(BoxStart).Right) / 2
                                             End If
-                                            If PointsPrevious(0, tmpx) < .Item(BoxEnd).Top Then
+                                            If PointsPrevious(1, tmpx) < .Item(BoxEnd).Top Then
                                                 ReDim Preserve PointsPrevious(1, PointsPrevious.GetUpperBound(1) + 1)
                                                 PointsPrevious(0, PointsPrevious.GetUpperBound(1)) = (.Item(BoxEnd).Left + .Item(BoxEnd).Right) / 2
                                                 PointsPrevious(1, PointsPrevious.GetUpperBound(1)) = .Item(BoxEnd).Top
                                                 PointsPrevious(0, PointsPrevious.GetUpperBound(1) - 1) = (.Item(BoxEnd).Left + .Item(BoxEnd).Right) / 2
                                             End If
                                             'possible resulting arrays are 2 dimensions or 3 dimensions (but third dimension not possible)
-                                        ElseIf PointsPrevious.GetUpperBound(1) = 2 And tmpsqhit = False And (PointsPrevious(1, tmpx) > MinY Or PointsPrevious(1, tmpx) < MaxY) Then
+                                        ElseIf PointsPrevious.GetUpperBound(1) = 2 And tmpsqhit = False And (PointsPrevious(1, tmpx) < MinY Or PointsPrevious(1, tmpx) > MaxY) Then
                                             ReDim Preserve PointsPrevious(1, PointsPrevious.GetUpperBound(1) + 1)
-                                            If PointsPrevious(1, tmpx) > MinY Then
+                                            If PointsPrevious(1, tmpx) > MaxY Then
                                                 If tmpx = 1 Then
                                                     For cnt = PointsPrevious.GetUpperBound(1) - 1 To 0 Step -1
                                                         PointsPrevious(0, cnt + 1) = PointsPrevious(0, cnt)
