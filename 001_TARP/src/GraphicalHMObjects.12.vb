@@ -81,6 +81,8 @@ Partial Public Class GraphicalHMObjects
                     MyStrBitmap = New Bitmap(100, 100)
                     MyStrG = Graphics.FromImage(MyStrBitmap)
                     MyStrDistance = MyStrG.MeasureString(Format(TextStr, "0"), TextFont)
+                    MyStrG.Dispose()
+                    MyStrBitmap.Dispose()
                     ' The label box is centred on the point found above and extends half the
                     ' measured width and height each way.
                     If x >= MyX - MyStrDistance.Width / 2.0# And x <= MyX + MyStrDistance.Width / 2.0# And y >= MyEndX - MyStrDistance.Height / 2.0# And y <= MyEndX + MyStrDistance.Height / 2.0# Then
@@ -92,9 +94,8 @@ Partial Public Class GraphicalHMObjects
                         'test to see if clicked in line segments
 
                         For I As Byte = 0 To PointLocations.GetUpperBound(1) - 1
-                            ' Any segment that is not exactly vertical is boxed as horizontal
-                            ' around the Y of its first point, so a sloped segment only hits near
-                            ' that Y.
+                            ' Vertical and horizontal segments are boxed with Tol on each side; a
+                            ' sloped segment hits within Tol of the line between its two points.
                             If PointLocations(0, I) = PointLocations(0, I + 1) Then
                                 'vertical line
                                 Dim xMinV As Single = PointLocations(0, I) - Tol
@@ -119,7 +120,7 @@ Partial Public Class GraphicalHMObjects
                                     Exit Function
                                 End If
                             Else
-                                ' horiz line
+                                ' horiz or sloped line
                                 Dim yMinV As Single = PointLocations(1, I) - Tol
                                 Dim yMaxV As Single = PointLocations(1, I) + Tol
                                 Dim xMinV As Single
@@ -132,8 +133,9 @@ Partial Public Class GraphicalHMObjects
                                     xMinV = PointLocations(0, I) - Tol
                                 End If
 
-                                If x >= xMinV AndAlso x <= xMaxV AndAlso y >= yMinV AndAlso _
-                                y <= yMaxV Then
+                                If (PointLocations(1, I) = PointLocations(1, I + 1) AndAlso x >= xMinV AndAlso x <= xMaxV AndAlso _
+                                y >= yMinV AndAlso y <= yMaxV) OrElse (PointLocations(1, I) <> PointLocations(1, I + 1) AndAlso _
+                                SegmentDistance(x, y, PointLocations(0, I), PointLocations(1, I), PointLocations(0, I + 1), PointLocations(1, I + 1)) <= Tol) Then
                                     'did click within connector
                                     HitTest = I + 1
 
@@ -148,6 +150,16 @@ Partial Public Class GraphicalHMObjects
 
                     End If
                 End If
+            End Function
+
+            Private Function SegmentDistance(ByVal px As Single, ByVal py As Single, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single) As Single
+                Dim dx As Single = x2 - x1
+                Dim dy As Single = y2 - y1
+                Dim lenSq As Single = dx * dx + dy * dy
+                Dim t As Single = 0.0F
+                If lenSq > 0.0F Then t = ((px - x1) * dx + (py - y1) * dy) / lenSq
+                t = Math.Max(0.0F, Math.Min(1.0F, t))
+                Return CSng(Math.Sqrt((px - x1 - t * dx) ^ 2 + (py - y1 - t * dy) ^ 2))
             End Function
 
             ''' <summary>
