@@ -71,7 +71,7 @@ Partial Public Class GraphicalHMObjects
                                         If CoverData.Temps.Timesteps(TimestepIndex) = "SS" OrElse CoverData.Temps.Timesteps(TimestepIndex) = -99999 Then
                                             .Environment = Format(PtLocTemp(1, 0), "0.0000")
                                         Else
-                                            .Environment = Format(PiecewiseLinearInterpolation(PtLocTemp, CoverData.Temps.Timesteps(TimestepIndex)) * HeatMultiplier, "0.0000")
+                                            .Environment = Format(PiecewiseLinearInterpolation(PtLocTemp, CoverData.Temps.Timesteps(TimestepIndex)), "0.0000")
                                         End If
                                     Else
                                         .Environment = 0
@@ -147,7 +147,7 @@ Partial Public Class GraphicalHMObjects
                                             If CoverData.Temps.Timesteps(TimestepIndex) = "SS" OrElse CoverData.Temps.Timesteps(TimestepIndex) = -99999 Then
                                                 .Environment = Format(PtLocTemp(1, 0), "0.0000")
                                             Else
-                                                .Environment = Format(PiecewiseLinearInterpolation(PtLocTemp, CoverData.Temps.Timesteps(TimestepIndex)) * HeatMultiplier, "0.0000")
+                                                .Environment = Format(PiecewiseLinearInterpolation(PtLocTemp, CoverData.Temps.Timesteps(TimestepIndex)), "0.0000")
                                             End If
                                         Else
                                             .Environment = 0
@@ -492,20 +492,20 @@ Partial Public Class GraphicalHMObjects
                                         End If
                                         If CSng(CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier) > 0 Then
                                             If .BoxStart.ToUpper = CoverData.BHF.HeatFlowMatrix(0, j).ToUpper Then
-                                                HMBoxes.Item(.BoxStart, False).RdkHeatOutImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                                HMBoxes.Item(.BoxEnd, False).RdkHeatInImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                            Else
                                                 HMBoxes.Item(.BoxStart, False).RdkHeatInImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                                 HMBoxes.Item(.BoxEnd, False).RdkHeatOutImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                            Else
+                                                HMBoxes.Item(.BoxStart, False).RdkHeatOutImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                                HMBoxes.Item(.BoxEnd, False).RdkHeatInImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                             End If
                                         End If
                                         If CSng(CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier) < 0 Then
                                             If .BoxStart.ToUpper = CoverData.BHF.HeatFlowMatrix(0, j).ToUpper Then
-                                                HMBoxes.Item(.BoxStart, False).RdkHeatInImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                                HMBoxes.Item(.BoxEnd, False).RdkHeatOutImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                            Else
                                                 HMBoxes.Item(.BoxStart, False).RdkHeatOutImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                                 HMBoxes.Item(.BoxEnd, False).RdkHeatInImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                            Else
+                                                HMBoxes.Item(.BoxStart, False).RdkHeatInImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                                HMBoxes.Item(.BoxEnd, False).RdkHeatOutImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                             End If
                                         End If
                                     End With
@@ -566,7 +566,7 @@ Partial Public Class GraphicalHMObjects
                                     If CoverData.Temps.Timesteps(TimestepIndex) = "SS" OrElse CoverData.Temps.Timesteps(TimestepIndex) = -99999 Then
                                         .Environment = Format(PtLocTemp(1, 0), "0.0000")
                                     Else
-                                        .Environment = Format(PiecewiseLinearInterpolation(PtLocTemp, CoverData.Temps.Timesteps(TimestepIndex)) * HeatMultiplier, "0.0000")
+                                        .Environment = Format(PiecewiseLinearInterpolation(PtLocTemp, CoverData.Temps.Timesteps(TimestepIndex)), "0.0000")
                                     End If
                                 Else
                                     .Environment = 0
@@ -581,6 +581,8 @@ Partial Public Class GraphicalHMObjects
                                 .LinHeatInImbalance = 0
                                 .LinHeatOutImbalance = 0
                                 .RadHeatInImbalance = 0
+                                .RdkHeatOutImbalance = 0
+                                .RdkHeatInImbalance = 0
                                 .RadHeatOutImbalance = 0
                                 .SetMinHeightAndWidth()
                                 heatmatrixindex += 1
@@ -730,11 +732,11 @@ Partial Public Class GraphicalHMObjects
                                 If CSng(CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier) < 0 Then
                                     .Tag = .Tag & vbNewLine & "Radiative Heat:" & (FormatPlus(-CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier, ""))
                                     If .BoxStart.ToUpper = CoverData.BHF.HeatFlowMatrix(0, j).ToUpper Then
-                                        HMBoxes.Item(.BoxStart, False).HeatSummary(2) += -CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier
-                                        HMBoxes.Item(.BoxEnd, False).HeatSummary(3) += -CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier
-                                    Else
                                         HMBoxes.Item(.BoxStart, False).HeatSummary(3) += -CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier
                                         HMBoxes.Item(.BoxEnd, False).HeatSummary(2) += -CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier
+                                    Else
+                                        HMBoxes.Item(.BoxStart, False).HeatSummary(2) += -CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier
+                                        HMBoxes.Item(.BoxEnd, False).HeatSummary(3) += -CoverData.BHF.HeatFlowMatrix(3, j) * SigmaMultiplier
                                     End If
                                 End If
                                 If CSng(CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier) > 0 Then
@@ -810,20 +812,20 @@ Partial Public Class GraphicalHMObjects
                                     '*Rk
                                     If CSng(CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier) > 0 Then
                                         If .BoxStart.ToUpper = CoverData.BHF.HeatFlowMatrix(0, j).ToUpper Then
-                                            HMBoxes.Item(.BoxStart, False).RdkHeatOutImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                            HMBoxes.Item(.BoxEnd, False).RdkHeatInImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                        Else
                                             HMBoxes.Item(.BoxStart, False).RdkHeatInImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                             HMBoxes.Item(.BoxEnd, False).RdkHeatOutImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                        Else
+                                            HMBoxes.Item(.BoxStart, False).RdkHeatOutImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                            HMBoxes.Item(.BoxEnd, False).RdkHeatInImbalance += CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                         End If
                                     End If
                                     If CSng(CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier) < 0 Then
                                         If .BoxStart.ToUpper = CoverData.BHF.HeatFlowMatrix(0, j).ToUpper Then
-                                            HMBoxes.Item(.BoxStart, False).RdkHeatInImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                            HMBoxes.Item(.BoxEnd, False).RdkHeatOutImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
-                                        Else
                                             HMBoxes.Item(.BoxStart, False).RdkHeatOutImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                             HMBoxes.Item(.BoxEnd, False).RdkHeatInImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                        Else
+                                            HMBoxes.Item(.BoxStart, False).RdkHeatInImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
+                                            HMBoxes.Item(.BoxEnd, False).RdkHeatOutImbalance += -CoverData.BHF.HeatFlowMatrix(6, j) * SigmaMultiplier
                                         End If
                                     End If
                                 End With
@@ -860,7 +862,7 @@ Partial Public Class GraphicalHMObjects
                     If Single.IsPositiveInfinity(.Temperature) Then NoTempsExist = True
                     If Single.IsNaN(.Temperature) Then NoTempsExist = True
 
-                    If Single.IsPositiveInfinity(.Tmax) Then NoTempsExist = True
+                    If Single.IsNegativeInfinity(.Tmax) Then NoTempsExist = True
                     'Check if One node is infinite
                     If Single.IsPositiveInfinity(.Tmax) Then NoTempsExist = True
                     If Single.IsNaN(.Tmax) Then NoTempsExist = True
