@@ -196,7 +196,7 @@ Partial Public Class GraphicalHMObjects
                     Connector = HMConnectors.Item(i)
                     If Not Connector.AutoDraw Then
                         For j = 0 To Connector.PointLocations.GetUpperBound(1)
-                            Connector.PointLocations(1, j) += D
+                            If Connector.PointLocations(1, j) + D > 0 Then Connector.PointLocations(1, j) += D
                         Next j
                     End If
                     Connector = Nothing
