@@ -51,8 +51,8 @@ Partial Public Class GraphicalHMObjects
         'Set all boxes to invisible except for the selected group
         For Counter = 0 To HMBoxes.Count - 1
             ' Matching here is exact and case-sensitive, while the routing below compares BoxStart
-            ' case-insensitively. The selected box's own Visible flag is left as it was.
-            If HMBoxes(Counter).Name <> GroupName Then HMBoxes(Counter).Visible = False
+            ' case-insensitively. The selected box itself is made visible.
+            If HMBoxes(Counter).Name <> GroupName Then HMBoxes(Counter).Visible = False Else HMBoxes(Counter).Visible = True
         Next
 
         'Now roll through the connections, setting them to invisible unless they
@@ -385,7 +385,7 @@ Partial Public Class GraphicalHMObjects
                 ' gets the four-point route in the final Else, whatever its rank.
                 If Counter < 5 And Counter < ArrayLength Then
                     'Check if there's a valid connection between the group and the connector
-                    If Not IsNothing(GroupName & "-" & SmallUnitGroups(Counter)) Then
+                    If Not IsNothing(HMConnectors.Item(GroupName & "-" & SmallUnitGroups(Counter))) Then
                         ' The line exits along the main box's top at (Counter + 1) sixths of its
                         ' width: rank 0 at one sixth, rank 4 at five sixths. It meets the
                         ' partner's left edge one sixth of the partner's height above its bottom.
@@ -448,7 +448,7 @@ Partial Public Class GraphicalHMObjects
                     End If
                 ElseIf Counter = 5 And Counter < ArrayLength Then
                     'Check if there's a valid connection between the group and the connector
-                    If Not IsNothing(GroupName & "-" & SmallUnitGroups(Counter)) Then
+                    If Not IsNothing(HMConnectors.Item(GroupName & "-" & SmallUnitGroups(Counter))) Then
                         ' Rank 5 leaves the main box's right edge at mid-height and runs across to
                         ' the partner's Left plus a tenth of the main box's width. It then rises
                         ' to the partner's bottom.
@@ -503,7 +503,7 @@ Partial Public Class GraphicalHMObjects
                     End If
                 Else
                     'Check if there's a valid connection between the group and the connector
-                    If Not IsNothing(GroupName & "-" & SmallUnitGroups(Counter)) Then
+                    If Not IsNothing(HMConnectors.Item(GroupName & "-" & SmallUnitGroups(Counter))) Then
                         ' Four-point loop: down from the main box's bottom, across at a level
                         ' measured from 2.5 main heights below its top, then up into the partner's
                         ' bottom at a twelfth of the partner's width from its left.
