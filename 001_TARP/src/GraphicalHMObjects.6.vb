@@ -86,7 +86,7 @@ Partial Public Class GraphicalHMObjects
             DTInterval = (MaxTemp - MinTemp2) / 10
             If MinTemp2 - MinTemp < DTInterval Then DTInterval = (MaxTemp - MinTemp) / 10
 
-            If DateDiff(DateInterval.Second, Startingdate, Now) > 2 Then
+            If Debugger.IsAttached AndAlso DateDiff(DateInterval.Second, Startingdate, Now) > 2 Then
                 Debugger.Break()
             End If
         End If
@@ -169,7 +169,7 @@ Partial Public Class GraphicalHMObjects
                     End If
                     m += 1
 
-                    If DateDiff(DateInterval.Second, Startingdate, Now) > 2 Then
+                    If Debugger.IsAttached AndAlso DateDiff(DateInterval.Second, Startingdate, Now) > 2 Then
                         Debugger.Break()
                     End If
                 Loop
@@ -259,7 +259,7 @@ Partial Public Class GraphicalHMObjects
                         HMBoxes(l).TextBot = ""
                 End Select
             End If
-            If DateDiff(DateInterval.Second, Startingdate, Now) > 2 Then
+            If Debugger.IsAttached AndAlso DateDiff(DateInterval.Second, Startingdate, Now) > 2 Then
                 Debugger.Break()
             End If
         Next l
@@ -352,26 +352,26 @@ Partial Public Class GraphicalHMObjects
                     SplitArray(0) = SplitArray(0).Substring(SplitArray(0).IndexOf(" to ") + 4).Trim & " to " & SplitArray(0).Substring(0, SplitArray(0).IndexOf(" to ")).Trim
                     SplitArray(2) = "Linear Heat G/Q:" & SplitArray(2).Substring(17)
                     If lin > 3 AndAlso SplitArray(3) Like "Radiative Heat:[-]*" Then
-                        SplitArray(3) = "Radiative Heat G/Q:" & SplitArray(3).Substring(20)
+                        SplitArray(3) = "Radiative Heat G/Q:" & SplitArray(3).Substring(16)
                     ElseIf lin > 3 AndAlso SplitArray(3) Like "Radiative Heat:*" Then
-                        SplitArray(3) = "Radiative Heat G/Q:-" & SplitArray(2).Substring(19)
+                        SplitArray(3) = "Radiative Heat G/Q:-" & SplitArray(3).Substring(15)
                     ElseIf lin > 3 AndAlso SplitArray(3) Like "Radk Heat:[-]*" Then
-                        SplitArray(2) = "Radk Heat G/Q:" & SplitArray(3).Substring(15)
+                        SplitArray(3) = "Radk Heat G/Q:" & SplitArray(3).Substring(11)
                     ElseIf lin > 3 AndAlso SplitArray(3) Like "Radk Heat:*" Then
-                        SplitArray(2) = "Radk Heat G/Q:-" & SplitArray(3).Substring(14)
+                        SplitArray(3) = "Radk Heat G/Q:-" & SplitArray(3).Substring(10)
                     End If
                     If lin > 4 AndAlso SplitArray(4) Like "Radk Heat:[-]*" Then
-                        SplitArray(4) = "Radk Heat G/Q:" & SplitArray(4).Substring(15)
+                        SplitArray(4) = "Radk Heat G/Q:" & SplitArray(4).Substring(11)
                     ElseIf lin > 4 AndAlso SplitArray(4) Like "Radk Heat:*" Then
-                        SplitArray(4) = "Radk Heat G/Q:-" & SplitArray(4).Substring(14)
+                        SplitArray(4) = "Radk Heat G/Q:-" & SplitArray(4).Substring(10)
                     End If
                 ElseIf SplitArray(2) Like "Radiative Heat G/Q:[-]*" Then
                     SplitArray(0) = SplitArray(0).Substring(SplitArray(0).IndexOf(" to ") + 4).Trim & " to " & SplitArray(0).Substring(0, SplitArray(0).IndexOf(" to ")).Trim
                     SplitArray(2) = "Radiative Heat G/Q:" & SplitArray(2).Substring(20)
                     If lin > 3 AndAlso SplitArray(3) Like "Radk Heat:[-]*" Then
-                        SplitArray(3) = "Radk Heat G/Q:" & SplitArray(3).Substring(15)
-                    ElseIf lin > 2 AndAlso SplitArray(2) Like "Radk Heat:*" Then
-                        SplitArray(3) = "Radk Heat G/Q:-" & SplitArray(3).Substring(14)
+                        SplitArray(3) = "Radk Heat G/Q:" & SplitArray(3).Substring(11)
+                    ElseIf lin > 3 AndAlso SplitArray(3) Like "Radk Heat:*" Then
+                        SplitArray(3) = "Radk Heat G/Q:-" & SplitArray(3).Substring(10)
                     End If
                 ElseIf SplitArray(2) Like "Radk Heat G/Q:[-]*" Then
                     SplitArray(0) = SplitArray(0).Substring(SplitArray(0).IndexOf(" to ") + 4).Trim & " to " & SplitArray(0).Substring(0, SplitArray(0).IndexOf(" to ")).Trim
@@ -383,26 +383,43 @@ Partial Public Class GraphicalHMObjects
                 If lin = 5 Then HMConnectors(SelectedObject).Tag = SplitArray(0) & vbCrLf & SplitArray(1) & vbCrLf & SplitArray(2) & vbCrLf & SplitArray(3) & vbCrLf & SplitArray(4)
             End If
             If ShowSummary Then
-                XSizes = G.MeasureString(HMConnectors.Item(SelectedObject).Tag, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize))
+                Dim SumFont As New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)
+                Dim SumBack As New SolidBrush(Color.PaleGoldenrod)
+                Dim SumPen As New Pen(Color.Black)
+                Dim SumBrush As New SolidBrush(Color.Black)
+                XSizes = G.MeasureString(HMConnectors.Item(SelectedObject).Tag, SumFont)
                 MaxSize.Width = XSizes.Width
                 MaxSize.Height = XSizes.Height
-                G.FillRectangle(New SolidBrush(Color.PaleGoldenrod), G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-                G.DrawRectangle(New Pen(Color.Black), G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-                G.DrawString(HMConnectors.Item(SelectedObject).Tag, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), New SolidBrush(Color.Black), G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
+                G.FillRectangle(SumBack, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
+                G.DrawRectangle(SumPen, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
+                G.DrawString(HMConnectors.Item(SelectedObject).Tag, SumFont, SumBrush, G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
+                SumFont.Dispose()
+                SumBack.Dispose()
+                SumPen.Dispose()
+                SumBrush.Dispose()
             End If
         ElseIf SelectedType = "Box" And SelectedObject <> "" And ShowSummary Then
-            XSizes = G.MeasureString(HMBoxes.Item(SelectedObject).Tag, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize))
+            Dim SumFont As New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)
+            Dim SumBack As New SolidBrush(Color.PaleGoldenrod)
+            Dim SumPen As New Pen(Color.Black)
+            Dim SumBrush As New SolidBrush(Color.Black)
+            XSizes = G.MeasureString(HMBoxes.Item(SelectedObject).Tag, SumFont)
             MaxSize.Width = XSizes.Width
             MaxSize.Height = XSizes.Height
-            G.FillRectangle(New SolidBrush(Color.PaleGoldenrod), G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-            G.DrawRectangle(New Pen(Color.Black), G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-            G.DrawString(HMBoxes.Item(SelectedObject).Tag, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), New SolidBrush(Color.Black), G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
+            G.FillRectangle(SumBack, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
+            G.DrawRectangle(SumPen, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
+            G.DrawString(HMBoxes.Item(SelectedObject).Tag, SumFont, SumBrush, G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
+            SumFont.Dispose()
+            SumBack.Dispose()
+            SumPen.Dispose()
+            SumBrush.Dispose()
 
         End If
 
         Dim br As New SolidBrush(Color.Black)
         Dim fb As Font = New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)
         Dim FontHeight As String = G.MeasureString("Text", fb).Height
+        fb.Dispose()
 
         TempString = "Legend"
 
@@ -427,18 +444,19 @@ Partial Public Class GraphicalHMObjects
                     Dim bx As HMBoxCollection.HMBox = HMBoxes.Item(coverGlobals.ToolTipObject.ToolTipObject)
                     If Math.Sqrt((coverGlobals.ToolTipObject.X - bx.Left) ^ 2 + (coverGlobals.ToolTipObject.Y - bx.Top) ^ 2) < 10 Then
                         G.FillRectangle(New SolidBrush(Color.Black), bx.Left - 5, bx.Top - 5, 5, 5)
-                        Exit Sub
+                        Exit For
                     ElseIf Math.Sqrt((coverGlobals.ToolTipObject.X - (bx.Left + bx.Width)) ^ 2 + (coverGlobals.ToolTipObject.Y - bx.Top) ^ 2) < 10 Then
                         G.FillRectangle(New SolidBrush(Color.Black), bx.Left + bx.Width, bx.Top - 5, 5, 5)
-                        Exit Sub
+                        Exit For
                     ElseIf Math.Sqrt((coverGlobals.ToolTipObject.X - bx.Left) ^ 2 + (coverGlobals.ToolTipObject.Y - (bx.Top + bx.Height)) ^ 2) < 10 Then
                         G.FillRectangle(New SolidBrush(Color.Black), bx.Left - 5, bx.Top + bx.Height, 5, 5)
-                        Exit Sub
+                        Exit For
                     ElseIf Math.Sqrt((coverGlobals.ToolTipObject.X - (bx.Left + bx.Width)) ^ 2 + (coverGlobals.ToolTipObject.Y - (bx.Top + bx.Height)) ^ 2) < 10 Then
                         G.FillRectangle(New SolidBrush(Color.Black), bx.Left + bx.Width, bx.Top + bx.Height, 5, 5)
-                        Exit Sub
+                        Exit For
                     End If
                     bx = Nothing
+                    Exit For
                 End If
             Next l
             If l = HMBoxes.Count Then
@@ -486,6 +504,7 @@ Partial Public Class GraphicalHMObjects
 
         End If
 
+        br.Dispose()
         Exit Sub
 L3:
         MsgBox("Error in DrawLayout for " & TempString & vbCrLf & Err.Description & "...Exiting")
