@@ -233,8 +233,8 @@ Err_Handler:
 		Public Sub DrawLegend(ByVal CurGraphics As Graphics, Optional ByVal DrawCompoundConnectors As Boolean = False)
 
 			Dim Box As Rectangle
-			Dim DblPen As New Pen(Color.Black, 1)
-			Dim SolidBrush As New SolidBrush(Color.White)
+			Dim DblPen As Pen
+			Dim SolidBrush As SolidBrush
 			Dim i As Integer
 
 			If Visible = False Then Exit Sub
@@ -286,6 +286,7 @@ Err_Handler:
 
 					For i = 1 To 12
 
+						SolidBrush.Dispose()
 						Select Case i
 							Case 0
 								SolidBrush = New SolidBrush(Color.White)
@@ -319,12 +320,12 @@ Err_Handler:
 						CurGraphics.FillRectangle(SolidBrush, Box)
 						' Each label is centred on the top edge of its band, so 13 labels bound 12
 						' colour bands.
-						CurGraphics.DrawString(Format(Levels(i - 1), NumericFormat), New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
+						CurGraphics.DrawString(Format(Levels(i - 1), NumericFormat), myFont, myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
 					Next i
 
 					' After the loop i is 13, so the last label, Levels(12), sits at the bottom
 					' edge of the twelfth band, 240 below the top.
-					CurGraphics.DrawString(Format(Levels(12), NumericFormat), New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
+					CurGraphics.DrawString(Format(Levels(12), NumericFormat), myFont, myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
 
 				End If
 
@@ -334,16 +335,19 @@ Err_Handler:
 					MyPen = New Pen(Color.Blue, 1)
 					MyPen.DashStyle = DashStyle.Dot
 					CurGraphics.DrawLine(MyPen, New Point(LegendPosX, LegendPosY - 20), New Point(LegendPosX + 30, LegendPosY - 20))
-					CurGraphics.DrawString("Rdk", New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY - 20 - StringHeight / 2)
+					CurGraphics.DrawString("Rdk", myFont, myBrush, LegendPosX + 35, LegendPosY - 20 - StringHeight / 2)
 					MyPen.Color = Color.Red
 					MyPen.DashStyle = DashStyle.Solid
 					CurGraphics.DrawLine(MyPen, New Point(LegendPosX, LegendPosY - 40), New Point(LegendPosX + 30, LegendPosY - 40))
-					CurGraphics.DrawString("Lin", New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY - 40 - StringHeight / 2)
+					CurGraphics.DrawString("Lin", myFont, myBrush, LegendPosX + 35, LegendPosY - 40 - StringHeight / 2)
 					MyPen.Color = Color.Black
 					MyPen.DashStyle = DashStyle.Dash
 					CurGraphics.DrawLine(MyPen, New Point(LegendPosX, LegendPosY - 60), New Point(LegendPosX + 30, LegendPosY - 60))
-					CurGraphics.DrawString("Rad", New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY - 60 - StringHeight / 2)
+					CurGraphics.DrawString("Rad", myFont, myBrush, LegendPosX + 35, LegendPosY - 60 - StringHeight / 2)
+					MyPen.Dispose()
 				End If
+				myFont.Dispose()
+				myBrush.Dispose()
 			ElseIf Location = 1 And VerticalStyle = True Then
 				'Bottom left
 				Dim DrawMaxTemp(12, 1) As String, OuterBox As RectangleF, rect As RectangleF
@@ -370,6 +374,7 @@ Err_Handler:
 
 					For i = 1 To 12
 
+						SolidBrush.Dispose()
 						Select Case i
 							Case 0
 								SolidBrush = New SolidBrush(Color.White)
@@ -401,12 +406,14 @@ Err_Handler:
 
 						Box = New Rectangle(LegendPosX, LegendPosY + 20 * (i - 1), 30, 20)
 						CurGraphics.FillRectangle(SolidBrush, Box)
-						CurGraphics.DrawString(Format(Levels(i - 1), NumericFormat), New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
+						CurGraphics.DrawString(Format(Levels(i - 1), NumericFormat), myFont, myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
 					Next i
 
-					CurGraphics.DrawString(Format(Levels(12), NumericFormat), New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
+					CurGraphics.DrawString(Format(Levels(12), NumericFormat), myFont, myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
 
 				End If
+				myFont.Dispose()
+				myBrush.Dispose()
 
 			ElseIf Location = 2 And VerticalStyle = True Then
 
@@ -434,6 +441,7 @@ Err_Handler:
 
 					For i = 1 To 12
 
+						SolidBrush.Dispose()
 						Select Case i
 							Case 0
 								SolidBrush = New SolidBrush(Color.White)
@@ -465,13 +473,17 @@ Err_Handler:
 
 						Box = New Rectangle(LegendPosX, LegendPosY + 20 * (i - 1), 30, 20)
 						CurGraphics.FillRectangle(SolidBrush, Box)
-						CurGraphics.DrawString(Format(Levels(i - 1), NumericFormat), New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
+						CurGraphics.DrawString(Format(Levels(i - 1), NumericFormat), myFont, myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
 					Next i
 
-					CurGraphics.DrawString(Format(Levels(12), NumericFormat), New Font(tarpSession.tarpPreference.GraphicsFont, CSng(tarpSession.tarpPreference.GraphicsFontSize), FontStyle.Regular), myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
+					CurGraphics.DrawString(Format(Levels(12), NumericFormat), myFont, myBrush, LegendPosX + 35, LegendPosY + (i - 1) * 20 - StringHeight / 2)
 
 				End If
+				myFont.Dispose()
+				myBrush.Dispose()
 			End If
+			SolidBrush.Dispose()
+			DblPen.Dispose()
 
 		End Sub
 
@@ -510,6 +522,7 @@ Err_Handler:
 			If HitTest Then
 				Dim Dialog As coverLegend = New coverLegend(Me)
 				Dialog.ShowDialog()
+				Dialog.Dispose()
 			End If
 
 		End Function
