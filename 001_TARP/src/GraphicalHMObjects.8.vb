@@ -119,7 +119,7 @@ Partial Public Class GraphicalHMObjects
 					
 				End If
 				
-				Found = BinarySearch(Name, SortedNameList, Common.CompareOptions.Text, -1, 0, -1)
+				Found = BinarySearch(Name, SortedNameList, Common.CompareOptions.LongThenString, -1, 0, -1)
 				
 				If Not Found = -1 Then 
 					' BinarySearch gives a position in the sorted list, not in List, hence the
@@ -150,7 +150,7 @@ Partial Public Class GraphicalHMObjects
 					
 				End If
 			
-				Found = BinarySearch(Name, SortedNameList, Common.CompareOptions.Text, -1, 0, -1)
+				Found = BinarySearch(Name, SortedNameList, Common.CompareOptions.LongThenString, -1, 0, -1)
 				
 				If Not Found = -1 Then 
 					
@@ -309,6 +309,8 @@ Partial Public Class GraphicalHMObjects
                 Height = (DrawingGraphics.MeasureString(TextTop, TextFont).Height _
                 + DrawingGraphics.MeasureString(TextBot, TextFont).Height) * 1.1
             End If
+            DrawingGraphics.Dispose()
+            X.Dispose()
 		End Sub
 	End Class
 	End Class
