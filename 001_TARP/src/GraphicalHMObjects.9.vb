@@ -193,6 +193,7 @@ Partial Public Class GraphicalHMObjects
                             ' matching the height used for layout.
                             e.DrawString(ltextbot, TextFont, BackBrush, Left + ((Right - Left) - e.MeasureString(TextBot, TextFont).Width) / 2, Top + e.MeasureString(TextTop, TextFont).Height * 1.1)
                             e.DrawString(rtextbot, boldit, BackBrush, Left + ((Right - Left) - e.MeasureString(TextBot, TextFont).Width) / 2 + e.MeasureString(ltextbot, TextFont).Width, Top + e.MeasureString(TextTop, TextFont).Height * 1.1)
+                            boldit.Dispose()
                         Else
                             e.DrawString(TextBot, TextFont, BackBrush, Left + ((Right - Left) - e.MeasureString(TextBot, TextFont).Width) / 2, Top + e.MeasureString(TextTop, TextFont).Height * 1.1)
                         End If
@@ -293,7 +294,7 @@ Partial Public Class GraphicalHMObjects
                                     e.DrawLine(BorderPen, Px, Py, Px - 3, Py)
                                     e.DrawLine(BorderPen, Px - 10, Py - 10, Px + 2, Py - 10)
                                     e.DrawString(Format(LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont, BackBrush, Px + 1, Py - 1 - e.MeasureString(Format(LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Height)
-                                    e.DrawString("/" & Format(InsLinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), IT, ITBB, Px - 3 + e.MeasureString(Format("/" & LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Width, Py - 1 - e.MeasureString(Format(LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Height)
+                                    e.DrawString("/" & Format(InsLinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), IT, ITBB, Px - 3 + e.MeasureString(Format(LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Width, Py - 1 - e.MeasureString(Format(LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Height)
                                 ElseIf Format(LinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat) <> Format(0.0, tarpSession.tarpPreference.DecimalFormat) AndAlso Format(InsLinHeatInImbalance, tarpSession.tarpPreference.DecimalFormat) = Format(0.0, tarpSession.tarpPreference.DecimalFormat) Then
                                     e.DrawLine(BorderPen, Px - 10, Py - 10, Px, Py)
                                     e.DrawLine(BorderPen, Px, Py, Px, Py - 3)
@@ -318,21 +319,21 @@ Partial Public Class GraphicalHMObjects
                                     ' is measured in italic, so the pair ends 1 px inside the
                                     ' frame's right edge.
                                     e.DrawString(Format(LinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont, BackBrush, Px + pw - 1 - e.MeasureString(Format(LinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Width - e.MeasureString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
-                                    e.DrawString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont, BackBrush, Px + pw - 1 - e.MeasureString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
+                                    e.DrawString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT, ITBB, Px + pw - 1 - e.MeasureString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
                                 ElseIf Format(LinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat) <> Format(0.0, tarpSession.tarpPreference.DecimalFormat) AndAlso Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat) = Format(0.0, tarpSession.tarpPreference.DecimalFormat) Then
                                     e.DrawLine(BorderPen, Px + pw, Py, Px + pw + 10, Py - 10)
                                     e.DrawLine(BorderPen, Px + pw + 10, Py - 10, Px + pw - 2, Py - 10)
                                     e.DrawLine(BorderPen, Px + pw - 2, Py - 10, Px + pw - 2 + 3, Py - 10 - 3)
                                     e.DrawLine(BorderPen, Px + pw - 2, Py - 10, Px + pw - 2 + 3, Py - 10 + 3)
                                     e.DrawString(Format(LinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont, BackBrush, Px + pw - 1 - e.MeasureString(Format(LinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont).Width - e.MeasureString("/ -", IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
-                                    e.DrawString("/ -", TextFont, BackBrush, Px + pw - 1 - e.MeasureString("/ -", IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
+                                    e.DrawString("/ -", IT, ITBB, Px + pw - 1 - e.MeasureString("/ -", IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
                                 ElseIf Format(LinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat) = Format(0.0, tarpSession.tarpPreference.DecimalFormat) AndAlso Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat) <> Format(0.0, tarpSession.tarpPreference.DecimalFormat) Then
                                     e.DrawLine(BorderPen, Px + pw, Py, Px + pw + 10, Py - 10)
                                     e.DrawLine(BorderPen, Px + pw + 10, Py - 10, Px + pw - 2, Py - 10)
                                     e.DrawLine(BorderPen, Px + pw - 2, Py - 10, Px + pw - 2 + 3, Py - 10 - 3)
                                     e.DrawLine(BorderPen, Px + pw - 2, Py - 10, Px + pw - 2 + 3, Py - 10 + 3)
                                     e.DrawString("-", TextFont, BackBrush, Px + pw - 1 - e.MeasureString("-", TextFont).Width - e.MeasureString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
-                                    e.DrawString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), TextFont, BackBrush, Px + pw - 1 - e.MeasureString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
+                                    e.DrawString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT, ITBB, Px + pw - 1 - e.MeasureString("/" & Format(InsLinHeatOutImbalance, tarpSession.tarpPreference.DecimalFormat), IT).Width, Py - 1 - e.MeasureString(TextTop, TextFont).Height)
                                 End If
                             End If
 
@@ -385,6 +386,8 @@ Partial Public Class GraphicalHMObjects
 
 
                             End If
+                            IT.Dispose()
+                            ITBB.Dispose()
                         End If
                     End If
 
@@ -508,6 +511,7 @@ Partial Public Class GraphicalHMObjects
                     e.DrawLine(BorderPen, Right - w - 2, Top + h, Right, Top + h)
                     e.DrawLine(BorderPen, Right - w - 2, Top + h, Right - w - 2, Top)
                     e.DrawString(txt, IT, BackBrush, Right - w - 2, Top + 1)
+                    IT.Dispose()
 
                     ' Both paths leave here, so the handler below only runs after an error.
                     Exit Sub
