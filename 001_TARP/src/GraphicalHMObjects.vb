@@ -83,6 +83,7 @@ ErrorExit:
         ' FileMode.Create empties an existing file before anything is written.
         aFileStream = New System.IO.FileStream(Filename, System.IO.FileMode.Create)
         aStreamWriter = New System.IO.BinaryWriter(aFileStream)
+        Try
 
         ' Ensure that boxes exist and are realistic
         For i = HMBoxes.Count - 1 To 0 Step -1
@@ -155,8 +156,10 @@ ErrorExit:
 
         Me.Legend.SaveLegend(aStreamWriter)
 
+        Finally
         aStreamWriter.Close()
         aFileStream.Close()
+        End Try
 
     End Sub
 
@@ -210,7 +213,7 @@ ErrorExit:
 
             For i = 0 To SizeConnectors - 1
                 Me.HMConnectors.Add("")
-                Me.HMConnectors(i).LoadConnector(aStreamReader, 0)
+                Me.HMConnectors(i).LoadConnector(aStreamReader, Version)
             Next
 
         Else
@@ -363,30 +366,30 @@ ErrorExit:
                     Dim M1 As Boolean = False
                     Dim M2 As Boolean = False
                     ' First point
-                    ' On the left or right edge of connected box and below top or above bottom
+                    ' On the left or right edge of connected box and below top and above bottom
                     If (Math.Abs(.PointLocations(0, 0) - Me.HMBoxes(.BoxStart, False).Left) < 0.5 _
                      OrElse Math.Abs(.PointLocations(0, 0) - Me.HMBoxes(.BoxStart, False).Right) < 0.5) _
                       AndAlso (.PointLocations(1, 0) >= Me.HMBoxes(.BoxStart, False).Top _
-                      OrElse .PointLocations(1, 0) <= Me.HMBoxes(.BoxStart, False).Bottom) Then
+                      AndAlso .PointLocations(1, 0) <= Me.HMBoxes(.BoxStart, False).Bottom) Then
                         M1 = True
-                        ' On the top or bottom edge of the connected box and right of left or left of right
+                        ' On the top or bottom edge of the connected box and right of left and left of right
                     ElseIf (Math.Abs(.PointLocations(1, 0) - Me.HMBoxes(.BoxStart, False).Top) < 0.5 _
                       OrElse Math.Abs(.PointLocations(1, 0) - Me.HMBoxes(.BoxStart, False).Bottom) < 0.5) _
                       AndAlso (.PointLocations(0, 0) <= Me.HMBoxes(.BoxStart, False).Right _
-                      OrElse .PointLocations(0, 0) >= Me.HMBoxes(.BoxStart, False).Left) Then
+                      AndAlso .PointLocations(0, 0) >= Me.HMBoxes(.BoxStart, False).Left) Then
                         M1 = True
                     End If
 
                     If (Math.Abs(.PointLocations(0, .PointLocations.GetUpperBound(1)) - Me.HMBoxes(.BoxEnd, False).Left) < 0.5 _
                      OrElse Math.Abs(.PointLocations(0, .PointLocations.GetUpperBound(1)) - Me.HMBoxes(.BoxEnd, False).Right) < 0.5) _
                       AndAlso (.PointLocations(1, .PointLocations.GetUpperBound(1)) >= Me.HMBoxes(.BoxEnd, False).Top _
-                      OrElse .PointLocations(1, .PointLocations.GetUpperBound(1)) <= Me.HMBoxes(.BoxEnd, False).Bottom) Then
+                      AndAlso .PointLocations(1, .PointLocations.GetUpperBound(1)) <= Me.HMBoxes(.BoxEnd, False).Bottom) Then
                         M2 = True
-                        ' On the top or bottom edge of the connected box and right of left or left of right
+                        ' On the top or bottom edge of the connected box and right of left and left of right
                     ElseIf (Math.Abs(.PointLocations(1, .PointLocations.GetUpperBound(1)) - Me.HMBoxes(.BoxEnd, False).Top) < 0.5 _
                       OrElse Math.Abs(.PointLocations(1, .PointLocations.GetUpperBound(1)) - Me.HMBoxes(.BoxEnd, False).Bottom) < 0.5) _
                       AndAlso (.PointLocations(0, .PointLocations.GetUpperBound(1)) <= Me.HMBoxes(.BoxEnd, False).Right _
-                      OrElse .PointLocations(0, .PointLocations.GetUpperBound(1)) >= Me.HMBoxes(.BoxEnd, False).Left) Then
+                      AndAlso .PointLocations(0, .PointLocations.GetUpperBound(1)) >= Me.HMBoxes(.BoxEnd, False).Left) Then
                         M2 = True
                     End If
 
