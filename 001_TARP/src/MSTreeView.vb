@@ -74,7 +74,7 @@ Public Class MSTreeView
 
 
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim m2 As Pen = New Pen(Drawing.Color.Black)
+        Dim m2 As Pen = Drawing.Pens.Black
         MyBase.OnMouseUp(e)
         If e.Button = Windows.Forms.MouseButtons.Right Then Return
         Dim i As Integer, j As Integer, NoNodes As Integer, k As Integer, Ctr As Integer
@@ -130,6 +130,10 @@ Public Class MSTreeView
                 Me.FirstNodeSelected = Me.LastNodeSelected
                 Me.FirstNodeSelectedIndex = Me.LastNodeSelectedIndex
             End If
+            If Me.FirstNodeSelectedIndex = -1 Then
+                Me.FirstNodeSelected = Me.SecondNodeSelected
+                Me.FirstNodeSelectedIndex = Me.SecondNodeSelectedIndex
+            End If
             Me.LastNodeSelected = Me.SecondNodeSelected
             Me.LastNodeSelectedIndex = Me.SecondNodeSelectedIndex
 
@@ -173,7 +177,8 @@ Public Class MSTreeView
             Me.SelectedNode = Nothing : Me.Refresh()
             'Create a new list of nodes from TmpNode.  Unique nodes only.
 
-            If IsNothing(Me.SelectedNodes) Then
+            If Not IsNothing(Me.SelectedNodes) Then Call SortSelectedNodes()
+            If IsNothing(Me.SelectedNodes) OrElse SelectedNodesSorted.GetUpperBound(0) = -1 Then
                 Me.SelectedNodes = TmpNode
             Else
                 'Change from direct comparison with each node to a binary
@@ -182,7 +187,7 @@ Public Class MSTreeView
                 ReDim Preserve Me.SelectedNodes(Ctr + NoNodes)
                 For i = 0 To NoNodes - 1
                     ' SelectedNodesSorted and SelectedNodesIndexes must still match SelectedNodes
-                    ' as the previous release left it. The index map turns the sorted hit into the
+                    ' as it stood before this release. The index map turns the sorted hit into the
                     ' slot to clear.
                     If BinarySearch(TmpNode(i).FullPath, SelectedNodesSorted) = -1 Then
                         Me.SelectedNodes(i + Ctr + 1) = TmpNode(i)
@@ -240,13 +245,31 @@ Public Class MSTreeView
         Me.ClickAction = ""
     End Sub
 
+    Private Sub SortSelectedNodes()
+        ' Empty slots (COVeR's find leaves slot 0 empty) are left out of the sorted list.
+        Dim i As Integer, n As Integer = 0
+        ReDim SelectedNodesSorted(Me.SelectedNodes.GetUpperBound(0))
+        ReDim SelectedNodesIndexes(Me.SelectedNodes.GetUpperBound(0))
+        For i = 0 To Me.SelectedNodes.GetUpperBound(0)
+            If Not IsNothing(SelectedNodes(i)) Then SelectedNodesSorted(n) = SelectedNodes(i).FullPath : SelectedNodesIndexes(n) = i : n += 1
+        Next
+        ReDim Preserve SelectedNodesSorted(n - 1) : ReDim Preserve SelectedNodesIndexes(n - 1)
+        Call QuickSort(SelectedNodesSorted, 0, SelectedNodesSorted.GetUpperBound(0), True, CompareOptions.LongThenString, SelectedNodesIndexes, , , , , , "MSTreeView.OnMouseUp")
+    End Sub
+
+    Private Sub DrawDragRectangle(ByVal p As Pen, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer)
+        Using g As Graphics = Me.CreateGraphics()
+            g.DrawRectangle(p, x, y, w, h)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' While the left button is down, this previews the range between the press node and the node
     ''' under the pointer, draws the drag rectangle, and scrolls when the pointer nears the top or
     ''' bottom edge.
     ''' </summary>
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
-        Dim m2 As Pen = New Pen(Drawing.Color.Black), i As Integer, x1 As Integer, y1 As Integer, dx As Integer, dy As Integer, IsScorlling As Boolean = False
+        Dim m2 As Pen = Drawing.Pens.Black, i As Integer, x1 As Integer, y1 As Integer, dx As Integer, dy As Integer, IsScorlling As Boolean = False
         Dim NodeIndex As Integer
         On Error GoTo ErrorTrap
         MyBase.OnMouseMove(e)
@@ -283,7 +306,7 @@ Public Class MSTreeView
             ' The control does not keep CreateGraphics drawing, so the rectangle is drawn after
             ' the repaint, and any later Refresh erases it.
             Me.Refresh()
-            Me.CreateGraphics.DrawRectangle(m2, x1, y1, dx, dy)
+            DrawDragRectangle(m2, x1, y1, dx, dy)
 
             ' Order matters: every node is cleared, the committed selection is repainted, and then
             ' the range is painted. Nodes already selected show white inside the range as a
@@ -373,13 +396,13 @@ Public Class MSTreeView
                     y1 = (Me.SecondNodeSelected.Bounds.Top + Me.SecondNodeSelected.Bounds.Bottom) / 2 : dy = (Me.FirstNodeSelected.Bounds.Top + Me.FirstNodeSelected.Bounds.Bottom) / 2 - y1
                 End If
 
-                Me.CreateGraphics.DrawRectangle(m2, x1, y1, dx, dy)
+                DrawDragRectangle(m2, x1, y1, dx, dy)
 
             ElseIf Me.FirstNodeSelectedIndex < Me.SecondNodeSelectedIndex Then
                 If Me.SecondNodeSelected.IsVisible Then
                     ' When the press node has scrolled off above, the rectangle runs from the
                     ' control's top edge to the pointer.
-                    Me.CreateGraphics.DrawRectangle(m2, x1, 0, dx, Me.Window2Y)
+                    DrawDragRectangle(m2, x1, 0, dx, Me.Window2Y)
                 Else
                     Debugger.Break()
                 End If
@@ -388,7 +411,7 @@ Public Class MSTreeView
                     ' When the press node has scrolled off below, the rectangle runs from the
                     ' centre of the node under the pointer to the control's bottom.
                     y1 = (Me.SecondNodeSelected.Bounds.Top + Me.SecondNodeSelected.Bounds.Bottom) / 2 : dy = Me.Height - y1
-                    Me.CreateGraphics.DrawRectangle(m2, x1, y1, dx, dy)
+                    DrawDragRectangle(m2, x1, y1, dx, dy)
                 Else
                     Debugger.Break()
                 End If
@@ -478,6 +501,7 @@ ErrorTrap:
             If IsNothing(Me.FirstNodeSelected) Then Exit Sub
             If Me.MSTreeShiftDown Or Me.MSTreeCtrlDown Then
 
+                If IsNothing(Me.FirstNodeSelected.PrevVisibleNode) Then Exit Sub
                 Me.FirstNodeSelected = Me.FirstNodeSelected.PrevVisibleNode
                 Me.FirstNodeSelected.BackColor = SystemColors.Highlight : Me.FirstNodeSelected.ForeColor = SystemColors.HighlightText
 
@@ -487,6 +511,7 @@ ErrorTrap:
                 Me.Refresh()
 
             Else
+                If IsNothing(Me.FirstNodeSelected.PrevVisibleNode) Then Exit Sub
                 Me.FirstNodeSelected.BackColor = Color.White : Me.FirstNodeSelected.ForeColor = SystemColors.ControlText
                 Me.FirstNodeSelected = Me.FirstNodeSelected.PrevVisibleNode
                 Me.FirstNodeSelected.BackColor = SystemColors.Highlight : Me.FirstNodeSelected.ForeColor = SystemColors.HighlightText
@@ -501,6 +526,7 @@ ErrorTrap:
             If IsNothing(Me.FirstNodeSelected) Then Exit Sub
             If Me.MSTreeShiftDown Or Me.MSTreeCtrlDown Then
 
+                If IsNothing(Me.LastNodeSelected.NextVisibleNode) Then Exit Sub
                 Me.LastNodeSelected = Me.LastNodeSelected.NextVisibleNode
                 Me.LastNodeSelected.BackColor = SystemColors.Highlight : Me.LastNodeSelected.ForeColor = SystemColors.HighlightText
 
@@ -511,6 +537,7 @@ ErrorTrap:
 
             Else
 
+                If IsNothing(Me.FirstNodeSelected.NextVisibleNode) Then Exit Sub
                 Me.FirstNodeSelected.BackColor = Color.White : Me.FirstNodeSelected.ForeColor = SystemColors.ControlText
                 Me.FirstNodeSelected = Me.FirstNodeSelected.NextVisibleNode
                 Me.FirstNodeSelected.BackColor = SystemColors.Highlight : Me.FirstNodeSelected.ForeColor = SystemColors.HighlightText
@@ -903,19 +930,19 @@ ErrorTrap:
 
         ElseIf IsNumericPlus(Value1) And IsNumericPlus(Value2) And CompareMethod = CompareOptions.LongThenString Or CompareMethod = CompareOptions.StringLength Then
             ' string length option is used for numbers with fixed point representation (e.g. 0.12345678) and is faster than integer option
-            If CompareMethod = CompareOptions.StringLength Then Value1 = CStr(Len(Value1)) : Value2 = CStr(Len(Value2)) Else Value1 = CStr(CInt(Value1)) : Value2 = CStr(CInt(Value2))
+            If CompareMethod = CompareOptions.StringLength Then IsInt1 = Len(Value1) : IsInt2 = Len(Value2) Else IsInt1 = CDbl(Value1) : IsInt2 = CDbl(Value2)
             CompareValues = False
-            If (CompareType = ">=" Or CompareType = "GE") And Value1 >= Value2 Then
+            If (CompareType = ">=" Or CompareType = "GE") And IsInt1 >= IsInt2 Then
                 CompareValues = True
-            ElseIf (CompareType = ">" Or CompareType = "GT") And Value1 > Value2 Then
+            ElseIf (CompareType = ">" Or CompareType = "GT") And IsInt1 > IsInt2 Then
                 CompareValues = True
-            ElseIf (CompareType = "<=" Or CompareType = "LE") And Value1 <= Value2 Then
+            ElseIf (CompareType = "<=" Or CompareType = "LE") And IsInt1 <= IsInt2 Then
                 CompareValues = True
-            ElseIf (CompareType = "<" Or CompareType = "LT") And Value1 < Value2 Then
+            ElseIf (CompareType = "<" Or CompareType = "LT") And IsInt1 < IsInt2 Then
                 CompareValues = True
-            ElseIf (CompareType = "=" Or CompareType = "EQ") And Value1 = Value2 Then
+            ElseIf (CompareType = "=" Or CompareType = "EQ") And IsInt1 = IsInt2 Then
                 CompareValues = True
-            ElseIf (CompareType = "<>" Or CompareType = "NE" Or CompareType = "!=") And Value1 <> Value2 Then
+            ElseIf (CompareType = "<>" Or CompareType = "NE" Or CompareType = "!=") And IsInt1 <> IsInt2 Then
                 Return True
             End If
 
@@ -930,8 +957,9 @@ ErrorTrap:
                     Array11 = Value1.Substring(0, InStrRev(Value1, ".") - 1)
                     Array21 = Value2.Substring(0, InStrRev(Value2, ".") - 1)
                     If Array11.ToUpper = Array21.ToUpper Then
-                        If Common.IsInteger(PeriodCount1 = CDbl(Value1.Substring(InStrRev(Value1, ".")))) And _
-                            Common.IsInteger(PeriodCount1 = CDbl(Value2.Substring(InStrRev(Value1, ".")))) Then
+                        If IsNumericPlus(Value1.Substring(InStrRev(Value1, "."))) AndAlso IsNumericPlus(Value2.Substring(InStrRev(Value2, "."))) AndAlso _
+                            (Common.IsInteger(PeriodCount1 = CDbl(Value1.Substring(InStrRev(Value1, ".")))) And _
+                            Common.IsInteger(PeriodCount1 = CDbl(Value2.Substring(InStrRev(Value1, "."))))) Then
                             If Value1.IndexOf(".") <> Value1.Length - 1 Then    '02/22/2006 Added this line of code
                                 PeriodCount1 = CInt(Value1.Substring(InStrRev(Value1, ".")))
                             End If
@@ -990,24 +1018,24 @@ ErrorTrap:
                 ' the smaller of the two counts.
                 Value1Array = ParseString(Value1, ",", fctCtr) : Value2Array = ParseString(Value2, ",", fctCtr2) : NoEntries = IIf(fctCtr > fctCtr2, fctCtr2, fctCtr) '01/20/2011 fctCtr2 to fctCtr
                 For jj = 1 To NoEntries
-                    Value1 = CType(Value1Array(jj - 1), Double) : Value2 = CType(Value2Array(jj - 1), Double)
+                    IsInt1 = CType(Value1Array(jj - 1), Double) : IsInt2 = CType(Value2Array(jj - 1), Double)
 
-                    If Value1 = Value2 Then
+                    If IsInt1 = IsInt2 Then
                         CompareValues = False
                     Else
                         CompareValues = False
 
-                        If (CompareType = ">=" Or CompareType = "GE") And Value1 >= Value2 Then
+                        If (CompareType = ">=" Or CompareType = "GE") And IsInt1 >= IsInt2 Then
                             CompareValues = True
-                        ElseIf (CompareType = ">" Or CompareType = "GT") And Value1 > Value2 Then
+                        ElseIf (CompareType = ">" Or CompareType = "GT") And IsInt1 > IsInt2 Then
                             CompareValues = True
-                        ElseIf (CompareType = "<=" Or CompareType = "LE") And Value1 <= Value2 Then
+                        ElseIf (CompareType = "<=" Or CompareType = "LE") And IsInt1 <= IsInt2 Then
                             CompareValues = True
-                        ElseIf (CompareType = "<" Or CompareType = "LT") And Value1 < Value2 Then
+                        ElseIf (CompareType = "<" Or CompareType = "LT") And IsInt1 < IsInt2 Then
                             CompareValues = True
-                        ElseIf (CompareType = "=" Or CompareType = "EQ") And Value1 = Value2 Then
+                        ElseIf (CompareType = "=" Or CompareType = "EQ") And IsInt1 = IsInt2 Then
                             CompareValues = True
-                        ElseIf (CompareType = "<>" Or CompareType = "NE" Or CompareType = "!=") And Value1 <> Value2 Then
+                        ElseIf (CompareType = "<>" Or CompareType = "NE" Or CompareType = "!=") And IsInt1 <> IsInt2 Then
                             CompareValues = True
                         End If
 
@@ -1344,7 +1372,7 @@ ErrorTrap:
                     LastLoc1 = OldStr.ToUpper.IndexOf(Delim1(Count) & RegisterStr.ToUpper & Delim2(Loc1))  'Find sub-string
                     'If End of Function has been reached without finding a Delimiter location, then search for RegisterStr elsewhere in the string
                     If Loc1 = 8 Then
-                        If LastLoc1 + 2 + RegisterStr.Length = OldStr.Length Then
+                        If LastLoc1 + 1 + RegisterStr.Length = OldStr.Length Then
                             'last characters of the input string are ..=registerstr
                         Else
                             'Uncover the last occurance of RegisterStr
@@ -1373,7 +1401,7 @@ ErrorTrap:
                 If LastLoc1 <> 0 Then
                     NewStr = OldStr.Substring(0, LastLoc1 + 1) & RegisterValue & substr
                 Else
-                    NewStr = RegisterValue & substr
+                    NewStr = OldStr.Substring(0, 1) & RegisterValue & substr
                 End If
                 ' RegisterValue must not itself contain RegisterStr between delimiters, or each
                 ' pass finds it again.
