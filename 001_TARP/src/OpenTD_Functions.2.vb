@@ -86,11 +86,12 @@ Partial Module OpenTD_Functions
                                         LookupByNodeID(LineCount) = TempString.Substring(0, TempString.IndexOf(":"))
                                         ReturnByNodeID(LineCount) = TempString.Substring(TempString.IndexOf(":") + 1)
                                         LookupByHandle(LineCount) = ReturnByNodeID(LineCount)
-                                        ' ReturnByHandle is copied before the "~" is stripped, so
-                                        ' it keeps the marker while LookupByNodeID does not.
+                                        ' ReturnByHandle takes the node ID without the "~"
+                                        ' marker, like LookupByNodeID.
                                         ReturnByHandle(LineCount) = LookupByNodeID(LineCount)
                                         If LookupByNodeID(LineCount).Substring(0, 1) = "~" Then
                                             LookupByNodeID(LineCount) = LookupByNodeID(LineCount).Substring(1)
+                                            ReturnByHandle(LineCount) = LookupByNodeID(LineCount)
                                             MLINodeList(NoOfMLIFiles) = LookupByNodeID(LineCount)
                                             NoOfMLIFiles += 1
                                         End If
@@ -103,6 +104,7 @@ Partial Module OpenTD_Functions
                                         End If
                                     End If
                                 Loop
+                                sr.Close()
                                 ' Trims to the counts read. With no marked lines or an empty file,
                                 ' the arrays become empty (upper bound -1).
                                 ReDim Preserve MLINodeList(NoOfMLIFiles - 1)
@@ -702,7 +704,7 @@ ReopenAllEntities:
                                     TempLong = CurrentSolidEntity.MliOffset(i)
                             End Select
 
-                            tmpMLISourceList.Clear()
+                            tmpMLISourceList = New List(Of String)
                             ' A nonzero UseFaceMli builds the list from that face's nodes. A zero
                             ' flag takes MliOverrides(i) for the face instead.
                             If CurrentSolidEntity.UseFaceMli(i) <> 0 Then
@@ -808,9 +810,8 @@ ReopenAllEntities:
                     Next
                 End If
 
-                ' The loop stops after one pass only if the status still holds the selection text.
-                ' Any processing step in the pass overwrites it.
-                If TDReadStatus = "Reading Selection Set" Then Exit For
+                ' A selection run stops after one pass.
+                If Not IsNothing(Selection) Then Exit For
             Next 'next ObjTypeIndex
 
             ' Trimmed to the rows actually filled, so the sort, BinarySearch and the walks below
@@ -977,9 +978,9 @@ ReopenAllEntities:
                 End If
                 ' The list file sits beside the drawing; for example, model.dwg gives
                 ' model_NodeHandle.lst.
-                Dim NodeListFileName As String = TD.ConnectConfig.DwgPathname.ToString.Replace(".dwg", "_NodeHandle.lst")
-                Dim sw As New Common.StreamWriterPlus(NodeListFileName, False)
+                Dim NodeListFileName As String = Path.Combine(Path.GetDirectoryName(TD.ConnectConfig.DwgPathname.ToString), Path.GetFileNameWithoutExtension(TD.ConnectConfig.DwgPathname.ToString) & "_NodeHandle.lst")
                 If SaveMLIAssociationsToTD Then
+                    Dim sw As New Common.StreamWriterPlus(NodeListFileName, False)
                     'Write results to a file and store its path in the drawing notes
                     'MLI nodes are marked with "~"
                     TDReadStatus = "Storing Node-Handle Lookups in File (0%)"
