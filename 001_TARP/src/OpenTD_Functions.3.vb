@@ -117,12 +117,13 @@ Partial Module OpenTD_Functions
         gndcount = gndcount - 1
         ' Trims the unused slots so the sort and the scan see only filled entries.
         ReDim Preserve tempgnds(gndcount)
+        If gndcount < 0 Then Return tempgnds
         QuickSort(tempgnds, 0, gndcount, True, CompareOptions.LongThenString, "Unknown", False)
-        k = 1
+        k = 0
         ' After sorting, duplicates sit next to each other. k is the next write position, and
         ' tempgnds(k - 1) is the last node kept.
-        For j = 1 To gndcount
-            If Not tempgnds(j) = tempgnds(k - 1) Then 'These are new unique nodes
+        For j = 0 To gndcount
+            If k = 0 OrElse Not tempgnds(j) = tempgnds(k - 1) Then 'These are new unique nodes
                 If IgnoreMLINodes Then
                     ' The MLI list checked must belong to the same association as the lookup
                     ' arrays used above. A list that is Nothing means there is nothing to filter.
@@ -259,7 +260,7 @@ Partial Module OpenTD_Functions
         Exit Sub
 L0:
         MsgBox("Error in TurnOffVisibilityofAllEntities:" & Err.Description & vbNewLine & _
-        "Index: " & i & ", Lookup Handle:" & LookupByHandle(i))
+        "Index: " & i & ", Lookup Handle:" & If(LookupByHandle IsNot Nothing AndAlso i >= 0 AndAlso i <= LookupByHandle.GetUpperBound(0), LookupByHandle(i), ""))
 
 
     End Sub
