@@ -309,10 +309,15 @@ Partial Module OpenTD_Functions
                     ' This late-bound object is a second ThermalDesktop instance. It connects to
                     ' the same drawing as TD.
                     Dim dynObj = OpenTDAssembly.CreateInstance("OpenTDv232.ThermalDesktop")
-                    dynObj.Connect(TD.ConnectConfig.DwgPathname)
+                    Try
+                        dynObj.Connect(TD.ConnectConfig.DwgPathname)
 
-                    ' DisplayOnly shows only these handles.
-                    dynObj.visibilitymanager.DisplayOnly(SortedSurfList)
+                        ' DisplayOnly shows only these handles.
+                        dynObj.visibilitymanager.DisplayOnly(SortedSurfList)
+                    Finally
+                        Dim disposableObj As IDisposable = TryCast(dynObj, IDisposable)
+                        If disposableObj IsNot Nothing Then disposableObj.Dispose()
+                    End Try
 
                     Return 0
                 Catch ex As Exception
@@ -381,9 +386,14 @@ Partial Module OpenTD_Functions
                 Dim OpenTDAssembly As System.Reflection.Assembly
                 OpenTDAssembly = System.Reflection.Assembly.LoadFile(OpenTDPath)
                 Dim dynObj = OpenTDAssembly.CreateInstance("OpenTDv232.ThermalDesktop")
-                dynObj.Connect(TD.ConnectConfig.DwgPathname)
+                Try
+                    dynObj.Connect(TD.ConnectConfig.DwgPathname)
 
-                dynObj.visibilitymanager.DisplayOnly(SortedSurfList)
+                    dynObj.visibilitymanager.DisplayOnly(SortedSurfList)
+                Finally
+                    Dim disposableObj As IDisposable = TryCast(dynObj, IDisposable)
+                    If disposableObj IsNot Nothing Then disposableObj.Dispose()
+                End Try
 
                 Return 0
             Catch ex As Exception
