@@ -70,7 +70,7 @@ Partial Module OpenTD_Functions
                 End If
             Next
         End If
-        If Type <> EntityDisplayTD.TDHandles Then NodeList = ListOfEntities
+        If Type <> EntityDisplayTD.Groups Then NodeList = ListOfEntities
 
 
         If Display = DisplayTypeTD.DisplayOnly Then
