@@ -360,6 +360,7 @@ Public Class Plotting
         ' A flat primary range is widened by 1 each way for the same reason: 20 to 20 becomes 19
         ' to 21.
         If fTMP1Max = fTMP1Min Then fYRange = 1 : fTMP1Max = fTMP1Max + fYRange : fTMP1Min = +fTMP1Min - fYRange
+        If fXMax = fXMin Then fXRange = 1 : fXMax = fXMax + fXRange : fXMin = fXMin - fXRange
         tP1 = 1
         tP2 = 1
         ' Infinity divided by 10 stays Infinity, so the scaling loop below would never end. An
@@ -575,7 +576,7 @@ ErrorHandler:
                                     ' comparison with -99999. "SS" steps take the first table
                                     ' value instead of an interpolated one.
                                     If CoverData.Temps.TimeSteps(lSete) = "SS" OrElse CoverData.Temps.TimeSteps(lSete) = -99999 Then
-                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0), "0.0000")
+                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0) * coverGlobals.HeatMultiplier, "0.0000")
                                     Else : Series(iSeries).YData(lSete) = Format(Common.PiecewiseLinearInterpolation(aHeatData, CType(CoverData.Temps.TimeSteps(lSete), Single)) * coverGlobals.HeatMultiplier, "0.0000")
                                     End If
                                     iCycle += 1
@@ -609,7 +610,7 @@ ErrorHandler:
                                 iCycle = 6
                                 For lSete = 0 To CoverData.Temps.NoTimesteps - 1
                                     If CoverData.Temps.TimeSteps(lSete) = "SS" OrElse CoverData.Temps.TimeSteps(lSete) = -99999 Then
-                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0), "0.0000")
+                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0) * coverGlobals.HeatMultiplier, "0.0000")
                                     Else : Series(iSeries).YData(lSete) = Format(Common.PiecewiseLinearInterpolation(aHeatData, CType(CoverData.Temps.TimeSteps(lSete), Single)) * coverGlobals.HeatMultiplier, "0.0000")
                                     End If
                                     iCycle += 1
@@ -642,7 +643,7 @@ ErrorHandler:
                                 iCycle = 6
                                 For lSete = 0 To CoverData.Temps.NoTimesteps - 1
                                     If CoverData.Temps.TimeSteps(lSete) = "SS" OrElse CoverData.Temps.TimeSteps(lSete) = -99999 Then
-                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0), "0.0000")
+                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0) * coverGlobals.TemperatureMultiplier + coverGlobals.TemperatureOffset, "0.0000")
                                     Else : Series(iSeries).YData(lSete) = Format(Common.PiecewiseLinearInterpolation(aHeatData, CType(CoverData.Temps.TimeSteps(lSete), Single)) * coverGlobals.TemperatureMultiplier + coverGlobals.TemperatureOffset, "0.0000")
                                     End If
                                     iCycle += 1
@@ -686,7 +687,7 @@ ErrorHandler:
 
                         sTitle = "Adding Plot Data - SubT"
                         For lSete = 0 To CoverData.Temps.NoTimesteps - 1
-                            Series(iSeries).YData(lSete) = Format(CoverData.Temps.LocalSubmodelData(iSubTMatch, lSete) * coverGlobals.TemperatureMultiplier + coverGlobals.TemperatureOffset, "0.0000")
+                            If iSubTMatch <> -1 Then Series(iSeries).YData(lSete) = Format(CoverData.Temps.LocalSubmodelData(iSubTMatch, lSete) * coverGlobals.TemperatureMultiplier + coverGlobals.TemperatureOffset, "0.0000")
                         Next
                     Case "Tmin"
                         If Not IsNothing(CoverData.Temps.LocalSubmodelParameterList) Then
@@ -909,13 +910,13 @@ ErrorHandler:
                                     End If
                                     If iMatch = -1 Then
                                         aHeatData(1, lCycle) = 0.0
-                                    Else : aHeatData(1, lCycle) = CoverData.EnvHeats.LocalGroupData(iMatch, lCycle) * coverGlobals.HeatMultiplier
+                                    Else : aHeatData(1, lCycle) = CoverData.EnvHeats.LocalGroupData(iMatch, lCycle)
                                     End If
                                 Next lCycle
 
                                 For lCycle = 0 To CoverData.Temps.NoTimesteps - 1
                                     If CoverData.Temps.TimeSteps(lCycle) = "SS" OrElse CoverData.Temps.TimeSteps(lCycle) = -99999 Then
-                                        Series(iSeries).YData(lCycle) = Format(aHeatData(1, 0), "0.0000")
+                                        Series(iSeries).YData(lCycle) = Format(aHeatData(1, 0) * coverGlobals.HeatMultiplier, "0.0000")
                                     Else : Series(iSeries).YData(lCycle) = Format(Common.PiecewiseLinearInterpolation(aHeatData, CType(CoverData.Temps.TimeSteps(lCycle), Single)) * coverGlobals.HeatMultiplier, "0.0000")
                                     End If
                                 Next lCycle
@@ -959,7 +960,7 @@ ErrorHandler:
 
                                 For lSete = 0 To CoverData.Temps.NoTimesteps - 1
                                     If CoverData.Temps.TimeSteps(lSete) = "SS" OrElse CoverData.Temps.TimeSteps(lSete) = -99999 Then
-                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0), "0.0000")
+                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0) * coverGlobals.HeatMultiplier, "0.0000")
                                     Else : Series(iSeries).YData(lSete) = Format(Common.PiecewiseLinearInterpolation(aHeatData, CType(CoverData.Temps.TimeSteps(lSete), Single)) * coverGlobals.HeatMultiplier, "0.0000")
                                     End If
                                 Next lSete
@@ -1006,7 +1007,7 @@ ErrorHandler:
 
                                 For lSete = 0 To CoverData.Temps.NoTimesteps - 1
                                     If CoverData.Temps.TimeSteps(lSete) = "SS" OrElse CoverData.Temps.TimeSteps(lSete) = -99999 Then
-                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0), "0.0000")
+                                        Series(iSeries).YData(lSete) = Format(aHeatData(1, 0) * coverGlobals.TemperatureMultiplier + coverGlobals.TemperatureOffset, "0.0000")
                                     Else : Series(iSeries).YData(lSete) = Format(Common.PiecewiseLinearInterpolation(aHeatData, CType(CoverData.Temps.TimeSteps(lSete), Single)) * coverGlobals.TemperatureMultiplier + coverGlobals.TemperatureOffset, "0.0000")
                                     End If
                                 Next lSete
@@ -1219,7 +1220,7 @@ ErrorHandler:
                         ' "0.00", 12.5 shows "12.5" and 0.00123 shows "1.23E-03". Values under 1
                         ' get one more optional decimal when the pattern has four characters or
                         ' fewer, so 0.1234 shows "0.123".
-                        If IsNumeric(sCellEntry(iSet + 2)) Then
+                        If iRow > 5 AndAlso IsNumeric(sCellEntry(iSet + 2)) Then
                             If CType(sCellEntry(iSet + 2), Double) = 0.0 Then
                                 sCellEntry(iSet + 2) = Format(CType(Series(iSet).YData(iRow - 6), Double), tarpSession.tarpPreference.DecimalFormat)
                             ElseIf Abs(CType(sCellEntry(iSet + 2), Double)) < 0.01 Then
@@ -1882,11 +1883,31 @@ ErrorHandler:
                             ReDim dPlotDataAvg(iCount - 1)
                             dPlotDataAvg(0) = 8
                             dPlotDataAvg(1) = 3
+                            dPlotDataAvg(2) = 4
+                            dPlotDataAvg(3) = 3
+                            alttpen.DashPattern = dPlotDataAvg
+                        Case "DashDit"
+                            alttpen.DashStyle = Drawing2D.DashStyle.Custom
+                            iCount = 4
+                            ReDim dPlotDataAvg(iCount - 1)
+                            dPlotDataAvg(0) = 8
+                            dPlotDataAvg(1) = 3
                             dPlotDataAvg(2) = 2
                             dPlotDataAvg(3) = 3
                             alttpen.DashPattern = dPlotDataAvg
                         Case "DashDotDot"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDotDot
+                            alttpen.DashStyle = Drawing2D.DashStyle.Custom
+                            iCount = 6
+                            ReDim dPlotDataAvg(iCount - 1)
+                            dPlotDataAvg(0) = 8
+                            dPlotDataAvg(1) = 3
+                            dPlotDataAvg(2) = 4
+                            dPlotDataAvg(3) = 3
+                            dPlotDataAvg(4) = 4
+                            dPlotDataAvg(5) = 3
+                            alttpen.DashPattern = dPlotDataAvg
+                        Case "DashDitDit"
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 6
                             ReDim dPlotDataAvg(iCount - 1)
