@@ -57,7 +57,7 @@ Module Sandbox
             End If
         Next iii
 
-        MsgBox(Dict1(10.000654321))
+        MsgBox(String.Join(", ", Dict1(10 + 654321 / 10 ^ 9)))
 
         ' Stop pauses here when a debugger is attached.
         Stop
