@@ -57,9 +57,8 @@ Partial Public Class SpreadObjects
             End Sub
 
             ''' <summary>
-            ''' Fills CurIF, not the instance this is called on. The loop ends only at the closing
-            ''' tag, so the stream must contain it. ReadLine returns Nothing at end of stream, and
-            ''' Trim on that throws.
+            ''' Fills CurIF, not the instance this is called on. The loop ends at the closing tag or
+            ''' at the end of the stream.
             ''' </summary>
             Public Overloads Sub ReadFromSession(ByRef SessionTextStream As StreamReader, ByVal CurIF As SpreadInterfaceMaterial)
 
@@ -67,7 +66,9 @@ Partial Public Class SpreadObjects
                 Dim fieldName As String
                 Dim fieldValue As String
                 Do
-                    Line = SessionTextStream.ReadLine.Trim
+                    Line = SessionTextStream.ReadLine
+                    If Line Is Nothing Then Exit Sub
+                    Line = Line.Trim
                     If Line = "[SpreadInterfaceMaterial]" Then
                     ElseIf Line = "[/SpreadInterfaceMaterial]" Then
                         Exit Sub
@@ -81,8 +82,8 @@ Partial Public Class SpreadObjects
                         ' value "12.5". Every line other than the four tags must contain a colon.
                         fieldName = Line.Substring(0, Line.IndexOf(":")).Trim
                         fieldValue = Line.Substring(Line.IndexOf(":") + 1).Trim
-                        ' Text fields and units are exempt from this check. The check only warns;
-                        ' the value still goes to the conversion below.
+                        ' Text fields and units are exempt from this check. A value that fails it
+                        ' is skipped after the warning, so the field keeps its default.
                         If fieldName <> "DateEntry" AndAlso fieldName <> "DateModified" AndAlso
                         Not fieldName.Contains("Units") AndAlso
                         Not fieldName.Contains("Name") AndAlso
@@ -100,6 +101,7 @@ Partial Public Class SpreadObjects
                         Not fieldValue.Contains("Control") AndAlso
                         Not IsNumericPlus(fieldValue) Then
                             MsgBox("Warning: Non-Numeric (" & fieldValue & ") found for InterfaceMaterial parameter " & fieldName)
+                            fieldName = ""
                         End If
                     End If
                     Select Case fieldName
@@ -255,7 +257,9 @@ Partial Public Class SpreadObjects
                 Dim fieldName As String
                 Dim fieldValue As String
                 Do
-                    Line = SessionTextStream.ReadLine.Trim
+                    Line = SessionTextStream.ReadLine
+                    If Line Is Nothing Then Exit Sub
+                    Line = Line.Trim
                     If Line = "[SpreadDoubler]" Then
                     ElseIf Line = "[/SpreadDoubler]" Then
                         Exit Sub
@@ -283,6 +287,7 @@ Partial Public Class SpreadObjects
                         Not fieldValue.Contains("Control") AndAlso
                         Not IsNumericPlus(fieldValue) Then
                             MsgBox("Warning: Non-Numeric (" & fieldValue & ") found for SpreaderDoubler parameter " & fieldName)
+                            fieldName = ""
                         End If
                     End If
                     Select Case fieldName
@@ -406,14 +411,14 @@ Partial Public Class SpreadObjects
                                                        Optional ByVal Designs As List(Of SpreadDesigns) = Nothing)
 
             Me.RequirementsName.Clear()
-            For Each SR As SpreadRequirements In Requirements
+            For Each SR As SpreadRequirements In If(Requirements, New List(Of SpreadRequirements))
                 Me.RequirementsName.Add(SR.ComponentName)
                 Me.RequirementsHandles.Add(New List(Of String))
                 Me.RequirementsNodes.Add(New List(Of String))
             Next
             Me.DesignElementsName.Clear()
             Me.DesignElementsType.Clear()
-            For Each SD As SpreadDesigns In Designs
+            For Each SD As SpreadDesigns In If(Designs, New List(Of SpreadDesigns))
                 Me.DesignElementsName.Add(SD.DesignElementName)
                 Me.DesignElementsType.Add(SD.DesignElementType)
                 Me.DesignElementsHandles.Add(New List(Of String))
