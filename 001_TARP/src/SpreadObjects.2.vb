@@ -137,6 +137,7 @@ Partial Public Class SpreadObjects
     Public Sub PopulateComponentLinks(ByVal DGV As DataGridView)
 
         Dim strName As String
+        Dim intRow As Integer = 0
 
         ' Reads the shared SpreadGlobals.SpreadData, not this instance's Analysis, and uses only
         ' its first analysis. With none, the grid is left as it was.
@@ -167,8 +168,9 @@ Partial Public Class SpreadObjects
 
                 If Not strName = "" Then
 
-                    DGV.Rows(.RequirementsName.IndexOf(strName)).Cells(0).Value = strName
-                    DGV.Rows(.RequirementsName.IndexOf(strName)).Cells(1).Value = "Requirement"
+                    DGV.Rows(intRow).Cells(0).Value = strName
+                    DGV.Rows(intRow).Cells(1).Value = "Requirement"
+                    intRow += 1
 
                 End If
 
@@ -179,14 +181,13 @@ Partial Public Class SpreadObjects
 
                 If Not strName = "" Then
 
-                    ' A design row is its index in DesignElementsName plus the full
-                    ' RequirementsName count, blanks included.
-                    DGV.Rows(.DesignElementsName.IndexOf(strName) +
-                             .RequirementsName.Count).Cells(0).Value = strName
+                    ' A design row follows the rows already written, blank names
+                    ' skipped.
+                    DGV.Rows(intRow).Cells(0).Value = strName
                     ' DesignElementsType is read by the same index as DesignElementsName.
-                    DGV.Rows(.DesignElementsName.IndexOf(strName) +
-                             .RequirementsName.Count).Cells(1).Value =
+                    DGV.Rows(intRow).Cells(1).Value =
                                  .DesignElementsType(.DesignElementsName.IndexOf(strName))
+                    intRow += 1
 
                 End If
 
