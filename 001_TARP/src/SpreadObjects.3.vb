@@ -73,9 +73,9 @@ Partial Public Class SpreadObjects
                 DesignForm.DateModified.Text = Now.ToString
                 DesignForm.ShowDialog()
                 ' The dialog result is not read. An entry is saved only when the name box is
-                ' non-blank after the dialog closes, however it was closed. A blank name leaves
-                ' both the data and the tree untouched.
-                If DesignForm.ComponentName.Text.Trim <> "" Then
+                ' non-blank and the TRL box holds a number after the dialog closes, however it
+                ' was closed. Otherwise both the data and the tree are left untouched.
+                If DesignForm.ComponentName.Text.Trim <> "" AndAlso IsNumeric(DesignForm.TRL.Text) Then
                     If ObjectName = "" Then
                         ' There is no duplicate check. A name that already exists is added again
                         ' as a second entry, and the lookup above will then always find the
@@ -94,10 +94,8 @@ Partial Public Class SpreadObjects
                         .MassUnits = DesignForm.MassUnits.Text
                         .Cost.Add(DesignForm.Cost.Text)
                         .CostUnits = DesignForm.costUnits.Text
-                        ' CInt throws on an empty or non-numeric TRL. It rounds fractions to the
-                        ' nearest even integer, so "2.5" becomes 2 and "3.5" becomes 4. If it
-                        ' throws, the values appended above this line stay. For a new entry, the
-                        ' list already holds the entry but the tree node below is never added.
+                        ' CInt rounds fractions to the nearest even integer, so "2.5" becomes 2
+                        ' and "3.5" becomes 4. The TRL text was checked as numeric before saving.
                         .TRL.Add(CInt(DesignForm.TRL.Text))
                         .SurvLow.Add(DesignForm.SurvLow.Text)
                         .SurvLowUnits = DesignForm.SurvLowUnits.Text
@@ -127,6 +125,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(0).Nodes.Add(DesignForm.ComponentName.Text.Trim())
                     End If
                 End If
+                DesignForm.Dispose()
             Case "Coating"
                 Dim MySpreadCoating As New spreadCoatingForm
                 Dim Coating As SpreadDesigns.SpreadCoating = Nothing
@@ -150,7 +149,7 @@ Partial Public Class SpreadObjects
                         MySpreadCoating.BOL_IR_SpecReflPercent.Text = .BOL_IR_PercentSpecularReflection.ToString
                         MySpreadCoating.BOL_IR_SpecTransPercent.Text = .BOL_IR_PercentSpecularTransmission.ToString
                         MySpreadCoating.BOL_IR_Transmissivity.Text = .BOL_IR_Transmissivity.ToString
-                        MySpreadCoating.BOL_IR_SpecReflPercent.Text = .BOL_IR_Emissivity.ToString
+                        MySpreadCoating.BOL_IR_SpecReflPercent.Text = .BOL_IR_PercentSpecularReflection.ToString
                         MySpreadCoating.EOL_Solar_Absorptivity.Text = .EOL_Sol_Absorptivity.ToString
                         MySpreadCoating.EOL_Solar_SpecReflPercent.Text = .EOL_Sol_PercentSpecularReflection.ToString
                         MySpreadCoating.EOL_Solar_SpecTransPercent.Text = .EOL_Sol_PercentSpecularTransmission.ToString
@@ -159,7 +158,7 @@ Partial Public Class SpreadObjects
                         MySpreadCoating.EOL_IR_SpecReflPercent.Text = .EOL_IR_PercentSpecularReflection.ToString
                         MySpreadCoating.EOL_IR_SpecTransPercent.Text = .EOL_IR_PercentSpecularTransmission.ToString
                         MySpreadCoating.EOL_IR_Transmissivity.Text = .EOL_IR_Transmissivity.ToString
-                        MySpreadCoating.EOL_IR_SpecReflPercent.Text = .EOL_IR_Emissivity.ToString
+                        MySpreadCoating.EOL_IR_SpecReflPercent.Text = .EOL_IR_PercentSpecularReflection.ToString
                     End With
                 End If
                 MySpreadCoating.DateModified.Text = Now.ToString
@@ -205,6 +204,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(0).Nodes.Add(MySpreadCoating.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadCoating.Dispose()
             Case "Radiator"
                 Dim MySpreadRad As New spreadRadiatorForm
                 Dim Radiator As SpreadDesigns.SpreadRadiator = Nothing
@@ -252,7 +252,7 @@ Partial Public Class SpreadObjects
                 End If
                 MySpreadRad.DateModified.Text = Now.ToString
                 MySpreadRad.ShowDialog()
-                If MySpreadRad.ComponentName.Text.Trim <> "" Then
+                If MySpreadRad.ComponentName.Text.Trim <> "" AndAlso IsNumeric(MySpreadRad.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadRadiator(MySpreadRad.ComponentName.Text.Trim))
                         ' As with coatings, the new radiator is the last Designs item and is
@@ -267,8 +267,8 @@ Partial Public Class SpreadObjects
                         .MassUnits = MySpreadRad.MassUnits.Text
                         .Cost.Add(MySpreadRad.Cost.Text)
                         .CostUnits = MySpreadRad.costUnits.Text
-                        ' The same CInt rule applies to the TRL of every design type. It also has
-                        ' the same partial-save outcome when the text is not a number.
+                        ' The same CInt rounding and the same numeric TRL check apply to every
+                        ' design type.
                         .TRL.Add(CInt(MySpreadRad.TRL.Text))
                         ' Area and Coating are appended in the same save as the other histories,
                         ' so their lengths stay equal to DateModified only while every save
@@ -298,6 +298,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(1).Nodes.Add(MySpreadRad.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadRad.Dispose()
             Case "Heatpipe"
                 Dim heatPipeForm As New spreadHeatpipeForm
                 Dim Heatpipe As SpreadDesigns.SpreadHeatPipe = Nothing
@@ -350,7 +351,7 @@ Partial Public Class SpreadObjects
                 End If
                 heatPipeForm.DateModified.Text = Now.ToString
                 heatPipeForm.ShowDialog()
-                If heatPipeForm.ComponentName.Text.Trim <> "" Then
+                If heatPipeForm.ComponentName.Text.Trim <> "" AndAlso IsNumeric(heatPipeForm.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadHeatPipe(heatPipeForm.ComponentName.Text.Trim))
                         ' The new heat pipe is the last Designs item and is converted with
@@ -393,6 +394,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(2).Nodes.Add(heatPipeForm.ComponentName.Text.Trim())
                     End If
                 End If
+                heatPipeForm.Dispose()
             Case "Sensor"
                 Dim MySpreadSensor As New spreadSensorForm
                 Dim Sensor As SpreadDesigns.SpreadSensor = Nothing
@@ -423,11 +425,28 @@ Partial Public Class SpreadObjects
                         MySpreadSensor.SurvHighUnits.Text = .SurvHighUnits.ToString
                         MySpreadSensor.Stability.Text = .Stability.Last.ToString
                         MySpreadSensor.StabilityUnits.Text = .StabilityUnits.ToString
+                        MySpreadSensor.Mnemonic.Text = .Mnemonic.Last.ToString
+                        If .SensorType.Count > 0 Then
+                            Select Case .SensorType.Last
+                                Case SensorType.Thermistor
+                                    MySpreadSensor.SensorType.Text = "Thermistor"
+                                Case SensorType.PRT
+                                    MySpreadSensor.SensorType.Text = "PRT"
+                                Case SensorType.Thermocouple
+                                    MySpreadSensor.SensorType.Text = "Thermocouple"
+                                Case SensorType.SiliconDiode
+                                    MySpreadSensor.SensorType.Text = "SiliconDiode"
+                                Case SensorType.Cernox
+                                    MySpreadSensor.SensorType.Text = "Cernox"
+                                Case SensorType.Other
+                                    MySpreadSensor.SensorType.Text = "Other"
+                            End Select
+                        End If
                     End With
                 End If
                 MySpreadSensor.DateModified.Text = Now.ToString
                 MySpreadSensor.ShowDialog()
-                If MySpreadSensor.ComponentName.Text.Trim <> "" Then
+                If MySpreadSensor.ComponentName.Text.Trim <> "" AndAlso IsNumeric(MySpreadSensor.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadSensor(MySpreadSensor.ComponentName.Text.Trim))
                         Sensor = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToSensor
@@ -475,6 +494,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(4).Nodes.Add(MySpreadSensor.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadSensor.Dispose()
             Case "HeaterBus"
                 Dim myHeaterCircuitForm As New spreadHeaterCircuitForm
                 Dim Circuit As SpreadDesigns.SpreadHeaterBus = Nothing
@@ -516,6 +536,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(5).Nodes.Add(myHeaterCircuitForm.ComponentName.Text.Trim())
                     End If
                 End If
+                myHeaterCircuitForm.Dispose()
             Case "Heater"
                 Dim MySpreadHeater As New spreadHeaterForm
                 Dim Heater As SpreadDesigns.SpreadHeater = Nothing
@@ -536,6 +557,7 @@ Partial Public Class SpreadObjects
                         MySpreadHeater.Cost.Text = .Cost.Last.ToString
                         MySpreadHeater.costUnits.Text = .CostUnits.ToString
                         MySpreadHeater.TRL.Text = .TRL.Last.ToString
+                        MySpreadHeater.CircuitDesignation.Text = .HeaterDesignation.Last.ToString
                         ' Resistance is kept in ohms and has no units field.
                         MySpreadHeater.Resistance.Text = .ResistanceInOhms.Last.ToString
                         MySpreadHeater.Width.Text = .Width.Last.ToString
@@ -598,7 +620,7 @@ Partial Public Class SpreadObjects
                 End If
                 MySpreadHeater.DateModified.Text = Now.ToString
                 MySpreadHeater.ShowDialog()
-                If MySpreadHeater.ComponentName.Text.Trim <> "" Then
+                If MySpreadHeater.ComponentName.Text.Trim <> "" AndAlso IsNumeric(MySpreadHeater.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadHeater(MySpreadHeater.ComponentName.Text.Trim))
                         ' The new heater is the last Designs item and is converted with ToHeater
@@ -677,6 +699,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(5).Nodes.Add(MySpreadHeater.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadHeater.Dispose()
             Case "Insulation"
                 Dim MySpreadInsulation As New spreadInsulationForm
                 Dim Insulation As SpreadDesigns.SpreadInsulation = Nothing
@@ -716,7 +739,7 @@ Partial Public Class SpreadObjects
                 End If
                 MySpreadInsulation.DateModified.Text = Now.ToString
                 MySpreadInsulation.ShowDialog()
-                If MySpreadInsulation.ComponentName.Text.Trim <> "" Then
+                If MySpreadInsulation.ComponentName.Text.Trim <> "" AndAlso IsNumeric(MySpreadInsulation.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadInsulation(MySpreadInsulation.ComponentName.Text.Trim))
                         Insulation = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToInsulation
@@ -748,6 +771,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(5).Nodes.Add(MySpreadInsulation.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadInsulation.Dispose()
             Case "I/F Material"
                 Dim MySpreadInterfaceMaterial As New spreadInterfaceMaterialForm
                 Dim InterfaceMaterial As SpreadDesigns.SpreadInterfaceMaterial = Nothing
@@ -779,7 +803,7 @@ Partial Public Class SpreadObjects
                 End If
                 MySpreadInterfaceMaterial.DateModified.Text = Now.ToString
                 MySpreadInterfaceMaterial.ShowDialog()
-                If MySpreadInterfaceMaterial.ComponentName.Text.Trim <> "" Then
+                If MySpreadInterfaceMaterial.ComponentName.Text.Trim <> "" AndAlso IsNumeric(MySpreadInterfaceMaterial.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.SpreadInterfaceMaterial(MySpreadInterfaceMaterial.ComponentName.Text.Trim))
                         InterfaceMaterial = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToInterfaceMaterial
@@ -803,6 +827,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(6).Nodes.Add(MySpreadInterfaceMaterial.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadInterfaceMaterial.Dispose()
             Case "DoublerOrSpreader"
                 Dim MySpreadDoubler As New spreadDoublerSpreaderForm
                 Dim DoublerSpreader As SpreadDesigns.spreadDoublerOrSpreader = Nothing
@@ -848,7 +873,7 @@ Partial Public Class SpreadObjects
                 End If
                 MySpreadDoubler.DateModified.Text = Now.ToString
                 MySpreadDoubler.ShowDialog()
-                If MySpreadDoubler.ComponentName.Text.Trim <> "" Then
+                If MySpreadDoubler.ComponentName.Text.Trim <> "" AndAlso IsNumeric(MySpreadDoubler.TRL.Text) Then
                     If ObjectName = "" Then
                         SpreadGlobals.SpreadData.Designs.Add(New SpreadDesigns.spreadDoublerOrSpreader(MySpreadDoubler.ComponentName.Text.Trim))
                         DoublerSpreader = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToDoublerOrSpreader
@@ -889,6 +914,7 @@ Partial Public Class SpreadObjects
                         SpreadTree.Nodes(1).Nodes(7).Nodes.Add(MySpreadDoubler.ComponentName.Text.Trim())
                     End If
                 End If
+                MySpreadDoubler.Dispose()
         End Select
     End Sub
 End Class
