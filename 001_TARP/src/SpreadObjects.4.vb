@@ -132,7 +132,9 @@ Partial Public Class SpreadObjects
 
             Do
                 ' Trim lets indented or padded lines match the tags exactly.
-                Line = SessionTextStream.ReadLine.Trim
+                Line = SessionTextStream.ReadLine
+                If Line Is Nothing Then Exit Do
+                Line = Line.Trim
 
                 If Line = "[SpreadRequirement]" Then
 
@@ -167,9 +169,9 @@ Partial Public Class SpreadObjects
                         Not attribValue.Contains("Heater") AndAlso
                         Not attribValue.Contains("Control") AndAlso
                         Not Common.IsNumericPlus(attribValue) Then
-                        ' The warning does not skip the line; the value still goes to the
-                        ' assignment below.
+                        ' The warning skips the line, so the field keeps its current value.
                         MsgBox("Warning: Non-Numeric (" & attribValue & ") found for Requirements parameter " & attribName)
+                        attribName = ""
                     End If
 
                 End If
