@@ -21,9 +21,11 @@ Partial Public Class SpreadObjects
 
                 'read the coating from the session file
                 Do
-                    ' The loop ends only at the closing [/SpreadCoating] tag and has no other
-                    ' exit.
-                    readval = SessionTextStream.ReadLine.Trim
+                    ' The loop ends at the closing [/SpreadCoating] tag or at the end of the
+                    ' stream.
+                    readval = SessionTextStream.ReadLine
+                    If readval Is Nothing Then Exit Sub
+                    readval = readval.Trim
                     If readval = "[SpreadCoating]" Then
                         'start of the coating definition
                     ElseIf readval = "[/SpreadCoating]" Then
@@ -42,8 +44,8 @@ Partial Public Class SpreadObjects
                         Param = readval.Substring(0, readval.IndexOf(":")).Trim
                         Value = readval.Substring(readval.IndexOf(":") + 1).Trim
 
-                        ' Text-valued parameters are exempt from the numeric check. The warning
-                        ' does not stop the read, and the value is still assigned below.
+                        ' Text-valued parameters are exempt from the numeric check. A value that
+                        ' fails it is skipped after the warning, so the field keeps its default.
                         If Param <> "DateEntry" AndAlso
                                 Param <> "DateModified" AndAlso
                                 Param.Contains("Units") = False AndAlso
@@ -60,7 +62,10 @@ Partial Public Class SpreadObjects
                                 Param <> "Material" AndAlso
                                 Value.Contains("Heater") = False AndAlso
                                 Value.Contains("Control") = False Then
-                            If IsNumericPlus(Value) = False Then MsgBox("Warning: Non-Numeric (" & Value & ") found for Coating parameter " & Param)
+                            If IsNumericPlus(Value) = False Then
+                                MsgBox("Warning: Non-Numeric (" & Value & ") found for Coating parameter " & Param)
+                                Param = ""
+                            End If
                         End If
                     End If
 
