@@ -237,6 +237,25 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' Show Nothing (Connector) redraws a group canvas without an error box, although the
+    ''' connector labels then start with "*".
+    ''' </summary>
+    <Fact>
+    Public Sub CanvasDrawsWithConnectorValuesHidden()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Answer = AnswerDialogs(Function(Dialog) False)
+            CType(CoverControl(Cover, "ShowRdkNothing"), MenuItem).PerformClick()
+            Assert.StartsWith("*", coverGlobals.CurrentGHM.HMConnectors.Item("PANELS-STRUCTURE").TextStr)
+            Assert.Empty(Messages)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A major group's box counts each node once: STRUCTURE's heat at time 0 is that of its four
     ''' nodes (5 + 4 + 0 + 2), which its child groups PANELS and BOXES hold again.
     ''' </summary>
