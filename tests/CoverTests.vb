@@ -361,6 +361,39 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' Heat of connectors the connector dialog hid is listed in the box summary as Not Shown, in
+    ''' the direction it flows, as the shown Radk heat is: PANELS (22.5) radiates 23.8 to SPACE
+    ''' (-270) and takes 0.06 from BOXES (32.5).
+    ''' </summary>
+    <Fact>
+    Public Sub HiddenConnectorHeatShowsAsNotShownInItsDirection()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Canvas As GraphicalHMObjects = coverGlobals.CurrentGHM
+            Dim Connectors As New coverConnectors
+            Connectors.Show()
+            CType(GetType(coverConnectors).GetProperty("cmbConnectedToI", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), ComboBox).Text = "STRUCTURE"
+            CType(GetType(coverConnectors).GetProperty("cmbConnectedToJ", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), ComboBox).Text = "*"
+            CType(GetType(coverConnectors).GetProperty("OK", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), Button).PerformClick()
+            Assert.False(Canvas.HMConnectors.Item("PANELS-SPACE").Visible)
+
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Dim Plot As DataGridView = CoverControl(Cover, "PlotDataGrid")
+            Plot.CurrentCell = Plot.Rows(6).Cells(1)
+            CType(CoverControl(Cover, "ResynchHeatFlows"), MenuItem).PerformClick()
+            Dim Summary As String() = CStr(Canvas.HMBoxes.Item("PANELS").Tag).Split({vbNewLine}, StringSplitOptions.None)
+            Assert.Contains("Radk Heat In: 0.12", Summary)
+            Assert.Contains("Rad+Rdk Heat In (Not Shown):0.06", Summary)
+            Assert.Contains("Rad+Rdk Heat Out (Not Shown):23.8", Summary)
+            Summary = CStr(Canvas.HMBoxes.Item("SPACE").Tag).Split({vbNewLine}, StringSplitOptions.None)
+            Assert.Contains("Rad+Rdk Heat In (Not Shown):23.8", Summary)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The rules the displays rest on: the display units come from Unit_Conversion.csv (°C to °F
     ''' is 1.8 and 32 and shows in the plot), and a group's heat flow rows add up to the group's
     ''' linear and radiative totals in the grid header.
