@@ -17,9 +17,10 @@ Partial Public Class SpreadObjects
                 Dim suffix As String
 
                 Do
-                    ' ReadLine returns Nothing at end of stream, so the file must contain
-                    ' [/SpreadRadiator] before it ends.
-                    LineString = SessionTextStream.ReadLine().Trim()
+                    ' The loop ends at [/SpreadRadiator] or at the end of the stream.
+                    LineString = SessionTextStream.ReadLine()
+                    If LineString Is Nothing Then Exit Do
+                    LineString = LineString.Trim()
                     If LineString = "[SpreadRadiator]" Then
                     ElseIf LineString = "[/SpreadRadiator]" Then
                         ' This is the only way out of the loop. The closing tag is consumed,
