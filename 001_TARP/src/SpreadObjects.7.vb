@@ -14,9 +14,11 @@ Partial Public Class SpreadObjects
                 Dim ReadString, ValueString As String
 
                 Do
-                    ' ReadLine returns Nothing at the end of the stream and Trim then throws, so
-                    ' the file must contain the closing tag for this record.
-                    Dim LineString As String = SessionTextStream.ReadLine.Trim
+                    ' The loop ends at the closing tag for this record or at the end of the
+                    ' stream.
+                    Dim LineString As String = SessionTextStream.ReadLine
+                    If LineString Is Nothing Then Exit Do
+                    LineString = LineString.Trim
                     ' Tag lines have no colon, so they jump past the split and the numeric check.
                     If LineString = "[SpreadHeatpipe]" Then GoTo JustDateEntry
                     If LineString = "[/SpreadHeatpipe]" Then Exit Do 'we are done and can exit!
@@ -194,7 +196,9 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                 Dim ReadString, ValueString As String
 
                 Do
-                    Dim LineString As String = SessionTextStream.ReadLine.Trim
+                    Dim LineString As String = SessionTextStream.ReadLine
+                    If LineString Is Nothing Then Exit Do
+                    LineString = LineString.Trim
                     If LineString = "[SpreadHeaterBus]" Then GoTo JustDateEntry
                     If LineString = "[/SpreadHeaterBus]" Then Exit Do 'we are done and can exit!
                     If LineString = "[DateEntry]" Then ReadString = "DateEntry" : GoTo JustDateEntry
