@@ -13,7 +13,9 @@ Partial Public Class SpreadObjects
                 Dim Line As String
                 Dim Entry As String, Value As String
                 Do
-                    Line = SessionTextStream.ReadLine.Trim
+                    Line = SessionTextStream.ReadLine
+                    If Line Is Nothing Then Return
+                    Line = Line.Trim
                     If Line = "[SpreadHeater]" Then
                         'do nothing
                     ElseIf Line = "[/SpreadHeater]" Then
