@@ -32,6 +32,7 @@ Partial Public Class SpreadObjects
 
                 Do While Not Done_flag
                     SessionInputLine = SessionTextStream.ReadLine()
+                    If SessionInputLine Is Nothing Then Exit Sub
                     SessionInputLine = SessionInputLine.Trim
 
                     If SessionInputLine = "[SpreadSensor]" Then
@@ -271,6 +272,7 @@ Partial Public Class SpreadObjects
 
                 Do While Not Done_flag
                     SessionInputLine = SessionTextStream.ReadLine()
+                    If SessionInputLine Is Nothing Then Exit Sub
                     SessionInputLine = SessionInputLine.Trim
 
                     If SessionInputLine = "[SpreadInsulation]" Then
