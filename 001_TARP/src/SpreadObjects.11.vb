@@ -14,9 +14,10 @@ Partial Public Class SpreadObjects
             Dim DataString As String
 
             While True
-                ' The loop ends only at "[/SpreadModel]". If the stream ends first, ReadLine
-                ' returns Nothing and Trim throws.
-                LineString = SessionTextStream.ReadLine.Trim
+                ' The loop ends at "[/SpreadModel]" or at the end of the stream.
+                LineString = SessionTextStream.ReadLine
+                If LineString Is Nothing Then Exit While
+                LineString = LineString.Trim
 
                 If LineString = "[SpreadModel]" Then
                 Else
