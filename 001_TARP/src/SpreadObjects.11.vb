@@ -48,19 +48,18 @@ Partial Public Class SpreadObjects
             End While
         End Sub
         ''' <summary>
-        ''' Both lists must be passed, because For Each over the default Nothing throws. Only the
-        ''' name and type lists are rebuilt. RequirementsHandles and DesignElementsHandles are left
+        ''' A list not passed counts as empty. Only the name and type lists are rebuilt. RequirementsHandles and DesignElementsHandles are left
         ''' as they are, yet they are looked up by the same index as the names.
         ''' </summary>
         Sub SynchronizeRequirementsAndDesignElements(Optional ByVal Requirements As List(Of SpreadRequirements) = Nothing, Optional Designs As List(Of SpreadDesigns) = Nothing)
 
             RequirementsName.Clear()
-            For Each CurSpreadRequirement As SpreadRequirements In Requirements
+            For Each CurSpreadRequirement As SpreadRequirements In If(Requirements, New List(Of SpreadRequirements))
                 RequirementsName.Add(CurSpreadRequirement.ComponentName)
             Next
             DesignElementsName.Clear()
             DesignElementsType.Clear()
-            For Each CurSpreadDesign As SpreadDesigns In Designs
+            For Each CurSpreadDesign As SpreadDesigns In If(Designs, New List(Of SpreadDesigns))
                 DesignElementsName.Add(CurSpreadDesign.DesignElementName)
                 DesignElementsType.Add(CurSpreadDesign.DesignElementType)
             Next
