@@ -42,10 +42,11 @@ Partial Public Class SpreadObjects
                         If (prefix <> "DateEntry") AndAlso (prefix <> "DateModified") AndAlso (Not prefix.Contains("Units")) AndAlso (Not prefix.Contains("Name")) AndAlso (Not prefix.Contains("Type")) AndAlso (Not prefix.Contains("Number")) AndAlso (prefix <> "HasEmbeddedPipes") AndAlso (prefix <> "Coating") AndAlso (prefix <> "WorkingFluid") AndAlso (prefix <> "DualBore") AndAlso (prefix <> "Mnemonic") AndAlso (prefix <> "OuterLayer") AndAlso (prefix <> "Component") AndAlso (prefix <> "Material") Then
                             ' Values mentioning Heater or Control are also left unchecked.
                             If (Not suffix.Contains("Heater")) AndAlso (Not suffix.Contains("Control")) Then
-                                ' Only warns; reading continues and the Select Case below still
-                                ' receives the value.
+                                ' Warns and skips the value; reading continues and the field keeps
+                                ' its default.
                                 If IsNumericPlus(suffix) = False Then
                                     MsgBox("Warning: Non-Numeric (" & suffix & ") found for Radiator Design parameter " & prefix)
+                                    prefix = ""
                                 End If
                             End If
                         End If
