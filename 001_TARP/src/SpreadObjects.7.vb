@@ -40,9 +40,12 @@ Partial Public Class SpreadObjects
                        ReadString <> "Mnemonic" AndAlso ReadString <> "OuterLayer" AndAlso ReadString <> "Component" AndAlso ReadString <> "Material" AndAlso Not (ValueString.Contains("Heater")) AndAlso Not (ValueString.Contains("Control")) Then
                         ' Keys holding text, dates or units are skipped, as is any value
                         ' containing "Heater" or "Control", so only fields meant to be numbers
-                        ' raise the box. The warning does not stop the read, and the conversion
-                        ' below still runs on the same text.
-                        If Not Common.IsNumericPlus(ValueString) Then MsgBox("Warning: Non-Numeric (" & ValueString & ") found for Heatpipe parameter " & ReadString)
+                        ' raise the box. The warning does not stop the read; the value is skipped
+                        ' and the field keeps its default.
+                        If Not Common.IsNumericPlus(ValueString) Then
+                            MsgBox("Warning: Non-Numeric (" & ValueString & ") found for Heatpipe parameter " & ReadString)
+                            ReadString = ""
+                        End If
                     End If
 JustDateEntry:                'last little bit is if the string "[/DateEntry]" came trhough, for some reason...
 
@@ -212,7 +215,10 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                     If ReadString <> "DateEntry" AndAlso ReadString <> "DateModified" AndAlso Not (ReadString.Contains("Units")) AndAlso Not (ReadString.Contains("Name")) AndAlso Not (ReadString.Contains("Type")) AndAlso Not (ReadString.Contains("Number")) AndAlso
                        ReadString <> "HasEmbeddedPipes" AndAlso ReadString <> "Coating" AndAlso ReadString <> "WorkingFluid" AndAlso ReadString <> "DualBore" AndAlso ReadString <> "AlwaysEnabled" AndAlso
                        ReadString <> "Mnemonic" AndAlso ReadString <> "OuterLayer" AndAlso ReadString <> "Component" AndAlso ReadString <> "Material" AndAlso Not (ValueString.Contains("Heater")) AndAlso Not (ValueString.Contains("Control")) Then
-                        If Not Common.IsNumericPlus(ValueString) Then MsgBox("Warning: Non-Numeric (" & ValueString & ") found for HeaterBus parameter " & ReadString)
+                        If Not Common.IsNumericPlus(ValueString) Then
+                            MsgBox("Warning: Non-Numeric (" & ValueString & ") found for HeaterBus parameter " & ReadString)
+                            ReadString = ""
+                        End If
                     End If
 JustDateEntry:                'last little bit is if the string "[/DateEntry]" came trhough, for some reason...
                     Select Case ReadString
