@@ -63,8 +63,11 @@ Partial Public Class SpreadObjects
                             ' Names that contain Units, Name, Type or Number skip this check as
                             ' substrings, which covers SensorType, PartNumber and SerialNumber.
                             ' Values that contain Heater or Control skip it too. The check only
-                            ' warns: the value is still assigned below and reading goes on.
-                            If Common.IsNumericPlus(VariableValue) = False Then MsgBox("Warning: Non-Numeric (" & VariableValue & ") found for Sensor parameter " & VariableName)
+                            ' warns and skips the value, and reading goes on.
+                            If Common.IsNumericPlus(VariableValue) = False Then
+                                MsgBox("Warning: Non-Numeric (" & VariableValue & ") found for Sensor parameter " & VariableName)
+                                VariableName = ""
+                            End If
                         End If
                     End If
 
@@ -297,7 +300,10 @@ Partial Public Class SpreadObjects
                             VariableName <> "Component" AndAlso VariableName <> "Material" AndAlso _
                             VariableValue.Contains("Heater") = False AndAlso VariableValue.Contains("Control") = False Then
                             ' OuterLayer is exempt by name, so insulator names raise no warning.
-                            If Common.IsNumericPlus(VariableValue) = False Then MsgBox("Warning: Non-Numeric (" & VariableValue & ") found for Insulation parameter " & VariableName)
+                            If Common.IsNumericPlus(VariableValue) = False Then
+                                MsgBox("Warning: Non-Numeric (" & VariableValue & ") found for Insulation parameter " & VariableName)
+                                VariableName = ""
+                            End If
                         End If
                     End If
 
