@@ -146,6 +146,16 @@ Public Class SpreadTests
     End Sub
 
     <Fact>
+    Public Sub RequirementWithBlankTRLIsNotHalfAdded()
+        Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree")
+        Answer("ComponentName=CDH", "TRL=") : Press(w, "Tree_Toolbar", "AddRequirement")
+
+        Assert.Empty(SpreadGlobals.SpreadData.Requirements)
+        Assert.Empty(tree.Nodes(0).Nodes)
+        w.Close()
+    End Sub
+
+    <Fact>
     Public Sub TreeSelectionShowsProperties()
         Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree"), props = Ctl(Of ListView)(w, "PropertyData")
         Answer("ComponentName=CDH", "CBE_Dissipation=12", "SurvLow=-30") : Press(w, "Tree_Toolbar", "AddRequirement")
