@@ -541,7 +541,7 @@ L0:
                             If Me(a).ParentGroup = "Root" Then
                                 FullName = GroupLabel + "\" + Me(a).GroupName.Replace(":", "\")
                             Else
-                                FullName = GroupLabel + "\" + Me(Me(a).ParentGroup).FullGroupName.Replace(":", "\")
+                                FullName = GroupLabel + "\" + Me(a).FullGroupName.Replace(":", "\")
                             End If
                             TreeNode = Common.GetNodeFromName(FullName, LocalTreeView, Nothing, False).Nodes.Add("Nodes...")
                             ' Slot 0 of the member array is skipped here as everywhere else.
