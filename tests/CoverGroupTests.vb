@@ -162,6 +162,32 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' A .cvr file whose extension is in capitals (MODEL.CVR) keeps its contents when the idle
+    ''' group and submodel heat flow panels are clicked: the heat flows go to MODEL.chf and
+    ''' MODELSub.chf beside it.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatFlowCacheKeepsUpperCaseCoverFile()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Messages As New List(Of String)
+        CloseCover(Cover)
+        Dim Cvr As String = Path.Combine(Folder, "MODEL.CVR")
+        File.Copy(Path.Combine(Folder, "model.cvr"), Cvr)
+        Dim Before() As Byte = File.ReadAllBytes(Cvr)
+        Cover = OpenCover(Folder, Cvr)
+        Dim Answering As Timer = Answer("", Messages), Status As StatusBar = CoverControl(Cover, "Status")
+        Dim Click = Sub(Panel As Integer) GetType(StatusBar).GetMethod("OnPanelClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Status, {New StatusBarPanelClickEventArgs(Status.Panels(Panel), MouseButtons.Left, 1, 0, 0)})
+        Try
+            Click(19)
+            Click(18)
+            Assert.Equal(Before, File.ReadAllBytes(Cvr))
+            Assert.True(File.Exists(Path.ChangeExtension(Cvr, ".chf")) And File.Exists(Path.Combine(Path.GetDirectoryName(Cvr), "MODELSub.chf")))
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The network report lists the files the .cvr was built from and the model's counts.
     ''' </summary>
     <Fact>
