@@ -109,6 +109,26 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' Add in the group list names a new top-level group after the highest GroupN there is, past
+    ''' Group9 too: eleven adds make Group1 to Group11.
+    ''' </summary>
+    <Fact>
+    Public Sub AddNamesGroupsPastGroup9()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            ShowTab(Cover, "GroupTab")
+            Dim List As TreeView = CoverControl(Cover, "GroupList")
+            List.SelectedNode = List.Nodes(0)
+            For i As Integer = 1 To 11
+                Press(Cover, "GroupToolbar", "GTB_Add")
+            Next
+            Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) "Group" & i).ToArray, coverGlobals.CoverData.Groups.Cast(Of tarpSession.tarpGroupCollection.tarpGroup).Select(Function(g) g.GroupName).Where(Function(n) n.StartsWith("Group")).ToArray)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A click on the idle group (submodel) heat flow panel writes the computed heat flows to the
     ''' .chf (Sub.chf) file; on the next load, a click while they are being computed reads them
     ''' back instead, with the values that were written.
