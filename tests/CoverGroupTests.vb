@@ -129,6 +129,33 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' A sweep with the left button and Ctrl held over a group's node list selects the swept
+    ''' nodes without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub CtrlSweepSelectsGroupNodes()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answering As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            ShowTab(Cover, "GroupTab")
+            Dim List As TreeView = CoverControl(Cover, "GroupList"), Nodes As ListView = CoverControl(Cover, "NodesInGroup")
+            List.SelectedNode = List.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = "STRUCTURE")
+            Application.DoEvents()
+            Assert.Equal(4, Nodes.Items.Count)
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Cover, {New KeyEventArgs(Keys.ControlKey Or Keys.Control)})
+            Dim Mouse = Sub(Action As String, Item As Integer) GetType(Control).GetMethod(Action, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Nodes, {New MouseEventArgs(MouseButtons.Left, 1, Nodes.Items(Item).Bounds.Left + 5, Nodes.Items(Item).Bounds.Top + Nodes.Items(Item).Bounds.Height \ 2, 0)})
+            Mouse("OnMouseDown", 0)
+            Mouse("OnMouseMove", 1)
+            Mouse("OnMouseMove", 2)
+            Mouse("OnMouseUp", 2)
+            Assert.Empty(Messages)
+            Assert.Equal({0, 1, 2}, Nodes.SelectedIndices.Cast(Of Integer).ToArray)
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A click on the idle group (submodel) heat flow panel writes the computed heat flows to the
     ''' .chf (Sub.chf) file; on the next load, a click while they are being computed reads them
     ''' back instead, with the values that were written.
