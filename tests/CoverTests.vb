@@ -201,6 +201,33 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' With env heats taken out of the heat to space, the heat flow matrix of a submodel at the
+    ''' time step picked in the plot grid fills the grid without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub SubmodelHeatFlowMatrixWithEnvRemoved()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Dim Remove As CheckBox = CoverControl(Cover, "RemoveEnvFromHeatToSpace"), View As ComboBox = CoverControl(Cover, "OutputMatrixOptions")
+        Dim WasRemoved As Boolean = Remove.Checked, WasView As Integer = View.SelectedIndex
+        Try
+            SelectEntry(Cover, "Nodes\BOX")
+            Dim Plot As DataGridView = CoverControl(Cover, "PlotDataGrid"), Flows As DataGridView = CoverControl(Cover, "HeatFlowGrid")
+            Plot.CurrentCell = Plot.Rows(7).Cells(1)
+            Remove.Checked = True
+            View.SelectedIndex = 2
+            Application.DoEvents()
+            Assert.Empty(Messages)
+            Assert.Equal("Show Heat Flow Matrix", View.Text)
+            Assert.True(Flows.Rows.Count > 9)
+        Finally
+            View.SelectedIndex = WasView
+            Remove.Checked = WasRemoved
+            Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A group canvas gets a box per group and connectors with the group heat flows; a layout
     ''' saved after moving a box brings the box back there on a new canvas, and undo restores the
     ''' canvas before the move.
