@@ -88,9 +88,10 @@ Partial Module Common
                 CompareValue2 = Value2.Substring(0, InStrRev(Value2, ".") - 1)
                 ' Names are split at the last dot and the parts before it are matched ignoring
                 ' case. Differing parts fall back to plain text order.
-                If CompareValue1.ToUpper = CompareValue2.ToUpper Then
-                    ' The suffix after the last dot is converted to Integer, and a non-numeric
-                    ' suffix raises an error. For example, "N.3" and "N.12" share the prefix, so
+                If CompareValue1.ToUpper = CompareValue2.ToUpper AndAlso (Value1.IndexOf(".") = Value1.Length - 1 OrElse IsNumericPlus(Value1.Substring(InStrRev(Value1, ".")))) AndAlso
+                        (Value2.IndexOf(".") = Value2.Length - 1 OrElse IsNumericPlus(Value2.Substring(InStrRev(Value2, ".")))) Then
+                    ' The suffix after the last dot is converted to Integer (a non-numeric
+                    ' suffix takes plain text order). For example, "N.3" and "N.12" share the prefix, so
                     ' "<" compares 3 with 12 and gives True, although "N.12" sorts first as text.
                     ' A name ending in its only dot keeps suffix 0.
                     If Not Value1.IndexOf(".") = Value1.Length - 1 Then sub_int1 = Value1.Substring(InStrRev(Value1, "."))
