@@ -228,6 +228,39 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' A drag that starts on blank space below the tree entries and ends on a submodel selects
+    ''' that submodel and plots it, and the arrow key past the last entry leaves the selection as
+    ''' it is.
+    ''' </summary>
+    <Fact>
+    Public Sub DragFromBlankSpaceAndArrowPastLastEntry()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            Dim Tree As MSTreeView = CoverControl(Cover, "TempTree"), Last As TreeNode
+            Dim Press As Action(Of String, TreeNode, Integer) =
+                Sub(Action, Entry, Y) GetType(Control).GetMethod(Action, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tree, {New MouseEventArgs(MouseButtons.Left, 1, Entry.Bounds.Left + 2, Y, 0)})
+            Tree.ExpandAll()
+            Application.DoEvents()
+            Last = Tree.Nodes(0)
+            Do While Last.NextVisibleNode IsNot Nothing : Last = Last.NextVisibleNode : Loop
+            Assert.Null(Tree.GetNodeAt(Last.Bounds.Left + 2, Last.Bounds.Bottom + 4))
+            Dim Box As TreeNode = Tree.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "BOX")
+            Press("OnMouseDown", Last, Last.Bounds.Bottom + 4)
+            Press("OnMouseUp", Box, (Box.Bounds.Top + Box.Bounds.Bottom) \ 2)
+            Application.DoEvents()
+            Assert.Equal({Box}, Tree.SelectedNodes)
+            Assert.Equal({"32.5000", "33.5000", "33.0000"}, coverGlobals.CoverPlot.Series(0).YData)
+
+            Press("OnMouseDown", Last, (Last.Bounds.Top + Last.Bounds.Bottom) \ 2)
+            Press("OnMouseUp", Last, (Last.Bounds.Top + Last.Bounds.Bottom) \ 2)
+            GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tree, {New KeyEventArgs(Keys.Down)})
+            Assert.Equal({Last}, Tree.SelectedNodes)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A group canvas gets a box per group and connectors with the group heat flows; a layout
     ''' saved after moving a box brings the box back there on a new canvas, and undo restores the
     ''' canvas before the move.
