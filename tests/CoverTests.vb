@@ -170,6 +170,28 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' A solver output file named without an extension builds a .cvr like model.out does.
+    ''' </summary>
+    <Fact>
+    Public Sub BuildsCoverFileFromOutputWithoutExtension()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Dim Watch As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            File.Copy(Path.Combine(Folder, "model.out"), Path.Combine(Folder, "OUTPUT"))
+            Dim Data As New coverDataObject With {.OutputFile = Path.Combine(Folder, "OUTPUT"), .CoverFilename = Path.Combine(Folder, "output.cvr"),
+                                                  .ProcessTemps = True, .ProcessHeats = True, .ProcessCaps = True}
+            Data.CreateFile(Nothing)
+            Watch.Stop()
+            Assert.Empty(Messages)
+            Data.LoadFile(Data.CoverFilename, False)
+            Assert.Equal(22.0!, Data.Temps.GetDataPoint(Data.Temps.GetNodeIndex("PANEL.10"), 1))
+        Finally
+            Watch.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Selecting a submodel, one of its nodes and a group plots their temperatures and heats and
     ''' fills the heat flow grid with the flows to their neighbours.
     ''' </summary>
