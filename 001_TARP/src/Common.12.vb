@@ -743,10 +743,10 @@ ExitFunction:
                     'Check for file in Session directory
                     If Filename Like "*\*" Then     'Filename contains backslash character
                         Filename = FSO.GetParentFolderName(TARPSession.SessionFilename) & "\" & Filename
-                        Filename = Filename.Replace("\\", "\")
+                        Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
                     Else
                         Filename = FSO.GetParentFolderName(TARPSession.SessionFilename) & "\" & FSO.GetFileName(Filename)
-                        Filename = Filename.Replace("\\", "\")
+                        Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
                     End If
 
                     If FSO.FileExists(Filename) Then
