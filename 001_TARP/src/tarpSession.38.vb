@@ -213,30 +213,30 @@ Problem:
 								If dh(j1).ToUpper.Contains("SCREENCAPTURE") AndAlso dh(j1).ToUpper.Contains("HAS BEEN SAVED") Then
 									' File.Move fails if the destination already exists, so any
 									' PNG left from an earlier run is removed first.
-									If Dir((OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\")) <> "" Then
-										Kill((OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"))
+									If Dir(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\")) <> "" Then
+										Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"))
 									End If
 									' Replace("\\", "\") collapses a doubled separator when
 									' OutputPath ends in "\". For example, "C:\out\" & "\A.png"
 									' becomes "C:\out\A.png".
-									Screenshotfilename = (Path.GetDirectoryName(DwgFilename) & "\" & dh(j1).Split(" "c)(2)).Replace("\\", "\")
+									Screenshotfilename = If(Strings.Left(Path.GetDirectoryName(DwgFilename), 2) = "\\", "\", "") & (Path.GetDirectoryName(DwgFilename) & "\" & dh(j1).Split(" "c)(2)).Replace("\\", "\")
 									If Screenshotfilename.ToLower Like "*.bmp" Then
-										File.Move(Screenshotfilename, (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
-										ImageBitmap = New Bitmap((OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
-										ImageBitmap.Save((OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"), ImageFormat.Png)
+										File.Move(Screenshotfilename, If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
+										ImageBitmap = New Bitmap(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
+										ImageBitmap.Save(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"), ImageFormat.Png)
 										' The bitmap keeps its source file open until disposed, so
 										' it must be disposed before the BMP can be deleted. The
 										' GIF branch follows the same order.
 										ImageBitmap.Dispose()
-										Kill((OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
+										Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
 									ElseIf Screenshotfilename.ToLower Like "*.png" Then
-										File.Move(Screenshotfilename, (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"))
+										File.Move(Screenshotfilename, If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"))
 									ElseIf Screenshotfilename.ToLower Like "*.gif" Then
-										File.Move(Screenshotfilename, (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
-										b1 = Image.FromFile((OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
-										b1.Save((OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"), ImageFormat.Png)
+										File.Move(Screenshotfilename, If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
+										b1 = Image.FromFile(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
+										b1.Save(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"), ImageFormat.Png)
 										b1.Dispose()
-										Kill((OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
+										Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
 									End If
 									Exit For
 								End If
@@ -247,7 +247,7 @@ Problem:
 
 				' Make the Album
 				PowerPointApp = New PowerPoint.Application
-				If Dir((OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\")) <> "" Then Kill((OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\"))
+				If Dir(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\")) <> "" Then Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\"))
 				Presentation = PowerPointApp.Presentations.Add(Office.MsoTriState.msoFalse)
 				If Not IsNothing(xlApp) Then
 					xlApp.Visible = False
@@ -353,7 +353,7 @@ Problem:
 
 				' Save the Albums
 				Presentation.Slides(1).Delete()
-				Presentation.SaveAs((OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\"),
+				Presentation.SaveAs(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\"),
 									PowerPoint.PpSaveAsFileType.ppSaveAsDefault,
 									Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
 				Presentation.Close()
