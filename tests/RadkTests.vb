@@ -103,6 +103,27 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' A session group named in a manipulation's range, in other letter case than the group,
+    ''' takes in the group's nodes.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkManipulation_RangeNamesAGroup()
+        Dim Work As String = NewWork("")
+        File.WriteAllText(Path.Combine(Work, "group.trp"), File.ReadAllText(Path.Combine(DataDir, "radk.trp")).Replace("%DIR%", DataDir).Replace("%WORK%", Work) _
+            .Replace("[RadkManipulation]", "[Group]" & vbCrLf & "  GroupName=Panel" & vbCrLf & "  ParentName=Root" & vbCrLf & "  ViewInfo=0,0,0,1,1,1,0,1" & vbCrLf & "  Filter=" & vbCrLf & "  Nodes=PANEL.10,PANEL.20" & vbCrLf & vbCrLf & "[RadkManipulation]") _
+            .Replace("NodeI/J=PANEL.10", "NodeI/J=PANEL"))
+        Dim Main As tarpMain = StartMain(Work, "group")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "out.rdk"))
+        Assert.Equal({"   -500, PANEL.10,   BOX.10, 0.0020 * 2",
+                      "   -501, PANEL.10,  SPACE.1, 0.0300 * 2$ panel to space",
+                      "   -502, PANEL.20,   BOX.20, 0.0010 * 2",
+                      "   -503, PANEL.20,  SPACE.1, 0.0250 * 2",
+                      "   -504,   BOX.10,   BOX.20, 0.0005"}, Lines.Skip(Array.IndexOf(Lines, "HEADER CONDUCTOR DATA, RADK") + 1))
+    End Sub
+
+    ''' <summary>
     ''' A conductor written J,I in one file matches its I,J twin; equal values are not listed,
     ''' differing ones are listed largest difference first.
     ''' </summary>
