@@ -352,6 +352,9 @@ Partial Public Class tarpSession
                     EighthSubmodelHFThread.Join()
                     NinthSubmodelHFThread.Join()
                     TenthSubmodelHFThread.Join()
+                    For AffinityCount As Integer = 1 To 10
+                        Threading.Thread.EndThreadAffinity()
+                    Next
                 End If
                 'Add up each thread's Heatflow matices to make total in Submodel HeatflowsA of J
                 For TimestepIndex = 0 To Sub3SubmodelGroupHeatFlows.GetUpperBound(0)
