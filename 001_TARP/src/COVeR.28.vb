@@ -283,6 +283,7 @@ Partial Public Class COVeR
         StoreCurNodeOrGroup = CurNodeOrGroup
 
         GHMgp = PictureBox1.CreateGraphics
+        GHMgp.Dispose()
         Times = 0
         NewX = 0
         NewY = 0
@@ -428,7 +429,9 @@ Partial Public Class COVeR
             CurrentGHM.CurTimeStep = ""
         End If
         CurrentGHM.MakeGHMforGroup(TempTree.SelectedNode.Text.ToUpper, tempi)
-        CurrentGHM.DrawLayout(PictureBox1.CreateGraphics)
+        GHMgp = PictureBox1.CreateGraphics
+        CurrentGHM.DrawLayout(GHMgp)
+        GHMgp.Dispose()
 
         ' Same replay of the tree selection after the diagram is rebuilt.
         If Not IsNothing(TempTree) Then
@@ -468,6 +471,7 @@ makeGHMfgp_Err:
         StoreCurNodeOrGroup = CurNodeOrGroup
 
         GHMgp = PictureBox1.CreateGraphics
+        GHMgp.Dispose()
         Times = 0
         NewX = 0
         NewY = 0
