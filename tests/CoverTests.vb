@@ -283,6 +283,23 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' Add Nodes to Tree on a node (not a submodel or group) leaves the tree as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub AddNodesToTreeOnNodeLeavesTree()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            SelectEntry(Cover, "Nodes\BOX")
+            CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
+            SelectEntry(Cover, "Nodes\BOX\20")
+            CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
+            Assert.Empty(CType(CoverControl(Cover, "TempTree"), MSTreeView).SelectedNode.Nodes)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A group canvas gets a box per group and connectors with the group heat flows; a layout
     ''' saved after moving a box brings the box back there on a new canvas, and undo restores the
     ''' canvas before the move.
