@@ -355,6 +355,31 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' Clear All Canvases after a group canvas leaves an empty canvas, without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ClearAllCanvasesAfterGroupCanvas()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, Rescue As Timer = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Answer = AnswerDialogs(Function(Dialog) False)
+            ' Should the canvas keep connectors without boxes, each repaint opens another error
+            ' box; this ends that loop so the test fails instead of hanging.
+            Rescue = New Timer With {.Interval = 1000}
+            AddHandler Rescue.Tick, Sub() If Messages.Count > 0 Then coverGlobals.CurrentGHM.HMConnectors.Clear()
+            Rescue.Start()
+            CType(CoverControl(Cover, "ClearCanvases"), MenuItem).PerformClick()
+            Assert.Empty(Messages)
+            Assert.Equal(0, coverGlobals.CurrentGHM.HMConnectors.Count)
+            Assert.Equal(0, coverGlobals.MinorGHM.HMBoxes.Count)
+        Finally
+            If Rescue IsNot Nothing Then Rescue.Stop()
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A major group's box counts each node once: STRUCTURE's heat at time 0 is that of its four
     ''' nodes (5 + 4 + 0 + 2), which its child groups PANELS and BOXES hold again.
     ''' </summary>
