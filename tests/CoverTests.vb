@@ -380,6 +380,26 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' Show Summary on a minor group canvas, with no major canvas made yet, turns the summary on
+    ''' without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowSummaryWithoutMajorCanvas()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Shown As Boolean = coverGlobals.MinorGHM.ShowSummary
+            Answer = AnswerDialogs(Function(Dialog) False)
+            CType(CoverControl(Cover, "ShowSummary"), MenuItem).PerformClick()
+            Assert.Empty(Messages)
+            Assert.Equal(Not Shown, coverGlobals.MinorGHM.ShowSummary)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A major group's box counts each node once: STRUCTURE's heat at time 0 is that of its four
     ''' nodes (5 + 4 + 0 + 2), which its child groups PANELS and BOXES hold again.
     ''' </summary>
