@@ -243,6 +243,23 @@ Public Class DataRuleTests
     End Sub
 
     ''' <summary>
+    ''' A node list longer than 2,000,000 names is sorted by QuickSortMT, which sorts the left part
+    ''' on a second thread: the list is whole and sorted when it returns. Here the largest name
+    ''' sits at the pivot, so the second thread gets all but one name.
+    ''' </summary>
+    <Fact>
+    Public Sub TheThreadedNodeSortReturnsTheWholeListSorted()
+        NewRun()
+        Dim Names(4999) As String
+        For i As Integer = 0 To 4998
+            Names(If(i < 2500, i, i + 1)) = "PANEL." & CStr((i * 7919) Mod 4999 + 1)
+        Next
+        Names(2500) = "PANEL.5000"
+        Common.QuickSortMT(Names, 0, 4999, True, CompareOptions.LongThenString, "DataTests")
+        Assert.Equal(Enumerable.Range(1, 5000).Select(Function(n) "PANEL." & CStr(n)).ToArray, Names)
+    End Sub
+
+    ''' <summary>
     ''' An output with a single submodel: each time starts with the submodel the last one ended with.
     ''' </summary>
     <Fact>
