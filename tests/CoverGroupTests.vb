@@ -109,6 +109,53 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' Add in the group list names a new top-level group after the highest GroupN there is, past
+    ''' Group9 too: eleven adds make Group1 to Group11.
+    ''' </summary>
+    <Fact>
+    Public Sub AddNamesGroupsPastGroup9()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            ShowTab(Cover, "GroupTab")
+            Dim List As TreeView = CoverControl(Cover, "GroupList")
+            List.SelectedNode = List.Nodes(0)
+            For i As Integer = 1 To 11
+                Press(Cover, "GroupToolbar", "GTB_Add")
+            Next
+            Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) "Group" & i).ToArray, coverGlobals.CoverData.Groups.Cast(Of tarpSession.tarpGroupCollection.tarpGroup).Select(Function(g) g.GroupName).Where(Function(n) n.StartsWith("Group")).ToArray)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A sweep with the left button and Ctrl held over a group's node list selects the swept
+    ''' nodes without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub CtrlSweepSelectsGroupNodes()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answering As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            ShowTab(Cover, "GroupTab")
+            Dim List As TreeView = CoverControl(Cover, "GroupList"), Nodes As ListView = CoverControl(Cover, "NodesInGroup")
+            List.SelectedNode = List.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).First(Function(n) n.Text = "STRUCTURE")
+            Application.DoEvents()
+            Assert.Equal(4, Nodes.Items.Count)
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Cover, {New KeyEventArgs(Keys.ControlKey Or Keys.Control)})
+            Dim Mouse = Sub(Action As String, Item As Integer) GetType(Control).GetMethod(Action, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Nodes, {New MouseEventArgs(MouseButtons.Left, 1, Nodes.Items(Item).Bounds.Left + 5, Nodes.Items(Item).Bounds.Top + Nodes.Items(Item).Bounds.Height \ 2, 0)})
+            Mouse("OnMouseDown", 0)
+            Mouse("OnMouseMove", 1)
+            Mouse("OnMouseMove", 2)
+            Mouse("OnMouseUp", 2)
+            Assert.Empty(Messages)
+            Assert.Equal({0, 1, 2}, Nodes.SelectedIndices.Cast(Of Integer).ToArray)
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A click on the idle group (submodel) heat flow panel writes the computed heat flows to the
     ''' .chf (Sub.chf) file; on the next load, a click while they are being computed reads them
     ''' back instead, with the values that were written.
@@ -155,6 +202,32 @@ Public Class CoverGroupTests
                 Next
                 Assert.Empty(Differ)
             End With
+        Finally
+            Answering.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A .cvr file whose extension is in capitals (MODEL.CVR) keeps its contents when the idle
+    ''' group and submodel heat flow panels are clicked: the heat flows go to MODEL.chf and
+    ''' MODELSub.chf beside it.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatFlowCacheKeepsUpperCaseCoverFile()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Messages As New List(Of String)
+        CloseCover(Cover)
+        Dim Cvr As String = Path.Combine(Folder, "MODEL.CVR")
+        File.Copy(Path.Combine(Folder, "model.cvr"), Cvr)
+        Dim Before() As Byte = File.ReadAllBytes(Cvr)
+        Cover = OpenCover(Folder, Cvr)
+        Dim Answering As Timer = Answer("", Messages), Status As StatusBar = CoverControl(Cover, "Status")
+        Dim Click = Sub(Panel As Integer) GetType(StatusBar).GetMethod("OnPanelClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Status, {New StatusBarPanelClickEventArgs(Status.Panels(Panel), MouseButtons.Left, 1, 0, 0)})
+        Try
+            Click(19)
+            Click(18)
+            Assert.Equal(Before, File.ReadAllBytes(Cvr))
+            Assert.True(File.Exists(Path.ChangeExtension(Cvr, ".chf")) And File.Exists(Path.Combine(Path.GetDirectoryName(Cvr), "MODELSub.chf")))
         Finally
             Answering.Stop()
             CloseCover(Cover)

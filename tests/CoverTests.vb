@@ -170,6 +170,28 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' A solver output file named without an extension builds a .cvr like model.out does.
+    ''' </summary>
+    <Fact>
+    Public Sub BuildsCoverFileFromOutputWithoutExtension()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Dim Watch As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            File.Copy(Path.Combine(Folder, "model.out"), Path.Combine(Folder, "OUTPUT"))
+            Dim Data As New coverDataObject With {.OutputFile = Path.Combine(Folder, "OUTPUT"), .CoverFilename = Path.Combine(Folder, "output.cvr"),
+                                                  .ProcessTemps = True, .ProcessHeats = True, .ProcessCaps = True}
+            Data.CreateFile(Nothing)
+            Watch.Stop()
+            Assert.Empty(Messages)
+            Data.LoadFile(Data.CoverFilename, False)
+            Assert.Equal(22.0!, Data.Temps.GetDataPoint(Data.Temps.GetNodeIndex("PANEL.10"), 1))
+        Finally
+            Watch.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Selecting a submodel, one of its nodes and a group plots their temperatures and heats and
     ''' fills the heat flow grid with the flows to their neighbours.
     ''' </summary>
@@ -195,6 +217,83 @@ Public Class CoverTests
             Assert.Equal({"9.0000", "10.0000", "9.5000"}, coverGlobals.CoverPlot.Series(3).YData)
             Row = FlowRow(Flows, "SPACE", "Rk")
             Assert.True(Row > 0)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' With env heats taken out of the heat to space, the heat flow matrix of a submodel at the
+    ''' time step picked in the plot grid fills the grid without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub SubmodelHeatFlowMatrixWithEnvRemoved()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Dim Remove As CheckBox = CoverControl(Cover, "RemoveEnvFromHeatToSpace"), View As ComboBox = CoverControl(Cover, "OutputMatrixOptions")
+        Dim WasRemoved As Boolean = Remove.Checked, WasView As Integer = View.SelectedIndex
+        Try
+            SelectEntry(Cover, "Nodes\BOX")
+            Dim Plot As DataGridView = CoverControl(Cover, "PlotDataGrid"), Flows As DataGridView = CoverControl(Cover, "HeatFlowGrid")
+            Plot.CurrentCell = Plot.Rows(7).Cells(1)
+            Remove.Checked = True
+            View.SelectedIndex = 2
+            Application.DoEvents()
+            Assert.Empty(Messages)
+            Assert.Equal("Show Heat Flow Matrix", View.Text)
+            Assert.True(Flows.Rows.Count > 9)
+        Finally
+            View.SelectedIndex = WasView
+            Remove.Checked = WasRemoved
+            Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A drag that starts on blank space below the tree entries and ends on a submodel selects
+    ''' that submodel and plots it, and the arrow key past the last entry leaves the selection as
+    ''' it is.
+    ''' </summary>
+    <Fact>
+    Public Sub DragFromBlankSpaceAndArrowPastLastEntry()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            Dim Tree As MSTreeView = CoverControl(Cover, "TempTree"), Last As TreeNode
+            Dim Press As Action(Of String, TreeNode, Integer) =
+                Sub(Action, Entry, Y) GetType(Control).GetMethod(Action, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tree, {New MouseEventArgs(MouseButtons.Left, 1, Entry.Bounds.Left + 2, Y, 0)})
+            Tree.ExpandAll()
+            Application.DoEvents()
+            Last = Tree.Nodes(0)
+            Do While Last.NextVisibleNode IsNot Nothing : Last = Last.NextVisibleNode : Loop
+            Assert.Null(Tree.GetNodeAt(Last.Bounds.Left + 2, Last.Bounds.Bottom + 4))
+            Dim Box As TreeNode = Tree.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "BOX")
+            Press("OnMouseDown", Last, Last.Bounds.Bottom + 4)
+            Press("OnMouseUp", Box, (Box.Bounds.Top + Box.Bounds.Bottom) \ 2)
+            Application.DoEvents()
+            Assert.Equal({Box}, Tree.SelectedNodes)
+            Assert.Equal({"32.5000", "33.5000", "33.0000"}, coverGlobals.CoverPlot.Series(0).YData)
+
+            Press("OnMouseDown", Last, (Last.Bounds.Top + Last.Bounds.Bottom) \ 2)
+            Press("OnMouseUp", Last, (Last.Bounds.Top + Last.Bounds.Bottom) \ 2)
+            GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tree, {New KeyEventArgs(Keys.Down)})
+            Assert.Equal({Last}, Tree.SelectedNodes)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Add Nodes to Tree on a node (not a submodel or group) leaves the tree as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub AddNodesToTreeOnNodeLeavesTree()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            SelectEntry(Cover, "Nodes\BOX")
+            CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
+            SelectEntry(Cover, "Nodes\BOX\20")
+            CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
+            Assert.Empty(CType(CoverControl(Cover, "TempTree"), MSTreeView).SelectedNode.Nodes)
         Finally
             CloseCover(Cover)
         End Try
@@ -232,6 +331,70 @@ Public Class CoverTests
             Cover.RestoreUndo()
             Assert.Equal(Left + 40, coverGlobals.MinorGHM.HMBoxes.Item("PANELS").Left)
         Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Show Nothing (Connector) redraws a group canvas without an error box, although the
+    ''' connector labels then start with "*".
+    ''' </summary>
+    <Fact>
+    Public Sub CanvasDrawsWithConnectorValuesHidden()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Answer = AnswerDialogs(Function(Dialog) False)
+            CType(CoverControl(Cover, "ShowRdkNothing"), MenuItem).PerformClick()
+            Assert.StartsWith("*", coverGlobals.CurrentGHM.HMConnectors.Item("PANELS-STRUCTURE").TextStr)
+            Assert.Empty(Messages)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Clear All Canvases after a group canvas leaves an empty canvas, without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ClearAllCanvasesAfterGroupCanvas()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, Rescue As Timer = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Answer = AnswerDialogs(Function(Dialog) False)
+            ' Should the canvas keep connectors without boxes, each repaint opens another error
+            ' box; this ends that loop so the test fails instead of hanging.
+            Rescue = New Timer With {.Interval = 1000}
+            AddHandler Rescue.Tick, Sub() If Messages.Count > 0 Then coverGlobals.CurrentGHM.HMConnectors.Clear()
+            Rescue.Start()
+            CType(CoverControl(Cover, "ClearCanvases"), MenuItem).PerformClick()
+            Assert.Empty(Messages)
+            Assert.Equal(0, coverGlobals.CurrentGHM.HMConnectors.Count)
+            Assert.Equal(0, coverGlobals.MinorGHM.HMBoxes.Count)
+        Finally
+            If Rescue IsNot Nothing Then Rescue.Stop()
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Show Summary on a minor group canvas, with no major canvas made yet, turns the summary on
+    ''' without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub ShowSummaryWithoutMajorCanvas()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Shown As Boolean = coverGlobals.MinorGHM.ShowSummary
+            Answer = AnswerDialogs(Function(Dialog) False)
+            CType(CoverControl(Cover, "ShowSummary"), MenuItem).PerformClick()
+            Assert.Empty(Messages)
+            Assert.Equal(Not Shown, coverGlobals.MinorGHM.ShowSummary)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
             CloseCover(Cover)
         End Try
     End Sub
@@ -336,6 +499,39 @@ Public Class CoverTests
             CType(GetType(coverConnectors).GetProperty("OK", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), Button).PerformClick()
             Assert.True(Canvas.HMConnectors.Item("PANELS-STRUCTURE").Visible)
             Assert.False(Canvas.HMConnectors.Item("BOXES-PANELS").Visible)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Heat of connectors the connector dialog hid is listed in the box summary as Not Shown, in
+    ''' the direction it flows, as the shown Radk heat is: PANELS (22.5) radiates 23.8 to SPACE
+    ''' (-270) and takes 0.06 from BOXES (32.5).
+    ''' </summary>
+    <Fact>
+    Public Sub HiddenConnectorHeatShowsAsNotShownInItsDirection()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder)
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Dim Canvas As GraphicalHMObjects = coverGlobals.CurrentGHM
+            Dim Connectors As New coverConnectors
+            Connectors.Show()
+            CType(GetType(coverConnectors).GetProperty("cmbConnectedToI", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), ComboBox).Text = "STRUCTURE"
+            CType(GetType(coverConnectors).GetProperty("cmbConnectedToJ", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), ComboBox).Text = "*"
+            CType(GetType(coverConnectors).GetProperty("OK", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Connectors), Button).PerformClick()
+            Assert.False(Canvas.HMConnectors.Item("PANELS-SPACE").Visible)
+
+            SelectEntry(Cover, "Groups\STRUCTURE\PANELS")
+            Dim Plot As DataGridView = CoverControl(Cover, "PlotDataGrid")
+            Plot.CurrentCell = Plot.Rows(6).Cells(1)
+            CType(CoverControl(Cover, "ResynchHeatFlows"), MenuItem).PerformClick()
+            Dim Summary As String() = CStr(Canvas.HMBoxes.Item("PANELS").Tag).Split({vbNewLine}, StringSplitOptions.None)
+            Assert.Contains("Radk Heat In: 0.12", Summary)
+            Assert.Contains("Rad+Rdk Heat In (Not Shown):0.06", Summary)
+            Assert.Contains("Rad+Rdk Heat Out (Not Shown):23.8", Summary)
+            Summary = CStr(Canvas.HMBoxes.Item("SPACE").Tag).Split({vbNewLine}, StringSplitOptions.None)
+            Assert.Contains("Rad+Rdk Heat In (Not Shown):23.8", Summary)
         Finally
             CloseCover(Cover)
         End Try

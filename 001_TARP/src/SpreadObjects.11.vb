@@ -14,9 +14,10 @@ Partial Public Class SpreadObjects
             Dim DataString As String
 
             While True
-                ' The loop ends only at "[/SpreadModel]". If the stream ends first, ReadLine
-                ' returns Nothing and Trim throws.
-                LineString = SessionTextStream.ReadLine.Trim
+                ' The loop ends at "[/SpreadModel]" or at the end of the stream.
+                LineString = SessionTextStream.ReadLine
+                If LineString Is Nothing Then Exit While
+                LineString = LineString.Trim
 
                 If LineString = "[SpreadModel]" Then
                 Else
@@ -47,19 +48,18 @@ Partial Public Class SpreadObjects
             End While
         End Sub
         ''' <summary>
-        ''' Both lists must be passed, because For Each over the default Nothing throws. Only the
-        ''' name and type lists are rebuilt. RequirementsHandles and DesignElementsHandles are left
+        ''' A list not passed counts as empty. Only the name and type lists are rebuilt. RequirementsHandles and DesignElementsHandles are left
         ''' as they are, yet they are looked up by the same index as the names.
         ''' </summary>
         Sub SynchronizeRequirementsAndDesignElements(Optional ByVal Requirements As List(Of SpreadRequirements) = Nothing, Optional Designs As List(Of SpreadDesigns) = Nothing)
 
             RequirementsName.Clear()
-            For Each CurSpreadRequirement As SpreadRequirements In Requirements
+            For Each CurSpreadRequirement As SpreadRequirements In If(Requirements, New List(Of SpreadRequirements))
                 RequirementsName.Add(CurSpreadRequirement.ComponentName)
             Next
             DesignElementsName.Clear()
             DesignElementsType.Clear()
-            For Each CurSpreadDesign As SpreadDesigns In Designs
+            For Each CurSpreadDesign As SpreadDesigns In If(Designs, New List(Of SpreadDesigns))
                 DesignElementsName.Add(CurSpreadDesign.DesignElementName)
                 DesignElementsType.Add(CurSpreadDesign.DesignElementType)
             Next

@@ -17,9 +17,10 @@ Partial Public Class SpreadObjects
                 Dim suffix As String
 
                 Do
-                    ' ReadLine returns Nothing at end of stream, so the file must contain
-                    ' [/SpreadRadiator] before it ends.
-                    LineString = SessionTextStream.ReadLine().Trim()
+                    ' The loop ends at [/SpreadRadiator] or at the end of the stream.
+                    LineString = SessionTextStream.ReadLine()
+                    If LineString Is Nothing Then Exit Do
+                    LineString = LineString.Trim()
                     If LineString = "[SpreadRadiator]" Then
                     ElseIf LineString = "[/SpreadRadiator]" Then
                         ' This is the only way out of the loop. The closing tag is consumed,
@@ -41,10 +42,11 @@ Partial Public Class SpreadObjects
                         If (prefix <> "DateEntry") AndAlso (prefix <> "DateModified") AndAlso (Not prefix.Contains("Units")) AndAlso (Not prefix.Contains("Name")) AndAlso (Not prefix.Contains("Type")) AndAlso (Not prefix.Contains("Number")) AndAlso (prefix <> "HasEmbeddedPipes") AndAlso (prefix <> "Coating") AndAlso (prefix <> "WorkingFluid") AndAlso (prefix <> "DualBore") AndAlso (prefix <> "Mnemonic") AndAlso (prefix <> "OuterLayer") AndAlso (prefix <> "Component") AndAlso (prefix <> "Material") Then
                             ' Values mentioning Heater or Control are also left unchecked.
                             If (Not suffix.Contains("Heater")) AndAlso (Not suffix.Contains("Control")) Then
-                                ' Only warns; reading continues and the Select Case below still
-                                ' receives the value.
+                                ' Warns and skips the value; reading continues and the field keeps
+                                ' its default.
                                 If IsNumericPlus(suffix) = False Then
                                     MsgBox("Warning: Non-Numeric (" & suffix & ") found for Radiator Design parameter " & prefix)
+                                    prefix = ""
                                 End If
                             End If
                         End If

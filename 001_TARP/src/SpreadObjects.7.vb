@@ -14,9 +14,11 @@ Partial Public Class SpreadObjects
                 Dim ReadString, ValueString As String
 
                 Do
-                    ' ReadLine returns Nothing at the end of the stream and Trim then throws, so
-                    ' the file must contain the closing tag for this record.
-                    Dim LineString As String = SessionTextStream.ReadLine.Trim
+                    ' The loop ends at the closing tag for this record or at the end of the
+                    ' stream.
+                    Dim LineString As String = SessionTextStream.ReadLine
+                    If LineString Is Nothing Then Exit Do
+                    LineString = LineString.Trim
                     ' Tag lines have no colon, so they jump past the split and the numeric check.
                     If LineString = "[SpreadHeatpipe]" Then GoTo JustDateEntry
                     If LineString = "[/SpreadHeatpipe]" Then Exit Do 'we are done and can exit!
@@ -38,9 +40,12 @@ Partial Public Class SpreadObjects
                        ReadString <> "Mnemonic" AndAlso ReadString <> "OuterLayer" AndAlso ReadString <> "Component" AndAlso ReadString <> "Material" AndAlso Not (ValueString.Contains("Heater")) AndAlso Not (ValueString.Contains("Control")) Then
                         ' Keys holding text, dates or units are skipped, as is any value
                         ' containing "Heater" or "Control", so only fields meant to be numbers
-                        ' raise the box. The warning does not stop the read, and the conversion
-                        ' below still runs on the same text.
-                        If Not Common.IsNumericPlus(ValueString) Then MsgBox("Warning: Non-Numeric (" & ValueString & ") found for Heatpipe parameter " & ReadString)
+                        ' raise the box. The warning does not stop the read; the value is skipped
+                        ' and the field keeps its default.
+                        If Not Common.IsNumericPlus(ValueString) Then
+                            MsgBox("Warning: Non-Numeric (" & ValueString & ") found for Heatpipe parameter " & ReadString)
+                            ReadString = ""
+                        End If
                     End If
 JustDateEntry:                'last little bit is if the string "[/DateEntry]" came trhough, for some reason...
 
@@ -194,7 +199,9 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                 Dim ReadString, ValueString As String
 
                 Do
-                    Dim LineString As String = SessionTextStream.ReadLine.Trim
+                    Dim LineString As String = SessionTextStream.ReadLine
+                    If LineString Is Nothing Then Exit Do
+                    LineString = LineString.Trim
                     If LineString = "[SpreadHeaterBus]" Then GoTo JustDateEntry
                     If LineString = "[/SpreadHeaterBus]" Then Exit Do 'we are done and can exit!
                     If LineString = "[DateEntry]" Then ReadString = "DateEntry" : GoTo JustDateEntry
@@ -208,7 +215,10 @@ JustDateEntry:                'last little bit is if the string "[/DateEntry]" c
                     If ReadString <> "DateEntry" AndAlso ReadString <> "DateModified" AndAlso Not (ReadString.Contains("Units")) AndAlso Not (ReadString.Contains("Name")) AndAlso Not (ReadString.Contains("Type")) AndAlso Not (ReadString.Contains("Number")) AndAlso
                        ReadString <> "HasEmbeddedPipes" AndAlso ReadString <> "Coating" AndAlso ReadString <> "WorkingFluid" AndAlso ReadString <> "DualBore" AndAlso ReadString <> "AlwaysEnabled" AndAlso
                        ReadString <> "Mnemonic" AndAlso ReadString <> "OuterLayer" AndAlso ReadString <> "Component" AndAlso ReadString <> "Material" AndAlso Not (ValueString.Contains("Heater")) AndAlso Not (ValueString.Contains("Control")) Then
-                        If Not Common.IsNumericPlus(ValueString) Then MsgBox("Warning: Non-Numeric (" & ValueString & ") found for HeaterBus parameter " & ReadString)
+                        If Not Common.IsNumericPlus(ValueString) Then
+                            MsgBox("Warning: Non-Numeric (" & ValueString & ") found for HeaterBus parameter " & ReadString)
+                            ReadString = ""
+                        End If
                     End If
 JustDateEntry:                'last little bit is if the string "[/DateEntry]" came trhough, for some reason...
                     Select Case ReadString
