@@ -45,8 +45,6 @@ L0:     If Err.Number Then
         Dim ii As Integer
         Dim x As Single = 0
         Dim y As Single = 0
-        Dim g As Graphics = PictureBox1.CreateGraphics
-        g.Dispose()
 
         ' The value stays at Byte.MaxValue (255) when no build caption matches, which is the Clear
         ' case. 255 fails every level test below, so no group boxes are added. Levels 0 to 4 are

@@ -17,7 +17,6 @@ Partial Public Class COVeR
     Private Sub AddSelectedGroup_Click(sender As Object, e As System.EventArgs) Handles AddSelMajorGroup.Click, AddSelMinorGroup.Click, AddSelSubGroup.Click, AddSelSub2Group.Click, AddSelSub3Group.Click, AddSelectedGroup.Click
         Dim Counter As Integer, BoxCounter As Integer                                            'Loop counters.
         Dim XPointer As Single, YPointer As Single                                               'Position of next heat flow box to add.
-        Dim curGraphicsObject As Graphics                                                             'Graphics object to put heat flow boxes on.
         Dim GroupLevel As Byte
         Dim NodeOrGroup As String
         Dim BlankModel As Boolean = True     'True if model is blank.
@@ -42,9 +41,6 @@ ErrorHandler:
             Exit Sub
         End If
 
-        'Get a graphics worksheet.
-        curGraphicsObject = PictureBox1.CreateGraphics
-        curGraphicsObject.Dispose()
 
 
         XPointer = 0

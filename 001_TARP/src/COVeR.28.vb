@@ -282,8 +282,6 @@ Partial Public Class COVeR
 
         StoreCurNodeOrGroup = CurNodeOrGroup
 
-        GHMgp = PictureBox1.CreateGraphics
-        GHMgp.Dispose()
         Times = 0
         NewX = 0
         NewY = 0
@@ -461,7 +459,6 @@ makeGHMfgp_Err:
         Dim StoreCurNodeOrGroup As String
         Dim Times As Single
         Dim NewX As Single, NewY As Single
-        Dim GHMgp As System.Drawing.Graphics
 
         If IsNothing(CoverGUIIndex) Then CoverGUIIndex = 0
         CoverGUIIndex += 1
@@ -470,8 +467,6 @@ makeGHMfgp_Err:
 
         StoreCurNodeOrGroup = CurNodeOrGroup
 
-        GHMgp = PictureBox1.CreateGraphics
-        GHMgp.Dispose()
         Times = 0
         NewX = 0
         NewY = 0

@@ -21,7 +21,6 @@ Partial Public Class COVeR
         Dim TextMatrix(6, 500) As String
         Dim ForceLeftAlignment() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R"}
         Dim TimeLog As String = ""
-        Dim HeatFlowLayoutSuspended As Boolean = False
 
         On Error GoTo Errorhandler
         Dim NewPref As New tarpSession.tarpPreference()
@@ -570,7 +569,6 @@ line4:
 
             ' Layout is suspended while rows are rebuilt and resumed after sizing.
             HeatFlowGrid.SuspendLayout()
-            HeatFlowLayoutSuspended = True
             HeatFlowGrid.Rows.Clear()
             TimeLog &= vbNewLine & "Add HeatGrid Cols:" & (Now.Ticks - StartTime) / 10000000
             StartTime = Now.Ticks
@@ -1273,7 +1271,6 @@ line6:
             End If
 
             HeatFlowGrid.ResumeLayout()
-            HeatFlowLayoutSuspended = False
 
 
 line7:
@@ -1304,7 +1301,7 @@ line8:
 ' cleared so the tree can select again, and whatever was already drawn or filled is left as it is.
 Errorhandler:
         MsgBox("Error in RefreshData Method:" & vbNewLine & Err.Description & vbNewLine & "Progress:" & Progress)
-        If HeatFlowLayoutSuspended Then HeatFlowGrid.ResumeLayout()
+        HeatFlowGrid.ResumeLayout()
         StillInTempTreeSelect = False
         Exit Sub
 

@@ -743,10 +743,10 @@ ExitFunction:
                     'Check for file in Session directory
                     If Filename Like "*\*" Then     'Filename contains backslash character
                         Filename = FSO.GetParentFolderName(TARPSession.SessionFilename) & "\" & Filename
-                        Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                        Filename = CollapseDoubledSeparators(Filename)
                     Else
                         Filename = FSO.GetParentFolderName(TARPSession.SessionFilename) & "\" & FSO.GetFileName(Filename)
-                        Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                        Filename = CollapseDoubledSeparators(Filename)
                     End If
 
                     If FSO.FileExists(Filename) Then

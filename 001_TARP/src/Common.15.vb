@@ -269,7 +269,7 @@ Partial Module Common
                     strTestFile = AlternateDirectories(iii) & "\" & GetFileName(FileName)
                     ' Collapses the double backslash produced when an alternate folder already
                     ' ends in "\".
-                    strTestFile = Left(strTestFile, 1) & Replace(Mid(strTestFile, 2), "\\", "\")
+                    strTestFile = CollapseDoubledSeparators(strTestFile)
 
                     ' On success File is left on the copy that was found, so File.FullName gives
                     ' the path actually located.
@@ -412,6 +412,14 @@ NotExists:
         End Sub
 
     End Class
+
+    ''' <summary>
+    ''' Collapses the doubled "\" left when a folder that ends in "\" is joined with "\" and a
+    ''' name, and keeps the leading "\\" of a network path.
+    ''' </summary>
+    Public Function CollapseDoubledSeparators(ByVal FilePath As String) As String
+        Return If(FilePath.StartsWith("\\"), "\", "") & FilePath.Replace("\\", "\")
+    End Function
 
     ''' <summary>
     ''' Chosen per CheckIfSorted instance and handed to CompareValues for each comparison.

@@ -101,7 +101,7 @@ Partial Module Common
                                         For i = First + 1 To Last
                                             ' A key without "." is taken whole as its own
                                             ' prefix.
-                                            If Middle = KeyPrefix(SortArray(i)) Then
+                                            If Middle = SortArray(i).Split("."c)(0) Then
                                                 tempLast += 1
                                             Else
                                                 If tempLast - tempFirst > tempBiggestLast - tempBiggestFirst Then
@@ -109,7 +109,7 @@ Partial Module Common
                                                     tempBiggestLast = tempLast
                                                     Middle2 = Middle
                                                 End If
-                                                Middle = KeyPrefix(SortArray(i))
+                                                Middle = SortArray(i).Split("."c)(0)
                                                 tempFirst = i
                                                 tempLast = i
                                             End If
@@ -472,11 +472,6 @@ ErrorHandler:
         ' the caller supplied it.
         MsgBox("Error in QuickSort" & VB.Constants.vbCrLf & Err.Description & VB.Constants.vbCrLf & "at line number " & Err.Erl & VB.Constants.vbCrLf & "Please contact Example Engineering Support at support@vendor.example" & IIf(CallingFunction <> "Unknown", VB.Constants.vbCrLf & "Called from " & CallingFunction, ""))
     End Sub
-
-    Private Function KeyPrefix(ByVal Key As String) As String
-        If Key.IndexOf(".") = -1 Then Return Key
-        Return Key.Substring(0, Key.IndexOf("."))
-    End Function
 
 
 End Module

@@ -385,34 +385,26 @@ Partial Public Class GraphicalHMObjects
             If ShowSummary Then
                 Dim SumFont As New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)
                 Dim SumBack As New SolidBrush(Color.PaleGoldenrod)
-                Dim SumPen As New Pen(Color.Black)
-                Dim SumBrush As New SolidBrush(Color.Black)
                 XSizes = G.MeasureString(HMConnectors.Item(SelectedObject).Tag, SumFont)
                 MaxSize.Width = XSizes.Width
                 MaxSize.Height = XSizes.Height
                 G.FillRectangle(SumBack, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-                G.DrawRectangle(SumPen, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-                G.DrawString(HMConnectors.Item(SelectedObject).Tag, SumFont, SumBrush, G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
+                G.DrawRectangle(Pens.Black, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
+                G.DrawString(HMConnectors.Item(SelectedObject).Tag, SumFont, Brushes.Black, G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
                 SumFont.Dispose()
                 SumBack.Dispose()
-                SumPen.Dispose()
-                SumBrush.Dispose()
             End If
         ElseIf SelectedType = "Box" And SelectedObject <> "" And ShowSummary Then
             Dim SumFont As New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)
             Dim SumBack As New SolidBrush(Color.PaleGoldenrod)
-            Dim SumPen As New Pen(Color.Black)
-            Dim SumBrush As New SolidBrush(Color.Black)
             XSizes = G.MeasureString(HMBoxes.Item(SelectedObject).Tag, SumFont)
             MaxSize.Width = XSizes.Width
             MaxSize.Height = XSizes.Height
             G.FillRectangle(SumBack, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-            G.DrawRectangle(SumPen, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
-            G.DrawString(HMBoxes.Item(SelectedObject).Tag, SumFont, SumBrush, G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
+            G.DrawRectangle(Pens.Black, G.VisibleClipBounds.Width - XSizes.Width - 1, 0, XSizes.Width, XSizes.Height)
+            G.DrawString(HMBoxes.Item(SelectedObject).Tag, SumFont, Brushes.Black, G.VisibleClipBounds.Width - XSizes.Width - 1, 0)
             SumFont.Dispose()
             SumBack.Dispose()
-            SumPen.Dispose()
-            SumBrush.Dispose()
 
         End If
 

@@ -426,22 +426,7 @@ Partial Public Class SpreadObjects
                         MySpreadSensor.Stability.Text = .Stability.Last.ToString
                         MySpreadSensor.StabilityUnits.Text = .StabilityUnits.ToString
                         MySpreadSensor.Mnemonic.Text = .Mnemonic.Last.ToString
-                        If .SensorType.Count > 0 Then
-                            Select Case .SensorType.Last
-                                Case SensorType.Thermistor
-                                    MySpreadSensor.SensorType.Text = "Thermistor"
-                                Case SensorType.PRT
-                                    MySpreadSensor.SensorType.Text = "PRT"
-                                Case SensorType.Thermocouple
-                                    MySpreadSensor.SensorType.Text = "Thermocouple"
-                                Case SensorType.SiliconDiode
-                                    MySpreadSensor.SensorType.Text = "SiliconDiode"
-                                Case SensorType.Cernox
-                                    MySpreadSensor.SensorType.Text = "Cernox"
-                                Case SensorType.Other
-                                    MySpreadSensor.SensorType.Text = "Other"
-                            End Select
-                        End If
+                        If .SensorType.Count > 0 Then MySpreadSensor.SensorType.Text = .SensorType.Last.ToString
                     End With
                 End If
                 MySpreadSensor.DateModified.Text = Now.ToString

@@ -265,10 +265,10 @@ Partial Public Class ThermalModel
                                     ' Each line of paths.txt is tried in order, and the first
                                     ' existing file wins. Doubled backslashes are collapsed, so
                                     ' "C:\lib\" plus "a.inc" becomes "C:\lib\a.inc".
-                                    If fso.FileExists(If(Left(SearchPaths(PathIndex), 2) = "\\", "\", "") & (SearchPaths(PathIndex) & "\" & NewFile).Replace("\\", "\")) Then
+                                    If fso.FileExists(CollapseDoubledSeparators(SearchPaths(PathIndex) & "\" & NewFile)) Then
                                         InputsIndex = InputsIndex + 1
-                                        Inputs(InputsIndex) = Common.OpenStreamReader(If(Left(SearchPaths(PathIndex), 2) = "\\", "\", "") & (SearchPaths(PathIndex) & "\" & NewFile).Replace("\\", "\"), True, True, True)
-                                        If If(Left(SearchPaths(PathIndex), 2) = "\\", "\", "") & (SearchPaths(PathIndex) & "\" & NewFile).Replace("\\", "\").ToUpper = RadkFile.ToUpper Then
+                                        Inputs(InputsIndex) = Common.OpenStreamReader(CollapseDoubledSeparators(SearchPaths(PathIndex) & "\" & NewFile), True, True, True)
+                                        If CollapseDoubledSeparators(SearchPaths(PathIndex) & "\" & NewFile).ToUpper = RadkFile.ToUpper Then
                                             Outputs(OutputsIndex).WriteLine("C ***BEGIN RADK FILE***")
                                             InRadk = True
                                         End If

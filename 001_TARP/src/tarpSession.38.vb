@@ -213,30 +213,30 @@ Problem:
 								If dh(j1).ToUpper.Contains("SCREENCAPTURE") AndAlso dh(j1).ToUpper.Contains("HAS BEEN SAVED") Then
 									' File.Move fails if the destination already exists, so any
 									' PNG left from an earlier run is removed first.
-									If Dir(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\")) <> "" Then
-										Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"))
+									If Dir(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".png")) <> "" Then
+										Kill(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".png"))
 									End If
-									' Replace("\\", "\") collapses a doubled separator when
+									' CollapseDoubledSeparators collapses a doubled separator when
 									' OutputPath ends in "\". For example, "C:\out\" & "\A.png"
 									' becomes "C:\out\A.png".
-									Screenshotfilename = If(Strings.Left(Path.GetDirectoryName(DwgFilename), 2) = "\\", "\", "") & (Path.GetDirectoryName(DwgFilename) & "\" & dh(j1).Split(" "c)(2)).Replace("\\", "\")
+									Screenshotfilename = CollapseDoubledSeparators(Path.GetDirectoryName(DwgFilename) & "\" & dh(j1).Split(" "c)(2))
 									If Screenshotfilename.ToLower Like "*.bmp" Then
-										File.Move(Screenshotfilename, If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
-										ImageBitmap = New Bitmap(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
-										ImageBitmap.Save(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"), ImageFormat.Png)
+										File.Move(Screenshotfilename, CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp"))
+										ImageBitmap = New Bitmap(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp"))
+										ImageBitmap.Save(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".png"), ImageFormat.Png)
 										' The bitmap keeps its source file open until disposed, so
 										' it must be disposed before the BMP can be deleted. The
 										' GIF branch follows the same order.
 										ImageBitmap.Dispose()
-										Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp").Replace("\\", "\"))
+										Kill(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".bmp"))
 									ElseIf Screenshotfilename.ToLower Like "*.png" Then
-										File.Move(Screenshotfilename, If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"))
+										File.Move(Screenshotfilename, CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".png"))
 									ElseIf Screenshotfilename.ToLower Like "*.gif" Then
-										File.Move(Screenshotfilename, If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
-										b1 = Image.FromFile(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
-										b1.Save(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".png").Replace("\\", "\"), ImageFormat.Png)
+										File.Move(Screenshotfilename, CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".gif"))
+										b1 = Image.FromFile(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".gif"))
+										b1.Save(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".png"), ImageFormat.Png)
 										b1.Dispose()
-										Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & GroupViews(j).GroupViewName & ".gif").Replace("\\", "\"))
+										Kill(CollapseDoubledSeparators(OutputPath & "\" & GroupViews(j).GroupViewName & ".gif"))
 									End If
 									Exit For
 								End If
@@ -247,7 +247,7 @@ Problem:
 
 				' Make the Album
 				PowerPointApp = New PowerPoint.Application
-				If Dir(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\")) <> "" Then Kill(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\"))
+				If Dir(CollapseDoubledSeparators(OutputPath & "\" & AlbumName & ".pptx")) <> "" Then Kill(CollapseDoubledSeparators(OutputPath & "\" & AlbumName & ".pptx"))
 				Presentation = PowerPointApp.Presentations.Add(Office.MsoTriState.msoFalse)
 				If Not IsNothing(xlApp) Then
 					xlApp.Visible = False
@@ -353,7 +353,7 @@ Problem:
 
 				' Save the Albums
 				Presentation.Slides(1).Delete()
-				Presentation.SaveAs(If(Strings.Left(OutputPath, 2) = "\\", "\", "") & (OutputPath & "\" & AlbumName & ".pptx").Replace("\\", "\"),
+				Presentation.SaveAs(CollapseDoubledSeparators(OutputPath & "\" & AlbumName & ".pptx"),
 									PowerPoint.PpSaveAsFileType.ppSaveAsDefault,
 									Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
 				Presentation.Close()

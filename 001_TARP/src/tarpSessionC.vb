@@ -1428,7 +1428,7 @@ LASTCOLUMN:
                         tarpUserDataSets(i).HeatFlowData.GroupFile = SessionFilename
                     Else
                         If FSO.FolderExists(FSO.GetParentFolderName(tarpUserDataSets(i).SourceFile)) Then ' no session so save temp_group_session in dataset folder
-                            tarpUserDataSets(i).HeatFlowData.GroupFilename = If(Strings.Left(FSO.GetParentFolderName(tarpUserDataSets(i).SourceFile), 2) = "\\", "\", "") & (FSO.GetParentFolderName(tarpUserDataSets(i).SourceFile) & "\temp_group_session.trp").Replace("\\", "\")
+                            tarpUserDataSets(i).HeatFlowData.GroupFilename = CollapseDoubledSeparators(FSO.GetParentFolderName(tarpUserDataSets(i).SourceFile) & "\temp_group_session.trp")
                             tarpUserDataSets(i).HeatFlowData.GroupFile = tarpUserDataSets(i).HeatFlowData.GroupFilename
                             tarpGlobals.CurSession.SaveSession(tarpUserDataSets(i).HeatFlowData.GroupFile)
                         End If

@@ -15,7 +15,7 @@ Partial Public Class tarpSession
             ' FileShare.ReadWrite lets the file be read while another program still has it open
             ' for writing. FileMode.Open throws if the file does not exist. Doubled backslashes
             ' are collapsed before opening, and Filename keeps the collapsed path.
-            MyBase.New(If(Path.StartsWith("\\"), "\", "") & Path.Replace("\\", "\"))
+            MyBase.New(CollapseDoubledSeparators(Path))
         End Sub
     End Class
 
@@ -29,11 +29,11 @@ Partial Public Class tarpSession
         Inherits Common.StreamWriterPlus
 #Region "Constructors"
         Public Sub New(ByRef Path As String)
-            MyBase.New(If(Path.StartsWith("\\"), "\", "") & Path.Replace("\\", "\"), True)
+            MyBase.New(CollapseDoubledSeparators(Path), True)
         End Sub
 
         Public Sub New(ByRef Path As String, ByVal Append As Boolean)
-            MyBase.New(If(Path.StartsWith("\\"), "\", "") & Path.Replace("\\", "\"), Not Append)
+            MyBase.New(CollapseDoubledSeparators(Path), Not Append)
         End Sub
 
 #End Region

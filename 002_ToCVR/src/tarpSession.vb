@@ -50,10 +50,10 @@ Public Class tarpSession
                     Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & FSO2.GetFileName(Filename)
                     ' Collapses a doubled separator when the session folder already ends in one,
                     ' e.g. "C:\" & "\" & "a.txt" gives "C:\\a.txt", which becomes "C:\a.txt".
-                    Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                    Filename = CollapseDoubledSeparators(Filename)
                 Else
                     Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & Filename
-                    Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                    Filename = CollapseDoubledSeparators(Filename)
                 End If
                 If FSO2.FileExists(Filename) Then
                 ElseIf CheckHomePath _
@@ -61,7 +61,7 @@ Public Class tarpSession
                     ' Only the file name is kept, so any folder part of the original path is
                     ' dropped.
                     Filename = Environment.GetEnvironmentVariable("TARP_HOME") & "\" & FSO2.GetFileName(Filename)
-                    Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                    Filename = CollapseDoubledSeparators(Filename)
                     If FSO2.FileExists(Filename) Then
                     ElseIf CheckAppPath Then
                     End If
@@ -85,16 +85,16 @@ Public Class tarpSession
             ElseIf CheckSessionDir Then
                 If Filename Like "*\*" Then
                     Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & Filename
-                    Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                    Filename = CollapseDoubledSeparators(Filename)
                 Else
                     Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & FSO2.GetFileName(Filename)
-                    Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                    Filename = CollapseDoubledSeparators(Filename)
                 End If
                 If FSO2.FileExists(Filename) Then
                 ElseIf CheckHomePath _
                 And Environment.GetEnvironmentVariable("TARP_HOME") <> vbNullString Then
                     Filename = Environment.GetEnvironmentVariable("TARP_HOME") & "\" & FSO2.GetFileName(Filename)
-                    Filename = If(Filename.StartsWith("\\"), "\", "") & Filename.Replace("\\", "\")
+                    Filename = CollapseDoubledSeparators(Filename)
                     If FSO2.FileExists(Filename) Then
                     ElseIf CheckAppPath Then
                     End If
