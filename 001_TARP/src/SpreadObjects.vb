@@ -235,8 +235,11 @@ Partial Public Class SpreadObjects
 
             ' Reads the same fixed file that the other branch writes.
             Dim reader As New System.IO.StreamReader("C:\Temp\temp_Spread.spd")
-            Call ReadFromSession(reader)
-            reader.Close()
+            Try
+                Call ReadFromSession(reader)
+            Finally
+                reader.Close()
+            End Try
         End If
 
     End Sub
