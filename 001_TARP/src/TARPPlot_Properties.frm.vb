@@ -497,12 +497,15 @@ Partial Friend Class tarpPlot_Properties
 		
 		If InStr(1, tmp, ":") Then
             MsgBox("Character "":"" is not allowed in Sheet names or Group/Parameter names")
+			Plot_Sheet.Text = CurrentPlot.SheetName
 			Cancel = True
 		ElseIf InStr(1, tmp, "\") Then 
             MsgBox("Character ""\"" is not allowed in Sheet names or Group/Parameter names")
+			Plot_Sheet.Text = CurrentPlot.SheetName
 			Cancel = True
 		ElseIf InStr(1, tmp, "*") Then 
             MsgBox("Character ""*"" is not allowed in Sheet names or Group/Parameter names")
+			Plot_Sheet.Text = CurrentPlot.SheetName
 			Cancel = True
 		Else
 			For i = 0 To tarpSession.tarpDataSets.Count - 1
@@ -561,6 +564,12 @@ Partial Friend Class tarpPlot_Properties
 					GoTo EventExitSub
 				End If
 			Next i
+			If tmp = "" Then
+				MsgBox("Sheet names cannot be empty")
+				Plot_Sheet.Text = CurrentPlot.SheetName
+				Cancel = True
+				GoTo EventExitSub
+			End If
 			
 			If tmp.IndexOf("/") <> -1 Or tmp.IndexOf("\") <> -1 Or tmp.IndexOf("*") <> -1 Or tmp.IndexOf("?") <> -1 Or tmp.IndexOf("[") <> -1 Or tmp.IndexOf("]") <> -1 Then
 				MsgBox("The following characters are not allowed in Excel sheet names: / \ ? * [ and ]")
@@ -635,9 +644,9 @@ EventExitSub:
 				Case 5
 					SeriesData.MarkerBackColor = Marker_BackColor.Text
 				Case 6
-					If IsNumericPlus(Marker_Size.Text) Then
+					If IsNumericPlus(Marker_Size.Text) AndAlso CDbl(Marker_Size.Text) >= -0.5 AndAlso CDbl(Marker_Size.Text) < 255.5 Then
 						' CByte throws OverflowException outside 0-255 and rounds fractions.
-						' Values that are not numeric fall back to a size of 3.
+						' Values that are not numeric or out of range fall back to a size of 3.
 						SeriesData.MarkerSize = CByte(Marker_Size.Text)
 					Else
 						SeriesData.MarkerSize = 3
@@ -645,9 +654,9 @@ EventExitSub:
 				Case 7
 					SeriesData.MarkerShadow = IIf(Shadow.CheckState = System.Windows.Forms.CheckState.Checked, True, False)
 				Case 8
-					If IsNumericPlus(Marker_Freq.Text) Then
-						' Same byte range as the marker size. Values that are not numeric fall
-						' back to 1.
+					If IsNumericPlus(Marker_Freq.Text) AndAlso CDbl(Marker_Freq.Text) >= -0.5 AndAlso CDbl(Marker_Freq.Text) < 255.5 Then
+						' Same byte range as the marker size. Values that are not numeric or out
+						' of range fall back to 1.
 						SeriesData.MarkerFrequency = CByte(Marker_Freq.Text)
 					Else
 						SeriesData.MarkerFrequency = 1
