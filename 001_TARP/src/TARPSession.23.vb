@@ -102,10 +102,10 @@ Partial Public Class tarpSession
                         ' list may hold either form.
                         If NodeIndex = -1 Then NodeIndex = BinarySearch(NodeList(i), ConstantNodeList, 0, -1, 0, -1)
                         If NodeIndex <> -1 Then ''' We have a constant node
+                            TmpConstNodeList(ConstNodeCnt) = ConstantNodeList(NodeIndex)
                             ' Maps the list position to the data position. From here NodeIndex
                             ' addresses ConstantData, not the search result.
                             NodeIndex = ConstantNodeIndexes(NodeIndex)
-                            TmpConstNodeList(ConstNodeCnt) = ConstantNodeList(NodeIndex)
                             TmpConstData(ConstNodeCnt) = ConstantData(NodeIndex)
                             ' Indexes are renumbered to the new positions. After the call
                             ' ConstantNodeIndexes and VaryingNodeIndexes map each entry to itself
@@ -344,14 +344,14 @@ FoundEnd:
                         ''' now  get the parameter name and input value
                         key = CurLine.Substring(0, CurLine.IndexOf("=")).Trim
 
-                        If CurLine.Trim Like "*=" Then ''' No value given
+                        If CurLine.Substring(CurLine.IndexOf("=") + 1).Trim = "" Then ''' No value given
                             ParamValue = ""
                         Else
                             ParamValue = CurLine.Substring(CurLine.IndexOf("=") + 1).Trim
                         End If
-                        ' Every value containing SINDA85 is read with that text replaced by
-                        ' C&R_OUT, so no field is ever loaded with SINDA85.
-                        ParamValue = ParamValue.Replace("SINDA85", "C&R_OUT")
+                        ' Every value but the file name is read with SINDA85 replaced by
+                        ' C&R_OUT.
+                        If key <> "File" Then ParamValue = ParamValue.Replace("SINDA85", "C&R_OUT")
                         ' Empty values are skipped, so the field keeps whatever it held before.
                         If ParamValue = "" Then Continue Do
                         ''Evalute provided value and load proper variable
@@ -464,10 +464,13 @@ FoundEnd:
                     .IncludeTimeMax = IncludeTimeMax
                     .IncludeDelta = IncludeDelta
                     .DoNotOutputNodalData = DoNotOutputNodalData
-                    ' Only settings and the two timestep arrays are copied. Node lists, node data,
-                    ' SSIndex, the cycle indexes, counts and intervals keep the new object's
-                    ' defaults. GetUpperBound throws if OutputTimeStepsBool or TimeSteps is
-                    ' Nothing.
+                    .SSIndex = SSIndex
+                    .LastCycleStart = LastCycleStart
+                    .LastCycleEnd = LastCycleEnd
+                    .TimestepOutputInterval = TimestepOutputInterval
+                    .TimestepSkipInterval = TimestepSkipInterval
+                    ' Node lists, node data and counts keep the new object's defaults.
+                    ' GetUpperBound throws if OutputTimeStepsBool or TimeSteps is Nothing.
                     ReDim .OutputTimeStepsBool(OutputTimeStepsBool.GetUpperBound(0))
                     ReDim .TimeSteps(TimeSteps.GetUpperBound(0))
                     For ni = 0 To OutputTimeStepsBool.GetUpperBound(0)
@@ -475,9 +478,12 @@ FoundEnd:
                         ' leaves this dataset as it is.
                         .OutputTimeStepsBool(ni) = OutputTimeStepsBool(ni)
                         ' TimeSteps may be shorter than the flag array, and names past its end are
-                        ' not copied. If it is longer, its extra entries in the clone stay
-                        ' Nothing.
+                        ' not copied. If it is longer, its extra entries are copied after this
+                        ' loop.
                         If ni <= TimeSteps.GetUpperBound(0) Then .TimeSteps(ni) = TimeSteps(ni)
+                    Next
+                    For ni = OutputTimeStepsBool.GetUpperBound(0) + 1 To TimeSteps.GetUpperBound(0)
+                        .TimeSteps(ni) = TimeSteps(ni)
                     Next
                 End With
                 Return NewDataset
