@@ -222,15 +222,17 @@ Partial Public Class tarpSession
 
                                 Else
                                     If MinorGroupNamesSorted(BinarySearch(MinorGroupNames(i), SubmodelGroupNames, Common.CompareOptions.None, -1, 0, -1)).ToUpper <> ExpandedGroup.ToUpper AndAlso MinorGroupNamesSorted(BinarySearch(MinorGroupNames(j), SubmodelGroupNames, Common.CompareOptions.None, -1, 0, -1)).ToUpper <> ExpandedGroup.ToUpper Then
+                                        Continue For
                                     End If
 
 
                                     'If either group is the super group, check all previous supergroups. This is going to be a relative nightmare to handle.  
                                     For m = 0 To n
                                         If HeatFlowMatrix(0, m) = MinorGroupNames(i) And HeatFlowMatrix(1, m) = MinorGroupNames(j) Then
+                                            Exit For
                                         End If
                                     Next
-                                    If m = n + 1 Then 'If this is a unique set of flows
+                                    If m = n + 1 AndAlso MinorGroupHeatFlows(0, TimestepIndex, i, j) + MinorGroupHeatFlows(2, TimestepIndex, i, j) + MinorGroupHeatFlows(4, TimestepIndex, i, j) <> 0 Then 'If this is a unique set of flows
 
                                         HeatFlowMatrix(0, n) = MinorGroupNames(i)
                                         HeatFlowMatrix(1, n) = MinorGroupNames(j)
