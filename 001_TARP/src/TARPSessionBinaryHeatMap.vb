@@ -178,6 +178,7 @@ L0:
                                 If CondIndex = -1 Then CondIndex = Conds.GetNodeIndex(Cond.Submodel.Trim & Cond.CondNo)
                                 If CondIndex = -1 Then
                                     MsgBox("Conductor: " & Cond.Submodel.Trim & Cond.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 'ver1.5062 
                                 Dim HeatFlowListIndex As Integer = 0
@@ -186,9 +187,9 @@ L0:
                                     If Temps.OutputTimeStepsBool(j) Then
                                         TdI = CSng(Temps.GetDataPoint(FromNodeIGroupName, j).ToString)
                                         TdJ = CSng(Temps.GetDataPoint(m, j).ToString)
-                                        ' When j is greater than Conds.NoTimesteps, the conductor
+                                        ' When j is at or beyond Conds.NoTimesteps, the conductor
                                         ' value from step 0 is used for that step.
-                                        If j > Conds.NoTimesteps Then
+                                        If j >= Conds.NoTimesteps Then
                                             CondHeatFlow = Conds.GetDataPoint(CondIndex, 0)
                                         Else
                                             CondHeatFlow = Conds.GetDataPoint(CondIndex, j)
@@ -362,6 +363,7 @@ L0:
                                 If CondIndex = -1 Then CondIndex = Conds.GetNodeIndex(Cond.Submodel.Trim & Cond.CondNo)
                                 If CondIndex = -1 Then
                                     MsgBox("Conductor: " & Cond.Submodel.Trim & Cond.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 'ver1.5062 
                                 Dim HeatFlowListIndex As Integer = 0
@@ -370,7 +372,7 @@ L0:
                                     If Temps.OutputTimeStepsBool(j) Then
                                         TdI = CSng(Temps.GetDataPoint(FromNodeIGroupName, j).ToString)
                                         TdJ = CSng(Temps.GetDataPoint(m, j).ToString)
-                                        If j > Conds.NoTimesteps Then
+                                        If j >= Conds.NoTimesteps Then
                                             CondHeatFlow = Conds.GetDataPoint(CondIndex, 0)
                                         Else
                                             CondHeatFlow = Conds.GetDataPoint(CondIndex, j)
