@@ -45,16 +45,16 @@ Partial Public Class tarpSession
                     Dim CurrParamName As String = Trim(CurrInputLine.Substring(0, CurrInputLine.IndexOf("=")))
                     Dim CurrParam As String
 
-                    ' A line ending in "=" gives an empty value. Otherwise everything after the
-                    ' first "=" is kept, so a value may itself contain "=".
-                    If CurrInputLine Like "*=" Then
+                    ' A line with nothing after the first "=" gives an empty value. Otherwise
+                    ' everything after it is kept, so a value may itself contain "=".
+                    If CurrInputLine.Substring(CurrInputLine.IndexOf("=") + 1) = "" Then
                         CurrParam = ""
                     Else
                         CurrParam = CurrInputLine.Substring(CurrInputLine.IndexOf("=") + 1)
                     End If
-                    ' Any "SINDA85" text in any value is renamed to "C&R_OUT", the keyword the
+                    ' Any "SINDA85" text in a format value is renamed to "C&R_OUT", the keyword the
                     ' format detection below assigns to that solver family.
-                    CurrParam = CurrParam.Replace("SINDA85", "C&R_OUT")
+                    If CurrParamName Like "*Format" Then CurrParam = CurrParam.Replace("SINDA85", "C&R_OUT")
                     Select Case CurrParamName
                         Case "ObjectName"
                             ObjectName = CurrParam
@@ -113,7 +113,7 @@ Partial Public Class tarpSession
                                 TimestepsToOutput(0) = True
                             Else
                                 ReDim TimestepsToOutput(CurrParam.Length - 1)
-                                TimestepsToOutput(0) = False
+                                If CurrParam.Length > 0 Then TimestepsToOutput(0) = False
                                 For i = 0 To CurrParam.Length - 1
                                     If CurrParam.Substring(i, 1) = "T" Then
                                         TimestepsToOutput(i) = True
@@ -281,6 +281,8 @@ MsgOnError:
                     .TMMOutputFile = TMMOutputFile
                     .SubNetworkLevels = SubNetworkLevels
                     .SubmodelsNotBuilt = SubmodelsNotBuilt
+                    .ObjectName = ObjectName
+                    .ReduceNetwork = ReduceNetwork
                     ' BoundaryNodes and NodeSubNetwork must both be set before Clone is called,
                     ' because GetUpperBound on Nothing raises an error.
                     ReDim .BoundaryNodes(BoundaryNodes.GetUpperBound(0))
