@@ -203,7 +203,7 @@ Partial Public Class ThermalModel
                         TempSubmodelj = CurrentSubmodel
                         TempNodejIndex = CInt(dataArray(2))
                         str1 = TempSubmodelj & TempNodejIndex.ToString
-                        If tmmConductors.Count > 1 Then
+                        If tmmConductors.Count > 1 AndAlso Not Radk Then
                             ' Node J is first looked for among the 20 tmmNodeList entries just
                             ' after the previous conductor's node J index. A hit sets the index
                             ' and leaves i between 1 and 20. The list is only binary searched when
@@ -211,7 +211,7 @@ Partial Public Class ThermalModel
                             For i = 1 To 20
                                 ' This bound check keeps the scan inside tmmNodeList when the
                                 ' previous index is near its end.
-                                If i + tmmConductors(tmmConductors.Count - 2).NodeJIndex <= tmmNodeList.GetUpperBound(0) Then
+                                If i + tmmConductors(tmmConductors.Count - 2).NodeJIndex >= 0 AndAlso i + tmmConductors(tmmConductors.Count - 2).NodeJIndex <= tmmNodeList.GetUpperBound(0) Then
                                     If str1 = tmmNodeList(i + tmmConductors(tmmConductors.Count - 2).NodeJIndex) Then
                                         .NodeJIndex = i + tmmConductors(tmmConductors.Count - 2).NodeJIndex
                                         Exit For
@@ -219,7 +219,7 @@ Partial Public Class ThermalModel
                                 End If
                             Next
                         Else
-                            ' With no earlier conductor there is nothing to scan from, so i is
+                            ' With no earlier conductor, or for radiation nodes, there is no scan, so i is
                             ' forced to 21 to take the search below.
                             i = 21
                         End If
@@ -240,9 +240,9 @@ Partial Public Class ThermalModel
                         TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
                         TempNodejIndex = CInt(dataArray(2).Substring(dataArray(2).IndexOf(".") + 1))
                         str1 = TempSubmodelj & TempNodejIndex.ToString
-                        If tmmConductors.Count > 1 Then
+                        If tmmConductors.Count > 1 AndAlso Not Radk Then
                             For i = 1 To 20
-                                If i + tmmConductors(tmmConductors.Count - 2).NodeJIndex <= tmmNodeList.GetUpperBound(0) Then
+                                If i + tmmConductors(tmmConductors.Count - 2).NodeJIndex >= 0 AndAlso i + tmmConductors(tmmConductors.Count - 2).NodeJIndex <= tmmNodeList.GetUpperBound(0) Then
                                     If str1 = tmmNodeList(i + tmmConductors(tmmConductors.Count - 2).NodeJIndex) Then
                                         .NodeJIndex = i + tmmConductors(tmmConductors.Count - 2).NodeJIndex
                                         Exit For
@@ -266,8 +266,8 @@ Partial Public Class ThermalModel
                     End If
                     ' Minus signs are reapplied only after both lookups, so the sign of the stored
                     ' index carries the minus from the input field.
-                    If node1.IndexOf("-") <> -1 Then .NodeIIndex = -.NodeIIndex
-                    If node2.IndexOf("-") <> -1 Then .NodeJIndex = -.NodeJIndex
+                    If node1.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
+                    If node2.IndexOf("-") <> -1 AndAlso .NodeJIndex <> -1 Then .NodeJIndex = -.NodeJIndex
 
                     .CondExpression = dataArray(3)
                     .CondGenerationType = ""
@@ -475,7 +475,7 @@ Partial Public Class ThermalModel
                                 TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
                                 .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
                             End If
-                            .CondExpression = dataArray(3)
+                            .CondExpression = dataArray(7)
                             .CondGenerationType = "GEN"
                             .CondType = If(.CondNo < 0, "R", "L")
                             If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
@@ -511,8 +511,8 @@ Partial Public Class ThermalModel
                             .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
                         End If
                         'Cond offset section
-                        If tempStr.IndexOf("-") <> -1 Then .NodeIIndex = -.NodeIIndex
-                        If str1.IndexOf("-") <> -1 Then .NodeJIndex = -.NodeJIndex
+                        If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
+                        If str1.IndexOf("-") <> -1 AndAlso .NodeJIndex <> -1 Then .NodeJIndex = -.NodeJIndex
                         .CondExpression = dataArray(3)
                         If .CondExpression Like "A#*" Or .CondExpression Like "A(#*)" Then
                             .CondExpression = CurrentSubmodel & .CondExpression
@@ -585,8 +585,8 @@ Partial Public Class ThermalModel
                             .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
                         End If
                         'Cond offset section
-                        If tempStr.IndexOf("-") <> -1 Then .NodeIIndex = -.NodeIIndex
-                        If str1.IndexOf("-") <> -1 Then .NodeJIndex = -.NodeJIndex
+                        If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
+                        If str1.IndexOf("-") <> -1 AndAlso .NodeJIndex <> -1 Then .NodeJIndex = -.NodeJIndex
                         ' The expression is fields 4 and 5 multiplied.
                         .CondExpression = dataArray(4) & "*" & dataArray(5)
                         If .CondExpression Like "A#*" Or .CondExpression Like "A(#*)" Then
@@ -670,8 +670,8 @@ Partial Public Class ThermalModel
                             .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
                         End If
                         'Cond offset section
-                        If tempStr.IndexOf("-") <> -1 Then .NodeIIndex = -.NodeIIndex
-                        If str1.IndexOf("-") <> -1 Then .NodeJIndex = -.NodeJIndex
+                        If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
+                        If str1.IndexOf("-") <> -1 AndAlso .NodeJIndex <> -1 Then .NodeJIndex = -.NodeJIndex
                         .CondType = If(.CondNo < 0, "R", "L")
                         If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
                         .CondGenerationType = dataArray(0).Substring(0, 3)
@@ -735,8 +735,8 @@ Partial Public Class ThermalModel
                             .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
                         End If
                         'Cond offset section
-                        If tempStr.IndexOf("-") <> -1 Then .NodeIIndex = -.NodeIIndex
-                        If str1.IndexOf("-") <> -1 Then .NodeJIndex = -.NodeJIndex
+                        If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
+                        If str1.IndexOf("-") <> -1 AndAlso .NodeJIndex <> -1 Then .NodeJIndex = -.NodeJIndex
                         .CondType = If(.CondNo < 0, "R", "L")
                         If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
                         .CondGenerationType = dataArray(0).Substring(0, 3)
@@ -829,8 +829,8 @@ Partial Public Class ThermalModel
                             .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
                         End If
                         'Cond offset section
-                        If tempStr.IndexOf("-") <> -1 Then .NodeIIndex = -.NodeIIndex
-                        If str1.IndexOf("-") <> -1 Then .NodeJIndex = -.NodeJIndex
+                        If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
+                        If str1.IndexOf("-") <> -1 AndAlso .NodeJIndex <> -1 Then .NodeJIndex = -.NodeJIndex
                         .CondType = If(.CondNo < 0, "R", "L")
                         If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
                         .CondGenerationType = dataArray(0).Substring(0, 3)
