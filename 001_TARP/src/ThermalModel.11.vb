@@ -43,8 +43,9 @@ Partial Public Class ThermalModel
         ' Comment lines are read past, so the record parsed is the first line that fails this
         ' test. A line shorter than ten characters raises an error here and goes to Err_Handler.
         While InputStr.Substring(0).ToUpper = "C" Or InputStr.Substring(0, 10) = "       REM"
-            InputStr = TextStream.ReadLine.Trim
+            InputStr = TextStream.ReadLine
             If IsNothing(InputStr) = True Then Exit Sub
+            InputStr = InputStr.Trim
         End While
         ' Text after the first "$" is a trailing comment and is copied to every node this record
         ' creates. Without a "$", Ln stays Nothing.
@@ -252,7 +253,7 @@ Partial Public Class ThermalModel
                         .TempExpression = ParseArray(1)
                         Dim TStr As String = ParseArray(2) & "*" & ParseArray(3)
                         If TStr Like "A#*" Or TStr Like "A(#*)" Then TStr = CurrentSubmodel & TStr
-                        .CapExpression = "1./(1./" & TStr & ")+1./("
+                        .CapExpression = "1./(1./(" & TStr & ")+1./("
                         TStr = ParseArray(4) & "*" & ParseArray(5)
                         If TStr Like "A#*" Or TStr Like "A(#*)" Then TStr = CurrentSubmodel & TStr
                         .CapExpression = .CapExpression & TStr & "))"
@@ -286,7 +287,7 @@ Partial Public Class ThermalModel
                             .TempExpression = ParseArray(3)
                             Dim TStr As String = ParseArray(4) & "*" & ParseArray(5)
                             If TStr Like "A#*" Or TStr Like "A(#*)" Then TStr = CurrentSubmodel & TStr
-                            .CapExpression = "1./(1./" & TStr & ")+1./("
+                            .CapExpression = "1./(1./(" & TStr & ")+1./("
                             TStr = ParseArray(6) & "*" & ParseArray(7)
                             If TStr Like "A#*" Or TStr Like "A(#*)" Then TStr = CurrentSubmodel & TStr
                             .CapExpression = .CapExpression & TStr & "))"
@@ -348,7 +349,7 @@ Partial Public Class ThermalModel
                             .TempExpression = ParseArray(3)
                             Dim TStr As String = ParseArray(4) & "*" & ParseArray(5)
                             If TStr Like "A#*" Or TStr Like "A(#*)" Then TStr = CurrentSubmodel & TStr
-                            .CapExpression = "1./(1./" & TStr & ")+1./("
+                            .CapExpression = "1./(1./(" & TStr & ")+1./("
                             TStr = ParseArray(6) & "*" & ParseArray(7)
                             If TStr Like "A#*" Or TStr Like "A(#*)" Then TStr = CurrentSubmodel & TStr
                             .CapExpression = .CapExpression & TStr & "))"
