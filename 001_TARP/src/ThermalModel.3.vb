@@ -91,7 +91,7 @@ Partial Public Class ThermalModel
         c.Close()
         sz.Close()
 
-        sz = New FileStream(f2.GetParentFolderName(FileName) & "\NODTRE", FileMode.Open)
+        sz = New FileStream(f2.GetParentFolderName(Path.GetFullPath(FileName)) & "\NODTRE", FileMode.Open)
         c = New BinaryReader(sz)
 
         Dim LocalNodeID(Nodes) As String
@@ -101,6 +101,7 @@ Partial Public Class ThermalModel
         Dim NumSubCircuitNodes As Integer
         Dim SCIndex As Integer
         Dim CurrentNode As Long = 0
+        Dim NodeBase As Integer = tmmNodes.Count
 
         ReDim tarpGlobals.tmmSubmodels(Nofn)
 
@@ -173,9 +174,10 @@ Partial Public Class ThermalModel
             tarpGlobals.tmmNodeList(I) = tmmNodes(I).NodeID
             NodeLCNO(I) = CInt(tmmNodes(I).PreceedingComment)
 
-            ' Every node's stored sequence number must equal its position plus one.
-            If NodeLCNO(I) <> I + 1 Then
-                Stop
+            ' Every node read from NODTRE must have a stored sequence number equal to its
+            ' position after NodeBase plus one.
+            If I >= NodeBase AndAlso NodeLCNO(I) <> I + 1 - NodeBase Then
+                Throw New InvalidDataException("Node sequence number " & NodeLCNO(I) & " does not match its position in NODTRE")
             End If
         Next
 
@@ -183,7 +185,7 @@ Partial Public Class ThermalModel
         ' The sorted copy lets BinarySearch find node ids, while tmmNodes keeps file order.
         Common.QuickSort(tarpGlobals.tmmNodeList, 0, tmmNodes.Count - 1, True, Common.CompareOptions.LongThenString, "Unknown", False)
 
-        sz = New FileStream(f2.GetParentFolderName(FileName) & "\CONDTRE", FileMode.Open)
+        sz = New FileStream(f2.GetParentFolderName(Path.GetFullPath(FileName)) & "\CONDTRE", FileMode.Open)
         c = New BinaryReader(sz)
 
         Dim numsubcktconductors As Integer
@@ -209,7 +211,7 @@ Partial Public Class ThermalModel
             Status.Panels(0).Text = "Reading " & tot & " Conductors/Node Pairs..."
         End If
 
-        While sz.Position < sz.Length
+        While sz.Position < sz.Length AndAlso CurrentNode < tot
             ' The submodel list is rebuilt from the names in CONDTRE.
             ReDim tarpGlobals.tmmSubmodels(Nofn)
 
@@ -233,8 +235,8 @@ Partial Public Class ThermalModel
                     'get conductor label for current sub circuit
                     RadCondNames(I + CurrentNode) = SubmodelNames(SCIndex) & "." & c.ReadInt64.ToString
                     SubTot = c.ReadInt64
-                    ' NodeA and NodeB are 1-based node sequence numbers, so subtracting 1 gives
-                    ' the position in tmmNodes.
+                    ' NodeA and NodeB are 1-based node sequence numbers, so subtracting 1 and
+                    ' adding NodeBase gives the position in tmmNodes.
                     NodeA(I + CurrentNode) = c.ReadInt64
                     NodeB(I + CurrentNode) = c.ReadInt64
 
@@ -254,10 +256,10 @@ Partial Public Class ThermalModel
                     Dim Submodel1, Submodel2 As String
                     Dim NodeLC1, NodeLC2 As Integer
 
-                    Submodel1 = tmmNodes(NodeA(I + CurrentNode) - 1).Submodel
-                    NodeLC1 = tmmNodes(NodeA(I + CurrentNode) - 1).NodeNo
-                    Submodel2 = tmmNodes(NodeB(I + CurrentNode) - 1).Submodel
-                    NodeLC2 = tmmNodes(NodeB(I + CurrentNode) - 1).NodeNo
+                    Submodel1 = tmmNodes(NodeBase + NodeA(I + CurrentNode) - 1).Submodel
+                    NodeLC1 = tmmNodes(NodeBase + NodeA(I + CurrentNode) - 1).NodeNo
+                    Submodel2 = tmmNodes(NodeBase + NodeB(I + CurrentNode) - 1).Submodel
+                    NodeLC2 = tmmNodes(NodeBase + NodeB(I + CurrentNode) - 1).NodeNo
 
                     If NodeONode2(NodeA(I + CurrentNode)) = -1 Then
                         NodeONode2(NodeA(I + CurrentNode)) = Common.BinarySearch(Submodel1 & "." & NodeLC1, tarpGlobals.tmmNodeList, Common.CompareOptions.StringOnly, -1, 0, -1)
@@ -305,6 +307,8 @@ Partial Public Class ThermalModel
         Exit Sub
 errorhandler:
         MsgBox("Error in ReadCR_CSR_File: " & Err.Description)
+        If c IsNot Nothing Then c.Close()
+        If sz IsNot Nothing Then sz.Close()
         Exit Sub
 
     End Sub
