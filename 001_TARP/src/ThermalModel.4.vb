@@ -327,7 +327,7 @@ Label0:
         Else
             tarpGlobals.tmmRadkSubmodels(0) = Submodel
             For i = 0 To tarpGlobals.tmmRadkNodeList.GetUpperBound(0)
-                If tarpGlobals.tmmRadkSubmodels(X1) <> tarpGlobals.tmmRadkNodeList(i).Substring(0, tarpGlobals.tmmRadkNodeList(i).IndexOf(".")) Then
+                If tarpGlobals.tmmRadkSubmodels(X1) <> tarpGlobals.tmmRadkNodeList(i).Substring(0, tarpGlobals.tmmRadkNodeList(i).IndexOf(".")) AndAlso Submodel <> tarpGlobals.tmmRadkNodeList(i).Substring(0, tarpGlobals.tmmRadkNodeList(i).IndexOf(".")) Then
                     X1 = X1 + 1
                     tarpGlobals.tmmRadkSubmodels(X1) = tarpGlobals.tmmRadkNodeList(i).Substring(0, tarpGlobals.tmmRadkNodeList(i).IndexOf("."))
                 End If
@@ -455,6 +455,8 @@ Label1:
                         RadkNodeList(RadkNodeCount) = tmmConductors(Indx4).SubmodelJ & tmmConductors(Indx4).NodeJ
                         Temp(RadkNodeCount) = CSng(tmmConductors(Indx4).CondExpression)
                         RadkNodeCount = RadkNodeCount + 1
+                    Else
+                        Temp(1) = Temp(1) + CSng(tmmConductors(Indx4).CondExpression)
                     End If
                 Else
                     ' From here on, RadkNodeCount is the index of the last entry rather than a
@@ -523,6 +525,13 @@ Label1:
             End If
         Next
 
+        If Proceed = False Then
+            RadkNodeCount = RadkNodeCount - 1
+            ReDim Preserve RadkNodeList(RadkNodeCount)
+            ReDim Preserve Temp(RadkNodeCount)
+            QuickSort(RadkNodeList, 0, RadkNodeCount, True, CompareOptions.LongThenString, Temp)
+        End If
+
         ' Nodes are created in sorted order. tmmNodes(Indx4) assumes tmmNodes was empty before
         ' this loop.
         For Indx4 = 0 To RadkNodeCount
@@ -544,6 +553,8 @@ Label1:
 
 SubError:
         MsgBox("Error reading radk file: " & FSO.GetBaseName(FileName) & vbCrLf & "Last known InputStr was: " & vbCrLf & InputStr & vbCrLf & "Last known Header was: " & Header & vbCrLf & "Last known Submodel (if any) was: " & Submodel)
+        If Not IsNothing(BookMark) Then BookMark.Close()
+        If FSO.FileExists(FSO.GetParentFolderName(FileName) + "\" + FSO.GetBaseName(FileName) + "_Expanded.tmp") Then Kill(FSO.GetParentFolderName(FileName) + "\" + FSO.GetBaseName(FileName) + "_Expanded.tmp")
         If FormOutput = True Then
             Status.Panels(0).Text = ""
             Status.Panels(2).Text = ""
