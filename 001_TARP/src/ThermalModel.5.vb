@@ -122,7 +122,7 @@ Partial Public Class ThermalModel
         ' is written. The records store indexes into that table, so it cannot change afterwards.
         For entry As Integer = 0 To tmmConductors.Count - 1
             'see if the current case is different
-            If tmpstr <> tmmConductors.Item(entry).Submodel Then
+            If entry = 0 OrElse tmpstr <> tmmConductors.Item(entry).Submodel Then
                 'check to see if are in the list
                 fnd = BinarySearch(tmmConductors.Item(entry).Submodel, Smdl)
                 'set the comparison value equal to the current one.
@@ -139,7 +139,7 @@ Partial Public Class ThermalModel
             End If
 
             'see if the current case is different
-            If tmmConductors.Item(entry).SubmodelI <> tmpstrI Then
+            If entry = 0 OrElse tmmConductors.Item(entry).SubmodelI <> tmpstrI Then
                 tmpstrI = tmmConductors.Item(entry).SubmodelI
                 'check to see if are in the list
                 fnd = BinarySearch(tmmConductors.Item(entry).SubmodelI, Smdl)
@@ -165,7 +165,7 @@ Partial Public Class ThermalModel
             End If
 
             'see if the current case is different
-            If tmmConductors.Item(entry).SubmodelJ <> tmpstrJ Then
+            If entry = 0 OrElse tmmConductors.Item(entry).SubmodelJ <> tmpstrJ Then
                 tmpstrJ = tmmConductors.Item(entry).SubmodelJ
                 'check to see if are in the list
                 fnd = BinarySearch(tmmConductors.Item(entry).SubmodelJ, Smdl)
@@ -189,7 +189,7 @@ Partial Public Class ThermalModel
             End If
 
             'display the progress to the user if desired
-            If FormOutput AndAlso CLng(entry / (tmmConductors.Count - 1) * 100) > PercentageVal + RptFactor Then
+            If FormOutput AndAlso CLng(entry / Math.Max(1, tmmConductors.Count - 1) * 100) > PercentageVal + RptFactor Then
                 PercentageVal += RptFactor
                 'Call up the Form and track the progress.
                 If Not IsNothing(Progress) Then
@@ -199,7 +199,7 @@ Partial Public Class ThermalModel
                 End If
                 If Not IsNothing(Status) Then
                     Status.Panels(0).Text = "Storing Conductor definitions in binary file.."
-                    Status.Panels(2).Text = (PercentageVal * 0.3).ToString & "%"
+                    Status.Panels(2).Text = CInt(PercentageVal * 0.1).ToString & "%"
                     Status.Refresh()
                 End If
                 ' DoEvents lets the form handle a cancel click, which clears IsRunning before it
@@ -343,7 +343,7 @@ Partial Public Class ThermalModel
             bw.Write(tempStr) 'write the padded submodel name to the binary file
         Next tempInt
 
-        PercentageVal = 0 'start reporting the progress at zero percent
+        PercentageVal = 10 'start reporting the progress at ten percent, where the first pass ended
         RptFactor = 1 'report the progress in steps of one percent
 
         If IsRunning = False Then GoTo Cleanup 'stopped by user
@@ -489,7 +489,7 @@ Partial Public Class ThermalModel
             If FormOutput Then
                 ' The first pass used 0 to 10, and this pass fills 10 to 100. For example, with
                 ' 201 conductors entry 100 gives 10 + 45 = 55.
-                If 10 + CLng(entry / (tmmConductors.Count - 1) * 90) > PercentageVal + RptFactor Then
+                If 10 + CLng(entry / Math.Max(1, tmmConductors.Count - 1) * 90) > PercentageVal + RptFactor Then
                     'Call up the Form and track the progress.
                     PercentageVal += RptFactor
                     If Not IsNothing(Progress) Then
@@ -530,7 +530,11 @@ Cleanup:
         'End of subroutine.
         Exit Function
 ErrHandler:
-        Exit Function
+        Dim writeError As Exception = Err.GetException()
+        If Not IsNothing(bw) Then bw.Close()
+        If Not IsNothing(bf) Then bf.Close()
+        If Not IsNothing(Progress) Then Progress.Visible = False
+        Throw writeError
     End Function
 
     ''' <summary>
@@ -555,6 +559,7 @@ ErrHandler:
 
         bf = New IO.FileStream(FileName, IO.FileMode.Open)
         br = New IO.BinaryReader(bf)
+        Try
 
         Dim positivecc As Boolean = False 'used to fix bad files
 
@@ -605,9 +610,11 @@ ErrHandler:
             ' + 18*100 + 4*100 + 10*50 + 4 = 3486 bytes.
             If positivecc Then pos = 8 + (newNameLength + CInt(IIf(newNameLength = 256, 2, 1))) * shortdata1 + 3 * cnt * 6 + cnt * 4 + shortdata2 * 10 + 4
         End If
-        'Cleanup the binary file.
-        br.Close()
-        bf.Close()
+        Finally
+            'Cleanup the binary file.
+            br.Close()
+            bf.Close()
+        End Try
 
         'End of subroutine.
         Return pos
