@@ -41,6 +41,7 @@ Partial Public Class ThermalModel
         'Open the file
         Dim fs As New System.IO.FileStream(FileName, IO.FileMode.Open)
         Dim btr As New System.IO.BinaryReader(fs)
+        Try
 
         Dim small As Boolean = False
 
@@ -505,8 +506,10 @@ Partial Public Class ThermalModel
         stpws.Stop()
 
 
+        Finally
         btr.Close()
         fs.Close()
+        End Try
         Exit Function
     End Function
 
