@@ -262,7 +262,7 @@ Partial Public Class ThermalModel
                 Brad.Write(temp)
             End If
         Next I
-        ProgressCount = 0
+        ProgressCount = 70
         ProgressMaxStep = 5
         If Not IsRunning Then
             GoTo Quit
@@ -356,6 +356,7 @@ Quit:
         Exit Function
 ErrorHandler:
         MsgBox("Error in WriteRadksToBinaryFile: " & Err.Description)
+        Resume Quit
     End Function
 
     ''' <summary>
@@ -370,13 +371,14 @@ ErrorHandler:
         'Location - optional argument giving the starting byte to read from in the binary file.
 
         Dim RecordType As Byte
-        Dim MaxRadkNameLength8bytes As Byte
+        Dim MaxRadkNameLength8bytes As Integer
         Dim NumRadks, NumNodes, NumConductors As Integer
 
         ' FileMode.Open throws if the file does not exist, and there is no handler here, so the
         ' exception reaches the caller.
         Dim Fs As New FileStream(FileName, FileMode.Open)
         Dim Brad As New BinaryReader(Fs)
+        Try
         Dim NumChars As Short = 8
         Dim NewFormat As Boolean = False
         NumChars = 256
@@ -415,8 +417,10 @@ ErrorHandler:
             ' 1300 = 3086 bytes.
             If NewFormat Then ReadRadksHeaderFromBinaryFile = (12 + (NumChars + CInt(IIf(NumChars = 256, 2, 1))) * MaxRadkNameLength8bytes + NumNodes * 10 + NumConductors * 26)
         End If
+        Finally
         Brad.Close()
         Fs.Close()
+        End Try
 
         Exit Function
     End Function
