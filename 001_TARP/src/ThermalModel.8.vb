@@ -64,7 +64,7 @@ Partial Public Class ThermalModel
     Dim SubModelNumInFile As Short
     Dim NumNodesInFile As Integer
     Dim NumRadksInFile As Integer
-    Dim NumBytesinSub As Byte
+    Dim NumBytesinSub As Integer
     Dim ModelNodeCapVal As Single
     Dim ModelRadkVal As Single
 
@@ -164,7 +164,7 @@ Partial Public Class ThermalModel
       End If
       NodeJ = binary_reader.ReadInt32
 
-      FNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "")
+      FNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "").Replace("-", "")
       Duplicate = False
       If NumNodesinList > 0 Then
         If BinarySearch(FNodeRadkString, tarpGlobals.tmmRadkNodeList, 0, -1, 0, -1) <> -1 Then
@@ -207,7 +207,7 @@ Partial Public Class ThermalModel
         SubModelNumInFile = binary_reader.ReadByte
       End If
       NodeJ = binary_reader.ReadInt32
-      TNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "")
+      TNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "").Replace("-", "")
       Duplicate = False
       If NumNodesinList > 0 Then
         If BinarySearch(TNodeRadkString, tarpGlobals.tmmRadkNodeList, 0, -1, 0, -1) <> -1 Then
@@ -237,10 +237,8 @@ Partial Public Class ThermalModel
           QuickSort(tarpGlobals.tmmRadkNodeList, 0, tarpGlobals.tmmRadkNodeList.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
         End If
       End If
-      If FileVer = 17 Then 'Old radkfiles
-        ModelRadkVal = binary_reader.ReadSingle()
-        CondI = binary_reader.ReadInt32
-      End If
+      ModelRadkVal = binary_reader.ReadSingle()
+      CondI = binary_reader.ReadInt32
 
       If FormOutput Then
         ' The 100L makes the product a Long, so large record counts don't overflow Integer, and
@@ -277,7 +275,7 @@ Partial Public Class ThermalModel
     ' This moves the keys still in the buffer after the last record into the list and sorts once
     ' more before the lookups below.
     If TempCount > 0 Then
-      ReDim Preserve tarpGlobals.tmmRadkNodeList(tarpGlobals.tmmRadkNodeList.GetUpperBound(0) + TempCount)
+      ReDim Preserve tarpGlobals.tmmRadkNodeList(NumNodesinList + TempCount - 1)
       For Counter2 = 1 To TempCount
         tarpGlobals.tmmRadkNodeList(NumNodesinList + Counter2 - 1) = YoBabyString(Counter2 - 1)
       Next Counter2
@@ -348,10 +346,12 @@ Partial Public Class ThermalModel
       End If
     Next i
 bye:
-    binary_reader.Close()
-    tarp_file.Close()
+    If Not IsNothing(binary_reader) Then binary_reader.Close()
+    If Not IsNothing(tarp_file) Then tarp_file.Close()
     Exit Function
 ShitOn:
+    If Not IsNothing(binary_reader) Then binary_reader.Close()
+    If Not IsNothing(tarp_file) Then tarp_file.Close()
     MsgBox("Error in ThermalModel.ReadRadksFromBinaryFile")
     Exit Function
 
@@ -388,6 +388,7 @@ ShitOn:
     Dim StartingPoint As Integer
     Dim NumNodesinOutputArray As Integer
     Dim NumCondinOutputArray As Integer
+    Dim NumCondsBeforeLevel As Integer
     Dim temp1, temp2, temp3 As Integer
     Dim BoundaryNodesCounter As Integer
     ' Define percentage points at which to update progress bar      '
@@ -408,14 +409,14 @@ ShitOn:
           ReallyMembers = True
           For FNodeCounter = 1 To LocalGroups.Item(GroupCounter).NodesInGroup.GetUpperBound(0)
             StringINode1 = LocalGroups.Item(GroupCounter).NodesInGroup(FNodeCounter)
-            For ModelCounter = 1 To NumNodesinOutputArray
+            For ModelCounter = 0 To NumNodesinOutputArray - 1
               If StringINode1 = SubNetwork2Nodes(ModelCounter) Then GoTo TerminateModel1
             Next ModelCounter
 TerminateModel1:
             ' A For loop that runs to its end leaves the counter at the upper bound + 1, so this
             ' test means no match was found. The GoTo above leaves the counter at the matching
             ' slot.
-            If ModelCounter = NumNodesinOutputArray + 1 Then
+            If ModelCounter = NumNodesinOutputArray Then
               SubNetwork2Nodes(NumNodesinOutputArray) = StringINode1
               NumNodesinOutputArray = NumNodesinOutputArray + 1
               If NumNodesinOutputArray > SubNetwork2Nodes.GetUpperBound(0) Then
@@ -428,12 +429,12 @@ TerminateModel1:
       Next GroupCounter
       ' Entries that match no group are taken as node keys themselves.
       If Not ReallyMembers Then
-        For ModelCounter = 1 To NumNodesinOutputArray
+        For ModelCounter = 0 To NumNodesinOutputArray - 1
           If StringTemp = SubNetwork2Nodes(ModelCounter) Then
             Exit For
           End If
         Next ModelCounter
-        If ModelCounter = NumNodesinOutputArray + 1 Then
+        If ModelCounter = NumNodesinOutputArray Then
           SubNetwork2Nodes(NumNodesinOutputArray) = StringTemp
           NumNodesinOutputArray = NumNodesinOutputArray + 1
           If NumNodesinOutputArray > SubNetwork2Nodes.GetUpperBound(0) Then
@@ -445,7 +446,7 @@ TerminateModel1:
 
     ' With no start nodes this leaves an empty array.
     ReDim Preserve SubNetwork2Nodes(NumNodesinOutputArray - 1)
-    If SubNetwork2Nodes.GetUpperBound(0) > 0 Then
+    If SubNetwork2Nodes.GetUpperBound(0) >= 0 Then
       ReDim NodesToOutput(SubNetwork2Nodes.GetUpperBound(0))
       For NodeCounter = 0 To SubNetwork2Nodes.GetUpperBound(0)
         NodesToOutput(NodeCounter) = SubNetwork2Nodes(NodeCounter)
@@ -456,11 +457,14 @@ TerminateModel1:
       ' Go through the Number of Levels of connectivity
       For LevelsCounter = 1 To SubNetworkLevels
         ReDim FoundNodes(0)
-        ReDim CondsToOutput(10 * (NodeSubNetwork.GetUpperBound(0) - 1))        '  Go through all conductors and nodes, checking for connectivity and  '
+        If LevelsCounter = 1 Then ReDim CondsToOutput(10 * (NodeSubNetwork.GetUpperBound(0) - 1)) '  Go through all conductors and nodes, checking for connectivity and  '
         ' If connected, add this new node to our list and this new interconnect
         ' to list.  Check each node to see if it's already on our list of nodes or
         ' conductors. If not on the list, add it in the first avaliable space.
         FoundNode = 0
+        ' Only the conductors of earlier levels, slots 1 to NumCondsBeforeLevel, are sorted and
+        ' searched; the other slots are empty or not yet sorted.
+        NumCondsBeforeLevel = NumCondinOutputArray
 
         If FormOutput Then
           Status.Panels(0).Text = "Finding subnetwork at level " & LevelsCounter
@@ -496,7 +500,7 @@ TerminateModel1:
 
           temp1 = BinarySearch(StringINode1, NodesToOutput, 0, -1, 0, -1)
           temp2 = BinarySearch(StringJNode2, NodesToOutput, 0, -1, 0, -1)
-          temp3 = BinarySearch(StringKCond, CondsToOutput, 0, -1, 0, -1)
+          temp3 = If(NumCondsBeforeLevel = 0, -1, BinarySearch(StringKCond, CondsToOutput, 0, -1, NumCondsBeforeLevel, -1))
 
           ' This skips conductors that touch no current node or were already taken.
           If ((temp1) = -1 And (temp2) = -1) Or ((temp3) <> -1) Then
@@ -576,13 +580,14 @@ TerminateModel1:
           End If
 TerminateCond:
           If FormOutput Then
-            If (CondCounter / (tmmConductors.Count - 1) > (Int(Progress.Value) + Increment)) Then
-              Progress.Value = (CondCounter / (tmmConductors.Count - 1))
-              Status.Panels(2).Text = Format(CInt(CondCounter / (tmmConductors.Count - 1)), "") & "%"
+            If (CondCounter * 100 / tmmConductors.Count > (Int(Progress.Value) + Increment)) Then
+              Progress.Value = (CondCounter * 100 / tmmConductors.Count)
+              Status.Panels(2).Text = Format(CInt(CondCounter * 100 / tmmConductors.Count), "") & "%"
             End If
           End If
         Next CondCounter
         ReDim Preserve CondsToOutput(NumCondinOutputArray)
+        QuickSort(CondsToOutput, 1, NumCondinOutputArray, True, Common.CompareOptions.LongThenString, "Unknown", False)
 
         StartingPoint = NodesToOutput.GetUpperBound(0)
         ' New nodes join the set only after the whole conductor scan, so each level reaches
