@@ -16,11 +16,14 @@ Partial Public Class ThermalModel
         Dim StartString As String
         Dim StopString As String
         Dim InRadk As Boolean = False
+        Dim RadkIndex As Byte = 0
 
 
         ' Any runtime error jumps to RemoveIncludesError. The error is reported there instead of
         ' being raised to the caller.
         On Error GoTo RemoveIncludesError
+        ' Include paths have their "/" turned into "\" below, so RadkFile is matched in that form.
+        RadkFile = RadkFile.Replace("/", "\")
 
         ' When a session file is open, its folder becomes the single alternate directory for fso
         ' lookups.
@@ -55,13 +58,15 @@ Partial Public Class ThermalModel
                         Exit Do
                     End If
 
+                    Inputs(InputsIndex).Close()
                     InputsIndex = InputsIndex - 1
 
-                    ' InRadk is a single flag, so the END marker follows whichever nested file
-                    ' finishes first after the BEGIN marker was written.
-                    If InRadk Then
+                    ' RadkIndex holds the level of the RADK file, so the END marker follows the
+                    ' end of that file rather than of any file it includes.
+                    If InRadk And InputsIndex + 1 = RadkIndex Then
                         Outputs(OutputsIndex).WriteLine("C ***END RADK FILE***")
                         InRadk = False
+                        RadkIndex = 0
                     End If
 
                 Else
@@ -105,7 +110,7 @@ Partial Public Class ThermalModel
                         ' The separator that followed the dot is kept.
                         NewFile = fso.GetParentFolderName(InputFile) & NewFile.Substring(1)
                     End If
-                    NewFile.Replace("/", "\") 'pre-2018, SINDA could not read "/" nor "\\" in filenames
+                    NewFile = NewFile.Replace("/", "\") 'pre-2018, SINDA could not read "/" nor "\\" in filenames
                     'define subrange
                     StartLine = 0
                     StopLine = 0
@@ -142,7 +147,7 @@ Partial Public Class ThermalModel
                         End If
                     ElseIf (FileType = "SINDA/G" And NewFile.LastIndexOf(" ") <> -1) Then 'look for corresponding rows and collumns
                         StartString = NewFile.Substring(NewFile.LastIndexOf(" ") + 1)
-                        NewFile = NewFile.Substring(1, NewFile.IndexOf(" ") - 1).Trim
+                        NewFile = NewFile.Substring(0, NewFile.IndexOf(" ")).Trim
                         If StartString.IndexOf(" ") = -1 Then
                             StartLine = 1
                             StopLine = CLng(StartString)
@@ -227,13 +232,14 @@ Partial Public Class ThermalModel
 
                             Loop
 
-                            NewFile = ""
+                            Dim ClimbedFolder As String = ""
                             For j As Integer = 0 To NumTokens
-                                NewFile = NewFile & NewFileTokens(j) & "\"
+                                ClimbedFolder = ClimbedFolder & NewFileTokens(j) & "\"
                             Next
+                            NewFile = ClimbedFolder & NewFile
 
                             If NewFile Like "*_in" Then
-                                If fso.FileExists(fso.GetParentFolderName(InputFile) & "\" & NewFile.Substring(0, NewFile.Length - 3)) Then 'if .Z type file exists then truncate filename to remove _in
+                                If fso.FileExists(NewFile.Substring(0, NewFile.Length - 3)) Then 'if .Z type file exists then truncate filename to remove _in
                                     NewFile = NewFile.Substring(0, NewFile.Length - 3)
                                 Else
                                     MsgBox("WARNING: .Z_in type file detected.  This is a newer format for faster preprocessing by SINDA." & vbNewLine & _
@@ -241,8 +247,9 @@ Partial Public Class ThermalModel
                                 End If
                             End If
 
-                            Inputs(InputsIndex) = Common.OpenStreamReader(fso.GetParentFolderName(InputFile) & "\" & NewFile, True, True, True)
-                            If (fso.GetParentFolderName(InputFile) & "\" & NewFile).ToUpper = RadkFile.ToUpper Then
+                            InputsIndex = InputsIndex + 1
+                            Inputs(InputsIndex) = Common.OpenStreamReader(NewFile, True, True, True)
+                            If NewFile.ToUpper = RadkFile.ToUpper Then
                                 Outputs(OutputsIndex).WriteLine("C ***BEGIN RADK FILE***")
                                 InRadk = True
                             End If
@@ -261,6 +268,7 @@ Partial Public Class ThermalModel
                                     NumPaths = NumPaths + 1
                                 Loop
                                 ReDim Preserve SearchPaths(NumPaths)
+                                PathsReader.Close()
                                 For PathIndex = 0 To NumPaths
                                     ' Each line of paths.txt is tried in order, and the first
                                     ' existing file wins. Doubled backslashes are collapsed, so
@@ -292,6 +300,7 @@ Partial Public Class ThermalModel
                     End If
 
 
+                    If InRadk And RadkIndex = 0 Then RadkIndex = InputsIndex
                 Else 'if not an include, save to file.
                     ' Only ordinary lines are written. Include directives themselves never reach
                     ' the output.
@@ -326,6 +335,12 @@ Partial Public Class ThermalModel
 RemoveIncludesError:
         MsgBox("Error in ThermalModel.ExpandIncludes.  Last line processed was " & vbNewLine & OldLine & vbNewLine & Err.Description & vbNewLine & "at line number " & Err.Erl)
         If Not IsNothing(tarpGlobals.LogStream) Then tarpGlobals.LogStream.WriteLine("Error in ThermalModel.ExpandIncludes.  Last line processed was " & vbNewLine & OldLine & vbNewLine & Err.Description & vbNewLine & "at line number " & Err.Erl)
+        If Not IsNothing(Inputs) Then
+            For k As Integer = 0 To Math.Min(CInt(InputsIndex), UBound(Inputs))
+                If Not IsNothing(Inputs(k)) Then Inputs(k).Close()
+            Next
+        End If
+        If Not IsNothing(Outputs) AndAlso Not IsNothing(Outputs(0)) Then Outputs(0).Close()
         ' Callers learn of a failure only through this flag. OutputFile may already hold part of
         ' the expanded deck.
         tarpGlobals.ErrorEncountered = True
