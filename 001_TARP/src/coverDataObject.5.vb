@@ -83,7 +83,7 @@ Partial Public Class coverDataObject
 
         'Setup heat flow data
 
-        If IsNothing(BHF.HeatFlowData) Then Stop
+        If IsNothing(BHF.HeatFlowData) Then GoTo EndPrint
         ReDim CP.HeatFlowData(BHF.HeatFlowData.GetUpperBound(0), BHF.HeatFlowData.GetUpperBound(1))
         For x = 0 To BHF.HeatFlowData.GetUpperBound(0)
           For y = 0 To BHF.HeatFlowData.GetUpperBound(1)
@@ -107,6 +107,7 @@ Partial Public Class coverDataObject
 
         'Use current file to produce image by replotting
         CoverData.DrawPlot(Graphic)
+        Graphic.Dispose()
 
         ' CoverPrint keeps only the path, so this file must still exist when the pages are drawn.
         ' Each run overwrites it.
@@ -126,6 +127,7 @@ Partial Public Class coverDataObject
 
 
         CurrentGHM.DrawLayout(Graphic)
+        Graphic.Dispose()
 
         Bitmap.Save(IO.Path.Combine(COVeRScratchDirectory, "Temp2.bmp"))
         Bitmap.Dispose()
@@ -157,6 +159,10 @@ EndPrint:
         Dim PlotDataTextFile As String
         Dim x, y As Integer
 
+        Try
+        ' Alerts are off for the whole export, including the SaveAs below.
+        XLA.DisplayAlerts = False
+
         ' The Append option opens an existing workbook and adds sheets to it. Otherwise a new
         ' workbook is saved under ExcelFileName first, so that Save below has a path.
         If OutputProperties.AppendToExisting Then
@@ -165,9 +171,6 @@ EndPrint:
           XLB = XLA.Workbooks.Add
           XLB.SaveAs(OutputProperties.ExcelFileName)
         End If
-
-        ' This is set after the workbook is opened or saved, so it only covers the later steps.
-        XLA.DisplayAlerts = False
 
         ' This temporary file sits beside the workbook. For example, run.xlsx in C:\out gives
         ' C:\out\run.csv_TARP. Both sheets reuse it, and it is deleted after each import.
@@ -310,8 +313,10 @@ EndPrint:
         XLB.Close()
         XLB = Nothing
 
+        Finally
         XLA.Quit()
         XLA = Nothing
+        End Try
 
 
         '**************************************************************************************************************
