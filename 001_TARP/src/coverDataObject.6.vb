@@ -61,11 +61,15 @@ Partial Public Class coverDataObject
             ' Setting PlotStartRow to 0 makes the plot table start at its header on the next page.
             If CurPage = 0 And PlotImage <> "" And Dir(PlotImage) <> "" Then
                 ' print the plot image
-                e.Graphics.DrawImage(Image.FromFile(PlotImage), Area)
+                Dim PlotImg As Image = Image.FromFile(PlotImage)
+                e.Graphics.DrawImage(PlotImg, Area)
+                PlotImg.Dispose()
                 PlotStartRow = 0
-            ElseIf CurPage <= 1 And HeatMapImage <> "" And Dir(HeatMapImage) <> "" Then
+            ElseIf CurPage = If(PlotImage <> "" AndAlso Dir(PlotImage) <> "", 1, 0) And HeatMapImage <> "" And Dir(HeatMapImage) <> "" Then
                 ' print the heat map image
-                e.Graphics.DrawImage(Image.FromFile(HeatMapImage), Area)
+                Dim HeatImg As Image = Image.FromFile(HeatMapImage)
+                e.Graphics.DrawImage(HeatImg, Area)
+                HeatImg.Dispose()
                 PlotStartRow = 0
             ElseIf PlotStartRow <> -1 Then
                 ' dimension array of column widths
@@ -190,17 +194,21 @@ Partial Public Class coverDataObject
                     End If
                 Next
 
-                ' A nonzero EndPageCol means some columns did not fit, so the next page continues
-                ' with the column after it. EndPageRow is still 0 here, so through the
+                gridPen.Dispose()
+
+                ' A nonzero EndPageCol means some columns did not fit, so once every row of this
+                ' column block is printed the next page continues with the column after it.
+                ' EndPageRow is still 0 here, so through the
                 ' PlotStartRow = 0 check the rows restart just below the header.
                 If EndPageCol <> 0 Then
-                    PlotStartCol = EndPageCol + 1
-                    PlotStartRow = EndPageRow
+                    If PlotStartRow > PlotData.GetUpperBound(0) Then
+                        PlotStartCol = EndPageCol + 1
+                        PlotStartRow = EndPageRow
+                    End If
                 Else
-                    ' Visual Basic leaves a For counter one past its end bound only when the loop
-                    ' ran to completion, so this means no page break cut the rows short, and -1
-                    ' marks the plot table as done.
-                    If i = PlotData.GetUpperBound(0) + 1 And EndPageCol = 0 Then
+                    ' PlotStartRow passes the last row once every row is printed, also when the
+                    ' last row filled the page, and -1 marks the plot table as done.
+                    If PlotStartRow > PlotData.GetUpperBound(0) And EndPageCol = 0 Then
                         PlotStartRow = -1
                     End If
                 End If
@@ -379,26 +387,33 @@ Partial Public Class coverDataObject
                         Exit For
                     End If
                 Next
-                ' Same rule for the heat-flow table: a HeatFlowStartRow of 0 makes the next page
-                ' restart the rows after the header rows, beginning at the next block of columns.
+                gridPen.Dispose()
+
+                ' Same rule for the heat-flow table: once every row is printed, a HeatFlowStartRow
+                ' of 0 makes the next page restart the rows after the header rows, beginning at the
+                ' next block of columns.
                 If EndPageCol <> 0 Then
-                    HeatFlowStartCol = EndPageCol + 1
-                    HeatFlowStartRow = EndPageRow
+                    If HeatFlowStartRow > HeatFlowData.GetUpperBound(0) Then
+                        HeatFlowStartCol = EndPageCol + 1
+                        HeatFlowStartRow = EndPageRow
+                    End If
                 Else
-                    If i = HeatFlowData.GetUpperBound(0) + 1 And EndPageCol = 0 Then
+                    If HeatFlowStartRow > HeatFlowData.GetUpperBound(0) And EndPageCol = 0 Then
                         HeatFlowStartRow = -1
                     End If
                 End If
             End If
 
             ' Finishing needs both tables at -1 and a page past the first. CurPage and the start
-            ' rows go back to 0 so the same document can be printed again, beginning with the
-            ' images.
+            ' rows and columns go back to 0 so the same document can be printed again, beginning
+            ' with the images.
             If CurPage > 0 And PlotStartRow = -1 And HeatFlowStartRow = -1 Then
                 e.HasMorePages = False
                 CurPage = 0
                 PlotStartRow = 0
                 HeatFlowStartRow = 0
+                PlotStartCol = 0
+                HeatFlowStartCol = 0
             ElseIf PlotStartRow >= 0 And EndPageCol <> 0 Then
                 e.HasMorePages = True
                 CurPage += 1
@@ -417,6 +432,11 @@ Partial Public Class coverDataObject
 
 PrintErr:
             MsgBox("Error in Printing")
+            CurPage = 0
+            PlotStartRow = 0
+            HeatFlowStartRow = 0
+            PlotStartCol = 0
+            HeatFlowStartCol = 0
         End Sub
 
         ''' <summary>
