@@ -358,11 +358,11 @@ Partial Public Class coverDataObject
                         '   Output set of data to the .cvr cover file
 
                     End With
-                    ' Temps is kept only when all five performance flags are True. Later steps
-                    ' still read Temps for the submodel list, node counts, steady-state
-                    ' temperatures and backload source. After this reset they see a fresh, empty
-                    ' set.
-                    If OptimizePerformanceforTemp = False OrElse OptimizePerformanceforHeat = False OrElse OptimizePerformanceforCond = False OrElse OptimizePerformanceforCap = False OrElse OptimizePerformanceforNetwork = False Then
+                    ' Temps is kept when all five performance flags are True, or when a later step
+                    ' still reads Temps for the submodel list, node counts, steady-state
+                    ' temperatures or backload source.
+                    If (OptimizePerformanceforTemp = False OrElse OptimizePerformanceforHeat = False OrElse OptimizePerformanceforCond = False OrElse OptimizePerformanceforCap = False OrElse OptimizePerformanceforNetwork = False) _
+                        AndAlso ProcessConds = False AndAlso ProcessHeatFlows = False AndAlso ProcessBackloads = False AndAlso ProcessSinks = False Then
                         Temps = New tarpSession.tarpDataSetCollection.tarpDataSet
                         GC.Collect()
                     End If
@@ -748,7 +748,7 @@ Partial Public Class coverDataObject
                         th.SortedTempList = TempList
                     End If
 
-                    If SubmodelList.Length > 0 Then
+                    If Not IsNothing(SubmodelList) AndAlso SubmodelList.Length > 0 Then
                         ' Substring(1) drops only the leading comma, so ",A,B,C," becomes "A,B,C,"
                         ' with its trailing comma kept.
                         th.SubmodelsBuilt = SubmodelList.Substring(1)
@@ -1296,6 +1296,7 @@ Partial Public Class coverDataObject
         ' Exit Sub keeps the normal path from falling into the error handler.
         Exit Sub
 L0:
+        If Not IsNothing(CvrFile) Then CvrFile.Close()
         MsgBox("Error in CoverObjects.CreateFile:" & Err.Description)
 
     End Sub
