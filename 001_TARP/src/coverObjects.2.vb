@@ -81,6 +81,8 @@ Partial Public Class coverObjects
                 'Determine if a path is specified or a filename.  If a path, we know we have to create
                 'a new one.  If a file, then we just use it (or may delete it if it exists)
                 If fso.FolderExists(CoverFile) Then
+                    CoverFilename = IO.Path.Combine(CoverFile, fso.GetBaseName(OutputFile) & ".cvr")
+                ElseIf fso.FolderExists(fso.GetParentFolderName(CoverFile)) Then
                     CoverFilename = CoverFile
                 Else
                     CoverFilename = fso.GetParentFolderName(OutputFile) & "\" & fso.GetBaseName(OutputFile) & ".cvr"
@@ -257,7 +259,11 @@ Partial Public Class coverObjects
 
                 'This code is to prevent multiple garbage disposals (Due to recursion) from filling up the memory at the same time
                 If Not (OptimizePerformanceforTemp AndAlso OptimizePerformanceforHeat AndAlso OptimizePerformanceforCond AndAlso OptimizePerformanceforCap AndAlso OptimizePerformanceforNetwork) Then
+                    Dim tempsSourceFile As String = coverGlobals.CoverData.Temps.SourceFile
+                    Dim tempsSourceFormat As String = coverGlobals.CoverData.Temps.SourceFormat
                     coverGlobals.CoverData.Temps = New tarpSession.tarpDataSetCollection.tarpDataSet
+                    coverGlobals.CoverData.Temps.SourceFile = tempsSourceFile
+                    coverGlobals.CoverData.Temps.SourceFormat = tempsSourceFormat
                     GC.Collect()
                 End If
 
@@ -556,8 +562,8 @@ Partial Public Class coverObjects
                                 End If
                                 While Not (tmmConI(indexI) = Temp_i AndAlso tmmConJ(indexI) = Temp_j AndAlso CInt(tmmConN(indexI)) = coverGlobals.CoverData.Radks.tmmConductors(i).CondNo)
                                     If tmmConI(indexI) <> Temp_i Then Exit While
+                                    If indexI >= tmmConI.GetUpperBound(0) Then Exit While
                                     indexI += 1
-                                    If indexI > tmmObject.tmmConductors.Count Then Exit While
                                 End While
                                 If tmmConI(indexI) = Temp_i AndAlso tmmConJ(indexI) = Temp_j And CInt(tmmConN(indexI)) = coverGlobals.CoverData.Radks.tmmConductors(i).CondNo Then
                                     'ok, we found a match
@@ -574,7 +580,7 @@ Partial Public Class coverObjects
 
                 IsRunning = True
                 'POSSIBLE RACE CONDITION DETECTED HERE
-                tmmObject.WriteToBinaryFile(CoverFilename, fso.GetFile(CoverFilename).Size, Nothing, Nothing, FormOutput, Status, Progress, False, False)
+                tmmObject.WriteToBinaryFile(CoverFilename, If(CoverFilename <> "" AndAlso fso.FileExists(CoverFilename), fso.GetFile(CoverFilename).Size, 0), Nothing, Nothing, FormOutput, Status, Progress, False, False)
                 IsRunning = False
             End If
             'coverGlobals.CoverData has no further use at this time and can be cleared out
@@ -681,7 +687,7 @@ Partial Public Class coverObjects
                 coverGlobals.CoverData.Radks.ReadRadkFile(FormOutput, Status, Progress)
                 IsRunning = True
                 'POSSIBLE RACE CONDITION DETECTED HERE
-                coverGlobals.CoverData.Radks.WriteRadksToBinaryFile(CoverFilename, fso.GetFile(CoverFilename).Size, FormOutput, Status, Progress)
+                coverGlobals.CoverData.Radks.WriteRadksToBinaryFile(CoverFilename, If(CoverFilename <> "" AndAlso fso.FileExists(CoverFilename), fso.GetFile(CoverFilename).Size, 0), FormOutput, Status, Progress)
                 IsRunning = False
 
             End If
