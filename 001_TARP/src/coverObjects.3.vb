@@ -45,7 +45,9 @@ Partial Public Class coverObjects
         System.Threading.Tasks.Parallel.Invoke(tsks)
 
 
-        LoadForm.Status.Visible = False
+        If Not IsNothing(LoadForm) Then
+            LoadForm.Status.Visible = False
+        End If
         ' Groups are loaded only when the group file exists. If it does not,
         ' tarpSession.tarpGroups keeps whatever value it had.
         If FSO.FileExists(GroupFilename) Then
