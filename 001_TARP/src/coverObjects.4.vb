@@ -187,6 +187,12 @@ Partial Public Class coverObjects
         End If
 
 
+        ' With every visible series on the secondary axis, the primary axis takes the secondary range.
+        If yMinR = 1000000 And yMaxR = -1000000 Then
+            yMinR = y2MinR
+            yMaxR = Y2MaxR
+        End If
+
         Dim majorx As Single
         Dim majory As Single
         majorx = xMaxR - xMminR     'What's the x difference?
@@ -196,6 +202,12 @@ Partial Public Class coverObjects
         End If
         If majory < 0 Then
             Exit Sub   'Do we have an error? 2
+        End If
+        ' A flat X range is widened by 1 each way before the spacing is derived.
+        If xMaxR = xMminR Then
+            majorx = 1
+            xMaxR = xMaxR + majorx
+            xMminR = xMminR - majorx
         End If
         ' A flat primary range is widened by 1 each way before the spacing is derived.
         If yMaxR = yMinR Then
@@ -226,7 +238,7 @@ Partial Public Class coverObjects
                 majorx *= 10        'Increase by multiples of 10
                 facx = facx / 10    'modify the factor
             End While
-            majorx = Math.Round(majorx, 1)
+            majorx = Math.Round(majorx, 0)
             majorx = majorx * facx / 10   'Calculate the x parameter
         End If
 
@@ -248,7 +260,7 @@ Partial Public Class coverObjects
                 majory = majory * 10    'Increase by mult of 10
                 facy = facy / 10    'Update factors
             End While
-            majory = Math.Round(majory, 1)
+            majory = Math.Round(majory, 0)
             majory = majory * facy / 10 'Calculate the y parameter
         End If
 
@@ -269,8 +281,8 @@ Partial Public Class coverObjects
         ' Int floors toward negative infinity, so negative minimums move down. -3 with spacing 4
         ' gives -4.
         yMinR = Int(yMinR / majory) * majory
-        ' Here an exact Mod test is used instead of the tolerance used for X.
-        yMaxR = (Int(yMaxR / majory) + IIf(yMaxR Mod majory = 0, 0, 1)) * majory
+        ' Here the same tolerance as for X is used.
+        yMaxR = (Int(yMaxR / majory) + IIf((Math.Abs(yMaxR / majory - Int(yMaxR / majory)) < 0.0001), 0, 1)) * majory
         CoverPlot.XAxis.StartValue = xMminR
         CoverPlot.XAxis.MajorDivision = majorx
         CoverPlot.XAxis.EndValue = xMaxR
