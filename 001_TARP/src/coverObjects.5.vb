@@ -16,7 +16,7 @@ Partial Public Class coverObjects
             ' The dialog receives this same OutputProperties object, so the choices made in it are
             ' read by the Select Case below.
             Dim ExportOrPrintForm As New coverExportOrPrint(Me.OutputProperties)
-            ExportOrPrintForm.ShowDialog()
+            If ExportOrPrintForm.ShowDialog() = DialogResult.Cancel Then Exit Sub
 
             ' The base name is taken after the dialog closes. It becomes part of the sheet names
             ' "Data_" and "HeatMap_".
@@ -86,7 +86,9 @@ Partial Public Class coverObjects
 
                 If IsNothing(Me.HeatMapData) = True Then
 
-                    Debugger.Break()
+                    MsgBox("Nothing selected yet to output.")
+
+                    Exit Sub
 
                 End If
 
@@ -126,6 +128,7 @@ Partial Public Class coverObjects
 
                 Graphics = System.Drawing.Graphics.FromImage(Bitmap)
                 CoverData.DrawPlot(Graphics)
+                Graphics.Dispose()
                 Bitmap.Save(IO.Path.Combine(COVeRScratchDirectory, "Temp.bmp"))
                 ' The bitmap is disposed right after saving, and the printer reads the image back
                 ' from the file path. Each run overwrites Temp.bmp and Temp2.bmp in the scratch
@@ -141,6 +144,7 @@ Partial Public Class coverObjects
                 ' the layout is drawn on it.
                 Graphics.Clear(Color.White)
                 CurrentGHM.DrawLayout(Graphics)
+                Graphics.Dispose()
                 Bitmap.Save(IO.Path.Combine(COVeRScratchDirectory, "Temp2.bmp"))
                 Bitmap.Dispose()
                 PD.HeatMapImage = IO.Path.Combine(COVeRScratchDirectory, "Temp2.bmp")
@@ -166,7 +170,7 @@ Partial Public Class coverObjects
 
                     End If
 
-                    Debugger.Break()
+                    If Debugger.IsAttached Then Debugger.Break()
 
                     PD.PrinterSettings.PrinterName = PrintDialog.PrinterSettings.PrinterName
 
@@ -181,6 +185,8 @@ Partial Public Class coverObjects
                 Dim Sheet As Excel.Worksheet
 
                 App = New Excel.ApplicationClass
+                Try
+                App.DisplayAlerts = False
 
                 Dim FSO As New FSO2
 
@@ -197,9 +203,6 @@ Partial Public Class coverObjects
                     Wb.SaveAs(Me.OutputProperties.ExcelFileName)
 
                 End If
-
-                ' From here on, Excel shows no prompts for the saves, closes and quit that follow.
-                App.DisplayAlerts = False
 
                 Dim Plot As Excel.Worksheet
                 Dim HeatMap As Excel.Worksheet
@@ -226,6 +229,7 @@ Partial Public Class coverObjects
 
                     Dim Line As String
 
+                    If IsNothing(Me.PlotData) = False Then
                     For n As Integer = 0 To Me.PlotData.GetUpperBound(0)
 
                         ' The first cell starts the line and every later cell is prefixed by a
@@ -242,6 +246,7 @@ Partial Public Class coverObjects
                         SW.WriteLine(Line)
 
                     Next
+                    End If
 
                     SW.Close()
 
@@ -376,6 +381,17 @@ Partial Public Class coverObjects
                 App.Quit()
                 App = Nothing
 
+                Finally
+                    If IsNothing(Wb) = False Then
+                        Wb.Close(False)
+                        Wb = Nothing
+                    End If
+                    If IsNothing(App) = False Then
+                        App.Quit()
+                        App = Nothing
+                    End If
+                End Try
+
             Case coverObjects.OutputDocumentProperties.coverWhereToOutput.OutputToTextFile
 
                 ' Each section is written only when its flag is set. If both flags are off, the
@@ -388,6 +404,7 @@ Partial Public Class coverObjects
 
                     TextFile.WriteLine("PLOT DATA -------------------------------------------------------------")
 
+                    If IsNothing(Me.PlotData) = False Then
                     For n As Integer = 0 To Me.PlotData.GetUpperBound(0)
 
                         Line = Me.PlotData(n, 0)
@@ -401,6 +418,7 @@ Partial Public Class coverObjects
                         TextFile.WriteLine(Line)
 
                     Next
+                    End If
 
                 End If
 
