@@ -53,12 +53,16 @@ Partial Public Class coverObjects
             ' Dir returns an empty string when the file is missing, so a missing plot moves the
             ' heat map onto page 0.
             If CurPage = 0 And PlotImage <> "" And Dir(PlotImage) <> "" Then
-                e.Graphics.DrawImage(Image.FromFile(PlotImage), marginBounds)
+                Dim plotImg As Image = Image.FromFile(PlotImage)
+                e.Graphics.DrawImage(plotImg, marginBounds)
+                plotImg.Dispose()
                 ' Resetting to 0 makes the table start from its header rows on the first table
                 ' page.
                 PlotStartRow = 0
-            ElseIf CurPage <= 1 And HeatMapImage <> "" And Dir(HeatMapImage) <> "" Then
-                e.Graphics.DrawImage(Image.FromFile(HeatMapImage), marginBounds)
+            ElseIf CurPage <= 1 And (CurPage = 0 Or (PlotImage <> "" And Dir(PlotImage) <> "")) And HeatMapImage <> "" And Dir(HeatMapImage) <> "" Then
+                Dim heatImg As Image = Image.FromFile(HeatMapImage)
+                e.Graphics.DrawImage(heatImg, marginBounds)
+                heatImg.Dispose()
                 PlotStartRow = 0
             ElseIf PlotStartRow <> -1 Then
                 ReDim colwidths(PlotData.GetUpperBound(1))
@@ -89,6 +93,7 @@ Partial Public Class coverObjects
                     ' The first body row comes right after the header rows.
                     PlotStartRow = PlotEndHeaderRow + 1
                 End If
+                rowcount = PlotStartRow
                 For i = PlotStartHeaderRow To PlotEndHeaderRow
                     currcol = leftmargin
                     For j = PlotStartCol To PlotData.GetUpperBound(1)
@@ -135,13 +140,14 @@ Partial Public Class coverObjects
                     ' Stop before a row that would cross the bottom margin.
                     If currrow + maxheight > topmargin + pageheight Then Exit For
                 Next
+                mypen.Dispose()
                 If prevcol <> 0 Then
                     PlotStartCol = prevcol + 1
                     PlotStartRow = rowcount
                 Else
-                    ' The For loop only leaves i at the upper bound + 1 when it runs to the end.
-                    ' That means every row has been printed.
-                    If i = PlotData.GetUpperBound(0) + 1 And prevcol = 0 Then
+                    PlotStartCol = 0
+                    ' PlotStartRow only passes the upper bound once every row has been printed.
+                    If PlotStartRow > PlotData.GetUpperBound(0) And prevcol = 0 Then
                         PlotStartRow = -1
                     End If
                 End If
@@ -173,6 +179,7 @@ Partial Public Class coverObjects
                 If HeatFlowStartRow = 0 Then
                     HeatFlowStartRow = HeatFlowEndHeaderRow + 1
                 End If
+                Status = HeatFlowStartRow
 
                 ' 0 and -1 both mean the data columns start right after the header columns.
                 If HeatFlowStartCol = 0 Then
@@ -253,11 +260,13 @@ Partial Public Class coverObjects
                     HeatFlowStartRow += 1
                     If currrow + maxheight > topmargin + pageheight Then Exit For
                 Next
+                mypen.Dispose()
                 If prevcol <> 0 Then
                     HeatFlowStartCol = prevcol + 1
                     HeatFlowStartRow = Status
                 Else
-                    If i = HeatFlowData.GetUpperBound(0) + 1 And prevcol = 0 Then
+                    HeatFlowStartCol = 0
+                    If HeatFlowStartRow > HeatFlowData.GetUpperBound(0) And prevcol = 0 Then
                         HeatFlowStartRow = -1
                     End If
                 End If
@@ -286,6 +295,12 @@ Partial Public Class coverObjects
 ' job ends.
 PrintError:
             MsgBox("Error in Printing")
+            e.HasMorePages = False
+            CurPage = 0
+            PlotStartRow = 0
+            HeatFlowStartRow = 0
+            PlotStartCol = 0
+            HeatFlowStartCol = 0
         End Sub
 
         'horizontal mode
