@@ -260,7 +260,7 @@ Public Class coverPlot_Properties
         ' example, Y 0..100 by 20 gives 5 divisions, so SecY 0..500 gets a division of 500/5 =
         ' 100. SecYMajor is disabled in the designer, so it is only ever set here and in
         ' SecYMax_Validated.
-        SecYMajor.Text = Format((Radio4 - Radio3) / ((Radio2 - Radio1) / Radio5), "0.0####")
+        If Radio5 <> 0 And Radio2 <> Radio1 Then SecYMajor.Text = Format((Radio4 - Radio3) / ((Radio2 - Radio1) / Radio5), "0.0####")
 
         ' Load the plot series list box
         lstSeries.Items.Clear()
@@ -308,8 +308,8 @@ Public Class coverPlot_Properties
         Else
             LocalY.EndValue = CSng(YMax.Text)
         End If
-        LocalX.MajorDivision = CSng(XMajor.Text)
-        LocalY.MajorDivision = CSng(YMajor.Text)
+        If IsNumeric(XMajor.Text) Then LocalX.MajorDivision = CSng(XMajor.Text)
+        If IsNumeric(YMajor.Text) Then LocalY.MajorDivision = CSng(YMajor.Text)
         If Not IsNumeric(SecYMin.Text) Then
             LocalY2.StartValue = 99999
         Else
@@ -321,7 +321,7 @@ Public Class coverPlot_Properties
             LocalY2.EndValue = CSng(SecYMax.Text)
         End If
 
-        LocalY2.MajorDivision = CSng(SecYMajor.Text)
+        If IsNumeric(SecYMajor.Text) Then LocalY2.MajorDivision = CSng(SecYMajor.Text)
         ' This block must come after the reads above so that it wins. AutoScale, or an unusable
         ' bound, sends zero start, end and division for that axis.
         If AutoScaleX.Checked = True Or Not Common.IsNumericPlus(XMin.Text) Or Not Common.IsNumericPlus(XMax.Text) Then
@@ -405,9 +405,9 @@ Public Class coverPlot_Properties
         If IsNumeric(SecYMax.Text) Then
             Radio4 = CSng(SecYMax.Text)
         Else
-            Radio4 = CSng(-99999)
+            Radio4 = 99999
         End If
-        If Radio2 <> 99999 And Radio1 <> -99999 And Radio4 <> 99999 And Radio3 <> -99999 Then
+        If Radio2 <> 99999 And Radio1 <> -99999 And Radio4 <> 99999 And Radio3 <> -99999 And IsNumeric(YMajor.Text) Then
 
             Radio5 = CSng(YMajor.Text)
             SecYMajor.Text = Format((Radio4 - Radio3) / ((Radio2 - Radio1) / Radio5), "0.0####")
@@ -625,19 +625,19 @@ Public Class coverPlot_Properties
 
         Dim TempVal As String
         If e.KeyCode = Keys.Up And e.Alt Then
-            If lstSeries.SelectedIndex <> 0 Then
+            If lstSeries.SelectedIndex > 0 Then
                 TempVal = lstSeries.Items(lstSeries.SelectedIndex - 1)
                 lstSeries.Items(lstSeries.SelectedIndex - 1) = lstSeries.Items(lstSeries.SelectedIndex)
                 lstSeries.Items(lstSeries.SelectedIndex) = TempVal
             End If
         ElseIf e.KeyCode = Keys.Down And e.Alt Then
-            If lstSeries.SelectedIndex <> lstSeries.Items.Count - 1 Then
+            If lstSeries.SelectedIndex <> -1 And lstSeries.SelectedIndex <> lstSeries.Items.Count - 1 Then
                 TempVal = lstSeries.Items(lstSeries.SelectedIndex + 1)
                 lstSeries.Items(lstSeries.SelectedIndex + 1) = lstSeries.Items(lstSeries.SelectedIndex)
                 lstSeries.Items(lstSeries.SelectedIndex) = TempVal
             End If
         ElseIf e.KeyCode = Keys.Delete Then
-            lstSeries.Items.RemoveAt(lstSeries.SelectedIndex)
+            If lstSeries.SelectedIndex <> -1 Then lstSeries.Items.RemoveAt(lstSeries.SelectedIndex)
         End If
 
     End Sub
@@ -830,6 +830,7 @@ Public Class coverPlot_Properties
             lstSeries.Items.Clear()
             Dim SR As Common.StreamReaderPlus
             SR = New Common.StreamReaderPlus(.FileName)
+            Try
             If Not SR.EndOfStream Then
                 PlotTitle.Text = SR.ReadLine.Trim
             End If
@@ -837,37 +838,45 @@ Public Class coverPlot_Properties
             If Not SR.EndOfStream Then
                 TempVals = SR.ReadLine.Trim.Split(","c)
             End If
-            ' A wrong value count only shows a message. The three fields are still assigned from
-            ' whatever was split.
-            If Not TempVals.GetUpperBound(0) = 2 Then
+            ' A wrong value count only shows a message. The three fields are assigned from
+            ' whatever was split when at least three values are present.
+            If IsNothing(TempVals) OrElse Not TempVals.GetUpperBound(0) = 2 Then
                 MsgBox("Error reading axis for Cover Plot: 3 values not found")
             End If
-            XMin.Text = TempVals(0)
-            XMax.Text = TempVals(1)
-            XMajor.Text = TempVals(2)
+            If Not IsNothing(TempVals) AndAlso TempVals.GetUpperBound(0) >= 2 Then
+                XMin.Text = TempVals(0)
+                XMax.Text = TempVals(1)
+                XMajor.Text = TempVals(2)
+            End If
             If Not SR.EndOfStream Then
                 TempVals = SR.ReadLine.Trim.Split(","c)
             End If
-            If Not TempVals.GetUpperBound(0) = 2 Then
+            If IsNothing(TempVals) OrElse Not TempVals.GetUpperBound(0) = 2 Then
                 MsgBox("Error reading axis for Cover Plot: 3 values not found")
             End If
-            YMin.Text = TempVals(0)
-            YMax.Text = TempVals(1)
-            YMajor.Text = TempVals(2)
+            If Not IsNothing(TempVals) AndAlso TempVals.GetUpperBound(0) >= 2 Then
+                YMin.Text = TempVals(0)
+                YMax.Text = TempVals(1)
+                YMajor.Text = TempVals(2)
+            End If
             If Not SR.EndOfStream Then
                 TempVals = SR.ReadLine.Trim.Split(","c)
             End If
-            If Not TempVals.GetUpperBound(0) = 2 Then
+            If IsNothing(TempVals) OrElse Not TempVals.GetUpperBound(0) = 2 Then
                 MsgBox("Error reading axis for Cover Plot: 3 values not found")
             End If
-            SecYMin.Text = TempVals(0)
-            SecYMax.Text = TempVals(1)
-            SecYMajor.Text = TempVals(2)
+            If Not IsNothing(TempVals) AndAlso TempVals.GetUpperBound(0) >= 2 Then
+                SecYMin.Text = TempVals(0)
+                SecYMax.Text = TempVals(1)
+                SecYMajor.Text = TempVals(2)
+            End If
 
             Do While Not SR.EndOfStream
                 lstSeries.Items.Add(SR.ReadLine)
             Loop
-            SR.Close()
+            Finally
+                SR.Close()
+            End Try
         End With
 
     End Sub
