@@ -135,12 +135,12 @@ Partial Class spreadDoublerSpreaderForm
         '
         Me.WidthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.WidthUnits.FormattingEnabled = True
-        Me.WidthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.WidthUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.WidthUnits.Location = New System.Drawing.Point(287, 100)
         Me.WidthUnits.Name = "WidthUnits"
         Me.WidthUnits.Size = New System.Drawing.Size(101, 24)
         Me.WidthUnits.TabIndex = 36
-        Me.WidthUnits.Text = "C"
+        Me.WidthUnits.Text = "m"
         '
         'Label4
         '
@@ -166,12 +166,12 @@ Partial Class spreadDoublerSpreaderForm
         '
         Me.ThicknessUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ThicknessUnits.FormattingEnabled = True
-        Me.ThicknessUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.ThicknessUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.ThicknessUnits.Location = New System.Drawing.Point(287, 129)
         Me.ThicknessUnits.Name = "ThicknessUnits"
         Me.ThicknessUnits.Size = New System.Drawing.Size(101, 24)
         Me.ThicknessUnits.TabIndex = 33
-        Me.ThicknessUnits.Text = "C"
+        Me.ThicknessUnits.Text = "m"
         '
         'lblCBE_Dissipation
         '
@@ -207,12 +207,12 @@ Partial Class spreadDoublerSpreaderForm
         '
         Me.LengthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.LengthUnits.FormattingEnabled = True
-        Me.LengthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.LengthUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.LengthUnits.Location = New System.Drawing.Point(287, 73)
         Me.LengthUnits.Name = "LengthUnits"
         Me.LengthUnits.Size = New System.Drawing.Size(101, 24)
         Me.LengthUnits.TabIndex = 17
-        Me.LengthUnits.Text = "C"
+        Me.LengthUnits.Text = "m"
         '
         'Material
         '
