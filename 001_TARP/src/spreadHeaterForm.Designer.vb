@@ -116,23 +116,23 @@ Partial Class spreadHeaterForm
         '
         Me.WidthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
         Me.WidthUnits.FormattingEnabled = true
-        Me.WidthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.WidthUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.WidthUnits.Location = New System.Drawing.Point(287, 163)
         Me.WidthUnits.Name = "WidthUnits"
         Me.WidthUnits.Size = New System.Drawing.Size(101, 24)
         Me.WidthUnits.TabIndex = 17
-        Me.WidthUnits.Text = "C"
+        Me.WidthUnits.Text = "m"
         '
         'LengthUnits
         '
         Me.LengthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
         Me.LengthUnits.FormattingEnabled = true
-        Me.LengthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.LengthUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.LengthUnits.Location = New System.Drawing.Point(287, 133)
         Me.LengthUnits.Name = "LengthUnits"
         Me.LengthUnits.Size = New System.Drawing.Size(101, 24)
         Me.LengthUnits.TabIndex = 15
-        Me.LengthUnits.Text = "C"
+        Me.LengthUnits.Text = "m"
         '
         'SetPointLowUnits
         '
