@@ -387,12 +387,12 @@ Partial Class spreadHeatpipeForm
         '
         Me.WorkingFluid.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.WorkingFluid.FormattingEnabled = True
-        Me.WorkingFluid.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.WorkingFluid.Items.AddRange(New Object() {"Ammonia", "Water", "Methanol", "Ethane", "Propylene"})
         Me.WorkingFluid.Location = New System.Drawing.Point(200, 161)
         Me.WorkingFluid.Name = "WorkingFluid"
         Me.WorkingFluid.Size = New System.Drawing.Size(188, 24)
         Me.WorkingFluid.TabIndex = 39
-        Me.WorkingFluid.Text = "C"
+        Me.WorkingFluid.Text = "Ammonia"
         '
         'Label4
         '
@@ -438,23 +438,23 @@ Partial Class spreadHeatpipeForm
         '
         Me.FlangeThicknessUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FlangeThicknessUnits.FormattingEnabled = True
-        Me.FlangeThicknessUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.FlangeThicknessUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.FlangeThicknessUnits.Location = New System.Drawing.Point(287, 131)
         Me.FlangeThicknessUnits.Name = "FlangeThicknessUnits"
         Me.FlangeThicknessUnits.Size = New System.Drawing.Size(101, 24)
         Me.FlangeThicknessUnits.TabIndex = 36
-        Me.FlangeThicknessUnits.Text = "C"
+        Me.FlangeThicknessUnits.Text = "m"
         '
         'FlangeWidthUnits
         '
         Me.FlangeWidthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FlangeWidthUnits.FormattingEnabled = True
-        Me.FlangeWidthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.FlangeWidthUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.FlangeWidthUnits.Location = New System.Drawing.Point(287, 101)
         Me.FlangeWidthUnits.Name = "FlangeWidthUnits"
         Me.FlangeWidthUnits.Size = New System.Drawing.Size(101, 24)
         Me.FlangeWidthUnits.TabIndex = 34
-        Me.FlangeWidthUnits.Text = "C"
+        Me.FlangeWidthUnits.Text = "m"
         '
         'DualBore
         '
@@ -511,23 +511,23 @@ Partial Class spreadHeatpipeForm
         '
         Me.DiameterUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.DiameterUnits.FormattingEnabled = True
-        Me.DiameterUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.DiameterUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.DiameterUnits.Location = New System.Drawing.Point(287, 73)
         Me.DiameterUnits.Name = "DiameterUnits"
         Me.DiameterUnits.Size = New System.Drawing.Size(101, 24)
         Me.DiameterUnits.TabIndex = 17
-        Me.DiameterUnits.Text = "C"
+        Me.DiameterUnits.Text = "m"
         '
         'LengthUnits
         '
         Me.LengthUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.LengthUnits.FormattingEnabled = True
-        Me.LengthUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.LengthUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "ft"})
         Me.LengthUnits.Location = New System.Drawing.Point(287, 43)
         Me.LengthUnits.Name = "LengthUnits"
         Me.LengthUnits.Size = New System.Drawing.Size(101, 24)
         Me.LengthUnits.TabIndex = 15
-        Me.LengthUnits.Text = "C"
+        Me.LengthUnits.Text = "m"
         '
         'Label2
         '
