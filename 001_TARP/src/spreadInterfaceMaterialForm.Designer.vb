@@ -149,12 +149,12 @@ Partial Class spreadInterfaceMaterialForm
             '
             Me.HeatTransferCoeffUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
             Me.HeatTransferCoeffUnits.FormattingEnabled = True
-            Me.HeatTransferCoeffUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+            Me.HeatTransferCoeffUnits.Items.AddRange(New Object() {"W/m^2-K", "W/cm^2-K", "BTU/hr-ft^2-F"})
             Me.HeatTransferCoeffUnits.Location = New System.Drawing.Point(291, 135)
             Me.HeatTransferCoeffUnits.Name = "HeatTransferCoeffUnits"
             Me.HeatTransferCoeffUnits.Size = New System.Drawing.Size(101, 24)
             Me.HeatTransferCoeffUnits.TabIndex = 34
-            Me.HeatTransferCoeffUnits.Text = "C"
+            Me.HeatTransferCoeffUnits.Text = "W/m^2-K"
             '
             'Thickness
             '
@@ -170,12 +170,12 @@ Partial Class spreadInterfaceMaterialForm
             '
             Me.ThicknessUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
             Me.ThicknessUnits.FormattingEnabled = True
-            Me.ThicknessUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+            Me.ThicknessUnits.Items.AddRange(New Object() {"m", "cm", "mm", "in", "mil"})
             Me.ThicknessUnits.Location = New System.Drawing.Point(291, 107)
             Me.ThicknessUnits.Name = "ThicknessUnits"
             Me.ThicknessUnits.Size = New System.Drawing.Size(101, 24)
             Me.ThicknessUnits.TabIndex = 34
-            Me.ThicknessUnits.Text = "C"
+            Me.ThicknessUnits.Text = "mm"
             '
             'Material
             '
