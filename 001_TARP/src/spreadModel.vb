@@ -8,7 +8,7 @@ Public Class spreadModel
             .Title = "Please select Model File"
             .Filter = "Thermal Desktop Files (*.dwg)|*.dwg|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             ' The box changes only when the path names an existing file; otherwise it keeps its
             ' old text.
@@ -23,7 +23,7 @@ Public Class spreadModel
             .Title = "Please select BOL Optics File"
             .Filter = "Thermal Desktop Files (*.rco)|*.rco|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             If System.IO.File.Exists(.FileName) Then
                 Me.BOLOpticsFile.Text = .FileName
@@ -36,7 +36,7 @@ Public Class spreadModel
             .Title = "Please select EOL Optics File"
             .Filter = "Thermal Desktop Files (*.rco)|*.rco|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             If System.IO.File.Exists(.FileName) Then
                 Me.EOLOpticsFile.Text = .FileName
@@ -49,7 +49,7 @@ Public Class spreadModel
             .Title = "Please select Materials File"
             .Filter = "Thermal Desktop Files (*.tdp)|*.tdp|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             If System.IO.File.Exists(.FileName) Then
                 Me.MaterialsFile.Text = .FileName
