@@ -16,10 +16,10 @@ Public Class spreadPerformance
             .Title = "Please select Model File"
             .Filter = "Thermal Desktop Files (*.dwg)|*.dwg|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
-            ' Only a path to an existing file goes into the field. All four pickers share
-            ' OpenFileDialog1, so FileName still holds the last path chosen in any of them.
+            ' Only a picked path to an existing file goes into the field. A cancel leaves the
+            ' field as it was, though the shared OpenFileDialog1 still holds an earlier path.
             If File.Exists(.FileName) Then ModelFile.Text = .FileName
         End With
     End Sub
@@ -28,7 +28,7 @@ Public Class spreadPerformance
             .Title = "Please select BOL Optics File"
             .Filter = "Thermal Desktop Files (*.rco)|*.rco|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             If File.Exists(.FileName) Then BOLOpticsFile.Text = .FileName
         End With
@@ -38,7 +38,7 @@ Public Class spreadPerformance
             .Title = "Please select EOL Optics File"
             .Filter = "Thermal Desktop Files (*.rco)|*.rco|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             If File.Exists(.FileName) Then EOLOpticsFile.Text = .FileName
         End With
@@ -48,7 +48,7 @@ Public Class spreadPerformance
             .Title = "Please select Materials File"
             .Filter = "Thermal Desktop Files (*.tdp)|*.tdp|All Files (*.*)|*.*"
             .FilterIndex = 0
-            .ShowDialog()
+            If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
             If File.Exists(.FileName) Then MaterialsFile.Text = .FileName
         End With
