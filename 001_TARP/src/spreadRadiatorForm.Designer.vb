@@ -500,12 +500,12 @@ Partial Class spreadRadiatorForm
         '
         Me.RadAreaUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.RadAreaUnits.FormattingEnabled = True
-        Me.RadAreaUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.RadAreaUnits.Items.AddRange(New Object() {"m^2", "cm^2", "ft^2", "in^2"})
         Me.RadAreaUnits.Location = New System.Drawing.Point(287, 73)
         Me.RadAreaUnits.Name = "RadAreaUnits"
         Me.RadAreaUnits.Size = New System.Drawing.Size(101, 24)
         Me.RadAreaUnits.TabIndex = 17
-        Me.RadAreaUnits.Text = "C"
+        Me.RadAreaUnits.Text = "m^2"
         '
         'Coating
         '
