@@ -111,10 +111,19 @@ Partial Public Class tarpSession
                         'WE NEED TO ADD ANOTHER SHEET HERE...
                         DebugMessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Additional Worksheets to Excel Book"
                         If DebugDataset Then MsgBox(DebugMessage)
-                        xlsheet = xlbook.Worksheets.Add
-                        ' Extra sheets are named SheetName2, SheetName3 and so on, matching the
-                        ' scratch file suffixes.
-                        xlsheet.Name = SheetName & (i + 1).ToString
+                        xlsheet = Nothing
+                        For j = 1 To xlbook.Worksheets.Count
+                            If UCase(xlbook.Worksheets(j).Name) = (SheetName & (i + 1).ToString).ToUpper Then
+                                xlsheet = xlbook.Worksheets(j)
+                                Exit For
+                            End If
+                        Next j
+                        If xlsheet Is Nothing Then
+                            xlsheet = xlbook.Worksheets.Add
+                            ' Extra sheets are named SheetName2, SheetName3 and so on, matching the
+                            ' scratch file suffixes.
+                            xlsheet.Name = SheetName & (i + 1).ToString
+                        End If
                     End If
                     'STEP ONE--POPULATE TIMES AND NODE NUMBERS ON EACH SHEET.
                     HeaderRowOffset = 1 + IIf(IncludeColumnNumberHeaders = True, 1, 0)
@@ -192,7 +201,7 @@ Partial Public Class tarpSession
                         For j = 1 To NoOutputTimeSteps
 
                             'KEPT THIS CODE FOR V7.0
-                            xlsheet.Cells(1, j + 1 + ColumnOffset).Value2 = "(" & j + 1 + ColumnOffset & ") " & xlsheet.Cells(2, j + 1 + ColumnOffset).text
+                            xlsheet.Cells(RowOffset + 1, j + 1 + ColumnOffset).Value2 = "(" & j + 1 + ColumnOffset & ") " & xlsheet.Cells(RowOffset + 2, j + 1 + ColumnOffset).text
 
                         Next j
                     End If
@@ -355,6 +364,7 @@ Partial Public Class tarpSession
                     End Try
                 End If
                 ' Leaves the selection at the top-left cell of the last sheet.
+                xlsheet.Activate()
                 xlsheet.Range("A1").Select()
 
                 xlsheet = Nothing
