@@ -339,9 +339,9 @@ Namespace TARP
                                         If Temps.OutputTimeStepsBool(j) Then
                                             TI = CSng(Temps.GetDataPoint(DSI, j).ToString)
                                             TJ = CSng(Temps.GetDataPoint(DSJ, j).ToString)
-                                            ' For steps beyond Conds.NoTimesteps, the conductance
+                                            ' For steps at or beyond Conds.NoTimesteps, the conductance
                                             ' of step 0 is used.
-                                            If j > Conds.NoTimesteps Then
+                                            If j >= Conds.NoTimesteps Then
                                                 Cval = Conds.GetDataPoint(CondType, 0)
                                             Else
                                                 Cval = Conds.GetDataPoint(CondType, j)
