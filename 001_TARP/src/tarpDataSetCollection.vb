@@ -136,6 +136,7 @@ Namespace TARP
                             substr = s2sr.ReadLine
                         End While
                         s2sr.Close()
+                        s2sr = Nothing
                         ' Sort the components, carrying each response along with its component.
                         Common.QuickSort(Components, 0, Components.GetUpperBound(0), True, 0, Responses, Nothing, Nothing, Nothing, -1, False, "tarpDataSet.WriteDataToBinFile", False)
                     End If
@@ -894,6 +895,7 @@ ErrorExit:
                     ' Any run-time error lands here, including overflows from CShort, CByte or
                     ' CInt and bad ID text. The partial file is closed and the error is shown, not
                     ' passed to the caller.
+                    If Not IsNothing(s2sr) Then s2sr.Close()
                     If Not IsNothing(bwNodes) Then bwNodes.Close()
                     If Not IsNothing(dsNodes) Then dsNodes.Close()
                     If Not IsNothing(Progress) Then Progress.Visible = False
