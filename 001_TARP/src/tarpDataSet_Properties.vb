@@ -209,7 +209,7 @@ Partial Friend Class tarpDataSet_Properties
                     MsgBox("TSS format detected, but TSS formats not currently displayed.  Enabling TSS formats")
                     tarpSession.tarpPreference.IncludeTSS = 1
                 End If
-            Case "RadCad"
+            Case "RadCad", "DESKTOP"
                 If tarpSession.tarpPreference.IncludeDesktop <> 1 Then
                     MsgBox("RadCad format detected, but RadCad formats not currently displayed.  Enabling RadCad formats")
                     tarpSession.tarpPreference.IncludeDesktop = 1
@@ -402,7 +402,7 @@ Partial Friend Class tarpDataSet_Properties
                 Param1_To.SelectedIndex = .ConvertParam1To
             End If
             If Param2_From.Items.Count > 0 Then
-                If .ConvertParam1From = 0 Then
+                If .ConvertParam2From = -1 Then
                     Param2_From.Enabled = False
                     Param2_To.Enabled = False
                 Else
@@ -443,7 +443,7 @@ Partial Friend Class tarpDataSet_Properties
                         Timestep_List.SetSelected(i, 0)
                     End If
                 End If
-                Timestep_List.SetSelected(i, CurrentDataSet.OutputTimeStepsBool(i))
+                If i <= CurrentDataSet.OutputTimeStepsBool.GetUpperBound(0) Then Timestep_List.SetSelected(i, CurrentDataSet.OutputTimeStepsBool(i))
                 ' A last-cycle row is selected only inside LastCycleStart to LastCycleEnd and only
                 ' when it is also an output timestep.
                 If (i >= CurrentDataSet.LastCycleStart And i <= CurrentDataSet.LastCycleEnd And Timestep_List.GetSelected(i)) Then Last_Orbit_Definition.SetSelected(i, True)
@@ -526,10 +526,9 @@ Partial Friend Class tarpDataSet_Properties
             ' timesteps with 2 selected end as bounds 0 to 2, with entries in 1 and 2.
             m = 1
             ReDim .OutputTimeSteps(Timestep_List.Items.Count)
+            ' A selection array shorter than the list is grown to hold an entry for every row.
+            ReDim Preserve .OutputTimeStepsBool(Math.Max(.OutputTimeStepsBool.GetUpperBound(0), Timestep_List.Items.Count - 1))
             For i = 0 To Timestep_List.Items.Count - 1
-                ' This writes into the existing OutputTimeStepsBool without a ReDim, so the array
-                ' must hold at least Timestep_List.Items.Count entries.
-                ' TimeStep_List_SelectedIndexChanged replaces it with one of NoTimesteps entries.
                 .OutputTimeStepsBool(i) = Timestep_List.GetSelected(i)
                 If .OutputTimeStepsBool(i) = True Then
                     .OutputTimeSteps(m) = Timestep_List.Items.Item(i).ToString
@@ -798,6 +797,7 @@ ErrHandler:
                 Exit For
             End If
         Next TimeStep
+        file_stream.Close()
         If TimeStep <> 101 Then UserFormat.Text = CurrentDataSet.SourceFormat & "-" & CurrentDataSet.SourceParameter
 
         If Not Result Then Exit Sub
@@ -856,6 +856,7 @@ ErrHandler:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 ErrHandler:
+        If Not IsNothing(file_stream) Then file_stream.Close()
         ' Errors 76 and 55 get their own messages. Cancel clears the box instead of reporting an
         ' error.
         If (Err.Number = 76) Then
@@ -907,7 +908,7 @@ ErrHandler:
                             .ConvertParam1To = tarpSession.tarpPreference.DefaultTempUnits
                             .ConvertParam2From = -1
                             .ConvertParam2To = -1
-                        Case "Q", "QS", "QA", "QE", "QI", "QR", "F"
+                        Case "Q", "QS", "QA", "QE", "QI", "QR", "F", "QS""", "QA""", "QE"""
                             .ConvertParam1From = tarpSession.tarpPreference.DefaultHeatUnits
                             .ConvertParam1To = tarpSession.tarpPreference.DefaultHeatUnits
                             .ConvertParam2From = -1
@@ -947,7 +948,7 @@ ErrHandler:
                             Param1_To.Items.Add(.ConversionUnits(Col, i))
                         End If
                     Next
-                Case "Q", "QS", "QA", "QE", "QR", "QI", "Q"""
+                Case "Q", "QS", "QA", "QE", "QR", "QI", "Q""", "QS""", "QA""", "QE"""
                     Val_Conversion1.Text = "Heat Load"
                     Col = 2
                     For i = 0 To UBound(.ConversionUnits, 2)
@@ -1119,7 +1120,7 @@ ExitSub:
                     ' A one-element selection array selects every timestep.
                     If .OutputTimeStepsBool.GetUpperBound(0) = 0 Then
                         Timestep_List.SetSelected(i, True)
-                    Else
+                    ElseIf i <= .OutputTimeStepsBool.GetUpperBound(0) Then
                         Timestep_List.SetSelected(i, .OutputTimeStepsBool(i))
                     End If
 
@@ -1145,7 +1146,7 @@ ExitSub:
     Private Sub Param2_From_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Param2_From.SelectedIndexChanged
         If Initializing Then Exit Sub
         If VB6.GetItemString(Param2_From, 0) = "N/A" Then
-            CurrentDataSet.ConvertParam1From = Param2_From.SelectedIndex - 1
+            CurrentDataSet.ConvertParam2From = Param2_From.SelectedIndex - 1
             ' Choosing the first entry, N/A, sets ConvertParam2To to -1 and disables the To box.
             If Param2_From.SelectedIndex = 0 Then
                 CurrentDataSet.ConvertParam2To = -1
@@ -1217,8 +1218,8 @@ ExitSub:
             End If
         Next i
 
-        If Not Temp = -1 Then CurrentDataSet.LastCycleStart = Temp + 1
-        If Not LastTrue = -1 Then CurrentDataSet.LastCycleEnd = LastTrue + 1
+        If Not Temp = -1 Then CurrentDataSet.LastCycleStart = Temp
+        If Not LastTrue = -1 Then CurrentDataSet.LastCycleEnd = LastTrue
         eventArgs.Cancel = Cancel
     End Sub
 
