@@ -144,7 +144,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                     tarpSession.tarpPreference.IncludeTSS = 1
                 End If
 
-            Case "RadCad"
+            Case "RadCad", "DESKTOP"
                 If tarpSession.tarpPreference.IncludeDesktop <> 1 Then
                     MsgBox("RadCad format detected, but RadCad formats not currently displayed.  Enabling RadCad formats")
                     tarpSession.tarpPreference.IncludeDesktop = 1
@@ -315,9 +315,9 @@ Partial Friend Class tarpDerivedDataSet_Properties
             DerivedType.Text = .DerivedType
 
             txtTimeIncrement.Text = .TimeIncrement
-            ' This shows at most five decimals, and the text is written back on close. For
-            ' example, 0.123456 becomes 0.12346 and 0.0000012 becomes 0.
-            SmallDifference.Text = VB.Format(.SmallDifference, "0.#####")
+            ' This shows the stored value in full, and the text is written back on close. For
+            ' example, 0.123456 stays 0.123456 and 0.0000012 is shown as 1.2E-06.
+            SmallDifference.Text = CStr(.SmallDifference)
             UserFormatA.Text = .SourceFormatA & "-" & .SourceParameterA
             UserFormatA.Refresh()
 
@@ -378,7 +378,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                         If Not CurrentDerivedDataSet.OutputTimeStepsBool(I) Then Timestep_List.SetSelected((I), False)
                     End If
                 End If
-                Timestep_List.SetSelected((I), CurrentDerivedDataSet.OutputTimeStepsBool(I))
+                If I <= CurrentDerivedDataSet.OutputTimeStepsBool.GetUpperBound(0) Then Timestep_List.SetSelected((I), CurrentDerivedDataSet.OutputTimeStepsBool(I))
                 ' A step is marked as last-orbit only if it lies in LastCycleStart..LastCycleEnd
                 ' and is also an output step, which is the same rule used when saving.
                 If I >= CurrentDerivedDataSet.LastCycleStart And I <= CurrentDerivedDataSet.LastCycleEnd And Timestep_List.GetSelected(I) Then Last_Orbit_Definition.SetSelected(I, True)
@@ -470,9 +470,9 @@ Partial Friend Class tarpDerivedDataSet_Properties
             k = 1
 
             ReDim .OutputTimeSteps(Timestep_List.Items.Count)
+            ' A selection array shorter than the list is grown to hold an entry for every step.
+            ReDim Preserve .OutputTimeStepsBool(Math.Max(.OutputTimeStepsBool.GetUpperBound(0), Timestep_List.Items.Count - 1))
             For I = 0 To Timestep_List.Items.Count - 1
-                ' OutputTimeStepsBool is not resized here, so it must already hold an entry for
-                ' every listed step.
                 .OutputTimeStepsBool(I) = Timestep_List.GetSelected(I)
                 If .OutputTimeStepsBool(I) Then
                     ' The list shows converted times, so OutputTimeSteps stores the converted
