@@ -109,6 +109,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                 End If
                 j = j + 1
             Loop Until j = 101
+            reader.Close()
 
             ' The result is copied into the A or B slot, and the shared fields are cleared so the
             ' next detection starts blank. An example of the shown text is "C&R_OUT-T".
@@ -191,6 +192,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
         Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 ErrHandler:
+        If reader IsNot Nothing Then reader.Close()
         If Err.Number = 76 Then
             MsgBox("Path not Found..Unable to load nodes into Filter Listbox..")
         ElseIf Err.Number = 55 Then
