@@ -109,7 +109,7 @@ EventExitSub:
                     ' timestep is selected.
                     If .OutputTimeStepsBool.GetUpperBound(0) = 0 Then 'Output times not yet set- set them to 1
                         Timestep_List.SetSelected(Timestep, True)
-                    Else
+                    ElseIf Timestep <= .OutputTimeStepsBool.GetUpperBound(0) Then
                         Timestep_List.SetSelected(Timestep, .OutputTimeStepsBool(Timestep))
                     End If
                     ' A timestep is marked in the last cycle list only if it is also selected for
@@ -195,8 +195,8 @@ EventExitSub:
     End Sub
     ''' <summary>
     ''' Clears any last cycle selection that is not also an output timestep. It then stores the
-    ''' first and last remaining selected indexes as 1-based values; for example, indexes 3 to 7 are
-    ''' stored as 4 to 8. If nothing remains selected, the stored start and end are left unchanged.
+    ''' first and last remaining selected indexes, 0-based as Load and Closed use them. If nothing
+    ''' remains selected, the stored start and end are left unchanged.
     ''' Cancel is passed through unchanged.
     ''' </summary>
     Private Sub Last_Orbit_Definition_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Last_Orbit_Definition.Validating
@@ -213,9 +213,8 @@ EventExitSub:
                 LastTSOffTemp = Index
             End If
         Next Index
-        'Item 1 is the first selected item.  Selected_1 (the last cycle start) is a 1 based array.  I should have changed Item to 0 based.
-        If LastTSOnTemp <> -1 Then CurrentDerivedDataSet.LastCycleStart = LastTSOnTemp + 1
-        If LastTSOffTemp <> -1 Then CurrentDerivedDataSet.LastCycleEnd = LastTSOffTemp + 1
+        If LastTSOnTemp <> -1 Then CurrentDerivedDataSet.LastCycleStart = LastTSOnTemp
+        If LastTSOffTemp <> -1 Then CurrentDerivedDataSet.LastCycleEnd = LastTSOffTemp
         eventArgs.Cancel = Cancel
     End Sub
     'Capture Changes in last orbit timesteps
