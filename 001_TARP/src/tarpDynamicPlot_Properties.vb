@@ -322,9 +322,9 @@ Friend Class tarpDynamicPlot_Properties
             Next
         End If
 
-        ' Title and sheet name are always written, whether or not they changed.
+        ' Title and the last accepted sheet name are always written, whether or not they changed.
         CurrentPlot.Title = Plot_Title.Text
-        CurrentPlot.SheetName = Plot_Sheet.Text
+        CurrentPlot.SheetName = Plot_Sheet.Tag.ToString
     End Sub
 
     Private Sub Plot_Sheet_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Plot_Sheet.Leave
@@ -421,6 +421,12 @@ Friend Class tarpDynamicPlot_Properties
                     GoTo EventExitSub
                 End If
             Next I
+            If TempSheet = "" Then
+                MsgBox("Sheet names cannot be empty")
+                Plot_Sheet.Text = CurrentPlot.SheetName
+                Cancel = True
+                GoTo EventExitSub
+            End If
             ' Excel does not allow these characters in sheet names.
             If TempSheet.IndexOf("/") = -1 And _
                    TempSheet.IndexOf("\") = -1 And _
@@ -478,16 +484,17 @@ EventExitSub:
                 Case 4 : SeriesData.MarkerForeColor = Marker_ForeColor.Text
                 Case 5 : SeriesData.MarkerBackColor = Marker_BackColor.Text
                 Case 6
-                    ' Marker_Size and Marker_Freq have a minimum of 1 and the default maximum of
-                    ' 100, so CByte fits. A non-numeric entry falls back to size 3 or frequency 1.
-                    If IsNumericPlus(Marker_Size.Text) Then
+                    ' Typed text can lie outside the boxes' range until they validate it, and
+                    ' CByte throws outside 0-255. A non-numeric or out-of-range entry falls back
+                    ' to size 3 or frequency 1.
+                    If IsNumericPlus(Marker_Size.Text) AndAlso CDbl(Marker_Size.Text) >= -0.5 AndAlso CDbl(Marker_Size.Text) < 255.5 Then
                         SeriesData.MarkerSize = CByte(Marker_Size.Text)
                     Else
                         SeriesData.MarkerSize = 3
                     End If
                 Case 7 : SeriesData.MarkerShadow = CBool(IIf(Shadow.CheckState = 1, True, False))
                 Case 8
-                    If IsNumericPlus(Marker_Freq.Text) Then
+                    If IsNumericPlus(Marker_Freq.Text) AndAlso CDbl(Marker_Freq.Text) >= -0.5 AndAlso CDbl(Marker_Freq.Text) < 255.5 Then
                         SeriesData.MarkerFrequency = CByte(Marker_Freq.Text)
                     Else
                         SeriesData.MarkerFrequency = 1
@@ -781,7 +788,9 @@ EventExitSub:
             e.DrawBackground()
             e.DrawFocusRectangle()
             Imagelist.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
-            e.Graphics.DrawString(Listbox.Items(e.Index).ToString, NewFont, New System.Drawing.SolidBrush(NewColor), e.Bounds.Left + 4 + Imagelist.ImageSize.Width, e.Bounds.Top + 2)
+            Using NewBrush As New System.Drawing.SolidBrush(NewColor)
+                e.Graphics.DrawString(Listbox.Items(e.Index).ToString, NewFont, NewBrush, e.Bounds.Left + 4 + Imagelist.ImageSize.Width, e.Bounds.Top + 2)
+            End Using
         End If
     End Sub
 
