@@ -88,7 +88,8 @@ NextI:
         ' With no limit file set, or one that does not exist, the four limit lists keep their
         ' designer items. The saved limits below are then matched against those items.
         If LimitFileFull <> "" Then
-            With OpenStreamReader(LimitFileFull, True, True, True)
+            Using LimitReader As System.IO.TextReader = OpenStreamReader(LimitFileFull, True, True, True)
+            With LimitReader
                 Dim line As String = .ReadLine()
                 Dim n As Integer
                 Dim Limit() As String = ParseString(line, ",", n, True) ' One based array
@@ -112,6 +113,7 @@ NextI:
                     InnerLimitHigh.Items.Add(Limit(i))
                 Next
             End With
+            End Using
         End If
 
         ' Only data sets flagged IncludeMin or IncludeMax are offered here. A saved sheet whose
