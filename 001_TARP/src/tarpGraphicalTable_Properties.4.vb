@@ -13,7 +13,7 @@ Partial Public Class tarpGraphicalTable_Properties
         ' Draw preview
         Dim Li As New Pen(Color.Black, 4)
         Dim aBrush As SolidBrush
-        Dim G As Graphics = Me.CreateGraphics()
+        Dim G As Graphics = e.Graphics
         Dim X, Y, W, H As Integer
 
         ' Get reference area for preview
@@ -32,10 +32,12 @@ Partial Public Class tarpGraphicalTable_Properties
 
         aBrush = New SolidBrush(Color.Red)
         G.FillRectangle(aBrush, X, Y, W, H)
+        aBrush.Dispose()
         aBrush = New SolidBrush(Color.Yellow)
         ' Each band is inset by one more W22 on both sides, so W must be at least 4 * W22 or the
         ' white band gets a negative width.
         G.FillRectangle(aBrush, X + W22, Y, W - 2 * W22, H)
+        aBrush.Dispose()
         aBrush = New SolidBrush(Color.White)
         G.FillRectangle(aBrush, X + 2 * W22, Y, W - 4 * W22, H)
 
@@ -113,9 +115,8 @@ Partial Public Class tarpGraphicalTable_Properties
             Else
                 CurrentTable.UserPoint1.Shadow = False
             End If
-            ' CInt throws if the size text is not numeric. That stops the handler, and the points
-            ' after this one are not written.
-            CurrentTable.UserPoint1.Size = CInt(UP1_Size.Text)
+            ' A size text that is not numeric is skipped, and the point keeps its previous size.
+            If IsNumeric(UP1_Size.Text) Then CurrentTable.UserPoint1.Size = CInt(UP1_Size.Text)
             CurrentTable.UserPoint1.Description = UP1_Description.Text
             ' Update timestep format to TS(n)
             Select Case UP1_Timestep.Text
@@ -159,7 +160,7 @@ Partial Public Class tarpGraphicalTable_Properties
                 Case Else
                     CurrentTable.UserPoint2.TimeStep = "TS(" & UP2_Timestep.SelectedIndex & ")"
             End Select
-            CurrentTable.UserPoint2.Size = CInt(UP2_Size.Text)
+            If IsNumeric(UP2_Size.Text) Then CurrentTable.UserPoint2.Size = CInt(UP2_Size.Text)
             CurrentTable.UserPoint2.Description = UP2_Description.Text
         Else
             ' Reset values
@@ -184,7 +185,7 @@ Partial Public Class tarpGraphicalTable_Properties
             Else
                 CurrentTable.UserPoint3.Shadow = False
             End If
-            CurrentTable.UserPoint3.Size = CInt(UP3_Size.Text)
+            If IsNumeric(UP3_Size.Text) Then CurrentTable.UserPoint3.Size = CInt(UP3_Size.Text)
             CurrentTable.UserPoint3.Description = UP3_Description.Text
             ' Update timestep format to TS(n)
             Select Case UP3_Timestep.Text
@@ -222,7 +223,7 @@ Partial Public Class tarpGraphicalTable_Properties
                 Case Else
                     CurrentTable.UserPoint4.TimeStep = "TS(" & UP4_Timestep.SelectedIndex & ")"
             End Select
-            CurrentTable.UserPoint4.Size = CInt(UP4_Size.Text)
+            If IsNumeric(UP4_Size.Text) Then CurrentTable.UserPoint4.Size = CInt(UP4_Size.Text)
             CurrentTable.UserPoint4.Description = UP4_Description.Text
         Else
             ' Reset values
@@ -253,7 +254,7 @@ Partial Public Class tarpGraphicalTable_Properties
                 Case Else
                     CurrentTable.UserPoint5.TimeStep = "TS(" & UP5_Timestep.SelectedIndex & ")"
             End Select
-            CurrentTable.UserPoint5.Size = CInt(UP5_Size.Text)
+            If IsNumeric(UP5_Size.Text) Then CurrentTable.UserPoint5.Size = CInt(UP5_Size.Text)
             CurrentTable.UserPoint5.Description = UP5_Description.Text
         Else
             ' Reset values
@@ -284,7 +285,7 @@ Partial Public Class tarpGraphicalTable_Properties
                 Case Else
                     CurrentTable.UserPoint6.TimeStep = "TS(" & UP6_Timestep.SelectedIndex & ")"
             End Select
-            CurrentTable.UserPoint6.Size = CInt(UP6_Size.Text)
+            If IsNumeric(UP6_Size.Text) Then CurrentTable.UserPoint6.Size = CInt(UP6_Size.Text)
             CurrentTable.UserPoint6.Description = UP6_Description.Text
         Else
             ' Reset values
@@ -396,11 +397,13 @@ Partial Public Class tarpGraphicalTable_Properties
         imglist.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
 
         ' draw the string
-        e.Graphics.DrawString(cmb.Items(e.Index).ToString,
-            fnt,
-            New SolidBrush(brush),
-            e.Bounds.Left + 4 + imglist.ImageSize.Width,
-            e.Bounds.Top + 2)
+        Using textBrush As New SolidBrush(brush)
+            e.Graphics.DrawString(cmb.Items(e.Index).ToString,
+                fnt,
+                textBrush,
+                e.Bounds.Left + 4 + imglist.ImageSize.Width,
+                e.Bounds.Top + 2)
+        End Using
     End Sub
 
 
