@@ -219,20 +219,21 @@ Public Class tarpGroupAlbum_Properties
         wT = Me.CurrentGroupAlbum.GroupViews(Me.lstViewList.SelectedIndex + 1)
         Select Case sender.name
             Case "txtViewName"
+                If Me.lstViewList.SelectedIndex = -1 Then Return
                 Me.BypassGroupViewPopulation = True  'set this to prevent an infinite loop
                 wT.GroupViewName = Me.txtViewName.Text
                 ' Replacing the list item raises SelectedIndexChanged, which would reload every
                 ' edit box from the view.
                 Me.lstViewList.Items(Me.lstViewList.SelectedIndex) = Me.txtViewName.Text
                 Me.BypassGroupViewPopulation = False
-            Case "txtCameraX" : wT.CameraX = CSng(Me.txtCameraX.Text)
-            Case "txtCameraY" : wT.CameraY = CSng(Me.txtCameraY.Text)
-            Case "txtCameraZ" : wT.CameraZ = CSng(Me.txtCameraZ.Text)
-            Case "txtTargetX" : wT.TargetX = CSng(Me.txtTargetX.Text)
-            Case "txtTargetY" : wT.TargetY = CSng(Me.txtTargetY.Text)
-            Case "txtTargetZ" : wT.TargetZ = CSng(Me.txtTargetZ.Text)
-            Case "txtViewTwist" : wT.ViewTwist = CSng(Me.txtViewTwist.Text)
-            Case "txtViewSize" : wT.ViewSize = CSng(Me.txtViewSize.Text)
+            Case "txtCameraX" : If IsNumeric(Me.txtCameraX.Text) Then wT.CameraX = CSng(Me.txtCameraX.Text)
+            Case "txtCameraY" : If IsNumeric(Me.txtCameraY.Text) Then wT.CameraY = CSng(Me.txtCameraY.Text)
+            Case "txtCameraZ" : If IsNumeric(Me.txtCameraZ.Text) Then wT.CameraZ = CSng(Me.txtCameraZ.Text)
+            Case "txtTargetX" : If IsNumeric(Me.txtTargetX.Text) Then wT.TargetX = CSng(Me.txtTargetX.Text)
+            Case "txtTargetY" : If IsNumeric(Me.txtTargetY.Text) Then wT.TargetY = CSng(Me.txtTargetY.Text)
+            Case "txtTargetZ" : If IsNumeric(Me.txtTargetZ.Text) Then wT.TargetZ = CSng(Me.txtTargetZ.Text)
+            Case "txtViewTwist" : If IsNumeric(Me.txtViewTwist.Text) Then wT.ViewTwist = CSng(Me.txtViewTwist.Text)
+            Case "txtViewSize" : If IsNumeric(Me.txtViewSize.Text) Then wT.ViewSize = CSng(Me.txtViewSize.Text)
 
             Case "txtAlbumName"
                 Me.CurrentGroupAlbum.AlbumName = Me.txtAlbumName.Text
@@ -254,6 +255,7 @@ Public Class tarpGroupAlbum_Properties
 
     Private Sub btnDeleteGroupView_Click(sender As Object, e As EventArgs) Handles btnDeleteGroupView.Click
         Dim i As Integer, j As Integer
+        If Me.lstViewList.SelectedIndex = -1 Then Return
         With Me.CurrentGroupAlbum
             ' Later views are shifted down one slot, field by field, over the deleted one.
             For i = Me.lstViewList.SelectedIndex + 1 To .GroupViews.GetUpperBound(0) - 1
