@@ -259,7 +259,7 @@ Partial Class tarpMinMaxDataSet_Properties
                     tarpSession.tarpPreference.IncludeTSS = 1
                 End If
 
-            Case "RadCad"
+            Case "RadCad", "DESKTOP"
 
                 If tarpSession.tarpPreference.IncludeDesktop <> 1 Then
                     MsgBox("RadCad format detected, but RadCad formats not currently displayed.  Enabling RadCad formats")
@@ -463,9 +463,11 @@ Partial Class tarpMinMaxDataSet_Properties
 
 		With CurrentDataSet
 			.SheetName = UserSheetName.Text
-			' With an empty format box IndexOf returns -1 and Substring throws.
-			.SourceFormat = UserFormat.Text.Substring(0, UserFormat.Text.IndexOf("-"))
-			.SourceParameter = UserFormat.Text.Substring(UserFormat.Text.IndexOf("-") + 1)
+			' Without a "-" in the format box the format and parameter are left as they were.
+			If UserFormat.Text.IndexOf("-") >= 0 Then
+				.SourceFormat = UserFormat.Text.Substring(0, UserFormat.Text.IndexOf("-"))
+				.SourceParameter = UserFormat.Text.Substring(UserFormat.Text.IndexOf("-") + 1)
+			End If
 			' With no files this gives SourceFiles(-1), an empty array.
 			ReDim .SourceFiles(FilesToProcess.Items.Count - 1)
 
