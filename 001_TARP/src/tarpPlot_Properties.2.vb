@@ -272,7 +272,9 @@ Partial Friend Class tarpPlot_Properties
         ' The image is drawn 2 px in from the top left, and the text starts 2 px after its right
         ' edge; with 16-px images the text begins 20 px from the left.
         ComboImages.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
-        e.Graphics.DrawString(ComboList.Items.Item(e.Index).ToString, tfont, New SolidBrush(tcolor), e.Bounds.Left + 4 + ComboImages.ImageSize.Width, e.Bounds.Top + 2)
+        Using tbrush As New SolidBrush(tcolor)
+            e.Graphics.DrawString(ComboList.Items.Item(e.Index).ToString, tfont, tbrush, e.Bounds.Left + 4 + ComboImages.ImageSize.Width, e.Bounds.Top + 2)
+        End Using
     End Sub
     'UPGRADE_WARNING: Event ImageCombo.SelectedIndexChanged may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Private Sub ImageCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Line_Style.SelectedIndexChanged, Line_Color.SelectedIndexChanged, Line_Weight.SelectedIndexChanged, Marker_Symbol.SelectedIndexChanged, Marker_ForeColor.SelectedIndexChanged, Marker_BackColor.SelectedIndexChanged
