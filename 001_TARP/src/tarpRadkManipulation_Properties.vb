@@ -231,12 +231,11 @@ Public Class tarpRadkManipulation_Properties
                     .Value(i + 1) = ActionText.Substring(0, ActionText.IndexOf("for conductors") - 1).Trim
                 End If
 
-                ' The +4 skips "I/J=". The from-range is read only up to the next space, so a
-                ' range containing a space is cut short on the way back.
+                ' The +4 skips "I/J=". The from-range is read up to " and NodeJ/I=", so it may
+                ' hold spaces.
                 ActionText = ActionText.Substring(ActionText.IndexOf("I/J") + 4).Trim
-                .FromRange(i + 1) = ActionText.Substring(0, ActionText.IndexOf(" ")).Trim
-                ' The to-range is everything after "J/I=", so it is the one field that may hold
-                ' spaces.
+                .FromRange(i + 1) = ActionText.Substring(0, ActionText.IndexOf(" and NodeJ/I=")).Trim
+                ' The to-range is everything after "J/I=", so it may also hold spaces.
                 ActionText = ActionText.Substring(ActionText.IndexOf("J/I") + 4).Trim
                 .ToRange(i + 1) = ActionText
             Next
@@ -330,7 +329,7 @@ Public Class tarpRadkManipulation_Properties
         End If
 
         If ActionSubstitute.Checked Then
-            If IsNothing(SubstitutionFile.Text) Then
+            If IsNothing(SubstitutionFile.Tag) Then
                 MsgBox("Substitution File not specified..")
             Else
                 Value = "SUBSTITUTE NODES BASED ON " & SubstitutionFile.Tag.ToString
@@ -364,8 +363,8 @@ Public Class tarpRadkManipulation_Properties
         If ActionSum.Checked Then Value = "SUM "
 
         If ActionListToFile.Checked Then
-            ' Unlike AddAction, Tag is read here without a Nothing check.
-            If ListFilename.Tag.ToString.Trim <> "" Then
+            ' Tag is Nothing until a list file has been chosen.
+            If Not IsNothing(ListFilename.Tag) AndAlso ListFilename.Tag.ToString.Trim <> "" Then
                 Value = "LIST TO FILE " & ListFilename.Tag.ToString
             Else
                 MsgBox("No File specified..")
@@ -397,7 +396,7 @@ Public Class tarpRadkManipulation_Properties
         End If
 
         If ActionSubstitute.Checked Then
-            If SubstitutionFile.Tag.ToString.Trim <> "" Then
+            If Not IsNothing(SubstitutionFile.Tag) AndAlso SubstitutionFile.Tag.ToString.Trim <> "" Then
                 Value = "SUBSTITUTE NODES BASED ON " & SubstitutionFile.Tag.ToString
             Else
                 MsgBox("No File specified..")
@@ -421,12 +420,12 @@ Public Class tarpRadkManipulation_Properties
 
     Private Sub DeleteAction_Click(sender As Object, e As EventArgs) Handles DeleteAction.Click
 
-        ActionList.Items.RemoveAt(ActionList.SelectedIndex)
+        If ActionList.SelectedIndex >= 0 Then ActionList.Items.RemoveAt(ActionList.SelectedIndex)
 
     End Sub
 
     Private Sub ActionList_KeyUp(sender As Object, e As KeyEventArgs) Handles ActionList.KeyUp
-        If e.KeyCode = Keys.Delete Then ActionList.Items.RemoveAt(ActionList.SelectedIndex)
+        If e.KeyCode = Keys.Delete AndAlso ActionList.SelectedIndex >= 0 Then ActionList.Items.RemoveAt(ActionList.SelectedIndex)
     End Sub
 
     Private Sub ActionList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ActionList.SelectedIndexChanged
@@ -483,9 +482,9 @@ Public Class tarpRadkManipulation_Properties
         End If
 
         SelectedItem = SelectedItem.Substring(SelectedItem.IndexOf("I/J") + 4).Trim
-        ' Only the text up to the first space is loaded back into RangeI, matching the parsing in
+        ' The text up to " and NodeJ/I=" is loaded back into RangeI, matching the parsing in
         ' Closing.
-        RangeI.Text = SelectedItem.Substring(0, SelectedItem.IndexOf(" ")).Trim
+        RangeI.Text = SelectedItem.Substring(0, SelectedItem.IndexOf(" and NodeJ/I=")).Trim
         SelectedItem = SelectedItem.Substring(SelectedItem.IndexOf("J/I") + 4).Trim
         RangeJ.Text = SelectedItem
 
