@@ -34,6 +34,7 @@ Partial Public Class tarpSession
         Dim Z1 As Long              ' last node index of a data set
         Dim NodeIndex As Integer
         Dim SeriesNumber As Integer
+        Dim SeriesIndexOf() As Integer
         Dim LookupIndex As Integer
         Dim XAxisLabel As String
         Dim Y1AxisLabel, Y1AxisLabelTest As String
@@ -558,6 +559,7 @@ Partial Public Class tarpSession
 
                 ' SeriesNumber counts only the series actually added. An entry whose sheet or node
                 ' is not found adds nothing, so SeriesNumber can trail A.
+                ReDim SeriesIndexOf(tarpPlots.Item(X).SeriesData.GetUpperBound(0))
                 SeriesNumber = 0
                 For A = 1 To tarpPlots.Item(X).SeriesData.GetUpperBound(0)
                     AlreadySearched = False
@@ -620,7 +622,7 @@ Partial Public Class tarpSession
                                         ' index through OutputNodeIndexes. The loop ends right
                                         ' after this match, so changing the loop variable never
                                         ' resumes the search at another position.
-                                        If Z < tarpDerivedDataSets.Item(Y).OutputNodeIndexes.GetUpperBound(0) Then
+                                        If Z <= tarpDerivedDataSets.Item(Y).OutputNodeIndexes.GetUpperBound(0) Then
                                             Z = tarpDerivedDataSets.Item(Y).OutputNodeIndexes(Z)
                                         End If
                                         ' This latches on: one secondary-axis series found is
@@ -697,6 +699,7 @@ Partial Public Class tarpSession
                                         ' The series is fetched by SeriesNumber, not A, because
                                         ' skipped entries leave gaps in A.
                                         ObjectValue = .SeriesCollection(SeriesNumber)
+                                        SeriesIndexOf(A) = SeriesNumber
 
                                         ' An explicit LabelText takes precedence over descriptions
                                         ' and over the sheet:node default.
@@ -804,17 +807,17 @@ Partial Public Class tarpSession
                                         ' types not listed keep the chart's default dash.
                                         Select Case tarpPlots.Item(X).SeriesData(A).Linetype
                                             Case "Solid"
-                                                XLChart.FullSeriesCollection(A).select()
+                                                XLChart.FullSeriesCollection(SeriesNumber).select()
                                                 xlApp.Selection.format.line.dashstyle = 1
                                             Case "Dashed"
-                                                XLChart.FullSeriesCollection(A).select()
+                                                XLChart.FullSeriesCollection(SeriesNumber).select()
                                                 xlApp.Selection.Format.Line.DashStyle = 4
                                             Case "Dotted"
-                                                XLChart.FullSeriesCollection(A).format.line.dashstyle = 10
+                                                XLChart.FullSeriesCollection(SeriesNumber).format.line.dashstyle = 10
                                             Case "Dash-Dot"
-                                                XLChart.FullSeriesCollection(A).format.line.dashstyle = 8
+                                                XLChart.FullSeriesCollection(SeriesNumber).format.line.dashstyle = 8
                                             Case "Dash-Dot-Dot"
-                                                XLChart.FullSeriesCollection(A).format.line.dashstyle = 9
+                                                XLChart.FullSeriesCollection(SeriesNumber).format.line.dashstyle = 9
                                         End Select
 
                                         If tarpPlots.Item(X).SeriesData(A).MarkerFrequency = 1 Or True Then
@@ -856,13 +859,14 @@ Partial Public Class tarpSession
                                 If AlreadySearched Then
                                     Exit For
                                 End If
-                                If Z = tarpDerivedDataSets.Item(Y).OutputNodeList.GetUpperBound(0) + tarpDerivedDataSets.Item(Y).LocalGroupList.GetUpperBound(0) + tarpDerivedDataSets.Item(Y).LocalParameterList.GetUpperBound(0) + 1 Then
+                                If Z = tarpDerivedDataSets.Item(Y).OutputNodeList.GetUpperBound(0) + tarpDerivedDataSets.Item(Y).LocalGroupList.GetUpperBound(0) + tarpDerivedDataSets.Item(Y).LocalParameterList.GetUpperBound(0) + 3 Then
                                     MsgBox("DerivedDataSet was found, but specified node (" & tarpPlots.Item(X).SeriesData(A).NodeNo & ") was not found in DataSet (" & tarpDerivedDataSets.Item(Y).SheetName & ")")
+                                    Exit For
                                 End If
                             End If
                         Next
 
-                        If Y = tarpDerivedDataSets.Count + 1 Then
+                        If Y = tarpDerivedDataSets.Count Then
                             MsgBox("DerivedDataSet was not found")
                         End If
                         ' This restores the prefix removed above. The axis pass further down
@@ -909,7 +913,7 @@ Partial Public Class tarpSession
                                         If tarpPreference.DebugPlot Then MsgBox(LogText)
                                         ' As in the derived branch, Z becomes the sheet row index,
                                         ' and the loop ends right after this match.
-                                        If Z < tarpDataSets.Item(Y).OutputNodeIndexes.GetUpperBound(0) Then
+                                        If Z <= tarpDataSets.Item(Y).OutputNodeIndexes.GetUpperBound(0) Then
                                             Z = tarpDataSets.Item(Y).OutputNodeIndexes(Z)
                                         End If
                                         If UseSecondaryAxis = False Then
@@ -970,6 +974,7 @@ Partial Public Class tarpSession
                                         LogText = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Series " & A & " added" : LogStream.WriteLine(LogText)
                                         If tarpPreference.DebugPlot Then MsgBox(LogText)
                                         ObjectValue = .SeriesCollection(SeriesNumber)
+                                        SeriesIndexOf(A) = SeriesNumber
 
                                         If tarpPlots.Item(X).SeriesData(A).LabelText = "" Then
                                             If tarpPlots.Item(X).UseDescriptionsAsLabels Then
@@ -1049,17 +1054,17 @@ Partial Public Class tarpSession
 
                                         Select Case tarpPlots.Item(X).SeriesData(A).Linetype
                                             Case "Solid"
-                                                XLChart.FullSeriesCollection(A).select()
+                                                XLChart.FullSeriesCollection(SeriesNumber).select()
                                                 xlApp.Selection.format.line.dashstyle = 1
                                             Case "Dashed"
-                                                XLChart.FullSeriesCollection(A).select()
+                                                XLChart.FullSeriesCollection(SeriesNumber).select()
                                                 xlApp.Selection.Format.Line.DashStyle = 4
                                             Case "Dotted"
-                                                XLChart.FullSeriesCollection(A).format.line.dashstyle = 10
+                                                XLChart.FullSeriesCollection(SeriesNumber).format.line.dashstyle = 10
                                             Case "Dash-Dot"
-                                                XLChart.FullSeriesCollection(A).format.line.dashstyle = 8
+                                                XLChart.FullSeriesCollection(SeriesNumber).format.line.dashstyle = 8
                                             Case "Dash-Dot-Dot"
-                                                XLChart.FullSeriesCollection(A).format.line.dashstyle = 9
+                                                XLChart.FullSeriesCollection(SeriesNumber).format.line.dashstyle = 9
                                         End Select
 
                                         If tarpPlots.Item(X).SeriesData(A).MarkerFrequency = 1 Or True Then
@@ -1095,13 +1100,14 @@ Partial Public Class tarpSession
                                 If AlreadySearched Then
                                     Exit For
                                 End If
-                                If Z = tarpDataSets.Item(Y).OutputNodeList.GetUpperBound(0) + tarpDataSets.Item(Y).LocalGroupList.GetUpperBound(0) + tarpDataSets.Item(Y).LocalParameterList.GetUpperBound(0) + 1 Then
+                                If Z = tarpDataSets.Item(Y).OutputNodeList.GetUpperBound(0) + tarpDataSets.Item(Y).LocalGroupList.GetUpperBound(0) + tarpDataSets.Item(Y).LocalParameterList.GetUpperBound(0) + 3 Then
                                     MsgBox("DataSet was found, but specified node (" & tarpPlots.Item(X).SeriesData(A).NodeNo & ") was not found in DataSet (" & tarpDataSets.Item(Y).SheetName & ")")
+                                    Exit For
                                 End If
                             End If
                         Next
 
-                        If Y = tarpDataSets.Count + 1 Then
+                        If Y = tarpDataSets.Count Then
                             MsgBox("DataSet was not found")
                         End If
                     End If
@@ -1120,12 +1126,12 @@ Partial Public Class tarpSession
                             ' only when its first entry is not Nothing, which marks an empty list
                             ' here.
                             Z1 = UBound(tarpDataSets(Y).OutputNodeList)
-                            If UBound(tarpDataSets(Y).LocalGroupList) > 0 Then
+                            If UBound(tarpDataSets(Y).LocalGroupList) >= 0 Then
                                 If IsNothing(tarpDataSets(Y).LocalGroupList(0)) = False Then
                                     Z1 += UBound(tarpDataSets(Y).LocalGroupList) + 1
                                 End If
                             End If
-                            If UBound(tarpDataSets(Y).LocalParameterList) > 0 Then
+                            If UBound(tarpDataSets(Y).LocalParameterList) >= 0 Then
                                 If IsNothing(tarpDataSets(Y).LocalParameterList(0)) = False Then
                                     Z1 += UBound(tarpDataSets(Y).LocalParameterList) + 1
                                 End If
@@ -1166,7 +1172,7 @@ Partial Public Class tarpSession
                                 End If
 
                                 If FoundData Then
-                                    SeriesNumber += 1
+                                    SeriesNumber = SeriesIndexOf(A)
                                     ' A frequency of 1 needs nothing here, because the creation
                                     ' pass already applied markers to the whole series.
                                     If tarpPlots.Item(X).SeriesData(A).MarkerFrequency <> 1 Then
@@ -1233,12 +1239,12 @@ Partial Public Class tarpSession
                     For Y = 0 To tarpDataSets.Count - 1
                         If tarpDataSets.Item(Y).SheetName = tarpPlots.Item(X).SeriesData(A).SourceSheetName Then
                             Z1 = UBound(tarpDataSets(Y).OutputNodeList)
-                            If UBound(tarpDataSets(Y).LocalGroupList) > 0 Then
+                            If UBound(tarpDataSets(Y).LocalGroupList) >= 0 Then
                                 If IsNothing(tarpDataSets(Y).LocalGroupList(0)) = False Then
                                     Z1 += UBound(tarpDataSets(Y).LocalGroupList) + 1
                                 End If
                             End If
-                            If UBound(tarpDataSets(Y).LocalParameterList) > 0 Then
+                            If UBound(tarpDataSets(Y).LocalParameterList) >= 0 Then
                                 If IsNothing(tarpDataSets(Y).LocalParameterList(0)) = False Then
                                     Z1 += UBound(tarpDataSets(Y).LocalParameterList) + 1
                                 End If
@@ -1297,12 +1303,12 @@ Partial Public Class tarpSession
                     For Y = 0 To tarpDerivedDataSets.Count - 1
                         If "DerivedDataSet:" & tarpDerivedDataSets.Item(Y).SheetName = tarpPlots.Item(X).SeriesData(A).SourceSheetName Then
                             Z1 = UBound(tarpDerivedDataSets(Y).OutputNodeList)
-                            If UBound(tarpDerivedDataSets(Y).LocalGroupList) > 0 Then
+                            If UBound(tarpDerivedDataSets(Y).LocalGroupList) >= 0 Then
                                 If IsNothing(tarpDerivedDataSets(Y).LocalGroupList(0)) = False Then
                                     Z1 += UBound(tarpDerivedDataSets(Y).LocalGroupList) + 1
                                 End If
                             End If
-                            If UBound(tarpDerivedDataSets(Y).LocalParameterList) > 0 Then
+                            If UBound(tarpDerivedDataSets(Y).LocalParameterList) >= 0 Then
                                 If IsNothing(tarpDerivedDataSets(Y).LocalParameterList(0)) = False Then
                                     Z1 += UBound(tarpDerivedDataSets(Y).LocalParameterList) + 1
                                 End If
@@ -1591,11 +1597,11 @@ Partial Public Class tarpSession
                     .Width = 631
 
                     ' Entries are deleted from the end so the indexes still to be visited keep
-                    ' pointing at the same series. Legend entry A is taken to belong to configured
-                    ' series A.
+                    ' pointing at the same series. Each configured series is matched to the
+                    ' legend entry of the series created for it.
                     For A = tarpPlots.Item(X).SeriesData.GetUpperBound(0) To 1 Step -1
-                        If tarpPlots.Item(X).SeriesData(A).DontShowInLegend Then
-                            .LegendEntries(A).delete()
+                        If tarpPlots.Item(X).SeriesData(A).DontShowInLegend And SeriesIndexOf(A) > 0 Then
+                            .LegendEntries(SeriesIndexOf(A)).delete()
                         End If
                     Next
 
