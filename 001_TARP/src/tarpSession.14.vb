@@ -85,6 +85,7 @@ On Error GoTo ErrorHandler
                     ReDim ConductorNumberReset(.Action.GetUpperBound(0))
                     ReDim CurrentConductorNumber(.Action.GetUpperBound(0))
                     ReDim SubstitutionStack(1, .Action.GetUpperBound(0), 1000)
+                    SubstitutionCount = 0
                     For ActionNo = 1 To .Action.GetUpperBound(0)
                         RangesToReplace(ActionNo) = New NodeRange
                         CompanionRange(ActionNo) = New NodeRange
@@ -117,6 +118,7 @@ On Error GoTo ErrorHandler
                                 For MCounter = 1 To ActionNo - 1
                                     If .Value(MCounter) = .Value(ActionNo) Then
                                         ListToFiles(ActionNo) = ListToFiles(MCounter)
+                                        ExcelSheetIndex(ActionNo) = ExcelSheetIndex(MCounter)
                                         Exit For
                                     End If
                                 Next MCounter
@@ -169,6 +171,7 @@ On Error GoTo ErrorHandler
                                     ' of 250 whenever the next slot would be past the end.
                                     If SubstitutionStack.GetUpperBound(2) < SubstitutionCount Then ReDim Preserve SubstitutionStack(1, SubstitutionStack.GetUpperBound(1), SubstitutionCount + 250)
                                 Loop
+                                InputStream.Close()
                                 ' This trims the unused slots so the lookup loops below scan only
                                 ' loaded pairs.
                                 ReDim Preserve SubstitutionStack(1, SubstitutionStack.GetUpperBound(1), SubstitutionCount - 1)
@@ -190,13 +193,14 @@ On Error GoTo ErrorHandler
                         ' A name without a backslash is retried relative to the folder of the
                         ' session file.
                         If Not (.InputRadkFile Like "*\*") And SessionFilename <> "" Then
-                            If FSO.FileExists(FSO.GetParentFolderName(SessionFilename) & .InputRadkFile) Then
-                                InputStream = OpenStreamReader(FSO.GetParentFolderName(SessionFilename) & .InputRadkFile, True, True, True)
-                                tempFile = FSO.GetParentFolderName(SessionFilename) & .InputRadkFile
+                            If FSO.FileExists(FSO.GetParentFolderName(SessionFilename) & "\" & .InputRadkFile) Then
+                                InputStream = OpenStreamReader(FSO.GetParentFolderName(SessionFilename) & "\" & .InputRadkFile, True, True, True)
+                                tempFile = FSO.GetParentFolderName(SessionFilename) & "\" & .InputRadkFile
                             End If
                         End If
                         If IsNothing(InputStream) Then
                             MsgBox("Error creating TextStream for reading Input Radk File:" & vbCrLf & .InputRadkFile)
+                            CloseRadkManipulationStreams(InputStream, OutputStream, ListToFiles)
                             Exit Sub
                         End If
                     End If
@@ -220,18 +224,19 @@ On Error GoTo ErrorHandler
                     End If
                     If IsNothing(OutputStream) Then
                         If Not (.OutputRadkFile Like "*\*") And SessionFilename <> "" Then
-                            If FSO.FileExists(FSO.GetParentFolderName(SessionFilename) & .InputRadkFile) Then
+                            If FSO.FileExists(FSO.GetParentFolderName(SessionFilename) & "\" & .InputRadkFile) Then
                                 If .InputRadkFile = .OutputRadkFile Then
-                                    OutputStream = OpenStreamWriter(FSO.GetParentFolderName(SessionFilename) & .OutputRadkFile & "bak", True, True, True)
-                                    tempFile2 = FSO.GetParentFolderName(SessionFilename) & .OutputRadkFile & "bak"
+                                    OutputStream = OpenStreamWriter(FSO.GetParentFolderName(SessionFilename) & "\" & .OutputRadkFile & "bak", True, True, True)
+                                    tempFile2 = FSO.GetParentFolderName(SessionFilename) & "\" & .OutputRadkFile & "bak"
                                 Else
-                                    OutputStream = OpenStreamWriter(FSO.GetParentFolderName(SessionFilename) & .OutputRadkFile, True, True, True)
-                                    tempFile2 = FSO.GetParentFolderName(SessionFilename) & .OutputRadkFile
+                                    OutputStream = OpenStreamWriter(FSO.GetParentFolderName(SessionFilename) & "\" & .OutputRadkFile, True, True, True)
+                                    tempFile2 = FSO.GetParentFolderName(SessionFilename) & "\" & .OutputRadkFile
                                 End If
                             End If
                         End If
                         If IsNothing(OutputStream) Then
                             MsgBox("Error creating TextStream for writing to Output Radk File:" & vbCrLf & .OutputRadkFile)
+                            CloseRadkManipulationStreams(InputStream, OutputStream, ListToFiles)
                             Exit Sub
                         End If
                     End If
@@ -327,8 +332,8 @@ On Error GoTo ErrorHandler
                                     For MCounter = 0 To ConductorStack.GetUpperBound(0)
                                         ConductorNumberReset(MCounter) = 0
                                     Next MCounter
-                                    ' This runs over every action whose value is an integer, from
-                                    ' index 0, and restores its counter to the negated starting
+                                    ' This runs over every action, from index 0, and restores its
+                                    ' counter to the negated starting value, or -1 for a non-integer
                                     ' value. Each IF and ELSE branch therefore hands out the same
                                     ' numbers in the same order.
                                     For ActionNo = 0 To .Action.GetUpperBound(0)
@@ -337,6 +342,8 @@ On Error GoTo ErrorHandler
                                             ConductorNumber = .Value(ActionNo)
                                             If IsInteger(ConductorNumber) Then
                                                 CurrentConductorNumber(ActionNo) = CLng(ConductorNumber)
+                                            Else
+                                                CurrentConductorNumber(ActionNo) = 1
                                             End If
                                             If CurrentConductorNumber(ActionNo) > 0 Then CurrentConductorNumber(ActionNo) = -CurrentConductorNumber(ActionNo)
                                         End If
@@ -345,11 +352,11 @@ On Error GoTo ErrorHandler
                                 ElseIf LineContents Like "[M ]* G*=*" Then
                                     If LineContents.Substring(0, 1).ToUpper = "M" Then LineContents = LineContents.Substring(1)
                                     LineContents = LineContents.Trim
-                                    ' This expects exactly one character, normally a space,
-                                    ' between the number and "=". For "G123 = X", IndexOf("=") is
-                                    ' 5 and Substring(1, 3) gives "123". Assignment keeps the "="
+                                    ' This takes everything between the "G" and "=", trimmed.
+                                    ' For "G123 = X", IndexOf("=") is 5 and Substring(1, 4) gives
+                                    ' "123 ", trimmed to "123". Assignment keeps the "="
                                     ' and everything after it.
-                                    ConductorNumber = LineContents.Substring(1, LineContents.IndexOf("=") - 2).Trim
+                                    ConductorNumber = LineContents.Substring(1, LineContents.IndexOf("=") - 1).Trim
                                     Assignment = LineContents.Substring(LineContents.IndexOf("=")).Trim
                                     ' Processing goes on after this warning. The conversion below
                                     ' then decides whether the error handler is reached.
@@ -404,6 +411,8 @@ On Error GoTo ErrorHandler
                                             ConductorNumber = .Value(ActionNo)
                                             If IsInteger(ConductorNumber) Then
                                                 CurrentConductorNumber(ActionNo) = CLng(ConductorNumber)
+                                            Else
+                                                CurrentConductorNumber(ActionNo) = 1
                                             End If
                                             If CurrentConductorNumber(ActionNo) > 0 Then CurrentConductorNumber(ActionNo) = -CurrentConductorNumber(ActionNo)
                                         End If
@@ -477,7 +486,7 @@ On Error GoTo ErrorHandler
                                             LineToPrint = LineToPrint & NodeJ & ", "
                                         Else
                                             OutputStream.WriteLine(LineToPrint)
-                                            If .Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.Comment Then
+                                            If LineToPrint.StartsWith("C") Then
                                                 LineToPrint = "CM    1                  " & NodeJ & ", "
                                             Else
                                                 LineToPrint = "M    1                  " & NodeJ & ", "
@@ -487,7 +496,7 @@ On Error GoTo ErrorHandler
                                             LineToPrint = LineToPrint & CondVal & ", "
                                         Else
                                             OutputStream.WriteLine(LineToPrint)
-                                            If .Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.Comment Then
+                                            If LineToPrint.StartsWith("C") Then
                                                 LineToPrint = "CM    1                  " & CondVal & ", "
                                             Else
                                                 LineToPrint = "M    1                  " & CondVal & ", "
@@ -497,7 +506,7 @@ On Error GoTo ErrorHandler
                                             LineToPrint = LineToPrint & CondComment & ", "
                                         Else
                                             OutputStream.WriteLine(LineToPrint)
-                                            If .Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.Comment Then
+                                            If LineToPrint.StartsWith("C") Then
                                                 LineToPrint = "CM    1                  " & CondComment & ", "
                                             Else
                                                 LineToPrint = "M    1                  " & CondComment & ", "
@@ -507,7 +516,7 @@ On Error GoTo ErrorHandler
                                             LineToPrint = LineToPrint & ConductorNumber & " )"
                                         Else
                                             OutputStream.WriteLine(LineToPrint)
-                                            If .Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.Comment Then
+                                            If LineToPrint.StartsWith("C") Then
                                                 LineToPrint = "CM    1                  " & ConductorNumber & " )"
                                             Else
                                                 LineToPrint = "M    1                  " & ConductorNumber & " )"
@@ -651,6 +660,8 @@ On Error GoTo ErrorHandler
                                             Case Is = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.Renumber
                                                 'Enter the new value to the output line here
                                                 'Decrement the variable when a substitution occurs.
+                                                ConductorStack(ActionNo, CInt(ConductorNumberReset(ActionNo))) = CLng(CONNODarray(0))
+                                                ConductorNumberReset(ActionNo) += 1
                                                 CONNODarray(0) = CurrentConductorNumber(ActionNo).ToString
                                                 CurrentConductorNumber(ActionNo) -= 1
                                             Case Is = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.Scale
@@ -760,7 +771,7 @@ On Error GoTo ErrorHandler
                             OutputStream.WriteLine(LineToPrint)
                         ElseIf tarpRadkManipulations(RadkManipulationNo).Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.ListToFile Then
                             ListToFiles(ActionNo).Close()
-                        ElseIf tarpRadkManipulations(RadkManipulationNo).Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.ListToExcel Then
+                        ElseIf tarpRadkManipulations(RadkManipulationNo).Action(ActionNo) = tarpSession.tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.ListToExcel AndAlso Not IsNothing(ListToFiles(ActionNo).BaseStream) Then
                             ' The buffered rows go into the csv before it is closed and imported.
                             For MCounter = 0 To ExcelLineArray.GetUpperBound(0)
                                 If ExcelLineArray(MCounter, CInt(ExcelSheetIndex(ActionNo))) <> "" Then
@@ -845,11 +856,25 @@ ErrorHandler:
                    & vbCrLf _
                    & "at line number " & Err.Erl)
 
+            CloseRadkManipulationStreams(InputStream, OutputStream, ListToFiles)
+
             ErrorEncountered = True
 
             ' The bar is hidden only when FormOutput is set, matching how it was shown.
             If FormOutput Then Progress.Visible = False
 
+        End Sub
+
+        ''' <summary>
+        ''' Closes the streams used by CreateXLRadkManipulations that are still set.
+        ''' </summary>
+        Private Sub CloseRadkManipulationStreams(ByVal InputStream As StreamReaderPlus, ByVal OutputStream As IO.StreamWriter, ByVal ListToFiles() As IO.StreamWriter)
+            If Not IsNothing(InputStream) Then InputStream.Close()
+            If Not IsNothing(OutputStream) Then OutputStream.Close()
+            If IsNothing(ListToFiles) Then Exit Sub
+            For Each ListToFile As IO.StreamWriter In ListToFiles
+                If Not IsNothing(ListToFile) Then ListToFile.Close()
+            Next
         End Sub
 
     End Class
