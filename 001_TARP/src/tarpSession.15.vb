@@ -107,7 +107,7 @@ Namespace TARP
                     End If
                     If DebugDataset And Not IsNothing(tarpGlobals.LogStream) Then tarpGlobals.LogStream.Write(TimingString)
                     ThisStreamReader = OpenStreamReader(SourceFile, True, True, True)
-                    If IsNothing(ThisStreamReader) Then MsgBox(SourceFile & " not found for DataSet " & SheetName)
+                    If IsNothing(ThisStreamReader) Then MsgBox(SourceFile & " not found for DataSet " & SheetName) : Exit Function
                     FileLength = FSO.GetFile(ThisStreamReader.Filename).Size
                     CharsRead = 0
                     PercentComplete = 5
@@ -383,7 +383,7 @@ NotANewDataSet:
                                         Submodels(DataGrid - 1).DataList(GlobalNodeCounter).IDType = NodeTypeI
                                     ElseIf DataToGet = ValidData.AllData Then
                                         'Fill in new timestep(s)
-                                        If Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue Then
+                                        If Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue AndAlso IsNothing(Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData) Then
                                         ElseIf Not Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue And
                                                IsNothing(Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData) Then
                                             ' NoTimesteps has already been incremented for this
@@ -543,6 +543,7 @@ NotANewDataSet:
                             End If
                         End If
                     Loop
+                    ThisStreamReader.Close()
                     OverallTime = Now.Ticks - OverallTime
                     ' Drop unused capacity, keeping slots 0 to DataGrid - 1, including placeholder
                     ' slot 0.
@@ -639,7 +640,7 @@ NotANewDataSet:
                                 ' counter.
                                 NodeList(LogicalConstantCounterL + LogicalVaryingCounterL) = .SubmodelName & "." & .IDList(j).ToString
                                 NodeListSorted(LogicalConstantCounterL + LogicalVaryingCounterL) = .SubmodelName & "." & .IDList(j).ToString
-                                NodeTypes(LogicalConstantCounterL + LogicalVaryingCounterL) = .DataList(j).IDType
+                                NodeTypes(LogicalConstantCounterL + LogicalVaryingCounterL) = .DataList(CInt(.IDIndexList(j))).IDType
                                 NodeNosI(LogicalConstantCounterL + LogicalVaryingCounterL) = CInt(.IDList(j))
                                 ' BinarySearch depends on SubmodelList having been sorted above.
                                 NodeSubmodelsI(LogicalConstantCounterL + LogicalVaryingCounterL) = Common.BinarySearch(
@@ -647,7 +648,7 @@ NotANewDataSet:
                                     SubmodelList, 0, -1, 0, -1)
                                 ' An IDType not listed here leaves the NodeTypeList entry as
                                 ' Nothing.
-                                Select Case .DataList(j).IDType
+                                Select Case .DataList(CInt(.IDIndexList(j))).IDType
                                     Case Common.CellTypes.DiffusionNodes
                                         NodeTypeList(LogicalConstantCounterL + LogicalVaryingCounterL) = "D"
                                     Case Common.CellTypes.ArithmeticNodes
@@ -662,10 +663,10 @@ NotANewDataSet:
                                         NodeTypeList(LogicalConstantCounterL + LogicalVaryingCounterL) = "R"
                                 End Select
 
-                                If IsNothing(.DataList(j).VaryingData) Then
+                                If IsNothing(.DataList(CInt(.IDIndexList(j))).VaryingData) Then
                                     ConstantNodeIndexes(LogicalConstantCounterL) = LogicalConstantCounterL
                                     ConstantNodeList(LogicalConstantCounterL) = .SubmodelName & "." & .IDList(j).ToString
-                                    ConstantData(LogicalConstantCounterL) = .DataList(j).ConstantData
+                                    ConstantData(LogicalConstantCounterL) = .DataList(CInt(.IDIndexList(j))).ConstantData
                                     LogicalConstantCounterL += 1
                                 Else
                                     VaryingNodeIndexes(LogicalVaryingCounterL) = LogicalVaryingCounterL
@@ -674,7 +675,7 @@ NotANewDataSet:
                                     ' index 0 is skipped and timestep t goes to column t - 1. With
                                     ' three timesteps, indexes 1 to 3 fill columns 0 to 2.
                                     For k As Int32 = 1 To NoTimesteps
-                                        VaryingData(LogicalVaryingCounterL, k - 1) = .DataList(j).VaryingData(k)
+                                        VaryingData(LogicalVaryingCounterL, k - 1) = .DataList(CInt(.IDIndexList(j))).VaryingData(k)
                                     Next
                                     LogicalVaryingCounterL += 1
                                 End If
@@ -691,6 +692,7 @@ NotANewDataSet:
 
                     Exit Function
 ErrTrap:
+                    If Not IsNothing(ThisStreamReader) Then ThisStreamReader.Close()
                     MsgBox("Error in ReadDataAlternate:" & Err.Description)
                     Exit Function
                 End Function
