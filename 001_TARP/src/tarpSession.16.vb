@@ -166,19 +166,18 @@ Partial Public Class tarpSession
                         End If
                     End If
                     ' The guard on NoNodes - 1 avoids dividing by zero when there is a single
-                    ' node. The bar moves at most one percent per node. With 11 nodes, each worth
-                    ' 10 percent, it ends at 10%.
+                    ' node. The bar follows the share of nodes done, so it reaches 100% at the
+                    ' last node.
                     If FormOutput = True And NoNodes - 1 > 0 Then
-                        If CInt(i / (NoNodes - 1) * 100) > (CalcPerc + PercStepPos) Then
-                            CalcPerc = CalcPerc + PercStepPos
+                        If CInt(i / (NoNodes - 1) * 100) >= (CalcPerc + PercStepPos) Then
+                            CalcPerc = CInt(i / (NoNodes - 1) * 100)
                             Progress.Value = CalcPerc
                             Status.Panels(2).Text = CalcPerc & "%"
                         End If
                     End If
                 Next i
-                ' Conversion runs only when Param1 or Param2 units differ. If only ConvertTimeFrom
-                ' and ConvertTimeTo differ, the rate parameters are left unconverted.
-                If ConvertParam1From <> ConvertParam1To Or ConvertParam2From <> ConvertParam2To Then
+                ' Conversion runs when the Param1, Param2 or time units differ.
+                If ConvertParam1From <> ConvertParam1To Or ConvertParam2From <> ConvertParam2To Or ConvertTimeFrom <> ConvertTimeTo Then
                     For i = 0 To NoNodes - 1
                         If SourceParameter = "T" Then
                             ' In ConversionArray, the last index 0 is the multiplier and index 1
@@ -186,7 +185,7 @@ Partial Public Class tarpSession
                             ' of 1.8 and an offset of 32 gives 50.
                             MaxOverLastCycle(i) = MaxOverLastCycle(i) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
                             MinOverLastCycle(i) = MinOverLastCycle(i) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
-                            AvgOverLastCycle(i) = AvgOverLastCycle(i) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
+                            AvgOverLastCycle(i) = AvgOverLastCycle(i) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1) * OutputTimeStepsCounter
                         ElseIf SourceParameter = "DT" Then
                             ' A difference takes the scale but not the offset, so the same 10
                             ' becomes 18.
@@ -252,8 +251,8 @@ Partial Public Class tarpSession
                     ' error.
                     AvgOverLastCycle(Index) = AvgOverLastCycle(Index) / (OutputTimeStepsCounter)
                     If FormOutput = True And NoNodes - 1 > 0 Then
-                        If CInt(i / (NoNodes - 1) * 100) > (CalcPerc + PercStepPos) Then
-                            CalcPerc = CalcPerc + PercStepPos
+                        If CInt(i / (NoNodes - 1) * 100) >= (CalcPerc + PercStepPos) Then
+                            CalcPerc = CInt(i / (NoNodes - 1) * 100)
                             Progress.Value = CalcPerc
                             Status.Panels(2).Text = CalcPerc & "%"
                         End If
@@ -297,8 +296,8 @@ Partial Public Class tarpSession
                         End If
                     End If
                     If FormOutput = True And LocalGroupList.GetUpperBound(0) > 0 Then
-                        If CInt(i / (LocalGroupList.GetUpperBound(0)) * 100) > (CalcPerc + PercStepPos) Then
-                            CalcPerc = CalcPerc + PercStepPos
+                        If CInt(i / (LocalGroupList.GetUpperBound(0)) * 100) >= (CalcPerc + PercStepPos) Then
+                            CalcPerc = CInt(i / (LocalGroupList.GetUpperBound(0)) * 100)
                             Progress.Value = CalcPerc
                             Status.Panels(2).Text = CalcPerc & "%"
                         End If
@@ -340,8 +339,8 @@ Partial Public Class tarpSession
                         End If
                     End If
                     If FormOutput = True And LocalParameterList.GetUpperBound(0) > 0 Then
-                        If CInt(i / (LocalParameterList.GetUpperBound(0)) * 100) > (CalcPerc + PercStepPos) Then
-                            CalcPerc = CalcPerc + PercStepPos
+                        If CInt(i / (LocalParameterList.GetUpperBound(0)) * 100) >= (CalcPerc + PercStepPos) Then
+                            CalcPerc = CInt(i / (LocalParameterList.GetUpperBound(0)) * 100)
                             Progress.Value = CalcPerc
                             Status.Panels(2).Text = CalcPerc & "%"
                         End If
