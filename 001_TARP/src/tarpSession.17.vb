@@ -234,16 +234,17 @@ Partial Public Class tarpSession
                         ' -1 means the name was not found. The raw path below then writes only the
                         ' name, with no values.
                         ColonPos = GetNodeIndex(NodeList(i))
-                        If ColonPos = -1 Then System.Diagnostics.Debugger.Break()
+                        If ColonPos = -1 AndAlso System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
                         For j = 0 To NoTimesteps - 1
                             If OutputTimeStepsBool(j) Then
                                 CreatedExcel = True
-                                ' The converted branch runs whenever some timestep was dropped, or
-                                ' either unit pair differs. Only when every timestep is kept and
-                                ' no unit changes does a row get plain numbers without '='. The
-                                ' expression groups as (Not FirstCheck OrElse Not A) Or Not B,
-                                ' which gives the same result here.
-                                If Not FirstCheck OrElse Not ConvertParam1From = ConvertParam1To Or Not ConvertParam2From = ConvertParam2To Then
+                                ' The converted branch runs whenever some timestep was dropped,
+                                ' either unit pair differs, or a rate's time unit differs. Only
+                                ' when every timestep is kept and no unit changes does a row get
+                                ' plain numbers without '='. The expression groups as (Not
+                                ' FirstCheck OrElse Not A) Or Not B, which gives the same result
+                                ' here.
+                                If Not FirstCheck OrElse Not ConvertParam1From = ConvertParam1To Or Not ConvertParam2From = ConvertParam2To Or Not ConvertTimeFrom = ConvertTimeTo And SourceParameter.EndsWith("/DT") Then
 
                                     ' Unless this preference is Unchecked, the converted value is
                                     ' computed here and written as "=value". When it is Unchecked,
@@ -344,9 +345,9 @@ Partial Public Class tarpSession
                                                 End If
                                             ElseIf SourceParameter = "Q" Or SourceParameter = "DQ" Then
                                                 If CDbl(GetDataPointD(ColonPos, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPointD(ColonPos, j))).Trim
+                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(ColonPos, j))).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPointD(ColonPos, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(ColonPos, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
                                             ElseIf SourceParameter = "DQ/DT" Then
                                                 If CDbl(GetDataPointD(ColonPos, j)) < -9000 Then
@@ -599,6 +600,7 @@ Partial Public Class tarpSession
                 Exit Sub
 L0:
                 MsgBox("Error in WriteDataToCSVFile:" & Err.Description)
+                If Not IsNothing(ts) Then ts.Close()
                 If FormOutput Then
                     Status.Panels(2).Text = ""
                     Progress.Visible = True
