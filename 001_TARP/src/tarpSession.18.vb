@@ -28,7 +28,7 @@ Partial Public Class tarpSession
                 Dim SubmodelNumberA(), SubmodelNumberB() As Integer
                 Dim Discard As Single
                 Dim BINfileToRead As IO.FileStream
-                BINfileToRead = New IO.FileStream(FileName, IO.FileMode.Open)
+                BINfileToRead = New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
                 Dim BinReader As New System.IO.BinaryReader(BINfileToRead)
                 ' The FileStream is opened above this line, so a missing or locked file raises to
                 ' the caller instead of reaching L0. After this line, any error shows the message
@@ -140,7 +140,7 @@ Partial Public Class tarpSession
                 End Select
 
                 ' Submodel and node arrays are filled from index 1 and slot 0 is left unused.
-                ' TimeSteps is filled from index 0. The Single times are stored as strings.
+                ' TimeSteps is filled from index 0. The times are stored as strings.
                 ReDim TimeSteps(NoTimesteps)
                 ReDim SubmodelList(NoSubmodels)
                 ReDim IDNumberA(NoNodesA), SubmodelNumberA(NoNodesA), IDNumberB(NoNodesB), SubmodelNumberB(NoNodesB)
@@ -154,7 +154,7 @@ Partial Public Class tarpSession
                 'READ NODEIDs and SUBMODELNUMBERS
                 For j = 1 To NoNodesA
                     If InputTypeId = 4 Or InputTypeId = 5 Then 'Support for 32767 Submodels
-                        SubmodelNumberA(j) = BinReader.ReadInt32
+                        SubmodelNumberA(j) = BinReader.ReadInt16
                     Else
                         SubmodelNumberA(j) = BinReader.ReadByte
                     End If
@@ -166,7 +166,7 @@ Partial Public Class tarpSession
                 Next
                 For j = 1 To NoNodesB
                     If InputTypeId = 4 Or InputTypeId = 5 Then 'Support for 32767 Submodels
-                        SubmodelNumberB(j) = BinReader.ReadInt32
+                        SubmodelNumberB(j) = BinReader.ReadInt16
                     Else
                         SubmodelNumberB(j) = BinReader.ReadByte
                     End If
@@ -176,14 +176,15 @@ Partial Public Class tarpSession
                     End If
                 Next
 
-                TimeSteps(0) = BinReader.ReadSingle
+                Dim ValueSize As Integer = 4 * (1 + (InputTypeId Mod 2))
+                If ValueSize = 8 Then TimeSteps(0) = BinReader.ReadDouble Else TimeSteps(0) = BinReader.ReadSingle
 
-                ' Skip the first step's values for every A and B node, 4 bytes each. Later steps
+                ' Skip the first step's values for every A and B node, ValueSize bytes each. Later steps
                 ' skip only the B nodes.
-                BinReader.BaseStream.Position = BinReader.BaseStream.Position + (NoNodesA + NoNodesB) * 4
+                BinReader.BaseStream.Position = BinReader.BaseStream.Position + (NoNodesA + NoNodesB) * ValueSize
                 For i = 1 To NoTimesteps - 1
-                    TimeSteps(i) = BinReader.ReadSingle()
-                    BinReader.BaseStream.Position = BinReader.BaseStream.Position + (NoNodesB) * 4
+                    If ValueSize = 8 Then TimeSteps(i) = BinReader.ReadDouble() Else TimeSteps(i) = BinReader.ReadSingle()
+                    BinReader.BaseStream.Position = BinReader.BaseStream.Position + (NoNodesB) * ValueSize
                 Next
 
                 BinReader.BaseStream.Position = PositionOfFirstTimeSeries
@@ -235,11 +236,13 @@ Partial Public Class tarpSession
 
                 ReDim OutputNodeList(Me.NoNodes - 1)
                 For j = 0 To Me.NoNodes - 1
-                    OutputNodeList(j) = OutputNodeList(j)
+                    OutputNodeList(j) = NodeList(j)
                 Next
                 Exit Function
 L0:
                 MsgBox("Error in tarpDataSet.ReadHeaderFromBINFile")
+                BinReader.Close()
+                BINfileToRead.Close()
 
             End Function
 
