@@ -883,6 +883,7 @@ TroubleShoot:
                "Last line read was " & TextLine & vbCrLf & _
                Err.Description & vbCrLf & _
                "Please contact Contoso Engineering at support@contoso.example")
+        If Not IsNothing(reader) Then reader.Close()
     End Sub
 
     ''' <summary>
