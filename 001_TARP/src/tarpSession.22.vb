@@ -280,6 +280,8 @@ Namespace TARP
                             If i = j Then
                             Else
                                 levelincluded(j) = levelincluded(i)
+                                LocalSubmodelList(j) = LocalSubmodelList(i)
+                                LocalSubmodelLevel(j) = LocalSubmodelLevel(i)
                             End If
                             j = j + 1
                         End If
@@ -343,6 +345,7 @@ Namespace TARP
                                 ' divisor for the unweighted fallback.
                                 sum2(l) = sum2(l) + 1.0
                                 node = GetNodeIndex(lists(m))
+                                If node = -1 Then node = GetNodeIndex("-" & lists(m))
                                 If node = -1 Then
                                     Stop
                                 End If
@@ -412,10 +415,11 @@ Namespace TARP
                             If Not LastCycleStart = -1 And Not LastCycleEnd = -1 Then
                                 'Last cycle is defined
                                 For i = LastCycleStart To LastCycleEnd
-                                    ' The cycle bounds are checked against the row length. On
-                                    ' overrun a message is shown and the outer loop is also left,
-                                    ' so the remaining rows keep no cycle mean.
-                                    If i <= LocalSubmodelData.GetLength(1) Then
+                                    ' The cycle bounds are checked against the timestep columns,
+                                    ' which leave out the mean column. On overrun a message is
+                                    ' shown and the outer loop is also left, so the remaining rows
+                                    ' keep no cycle mean.
+                                    If i < LocalSubmodelData.GetUpperBound(1) Then
                                         Sum3 = Sum3 + LocalSubmodelData(j, i)
                                         Count = Count + 1
                                     Else
@@ -425,7 +429,7 @@ Namespace TARP
                                 Next
                                 ' After the Exit For above, i still holds the value that failed
                                 ' the check, which is what ends the outer loop here.
-                                If i > LocalSubmodelData.GetLength(1) Then
+                                If i <= LastCycleEnd Then
                                     Exit For
                                 End If
                             End If
@@ -537,7 +541,11 @@ Namespace TARP
                             For l = 0 To LocalSubmodelParameterData.GetUpperBound(0)
                                 For j = 0 To LocalSubmodelParameterData.GetUpperBound(1)
                                     If SourceParameter = "T" Then
-                                        LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
+                                        If LocalSubmodelParameters(l).ParameterType = ParameterTypes.Difference Then
+                                            LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)
+                                        Else
+                                            LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
+                                        End If
                                     ElseIf SourceParameter = "Q" Then
                                         LocalSubmodelParameterData(l, j) = LocalSubmodelParameterData(l, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
                                     ElseIf SourceParameter = "Q""" Then
