@@ -41,6 +41,7 @@ Partial Public Class tarpSession
                     Dim GroupArray As tarpGroupCollection
                     Dim NodeIndex As Integer
                     Dim vectorname() As String
+                    Dim sr As StreamReaderPlus
 
                     Dim groupnumwithin As Byte
 
@@ -105,7 +106,7 @@ Partial Public Class tarpSession
                         ' folder\model.snk. The field itself is overwritten.
                         WeightingFile = FSO.GetParentFolderName(WeightingFile) & "\" & FSO.GetBaseName(WeightingFile) & ".snk"
                         NodeCount = 0
-                        Dim sr As New StreamReaderPlus(WeightingFile)
+                        sr = New StreamReaderPlus(WeightingFile)
                         Dim t As String
                         t = sr.ReadLine
                         Dim FoundEquivalents As Boolean = False
@@ -167,6 +168,7 @@ Partial Public Class tarpSession
                             t = sr.ReadLine
                         End While
                         sr.Close()
+                        sr = Nothing
                     End If
 
                     'remove blank (*) nodes
@@ -405,11 +407,12 @@ Partial Public Class tarpSession
                                             dumstr = "-" & Fields(i1)
                                             NodeIndex = Common.BinarySearch(dumstr, strarr, Common.CompareOptions.ArrayAndString, -1, 0, -1)
                                         End If
-                                        Dim NodeWeight As Single = CType(dblarr(NodeIndex), Single)
+                                        Dim NodeWeight As Single = 0
+                                        If NodeIndex <> -1 Then NodeWeight = CType(dblarr(NodeIndex), Single)
                                         NodeGWT(j1) += NodeWeight
                                         GWcount(j1) += 1.0
 
-                                        Dim DataSetNodeIndex As Integer = DataSet.GetNodeIndex(Fields(i1))
+                                        Dim DataSetNodeIndex As Integer = i
                                         If DataSetNodeIndex = -1 Then Stop
 
                                         For k = 0 To .NoTimesteps - 1
@@ -424,7 +427,11 @@ Partial Public Class tarpSession
                                                     DataSet.LocalGroupData(j1, k) = CType(DataSet.LocalGroupData(j1, k) + dblval * NodeWeight, Single)
                                                 End If
                                                 ' temporary storage for the average temperature
-                                                tempdblarr(j1, k) = CType(tempdblarr(j1, k) + dblval * 1.0, Single)
+                                                If UseT4Calculation Then
+                                                    tempdblarr(j1, k) = CType(tempdblarr(j1, k) + (dblval + Abs(Toffset)) ^ CType(4, Single), Single)
+                                                Else
+                                                    tempdblarr(j1, k) = CType(tempdblarr(j1, k) + dblval * 1.0, Single)
+                                                End If
                                             Else
                                                 'LocalGroupData = sum of the values
                                                 DataSet.LocalGroupData(j1, k) = CType(DataSet.LocalGroupData(j1, k) + dblval, Single)
@@ -502,6 +509,7 @@ Partial Public Class tarpSession
 errhandler:
                     ' Any error ends the routine after this message. Arrays already redimensioned
                     ' keep their partial contents.
+                    If Not IsNothing(sr) Then sr.Close()
                     MsgBox("Error in CalculateGroupsandParameters Wrapper Function: " & Err.Description)
                     
                 End Sub
@@ -653,7 +661,7 @@ errhandler:
                         Next l
                     Next i
                     For n = 0 To NoTimesteps - 1
-                        LocalParameterData(m, n) = ConvertValue(LocalParameterData(m, n))
+                        LocalParameterData(m, n) = ConvertValue(LocalParameterData(m, n), Params(m).ParameterType = ParameterTypes.Difference)
                     Next n
                 Next m
                 Exit Sub
@@ -695,12 +703,14 @@ ErrorHandler:
 
             ''' <summary>
             ''' Converts a value of SourceParameter to the target units when a unit pair differs,
-            ''' as the group and parameter rows of the submodel calculation are converted.
+            ''' as the group and parameter rows of the submodel calculation are converted. A
+            ''' temperature difference takes the scale but not the offset.
             ''' </summary>
-            Private Function ConvertValue(ByVal Value As Single) As Single
+            Private Function ConvertValue(ByVal Value As Single, Optional ByVal IsDifference As Boolean = False) As Single
                 If ConvertParam1From = ConvertParam1To And ConvertParam2From = ConvertParam2To Then Return Value
                 Select Case SourceParameter
                     Case "T", "Sink"
+                        If IsDifference Then Return Value * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)
                         Return Value * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)
                     Case "Q"
                         Return Value * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
@@ -797,9 +807,11 @@ AlreadyIn:
             ElseIf Index > Count - 1 Or Index < 0 Then
                 MessageBox.Show("Invalid Index")
             Else
-                ' Removal expects TreeViewControl to be set. The tree node is removed before the
+                ' When TreeViewControl is set, the tree node is removed before the
                 ' list entry.
-                TreeViewControl.Nodes.Remove(GetNodeFromName(SheetName))
+                If Not IsNothing(TreeViewControl) Then
+                    TreeViewControl.Nodes.Remove(GetNodeFromName(SheetName))
+                End If
                 Me.List.RemoveAt(Index)
             End If
         End Sub
