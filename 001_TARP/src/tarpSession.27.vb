@@ -28,6 +28,11 @@ Partial Public Class tarpSession
                 myClone.InputFile = InputFile
                 myClone.RadkFile = RadkFile
                 myClone.EnvHeatFile = EnvHeatFile
+                myClone.SSIndex = SSIndex
+                myClone.LastCycleStart = LastCycleStart
+                myClone.LastCycleEnd = LastCycleEnd
+                myClone.TimestepOutputInterval = TimestepOutputInterval
+                myClone.TimestepSkipInterval = TimestepSkipInterval
                 If IsNothing(UserRows) Then
                     myClone.UserRows = Nothing
                 Else
@@ -161,9 +166,11 @@ CheckDone:
 
                     ' User rows live at indices 1 to the upper bound. ReadFromSession leaves index
                     ' 0 empty, so it is skipped here.
-                    For i = 1 To UserRows.GetUpperBound(0)
-                        .WriteLine("  UserRow = " & UserRows(i))
-                    Next
+                    If Not IsNothing(UserRows) Then
+                        For i = 1 To UserRows.GetUpperBound(0)
+                            .WriteLine("  UserRow = " & UserRows(i))
+                        Next
+                    End If
                     .WriteLine("")
                     DebugString = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "UserDataSet written output to TextStream"
                     If DebugDataset = True Then MsgBox(DebugString)
@@ -197,14 +204,13 @@ CheckDone:
                     If RowString.IndexOf("=") = -1 Then Exit While
 
                     LeftString = RowString.Substring(0, RowString.IndexOf("=")).Trim()
-                    If RowString.Trim Like "*=" Then
+                    If RowString.Substring(RowString.IndexOf("=") + 1).Trim = "" Then
                         RightString = ""
                     Else
                         RightString = RowString.Substring(RowString.IndexOf("=") + 1).Trim()
                     End If
-                    ' Any value containing SINDA85 is read with C&R_OUT in its place, file paths
-                    ' included.
-                    RightString = RightString.Replace("SINDA85", "C&R_OUT")
+                    ' Any value but a file name is read with C&R_OUT in place of SINDA85.
+                    If Not LeftString Like "*File" Then RightString = RightString.Replace("SINDA85", "C&R_OUT")
 
                     ' An empty value leaves the field at its current value.
                     If RightString = "" Then
