@@ -54,6 +54,7 @@ Partial Public Class tarpSession
                     SourceParameter = SourceParameterA
                     Dim objWriter As StreamWriterPlus = New StreamWriterPlus(SourceFile)
                     If IsNothing(objWriter) Then Stop
+                    Try
 
                     ' The suffixes keep the A and B sheet names distinct from this set's own
                     ' sheet.
@@ -141,8 +142,10 @@ Partial Public Class tarpSession
                             objWriter.WriteLine(StringData)
                         Next i
                     End If
-                    ' The writer must be closed before the same file is read back below.
-                    objWriter.Close()
+                    Finally
+                        ' The writer must be closed before the same file is read back below.
+                        objWriter.Close()
+                    End Try
 
                     ' We Get the CSV Data for the superimposed DataSet
                     GetCSVData(tarpDataSetCollection.tarpDataSet.ValidData.AllData, FormOutput, Status, Progress, True, "", Nothing)
