@@ -47,17 +47,16 @@ Partial Public Class tarpSession
 
 
                     TStr1 = TStr0.Substring(0, TStr0.IndexOf("=")).Trim
-                    ' The key runs up to the first "=". A line whose trimmed text ends in "="
-                    ' counts as having no value, even when further "=" signs come before it.
-                    If TStr0.Trim Like "*=" Then
+                    ' The key runs up to the first "=". A line with nothing after it has no
+                    ' value.
+                    If TStr0.Substring(TStr0.IndexOf("=") + 1).Trim = "" Then
                         TStr2 = ""
                     Else
                         TStr2 = TStr0.Substring(TStr0.IndexOf("=") + 1).Trim
                     End If
 
-                    ' This runs on every value, including file names and filter text, not only on
-                    ' format names.
-                    TStr2 = TStr2.Replace("SINDA85", "C&R_OUT")
+                    ' This runs on every value but the file names, filter text included.
+                    If Not TStr1 Like "File?" Then TStr2 = TStr2.Replace("SINDA85", "C&R_OUT")
 
                     ' An empty value is skipped, so the field keeps whatever it held before.
                     If TStr2 = "" Then Continue Do
@@ -203,13 +202,22 @@ Partial Public Class tarpSession
                     .IncludeTimeMax = Me.IncludeTimeMax
                     .IncludeDelta = Me.IncludeDelta
 
-                    ' Both arrays must already be allocated on the source. The loop follows the
-                    ' mask's bound, so TimeSteps entries past it keep default values.
+                    .SSIndex = Me.SSIndex
+                    .LastCycleStart = Me.LastCycleStart
+                    .LastCycleEnd = Me.LastCycleEnd
+                    .TimestepOutputInterval = Me.TimestepOutputInterval
+                    .TimestepSkipInterval = Me.TimestepSkipInterval
+
+                    ' Both arrays must already be allocated on the source. TimeSteps entries
+                    ' past the mask's bound are copied after the loop.
                     ReDim .OutputTimeStepsBool(Me.OutputTimeStepsBool.GetUpperBound(0))
                     ReDim .TimeSteps(Me.TimeSteps.GetUpperBound(0))
                     For i = 0 To Me.OutputTimeStepsBool.GetUpperBound(0)
                         .OutputTimeStepsBool(i) = Me.OutputTimeStepsBool(i)
                         If i <= Me.TimeSteps.GetUpperBound(0) Then .TimeSteps(i) = Me.TimeSteps(i)
+                    Next
+                    For i = Me.OutputTimeStepsBool.GetUpperBound(0) + 1 To Me.TimeSteps.GetUpperBound(0)
+                        .TimeSteps(i) = Me.TimeSteps(i)
                     Next
 
                     .SourceFileA = Me.SourceFileA
