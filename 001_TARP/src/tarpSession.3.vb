@@ -137,8 +137,8 @@ Partial Public Class tarpSession
                     TestNode = TestNode.FirstNode
                 Else
                     ' On a TreeView, GetNodeCount(False) counts only root nodes. The search stops
-                    ' at the first leaf whose text equals the last root's text.
-                    If TestNode.Text = TreeViewControl.Nodes(TreeViewControl.GetNodeCount(False) - 1).Text Then
+                    ' when it reaches the last root as a leaf.
+                    If TestNode Is TreeViewControl.Nodes(TreeViewControl.GetNodeCount(False) - 1) Then
                         MsgBox(NodeName + " not found")
                         Exit Function
                     End If
@@ -149,7 +149,7 @@ Partial Public Class tarpSession
                             If IsNothing(TestNode.NextNode) Then
                                 If IsNothing(TestNode.Parent) Then Continue Do
                                 If IsNothing(TestNode.Parent.NextNode) = False Then
-                                    ' Climb to the nearest ancestor, up to four levels up, that
+                                    ' Climb to the nearest ancestor, up to five levels up, that
                                     ' has a next sibling.
                                     TestNode = TestNode.Parent.NextNode
                                 Else
@@ -164,6 +164,10 @@ Partial Public Class tarpSession
                                             If IsNothing(TestNode.Parent.Parent.Parent.Parent) Then Exit Do
                                             If IsNothing(TestNode.Parent.Parent.Parent.Parent.NextNode) = False Then
                                                 TestNode = TestNode.Parent.Parent.Parent.Parent.NextNode
+                                            Else
+                                                If IsNothing(TestNode.Parent.Parent.Parent.Parent.Parent) Then Exit Do
+                                                If IsNothing(TestNode.Parent.Parent.Parent.Parent.Parent.NextNode) Then Exit Do
+                                                TestNode = TestNode.Parent.Parent.Parent.Parent.Parent.NextNode
                                             End If
                                         End If
                                     End If
@@ -223,7 +227,7 @@ Partial Public Class tarpSession
             If TestNode.GetNodeCount(False) Then
                 TestNode = TestNode.FirstNode
             Else
-                If TestNode.Text = LastNode.Text Then
+                If TestNode Is LastNode Then
                     Return False
                 End If
                 If IsNothing(TestNode.Parent) = False AndAlso TestNode.Text = TestNode.Parent.LastNode.Text Then
@@ -244,6 +248,10 @@ Partial Public Class tarpSession
                                         If IsNothing(TestNode.Parent.Parent.Parent.Parent) Then Exit Do
                                         If IsNothing(TestNode.Parent.Parent.Parent.Parent.NextNode) = False Then
                                             TestNode = TestNode.Parent.Parent.Parent.Parent.NextNode
+                                        Else
+                                            If IsNothing(TestNode.Parent.Parent.Parent.Parent.Parent) Then Exit Do
+                                            If IsNothing(TestNode.Parent.Parent.Parent.Parent.Parent.NextNode) Then Exit Do
+                                            TestNode = TestNode.Parent.Parent.Parent.Parent.Parent.NextNode
                                         End If
                                     End If
                                 End If
