@@ -207,14 +207,15 @@ Partial Public Class tarpSession
 
           Parameter = Value.Substring(0, Value.IndexOf("=")).Trim
           ' A key with nothing after "=" gets an empty value and is skipped below.
-          If Value.Trim Like "*=" Then
+          If Value.Substring(Value.IndexOf("=") + 1).Trim = "" Then
             Value = ""
           Else
             Value = Value.Substring(Value.IndexOf("=") + 1).Trim
           End If
 
-          ' This replacement applies to every value, so a stored SINDA85 always loads as C&R_OUT.
-          Value = Value.Replace("SINDA85", "C&R_OUT")
+          ' This replacement applies to every value but the file list, so a stored SINDA85
+          ' format loads as C&R_OUT.
+          If Parameter <> "SourceFiles" Then Value = Value.Replace("SINDA85", "C&R_OUT")
           If Value = "" And Parameter <> "SourceFiles" Then
             Continue While
           End If
@@ -353,11 +354,14 @@ Partial Public Class tarpSession
           ReDim .TimeSteps(TimeSteps.GetUpperBound(0))
           For counter = 0 To OutputTimeStepsBool.GetUpperBound(0)
             .OutputTimeStepsBool(counter) = OutputTimeStepsBool(counter)
-            ' TimeSteps is copied only up to the smaller of the two upper bounds. Any further
-            ' elements of the clone keep their default value.
+            ' TimeSteps is copied here up to the smaller of the two upper bounds, and any
+            ' further elements after the loop.
             If counter <= TimeSteps.GetUpperBound(0) Then
               .TimeSteps(counter) = TimeSteps(counter)
             End If
+          Next
+          For counter = OutputTimeStepsBool.GetUpperBound(0) + 1 To TimeSteps.GetUpperBound(0)
+            .TimeSteps(counter) = TimeSteps(counter)
           Next
           If IsNothing(SourceFiles) = False Then
             ReDim .SourceFiles(SourceFiles.GetUpperBound(0))
@@ -368,6 +372,11 @@ Partial Public Class tarpSession
           .ProcessAllTimesteps = ProcessAllTimesteps
           .StartTime = StartTime
           .EndTime = EndTime
+          .SSIndex = SSIndex
+          .LastCycleStart = LastCycleStart
+          .LastCycleEnd = LastCycleEnd
+          .TimestepOutputInterval = TimestepOutputInterval
+          .TimestepSkipInterval = TimestepSkipInterval
 
         End With
 
