@@ -85,9 +85,8 @@ Partial Public Class tarpSession
                     ' contain "=".
                     ParameterName = (TableDataBuf.Substring(0, TableDataBuf.IndexOf("=")).Trim)
 
-                    ' A line ending in "=" always gives an empty value, even if text sits between
-                    ' the first "=" and the end, so "Nodes=1,2=" reads as empty.
-                    If TableDataBuf.Trim Like "*=" Then
+                    ' A line with nothing after the first "=" gives an empty value.
+                    If TableDataBuf.Substring(TableDataBuf.IndexOf("=") + 1).Trim = "" Then
                         ParameterValue = ""
                     Else
                         ParameterValue = (TableDataBuf.Substring(TableDataBuf.IndexOf("=") + 1).Trim)
@@ -387,7 +386,7 @@ HandleError:
                 xlColors(35, 0) = "Brown" : xlColors(35, 1) = "53"
                 xlColors(36, 0) = "Plum" : xlColors(36, 1) = "54"
                 xlColors(37, 0) = "Indigo" : xlColors(37, 1) = "55"
-                xlColors(38, 0) = "Dark Blue" : xlColors(38, 1) = "55"
+                xlColors(38, 0) = "Gray 80" : xlColors(38, 1) = "56"
                 xlColors(39, 0) = "None" : xlColors(39, 1) = "-4142"
                 xlColors(40, 0) = "Default" : xlColors(40, 1) = "-4105"
                 ' The table is sorted after filling, so the row order written here is not the
@@ -422,8 +421,8 @@ HandleError:
 
 
         ''' <summary>
-        ''' A sheet name is refused, with a message, if any data set, plot, table, graphical table
-        ''' or Radk compare already uses it. Only then is the plot added.
+        ''' A sheet name is refused, with a message, if any data set, plot, table, graphical table,
+        ''' Radk compare or dynamic plot already uses it. Only then is the plot added.
         ''' </summary>
         Public Sub Add(ByVal SheetName As String)
             Dim Index As Integer
@@ -458,6 +457,13 @@ HandleError:
             For Index = 0 To tarpRadkCompares.Count - 1
                 If tarpRadkCompares(Index).SheetName = SheetName Then
                     MsgBox(SheetName + " is already defined as a RadkCompare")
+                    Return
+                End If
+            Next
+
+            For Index = 0 To Count - 1
+                If Item(Index).SheetName = SheetName Then
+                    MsgBox(SheetName + " is already defined as a DynamicPlot")
                     Return
                 End If
             Next
