@@ -77,7 +77,7 @@ Partial Public Class tarpSession
                     ' not.
                     prm = ln.Substring(0, ln.IndexOf("=")).Trim
                     ' A key with nothing after "=" gives an empty value.
-                    If ln.Trim Like "*=" Then
+                    If ln.Substring(ln.IndexOf("=") + 1).Trim = "" Then
                         src = ""
                     Else
                         src = ln.Substring(ln.IndexOf("=") + 1).Trim
@@ -362,6 +362,7 @@ ERR:
                     .MinorDivision = Me.MinorDivision
                     .Minimum = Me.Minimum
                     .Maximum = Me.Maximum
+                    .Units = Me.Units
                 End With
                 Return tmp
             End Function
