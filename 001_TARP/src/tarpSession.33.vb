@@ -73,7 +73,7 @@ Partial Public Class tarpSession
                 xlColors(35, 0) = "Brown" : xlColors(35, 1) = "53"
                 xlColors(36, 0) = "Plum" : xlColors(36, 1) = "54"
                 xlColors(37, 0) = "Indigo" : xlColors(37, 1) = "55"
-                xlColors(38, 0) = "Dark Blue" : xlColors(38, 1) = "55"
+                xlColors(38, 0) = "Gray 80" : xlColors(38, 1) = "56"
                 xlColors(39, 0) = "None" : xlColors(39, 1) = "-4142"
                 xlColors(40, 0) = "Default" : xlColors(40, 1) = "-4105"
 
@@ -132,7 +132,7 @@ Partial Public Class tarpSession
                 xlSymbols(9, 1) = CInt(Excel.XlLineStyle.xlLineStyleNone).ToString
                 xlSymbols(10, 1) = CInt(Excel.XlMarkerStyle.xlMarkerStyleAutomatic).ToString
 
-                QuickSort(xlSymbols, 0, 8, True, CompareOptions.LongThenString, Nothing, Nothing, Nothing, Nothing, 0, True, "Unknown")
+                QuickSort(xlSymbols, 0, 10, True, CompareOptions.LongThenString, Nothing, Nothing, Nothing, Nothing, 0, True, "Unknown")
 
                 xlWeights(0, 0) = "Hairline" : xlWeights(0, 1) = "1"
                 xlWeights(1, 0) = "Thin" : xlWeights(1, 1) = "2"
@@ -264,7 +264,7 @@ Partial Public Class tarpSession
                     If Line.IndexOf("=") = -1 Then Exit Do 'We are outside the Plot section
                     Parameter = Line.Substring(0, Line.IndexOf("=")).Trim
                     ' A key with nothing after "=" gives an empty value rather than Nothing.
-                    If Line.Trim Like "*=" Then
+                    If Line.Substring(Line.IndexOf("=") + 1).Trim = "" Then
                         pData = ""
                     Else
                         pData = Line.Substring(Line.IndexOf("=") + 1).Trim
