@@ -138,7 +138,7 @@ Partial Public Class tarpSession
                     ' line is consumed.
                     If Line.IndexOf("=") = -1 Then Exit Do
                     Name = Line.Substring(0, Line.IndexOf("=")).Trim
-                    If Line.Trim Like "*=" Then
+                    If Line.Substring(Line.IndexOf("=") + 1).Trim = "" Then
                         Value = ""
                     Else
                         Value = Line.Substring(Line.IndexOf("=") + 1).Trim
@@ -253,7 +253,7 @@ ErrHandler:
                 Dim Selection(18) As Byte
 
                 ' Series start at index 1, and the scan stops at the first empty entry.
-                For I = 1 To SeriesData.GetUpperBound(0) - 1
+                For I = 1 To SeriesData.GetUpperBound(0)
                     If IsNothing(SeriesData(I)) Then Exit For
 
                     ' Each chart location 1 to 6 owns three slots: the location itself, then
@@ -373,8 +373,8 @@ ErrHandler:
             Dim I As Integer
 
 
-            ' A name already used by a dataset, plot, table, graphical table or RadkCompare is
-            ' rejected with a message, and nothing is added.
+            ' A name already used by a dataset, plot, table, graphical table, RadkCompare or
+            ' strip chart is rejected with a message, and nothing is added.
             For I = 0 To tarpDataSets.Count - 1
                 If tarpDataSets.Item(I).SheetName = SheetName Then
                     MsgBox(SheetName & " is already defined as a DataSet")
@@ -406,6 +406,13 @@ ErrHandler:
             For I = 0 To tarpRadkCompares.Count - 1
                 If tarpRadkCompares.Item(I).SheetName = SheetName Then
                     MsgBox(SheetName & " is already defined as a RadkCompare")
+                    Exit Sub
+                End If
+            Next I
+
+            For I = 0 To Count - 1
+                If Item(I).SheetName = SheetName Then
+                    MsgBox(SheetName & " is already defined as a StripChart")
                     Exit Sub
                 End If
             Next I
