@@ -162,8 +162,8 @@ Partial Public Class tarpSession : Inherits Control
                 '
                 For j = 1 To Me(i).NodesInGroup.GetUpperBound(0)
                     ' When the same ID appears earlier in this group, the earlier copy is marked.
-                    ' The last occurrence survives and keeps its place, and the current entry is
-                    ' recorded below as this group's copy.
+                    ' The last occurrence survives and keeps its place, and the entry already
+                    ' recorded for the earlier copy stands as this group's copy.
                     For k = 0 To j - 1
                         If Me(i).NodesInGroup(k) = Me(i).NodesInGroup(j) And Me(i).NodesInGroup(j) <> "DELETE" Then
                             Me(i).NodesInGroup(k) = "DELETE"
@@ -172,7 +172,7 @@ Partial Public Class tarpSession : Inherits Control
                         End If
                     Next k
                     '
-                    If Me(i).NodesInGroup(j) <> "DELETE" Then
+                    If k = j And Me(i).NodesInGroup(j) <> "DELETE" Then
                         DuplicateNodeID(l) = Me(i).NodesInGroup(j)
                         DuplicateNodeGroup(l) = Me(i).GroupName
                         l = l + 1
@@ -181,18 +181,19 @@ Partial Public Class tarpSession : Inherits Control
                 Next j
                 '
                 If FoundADuplicate Then
-                    l = 1
+                    k = 1
                     For j = 1 To Me(i).NodesInGroup.GetUpperBound(0)
                         If Me(i).NodesInGroup(j) <> "DELETE" Then
-                            If j <> l Then
-                                Me(i).NodesInGroup(l) = Me(i).NodesInGroup(j)
+                            If j <> k Then
+                                Me(i).NodesInGroup(k) = Me(i).NodesInGroup(j)
                                 Me(i).NodesInGroup(j) = "DELETE"
                             End If
-                            l = l + 1
+                            k = k + 1
                         End If
                     Next j
                     '
-                    ReDim Preserve Me(i).NodesInGroup(0 To l - 1)
+                    ReDim Preserve Me(i).NodesInGroup(0 To k - 1)
+                    FoundADuplicate = False
                     '
                 End If
                 '
@@ -308,7 +309,7 @@ ErrorHandler:
                     ' Each pair of groups is checked once, with k after i, so a node shared by two
                     ' groups is reported once for that pair.
                     For k = i + 1 To Count() - 1
-                        If BinarySearch(Me(i).NodesInGroup(j), Me(k).SortedNodesInGroup, 0, -1, 0, -1) <> -1 Then
+                        If BinarySearch(Me(i).SortedNodesInGroup(j), Me(k).SortedNodesInGroup, 0, -1, 0, -1) <> -1 Then
                             Output.WriteLine("Node: " & Me(i).SortedNodesInGroup(j) & " appears in both " & Me(i).GroupName & " and " & Me(k).GroupName)
                         End If
                     Next k
@@ -322,6 +323,7 @@ ErrorHandler:
 ErrorHandler:
             '
             MsgBox("Error in ListDuplicateNodesInGroups")
+            If Not IsNothing(Output) Then Output.Close()
             '
         End Sub
 
@@ -395,7 +397,7 @@ ErrorHandler:
                     ' The key is the text before the first "=" and the value is everything after
                     ' it, so values may contain "=" but keys may not.
                     Token = Trim(InString.Substring(0, InString.IndexOf("=")))
-                    If InString Like "*=" Then
+                    If InString.Substring(InString.IndexOf("=") + 1) = "" Then
                         TarpString = ""
                     Else
                         TarpString = InString.Substring(InString.IndexOf("=") + 1)
