@@ -206,6 +206,27 @@ Public Class DataJobTests
         Book = MakeWorkbook(Folder)
         Assert.Equal(New Double() {22, 21}, RowValues(Book("MaxTemps"), "PANEL.1", 2))
     End Sub
+
+    ''' <summary>
+    ''' A plot series on a node the data set lacks is reported and left out; the series after it
+    ''' keep their styles and legend settings, and the plot is made whole.
+    ''' </summary>
+    <Fact>
+    Public Sub APlotLeavesOutASeriesWhoseNodeIsMissing()
+        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        AddTemps(Folder)
+        tarpSession.tarpPlots.Add("Plot1")
+        tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("Temps", "PANEL.9"), Series("Temps", "PANEL.3"), Series("Temps", "BOX.10")}
+        tarpSession.tarpPlots("Plot1").SeriesData(3).DontShowInLegend = 1
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal({"DataSet was found, but specified node (PANEL.9) was not found in DataSet (Temps)"}, Messages)
+        Assert.Equal({"Temps:PANEL.3", "Temps:BOX.10"}, ChartSeries(Book("Chart: Plot1")).Select(Function(Row) Row(0)))
+    End Sub
 End Class
 
 ''' <summary>
