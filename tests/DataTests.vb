@@ -585,4 +585,25 @@ Public Class DataSessionTests
         Assert.Equal(5, tarpSession.tarpMinMaxDataSets("Temps").NoNodes)
         Assert.Equal(New Double() {22, 24}, RowValues(MakeWorkbook(Folder)("MaxTemps"), "PANEL.1", 2))
     End Sub
+
+    ''' <summary>
+    ''' A session whose only group chain runs five levels deep opens whole: the plot after the
+    ''' groups is found in the session tree.
+    ''' </summary>
+    <Fact>
+    Public Sub ASessionWithGroupsFiveLevelsDeepOpensWhole()
+        Dim Folder As String = NewRun(), Lines As New List(Of String)
+        For Each Pair As String() In {({"A", "Root"}), ({"B", "A"}), ({"C", "B"}), ({"D", "C"}), ({"E", "D"})}
+            Lines.AddRange({"[Group]", "  GroupName=" & Pair(0), "  ParentName=" & Pair(1), "  Nodes=", ""})
+        Next
+        File.WriteAllLines(Path.Combine(Folder, "deep.trp"), Lines.Concat({"[Plot]", "  SheetName = Deep", ""}))
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "deep.trp"))
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal({"Deep"}, tarpSession.tarpPlots.Cast(Of tarpSession.tarpPlotCollection.tarpPlot).Select(Function(Plot) Plot.SheetName))
+    End Sub
 End Class
