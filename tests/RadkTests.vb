@@ -301,6 +301,27 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' Two actions listing to one sheet share its csv file: the second adds to it and the run
+    ''' goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkActions_TwoListsToOneSheetShareIt()
+        Dim Work As String = NewWork("actions"), Answer As Timer = AnswerDialogs(Function(Dialog) False), Sheet As List(Of String())
+        File.WriteAllText(Path.Combine(Work, "actions.trp"), File.ReadAllText(Path.Combine(Work, "actions.trp")).Replace("  Action=SUBSTITUTE", "  Action=LIST To EXCEL Panel For conductors With NodeI/J=BOX.10 And NodeJ/I=*" & vbLf & "  Action=SUBSTITUTE"))
+        File.Copy(Path.Combine(Work, "model.rdk"), Path.Combine(Work, "copy.rdk"))
+        Dim Main As tarpMain = StartMain(Work, "actions")
+        Try
+            Sheet = MakeWorkbook(Work)("Panel")
+        Finally
+            Answer.Stop()
+            Main.Dispose()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal({"-1001", "PANEL.10", "BOX.10", "0.002"}, Sheet(1))
+        Assert.Equal({"-1002", "PANEL.10", "SPACE.1", "0.03"}, Sheet(2))
+    End Sub
+
+    ''' <summary>
     ''' The sink is (sum of backload and heat over sigma times the conductor sum)^1/4; ignored
     ''' nodes leave both the backload and the sum, and a degraded emissivity takes the node's own
     ''' radiation back out: T^4 = (Tsink^4 + (e - 1) Tnode^4) / e.
