@@ -322,6 +322,30 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' A renumbered conductor is renumbered in VARIABLES too, in both branches, with or without a
+    ''' space before its "=", and a call that grows past 72 characters goes on a continuation line.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkManipulation_RenumbersTheVariablesToo()
+        Dim Work As String = NewWork(""), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        File.WriteAllLines(Path.Combine(Work, "vars.rdk"), {"HEADER CONDUCTOR DATA, RADK", "     -1001, PANEL.10, BOX.10, 0.0020", "     -1002, PANEL.10, SPACE.1, 0.0300",
+                                                           "HEADER VARIABLES 1, RADK", "      IF(NSOL.LE.1) THEN", "M       G1001= 0.0020", "      ELSE", "M       G1001 = 0.0020",
+                                                           "M       CALL DA11MC(TIMEN, PANEL.10, SPACE.1, 0.0300, ARRAY1002, G1002 )", "      ENDIF"})
+        File.WriteAllText(Path.Combine(Work, "vars.trp"), File.ReadAllText(Path.Combine(DataDir, "radk.trp")).Replace("%DIR%/model.rdk", "%WORK%/vars.rdk").Replace("%WORK%", Work).Replace("OutputOnlyConductorData=True", "OutputOnlyConductorData=False"))
+        Dim Main As tarpMain = StartMain(Work, "vars")
+        Try
+            MakeWorkbook(Work)
+        Finally
+            Answer.Stop()
+            Main.Dispose()
+        End Try
+        Assert.Empty(Messages)
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "out.rdk"))
+        Assert.Equal({"M          IF(NSOL.LE.1) THEN", "M            G500= 0.0020 * 2", "M          ELSE", "M            G500= 0.0020 * 2",
+                      "M            CALL DA11MC(TIMEN,PANEL.10, SPACE.1, 0.0300, ", "M    1                  ARRAY1002 * 2, G501 )", "M          ENDIF"}, Lines.Skip(Array.IndexOf(Lines, "HEADER VARIABLES 1, RADK") + 1))
+    End Sub
+
+    ''' <summary>
     ''' The sink is (sum of backload and heat over sigma times the conductor sum)^1/4; ignored
     ''' nodes leave both the backload and the sum, and a degraded emissivity takes the node's own
     ''' radiation back out: T^4 = (Tsink^4 + (e - 1) Tnode^4) / e.
