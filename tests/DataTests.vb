@@ -305,6 +305,31 @@ Public Class DataRuleTests
         Assert.Equal(New Double() {12, 13, 14}, RowValues(Temps, "WALL.3", 3))
     End Sub
 
+    ''' <summary>
+    ''' An arithmetic node listed after diffusion nodes of higher numbers: each node keeps
+    ''' its own values once the submodel's nodes are sorted.
+    ''' </summary>
+    <Fact>
+    Public Sub NodesListedOutOfNumberOrderKeepTheirValues()
+        Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "order.out")
+        Dim Lines As New List(Of String) From {" TRANSIENT"}
+        For Each Time As String() In {({"0.000000", "15", "18"}), ({"100.0000", "16", "20"})}
+            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  100.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
+                            " T     5=   " & Time(1) & ".00000     T     6=   " & Time(2) & ".00000", " ARITHMETIC NODES IN ASCENDING NODE NUMBER ORDER", " T     1=   30.00000"})
+        Next
+        File.WriteAllText(Output, String.Join(vbLf, Lines) & vbLf)
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False), Temps As List(Of String())
+        Try
+            AddDataSet("Temps", Output)
+            Temps = MakeWorkbook(Folder)("Temps")
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal(New Double() {30, 30}, RowValues(Temps, "WALL.1", 2))
+        Assert.Equal(New Double() {15, 16}, RowValues(Temps, "WALL.5", 2))
+        Assert.Equal(New Double() {18, 20}, RowValues(Temps, "WALL.6", 2))
+    End Sub
+
     <Fact>
     Public Sub TablesAndBackloadFilesReadBack()
         Dim Folder As String = NewRun()
