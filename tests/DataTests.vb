@@ -330,6 +330,28 @@ Public Class DataRuleTests
         Assert.Equal(New Double() {18, 20}, RowValues(Temps, "WALL.6", 2))
     End Sub
 
+    ''' <summary>
+    ''' A node that changes and then comes back to its first value reads that value again.
+    ''' </summary>
+    <Fact>
+    Public Sub ANodeBackAtItsFirstValueReadsIt()
+        Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "back.out")
+        Dim Lines As New List(Of String) From {" TRANSIENT"}
+        For Each Time As String() In {({"0.000000", "15"}), ({"100.0000", "16"}), ({"200.0000", "15"})}
+            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  200.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
+                            " T     1=   " & Time(1) & ".00000     T     2=   12.00000"})
+        Next
+        File.WriteAllText(Output, String.Join(vbLf, Lines) & vbLf)
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False), Temps As List(Of String())
+        Try
+            AddDataSet("Temps", Output)
+            Temps = MakeWorkbook(Folder)("Temps")
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal(New Double() {15, 16, 15}, RowValues(Temps, "WALL.1", 3))
+    End Sub
+
     <Fact>
     Public Sub TablesAndBackloadFilesReadBack()
         Dim Folder As String = NewRun()
