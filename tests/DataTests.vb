@@ -465,6 +465,22 @@ Public Class DataRuleTests
     End Sub
 
     ''' <summary>
+    ''' A difference of two temperatures converted from C to F takes the scale but not the offset.
+    ''' </summary>
+    <Fact>
+    Public Sub ADifferenceParameterTakesTheUnitScaleButNotTheOffset()
+        Dim Folder As String = NewRun(), Temps = ReadOutput(Folder, "twosub.out", "T")
+        tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
+        tarpSession.tarpParameters("Spread").NodesInParameter = New String() {"", "PANEL.3", "PANEL.1"}
+        Temps.LocalParameters = tarpSession.tarpParameters
+        Temps.ConvertParam1From = 0 : Temps.ConvertParam1To = 1
+        Temps.CalculateLocalGroupsAndParameters(False, Nothing, Nothing)
+        Assert.Equal("°F", Temps.ConversionUnits(1, 1))
+        Assert.Equal(36.0, Temps.LocalParameterData(0, 0), 3)
+        Assert.Equal(37.8, Temps.LocalParameterData(0, 1), 3)
+    End Sub
+
+    ''' <summary>
     ''' A run that has nothing to put in a workbook still closes its log, so the next run can
     ''' write the session into it; a min/max set stored without files reads back with one empty
     ''' entry, which opening the session looks at.
