@@ -612,6 +612,37 @@ Public Class CoverTests
     End Sub
 
     ''' <summary>
+    ''' Update in the Edit Axes dialog with the X division field emptied sets the X limits typed
+    ''' and computes the division, as with 0.
+    ''' </summary>
+    <Fact>
+    Public Sub AxesDialogTakesEmptyDivision()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = Nothing, Failed As Exception = Nothing
+        Try
+            SelectEntry(Cover, "Nodes\BOX")
+            Answer = AnswerDialogs(Function(Dialog)
+                                       If Not TypeOf Dialog Is coverPlot_Properties Then Return False
+                                       With CType(Dialog, coverPlot_Properties)
+                                           .XMin.Text = "10" : .XMax.Text = "40" : .XMajor.Text = ""
+                                       End With
+                                       Try
+                                           CType(Member(Dialog, "Apply"), Button).PerformClick()
+                                       Catch Ex As Exception
+                                           Failed = Ex : Dialog.Close()
+                                       End Try
+                                       Return True
+                                   End Function)
+            CType(CoverControl(Cover, "EditAxes"), MenuItem).PerformClick()
+            Assert.Null(Failed)
+            Assert.Equal({10.0!, 40.0!}, {Cover.PlotX1, Cover.PlotX2})
+            Assert.Equal(3.0, coverGlobals.CoverPlot.XAxis.MajorDivision, 4)
+        Finally
+            If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' On a group canvas, Plot Group opens a plot window with the clicked box's Tmin, T, Tmax and
     ''' heat, and Plot Linear Heat Flow one with a connector's end temperatures and its linear heat
     ''' flow; the plot fills the window when it is resized.
