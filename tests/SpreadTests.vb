@@ -226,4 +226,15 @@ Public Class SpreadTests
         w.Close()
     End Sub
 
+    <Fact>
+    Public Sub HeatpipeAddedWithDefaultsHasFluidAndLengthUnits()
+        Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree"), props = Ctl(Of ListView)(w, "PropertyData")
+        Answer("ComponentName=HP1") : Press(w, "Tree_Toolbar", "AddHeatpipe")
+
+        tree.SelectedNode = tree.Nodes(1).Nodes(2).Nodes(0)
+        Assert.Contains("Working Fluid|Ammonia", Rows(props))
+        Assert.Contains("Length|0|m", Rows(props))
+        w.Close()
+    End Sub
+
 End Class
