@@ -30,6 +30,24 @@ Public Class SpreadTests
         t.Start()
     End Sub
 
+    ''' <summary>
+    ''' Answers the next file dialog: types the path and presses Open, or cancels when path is Nothing.
+    ''' </summary>
+    Private Shared Sub AnswerFile(path As String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal AndAlso Not TypeOf x Is spreadModel)
+                If f Is Nothing Then Exit Sub
+                t.Stop()
+                If path Is Nothing Then f.Close() : Exit Sub
+                Dim all As Func(Of Control, IEnumerable(Of Control)) = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(all(x)))
+                all(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+                all(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+            End Sub
+        t.Start()
+    End Sub
+
     Private Shared Function Ctl(Of T As Control)(w As Form, name As String) As T
         Return DirectCast(w.Controls.Find(name, True)(0), T)
     End Function
@@ -234,6 +252,29 @@ Public Class SpreadTests
         tree.SelectedNode = tree.Nodes(1).Nodes(2).Nodes(0)
         Assert.Contains("Working Fluid|Ammonia", Rows(props))
         Assert.Contains("Length|0|m", Rows(props))
+        w.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnalysisFilePickerCancelledKeepsItsBoxEmpty()
+        Dim w = OpenSpread()
+        Dim dwg = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "spread", "model.dwg")
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                Dim f = Application.OpenForms.OfType(Of spreadModel).FirstOrDefault(Function(x) x.Modal)
+                If f Is Nothing Then Exit Sub
+                t.Stop()
+                Ctl(Of TextBox)(f, "ComponentName").Text = "Orbit1"
+                AnswerFile(dwg) : Ctl(Of Button)(f, "btnOpenMaterials").PerformClick()
+                AnswerFile(Nothing) : Ctl(Of Button)(f, "btnOpenBOLOptics").PerformClick()
+                f.Close()
+            End Sub
+        t.Start()
+        Press(w, "Tree_Toolbar", "AddAnalysis")
+
+        Assert.Equal(dwg, SpreadGlobals.SpreadData.Analysis.Single.MaterialsFile)
+        Assert.Equal("", SpreadGlobals.SpreadData.Analysis.Single.BOLCoatingsFile)
         w.Close()
     End Sub
 
