@@ -40,6 +40,20 @@ Public Class DialogsTests
         GetType(Control).GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
+    ''' <summary>
+    ''' Closes each message box that opens while the returned timer runs, as a user presses OK.
+    ''' </summary>
+    Private Shared Function CloseMessages() As Timer
+        Dim T As New Timer With {.Interval = 100}
+        AddHandler T.Tick, Sub()
+                               For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                   If F.GetType.Name = "MessageBoxForm" Then F.Close()
+                               Next
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
     Private Shared Function TempFile(Name As String) As String
         Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & "_" & Name)
         IO.File.WriteAllText(File, "x")
@@ -182,6 +196,27 @@ Public Class DialogsTests
         Assert.Equal("Orbit temperatures", Plot.Title)
         Assert.Equal("Orbit temperatures", DynamicPlot.Title)
         Assert.Equal("Orbit temperatures", StripChart.Title)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A rejected sheet name, one with ":" or an empty one, is not saved on OK.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotDialogs_KeepTheirSheetNameWhenATypedOneIsRejected()
+        Dim Main As tarpMain = StartMain()
+        Dim Plot = tarpSession.tarpPlots(Main.AddItem("Plots"))
+        Dim DynamicPlot = tarpSession.tarpDynamicPlots(Main.AddItem("DynamicPlots"))
+        Dim Names() As String = {Plot.SheetName, DynamicPlot.SheetName}
+        Dim Messages As Timer = CloseMessages()
+        For Each Typed As String In {"Orbit:1", ""}
+            For Each Dialog As Form In {Open("tarpPlot_Properties", Plot), Open("tarpDynamicPlot_Properties", DynamicPlot)}
+                Ctl(Of TextBox)(Dialog, "Plot_Sheet").Text = Typed
+                Ctl(Of Button)(Dialog, "OK").PerformClick()
+            Next
+            Assert.Equal(Names, {Plot.SheetName, DynamicPlot.SheetName})
+        Next
+        Messages.Stop()
         Main.Dispose()
     End Sub
 
