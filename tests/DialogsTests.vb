@@ -220,6 +220,28 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A marker size typed past the box's range and not yet validated does not stop OK.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotDialogs_SaveOnOKWithAMarkerSizeTypedPastItsRange()
+        Dim Main As tarpMain = StartMain()
+        Dim Plot = tarpSession.tarpPlots(Main.AddItem("Plots"))
+        Dim DynamicPlot = tarpSession.tarpDynamicPlots(Main.AddItem("DynamicPlots"))
+        For Each Item In New Object() {Plot, DynamicPlot}
+            Item.SeriesData = {Nothing, New tarpSession.tarpPlotCollection.tarpPlotSeries With {.NodeNo = "MAIN.1", .PrimaryAxis = True}}
+        Next
+        For Each Dialog As Form In {Open("tarpPlot_Properties", Plot), Open("tarpDynamicPlot_Properties", DynamicPlot)}
+            Ctl(Of NumericUpDown)(Dialog, "Marker_Size").Controls.OfType(Of TextBox).First.Text = "300"
+            Ctl(Of TextBox)(Dialog, "Plot_Title").Text = "Orbit temperatures"
+            Ctl(Of Button)(Dialog, "OK").PerformClick()
+        Next
+
+        Assert.Equal("Orbit temperatures", Plot.Title)
+        Assert.Equal("Orbit temperatures", DynamicPlot.Title)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub TableDialog_AddsTheChosenColumnAndSavesItOnOK()
         Dim Main As tarpMain = StartMain()
