@@ -305,6 +305,27 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A user point whose size box was cleared is still saved on close.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphicalTableDialog_StoresAUserPointWhoseSizeWasCleared()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        GiveTimesteps(DataSet, 3)
+        Dim Table = tarpSession.tarpGraphicalTables(Main.AddItem("GraphicalTables"))
+        Dim Dialog As New tarpGraphicalTable_Properties(Table)
+        Dialog.Show()
+        For Each Box As String In {"UP1_Sheet", "UP1_Timestep", "UP1_Symbol", "UP1_ForeColor", "UP1_BackColor"}
+            Ctl(Of ComboBox)(Dialog, Box).SelectedIndex = If(Box = "UP1_Sheet", 0, 1)
+        Next
+        Ctl(Of NumericUpDown)(Dialog, "UP1_Size").Controls.OfType(Of TextBox).First.Text = ""
+        Dialog.Close()
+
+        Assert.Equal("TS(1)", Table.UserPoint1.TimeStep)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub RadkDialogs_WriteTheirFilesAndSettings()
         Dim Main As tarpMain = StartMain()
