@@ -181,6 +181,25 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A camera value is typed sign first, and the view takes the number.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupAlbumDialog_TakesANegativeCameraValue()
+        Dim Main As tarpMain = StartMain()
+        Dim Album = tarpSession.tarpGroupAlbums(Main.AddItem("GroupAlbums"))
+        Dim Dialog As New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Ctl(Of Button)(Dialog, "btnAddGroupView").PerformClick()
+        For Each Typed As String In {"-", "-5"}
+            Ctl(Of TextBox)(Dialog, "txtCameraX").Text = Typed
+        Next
+        Dialog.Close()
+
+        Assert.Equal(-5.0F, Album.GroupViews(1).CameraX)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub PlotDialogs_SaveTheirTitleOnOK()
         Dim Main As tarpMain = StartMain()
