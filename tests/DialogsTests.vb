@@ -200,6 +200,28 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Reopened, the album has no view chosen; Delete and a typed view name leave its views alone.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupAlbumDialog_KeepsItsViewsWhileNoneIsChosen()
+        Dim Main As tarpMain = StartMain()
+        Dim Album = tarpSession.tarpGroupAlbums(Main.AddItem("GroupAlbums"))
+        Dim Dialog As New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Ctl(Of Button)(Dialog, "btnAddGroupView").PerformClick()
+        Ctl(Of Button)(Dialog, "btnAddGroupView").PerformClick()
+        Dialog.Close()
+        Dialog = New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Raise(Ctl(Of ListBox)(Dialog, "lstViewList"), "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Ctl(Of TextBox)(Dialog, "txtViewName").Text = "Top"
+        Dialog.Close()
+
+        Assert.Equal({"", "NewGroupView1", "NewGroupView2"}, Album.GroupViews.Select(Function(View) View.GroupViewName).ToArray)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub PlotDialogs_SaveTheirTitleOnOK()
         Dim Main As tarpMain = StartMain()
