@@ -494,6 +494,26 @@ Public Class DialogsTests
     End Sub
 
     ''' <summary>
+    ''' Last cycle rows chosen and left keep their place when an output timestep changes after.
+    ''' </summary>
+    <Fact>
+    Public Sub DataSetDialog_KeepsTheChosenLastCycleRows()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        GiveTimesteps(DataSet, 5)
+        Dim Dialog As Form = Open("tarpDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Dim LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
+        LastCycle.SetSelected(1, True)
+        LastCycle.SetSelected(2, True)
+        Raise(LastCycle, "OnValidating", New CancelEventArgs)
+        Ctl(Of ListBox)(Dialog, "Timestep_List").SetSelected(4, False)
+        Dialog.Close()
+        Assert.Equal(1, DataSet.LastCycleStart)
+        Assert.Equal(2, DataSet.LastCycleEnd)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' The derived data set dialog accepts a free sheet name and shows it in the main window.
     ''' </summary>
     <Fact>
