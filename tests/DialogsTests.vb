@@ -514,6 +514,31 @@ Public Class DialogsTests
     End Sub
 
     ''' <summary>
+    ''' The derived data set dialog keeps its stored last cycle and small difference; last cycle
+    ''' rows chosen and left keep their place when an output timestep changes after.
+    ''' </summary>
+    <Fact>
+    Public Sub DerivedDataSetDialog_KeepsItsLastCycleAndSmallDifference()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpDerivedDataSets(Main.AddItem("DerivedDataSets"))
+        GiveTimesteps(DataSet, 5)
+        DataSet.LastCycleStart = 1 : DataSet.LastCycleEnd = 2
+        DataSet.SmallDifference = 0.123456F
+        Dim Dialog As Form = Open("tarpDerivedDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Dim Output As ListBox = Ctl(Of ListBox)(Dialog, "Timestep_List"), LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
+        Output.SetSelected(4, False)
+        Assert.Equal({1, 2}, LastCycle.SelectedIndices.Cast(Of Integer).ToArray)
+        LastCycle.SetSelected(3, True)
+        Raise(LastCycle, "OnValidating", New CancelEventArgs)
+        Output.SetSelected(0, False)
+        Dialog.Close()
+        Assert.Equal(1, DataSet.LastCycleStart)
+        Assert.Equal(3, DataSet.LastCycleEnd)
+        Assert.Equal(0.123456F, DataSet.SmallDifference)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' The derived data set dialog accepts a free sheet name and shows it in the main window.
     ''' </summary>
     <Fact>
