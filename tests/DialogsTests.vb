@@ -539,6 +539,27 @@ Public Class DialogsTests
     End Sub
 
     ''' <summary>
+    ''' A from-range holding a space outlasts Modify and the close; Delete with no action chosen
+    ''' leaves the list as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkManipulationDialog_KeepsAFromRangeWithASpace()
+        Dim Main As tarpMain = StartMain()
+        Dim Manipulation = tarpSession.tarpRadkManipulations(Main.AddItem("RadkManipulations"))
+        Dim Dialog As New tarpRadkManipulation_Properties(Manipulation)
+        Dialog.Show()
+        Ctl(Of RadioButton)(Dialog, "ActionDelete").Checked = True
+        Ctl(Of TextBox)(Dialog, "RangeI").Text = "MAIN.1, MAIN.5"
+        Ctl(Of Button)(Dialog, "AddAction").PerformClick()
+        Ctl(Of Button)(Dialog, "DeleteAction").PerformClick()
+        Ctl(Of ListBox)(Dialog, "ActionList").SelectedIndex = 0
+        Ctl(Of Button)(Dialog, "ModifyAction").PerformClick()
+        Dialog.Close()
+        Assert.Equal({"MAIN.1, MAIN.5"}, Manipulation.FromRange.Skip(1).ToArray)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' The derived data set dialog accepts a free sheet name and shows it in the main window.
     ''' </summary>
     <Fact>
