@@ -49,7 +49,7 @@ Partial Public Class tarpSession
 
                 ' The file is opened before On Error is set, so a missing or locked file raises an
                 ' exception to the caller instead of reaching ErrorLabel.
-                BinFileStream = New IO.FileStream(FileName, IO.FileMode.Open)
+                BinFileStream = New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
                 BinReader = New IO.BinaryReader(BinFileStream)
 
                 ' From here on, any runtime error jumps to ErrorLabel. Fields already assigned by
@@ -706,6 +706,8 @@ Partial Public Class tarpSession
 ' shows a message and returns without raising.
 ErrorLabel:
                 MsgBox("Error in tarpDataSet.ReadDataFromBinFile")
+                BinReader.Close()
+                BinFileStream.Close()
 
             End Sub
 
