@@ -131,12 +131,12 @@ Partial Public Class tarpSession
                                 sValue = sValue.Substring(25).Trim
                                 Value(Action.GetUpperBound(0)) = sValue.Substring(0, sValue.IndexOf("For conductors") - 1).Trim
                             End If
-                            ' This runs for every action. Continuing the example, "I/J 1-10 J/I
-                            ' 20-30" gives FromRange "1-10", up to the next space, and ToRange
-                            ' "20-30", all text after "J/I ". Comment, Delete, RemoveSubmodel and
-                            ' Sum store no Value, so their Value entry stays Nothing.
+                            ' This runs for every action. "With NodeI/J=1, 5 And NodeJ/I=20-30"
+                            ' gives FromRange "1, 5", up to " And NodeJ/I=", and ToRange "20-30",
+                            ' all text after "J/I=". Comment, Delete, RemoveSubmodel and Sum
+                            ' store no Value, so their Value entry stays Nothing.
                             sValue = sValue.Substring(sValue.IndexOf("I/J") + 4).Trim
-                            FromRange(Action.GetUpperBound(0)) = sValue.Substring(0, sValue.IndexOf(" ")).Trim
+                            FromRange(Action.GetUpperBound(0)) = sValue.Substring(0, sValue.IndexOf(" And NodeJ/I=")).Trim
                             sValue = sValue.Substring(sValue.IndexOf("J/I") + 4).Trim
                             ToRange(Action.GetUpperBound(0)) = sValue
                         Case "OutputOnlyConductorData"
