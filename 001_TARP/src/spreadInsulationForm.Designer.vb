@@ -133,12 +133,12 @@ Partial Class spreadInsulationForm
         '
         Me.AreaUnits.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.AreaUnits.FormattingEnabled = True
-        Me.AreaUnits.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.AreaUnits.Items.AddRange(New Object() {"m^2", "cm^2", "ft^2", "in^2"})
         Me.AreaUnits.Location = New System.Drawing.Point(287, 73)
         Me.AreaUnits.Name = "AreaUnits"
         Me.AreaUnits.Size = New System.Drawing.Size(101, 24)
         Me.AreaUnits.TabIndex = 36
-        Me.AreaUnits.Text = "C"
+        Me.AreaUnits.Text = "m^2"
         '
         'Label3
         '
