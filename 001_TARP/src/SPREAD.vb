@@ -90,8 +90,11 @@ Public Class SPREAD
             'If a file is selected then read it
             If System.IO.File.Exists(.FileName) Then
                 Dim sr As New IO.StreamReader(.FileName)
-                SpreadGlobals.SpreadData.ReadFromSession(sr)
-                sr.Close()
+                Try
+                    SpreadGlobals.SpreadData.ReadFromSession(sr)
+                Finally
+                    sr.Close()
+                End Try
 
                 ' The tree is rebuilt only after the whole file has been read and the reader
                 ' closed.
