@@ -404,10 +404,10 @@ Partial Public Class tarpSession
                                             If tarpPreference.DebugPlot Then MsgBox(MSG)
 
 
-                                            ' Positions below the upper bound of OutputNodeIndexes
+                                            ' Positions up to the upper bound of OutputNodeIndexes
                                             ' are translated to that node's row index on the
                                             ' source sheet. Other positions are used as they are.
-                                            If arrayvalue < tarpDataSets(datasetno).OutputNodeIndexes.GetUpperBound(0) Then arrayvalue = tarpDataSets(datasetno).OutputNodeIndexes(arrayvalue)
+                                            If arrayvalue <= tarpDataSets(datasetno).OutputNodeIndexes.GetUpperBound(0) Then arrayvalue = tarpDataSets(datasetno).OutputNodeIndexes(arrayvalue)
 
                                             MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Defining Axis Titles"
                                             LogStream.WriteLine(MSG)
