@@ -347,6 +347,8 @@ Public Class Plotting
                 fTMP2Min -= 0.1
             End If
         End If
+        ' With every visible series on the secondary axis, the primary axis takes the secondary range.
+        If fTMP1Min = 1000000 And fTMP1Max = -1000000 Then fTMP1Min = fTMP2Min : fTMP1Max = fTMP2Max
 
         fXRange = fXMax - fXMin
         fYRange = fTMP1Max - fTMP1Min
@@ -369,8 +371,8 @@ Public Class Plotting
         ' The major division is the range rounded and then divided by ten. A range of 1 or more is
         ' scaled into [0.1, 1), rounded to one decimal and scaled back. Example: 3700 becomes
         ' 0.37, rounds to 0.4, and gives a division of 400. A range below 1 is scaled into [1, 10)
-        ' instead, so two significant digits survive: 0.037 becomes 3.7 and gives 0.0037. A range
-        ' of exactly 0 takes neither branch and stays 0.
+        ' instead and rounded to a whole number: 0.037 becomes 3.7, rounds to 4, and gives 0.004.
+        ' A range of exactly 0 takes neither branch and stays 0.
         If fXRange >= 1 Then
             Do While fXRange >= 1
                 fXRange = fXRange / 10
@@ -383,7 +385,7 @@ Public Class Plotting
                 fXRange = fXRange * 10
                 tP1 = tP1 / 10
             Loop
-            fXRange = Round(fXRange, 1)
+            fXRange = Round(fXRange, 0)
             fXRange = fXRange * tP1 / 10
         End If
 
@@ -400,7 +402,7 @@ Public Class Plotting
                 fYRange = fYRange * 10
                 tP2 = tP2 / 10
             Loop
-            fYRange = Round(fYRange, 1)
+            fYRange = Round(fYRange, 0)
             fYRange = fYRange * tP2 / 10
         End If
 
@@ -417,9 +419,8 @@ Public Class Plotting
         fXMin = CType(Int(fXMin / fXRange) * fXRange, Single)
         fXMax = CType((Int(fXMax / fXRange) + (IIf(Abs(fXMax / fXRange - Int(fXMax / fXRange)) < 0.0001, 0, 1))) * fXRange, Single)
         fTMP1Min = CType(Int(fTMP1Min / fYRange) * fYRange, Single)
-        ' The Y end uses Mod instead of a tolerance. Only an exact multiple stays; anything else
-        ' moves up one division. Example: 99.99 with division 10 becomes 100, and 100 stays 100.
-        fTMP1Max = CType((Int(fTMP1Max / fYRange) + (IIf(fTMP1Max Mod fYRange = 0, 0, 1))) * fYRange, Single)
+        ' The Y end uses the same tolerance as the X end.
+        fTMP1Max = CType((Int(fTMP1Max / fYRange) + (IIf(Abs(fTMP1Max / fYRange - Int(fTMP1Max / fYRange)) < 0.0001, 0, 1))) * fYRange, Single)
 
         XAxis.StartValue = fXMin
         XAxis.MajorDivision = fXRange
