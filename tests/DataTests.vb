@@ -161,6 +161,23 @@ Public Class DataJobTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A node listed twice in its only group stays in that group once.
+    ''' </summary>
+    <Fact>
+    Public Sub ANodeListedTwiceInItsOnlyGroupStaysInIt()
+        Dim Folder As String = NewRun()
+        Dim Config As String = InstallTemplate(Folder)
+        Try
+            AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+            tarpSession.tarpGroups.Add("Panel")
+            tarpSession.tarpGroups("Panel").NodesInGroup = New String() {"", "PANEL.1", "PANEL.1"}
+            Assert.Equal(New Double() {20, 22}, RowValues(MakeWorkbook(Folder)("Temps"), "PANEL", 2))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MinMaxDataSetIsTheEnvelopeOverTheOutputFiles()
         Dim Folder As String = NewRun()
