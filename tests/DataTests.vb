@@ -657,6 +657,21 @@ Public Class DataSessionTests
         Assert.Equal(New Double() {40.5}, RowValues(MakeWorkbook(Folder)("Temps"), "PANEL.40", 1))
     End Sub
 
+    ''' <summary>
+    ''' A plot title that ends in "=" reopens whole.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotTitlesEndingInAnEqualsSignReopen()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpPlots.Add("Plot")
+        tarpSession.tarpPlots("Plot").Title = "Temperature at t="
+        tarpSession.tarpDynamicPlots.Add("Dyn")
+        tarpSession.tarpDynamicPlots("Dyn").Title = "Heat at t="
+        Reopen(Folder)
+        Assert.Equal("Temperature at t=", tarpSession.tarpPlots("Plot").Title)
+        Assert.Equal("Heat at t=", tarpSession.tarpDynamicPlots("Dyn").Title)
+    End Sub
+
     <Fact>
     Public Sub AMinMaxDataSetReopensWithItsFiles()
         Dim Folder As String = NewRun()
