@@ -658,6 +658,19 @@ Public Class DataSessionTests
     End Sub
 
     ''' <summary>
+    ''' A data set on a file in a folder named after the solver reopens on that file.
+    ''' </summary>
+    <Fact>
+    Public Sub ADataSetInASolverNamedFolderReopensOnItsFile()
+        Dim Folder As String = NewRun(), Solver As String = Path.Combine(Folder, "SINDA85")
+        Directory.CreateDirectory(Solver)
+        File.Move(Path.Combine(Folder, "twosub.out"), Path.Combine(Solver, "twosub.out"))
+        AddDataSet("Temps", Path.Combine(Solver, "twosub.out"))
+        Reopen(Folder)
+        Assert.Equal(5, tarpSession.tarpDataSets("Temps").NoNodes)
+    End Sub
+
+    ''' <summary>
     ''' A plot title that ends in "=" reopens whole.
     ''' </summary>
     <Fact>
