@@ -35,7 +35,7 @@ Partial Public Class tarpSession : Inherits Control
 					If CurLine.IndexOf("=") = -1 Then Exit Sub
 
 					ParamaterName = Trim(CurLine.Substring(0, CurLine.IndexOf("=")))
-					If CurLine Like "*=" Then
+					If CurLine.Substring(CurLine.IndexOf("=") + 1) = "" Then
 						' There are no values
 						ParameterValue = ""
 					Else
