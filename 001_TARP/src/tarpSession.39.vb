@@ -196,7 +196,7 @@ NextLine:
                 ' The key is trimmed but the value is not. Spaces after "=" stay part of the
                 ' value.
                 field = Trim(ln.Substring(0, ln.IndexOf("=")))
-                If (ln Like "*=") Then
+                If (ln.Substring(ln.IndexOf("=") + 1) = "") Then
                     value = ""
                 Else
                     value = ln.Substring(ln.IndexOf("=") + 1)
