@@ -45,7 +45,7 @@ Partial Public Class tarpSession
                     ' The key is trimmed, which removes the indent the writer puts before it, but
                     ' the value keeps any spaces after "=".
                     ParameterName = Trim(strLine.Substring(0, strLine.IndexOf("=")))
-                    If strLine Like "*=" Then
+                    If strLine.Substring(strLine.IndexOf("=") + 1) = "" Then
                         ParameterValue = ""
                     Else
                         ' The value runs from the first "=", so a value may itself contain "=".
