@@ -58,15 +58,15 @@ Partial Public Class tarpSession
                     If Line.IndexOf("=") = -1 Then Exit Sub
 
                     sParam = Trim(Line.Substring(0, Line.IndexOf("=")))
-                    If Line Like "*=" Then
+                    If Line.Substring(Line.IndexOf("=") + 1) = "" Then
                         sValue = ""
                     Else
                         ' Unlike tarpRadkCompare, the value is not trimmed here, so spaces after
                         ' "=" are kept.
                         sValue = Line.Substring(Line.IndexOf("=") + 1)
                     End If
-                    ' Any "SINDA85" in a value is read as "C&R_OUT".
-                    sValue = sValue.Replace("SINDA85", "C&R_OUT")
+                    ' Any "SINDA85" in a value but a file name is read as "C&R_OUT".
+                    If Not sParam Like "*RadkFile" Then sValue = sValue.Replace("SINDA85", "C&R_OUT")
                     Select Case sParam
                         Case "SheetName"
                             SheetName = sValue
@@ -330,12 +330,12 @@ Err_Renamed:
                     If IsNothing(Line) Then Exit Do
                     If Line.IndexOf("=") = -1 Then Exit Do
                     sParam = Line.Substring(0, Line.IndexOf("=")).Trim
-                    If Line.Trim Like "*=" Then
+                    If Line.Substring(Line.IndexOf("=") + 1).Trim = "" Then
                         sValue = ""
                     Else
                         sValue = Line.Substring(Line.IndexOf("=") + 1).Trim
                     End If
-                    sValue = sValue.Replace("SINDA85", "C&R_OUT")
+                    If Not sParam Like "RadkFilename?" Then sValue = sValue.Replace("SINDA85", "C&R_OUT")
                     Select Case sParam
                         Case "SheetName"
                             SheetName = sValue
