@@ -34,14 +34,14 @@ On Error GoTo PROC_ERR
                     ' The ID is trimmed but the value is not, so a space after "=" stays in
                     ' filenames and formats.
                     ParameterID = Trim(CurrentString.Substring(0, CurrentString.IndexOf("=")))
-                    If CurrentString Like "*=" Then
+                    If CurrentString.Substring(CurrentString.IndexOf("=") + 1) = "" Then
                         ParameterValue = ""
                     Else
                         ParameterValue = CurrentString.Substring(CurrentString.IndexOf("=") + 1)
                     End If
-                    ' This rewrite applies to every value, filenames included, so saved sessions
+                    ' This rewrite applies to every value but the file names, so saved sessions
                     ' that still say SINDA85 load as C&R_OUT.
-                    ParameterValue = ParameterValue.Replace("SINDA85", "C&R_OUT")
+                    If Not ParameterID Like "*Filename" Then ParameterValue = ParameterValue.Replace("SINDA85", "C&R_OUT")
 
                     Select Case ParameterID
                         Case "SheetName"
