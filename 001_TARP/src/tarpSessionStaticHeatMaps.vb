@@ -66,6 +66,12 @@ Partial Public Class tarpSession
                     Exit Sub
                 End If
             Next i
+            For i = 0 To Count - 1
+                If Item(i).SheetName = SheetName Then
+                    VB.MsgBox(SheetName & " is already defined as a StaticHeatMap")
+                    Exit Sub
+                End If
+            Next i
 
             NewStaticHeatMap = New tarpStaticHeatMap
             'Need to set values
@@ -247,7 +253,7 @@ Partial Public Class tarpSession
 
                     Dim Value As String
 
-                    If TextLine Like "*=" Then
+                    If TextLine.Substring(TextLine.IndexOf("=") + 1) = "" Then
                         Value = ""
                     Else
                         ' Everything after the first "=" is kept untrimmed, so values may
@@ -255,9 +261,9 @@ Partial Public Class tarpSession
                         Value = TextLine.Substring(TextLine.IndexOf("=") + 1)
                     End If
 
-                    ' This replacement runs on every value, not only the format keys, so any file
-                    ' name or sheet name containing that text is changed as well.
-                    Value = Value.Replace("SINDA85", "C&R_OUT") ' Update from SindaX to TMM.
+                    ' This replacement runs on every value but the file names, so a sheet name
+                    ' containing that text is changed as well.
+                    If Not LCaseTextLine Like "*FileName" Then Value = Value.Replace("SINDA85", "C&R_OUT") ' Update from SindaX to TMM.
 
                     Select Case LCaseTextLine
                         Case "SheetName" : SheetName = Value
