@@ -749,7 +749,8 @@ ErrorHandler:
 #Region "Add/Remove/Populate"
         ''' <summary>
         ''' A sheet name is rejected when it is already used by a data set, plot, table, graphical
-        ''' table or RadkCompare. On a match only a message is shown and nothing is added.
+        ''' table, RadkCompare or user data set. On a match only a message is shown and nothing is
+        ''' added.
         ''' </summary>
         Public Sub Add(ByVal SheetName As String)
             Dim iCount As Integer
@@ -780,6 +781,12 @@ ErrorHandler:
             For iCount = 0 To tarpRadkCompares.Count - 1
                 If tarpRadkCompares(iCount).SheetName = SheetName Then
                     MsgBox(SheetName & " is already defined as a RadkCompare")
+                    GoTo AlreadyIn
+                End If
+            Next
+            For iCount = 0 To Count - 1
+                If Item(iCount).SheetName = SheetName Then
+                    MsgBox(SheetName & " is already defined as a UserDataSet")
                     GoTo AlreadyIn
                 End If
             Next
