@@ -187,6 +187,23 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' Filtered to the one node PANEL.10 at one level, the .bhf keeps that node's neighbours
+    ''' and not BOX.20, two conductors away.
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryHeatMap_FilterOnOneNodeKeepsItsSubnetwork()
+        Dim Work As String = NewWork("bhf")
+        File.WriteAllText(Path.Combine(Work, "bhf.trp"), File.ReadAllText(Path.Combine(Work, "bhf.trp")).Replace("NodeSubNetwork=", "NodeSubNetwork=PANEL.10"))
+        Dim Main As tarpMain = StartMain(Work, "bhf")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Path.Combine(Work, "model.bhf"))
+        Assert.NotEqual(-1, Map.Temps.GetNodeIndex("PANEL.20"))
+        Assert.Equal(-1, Map.Temps.GetNodeIndex("BOX.20"))
+    End Sub
+
+    ''' <summary>
     ''' Heat, temperature and conductance tables of the Panel group's links, heat into Panel.
     ''' </summary>
     <Fact>
