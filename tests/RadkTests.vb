@@ -288,6 +288,21 @@ Public Class RadkTests
         Assert.Equal("PANEL.20 BOX.20 K", Radks.tmmConductors(2).SubmodelI & Radks.tmmConductors(2).NodeI & " " & Radks.tmmConductors(2).SubmodelJ & Radks.tmmConductors(2).NodeJ & " " & Radks.tmmConductors(2).CondType)
         Main.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' A radk file whose conductors all end on SPACE.1 reads too: SPACE.1 sums both of them.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkFile_ConductorsAllToOneNodeSumOnIt()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        File.WriteAllLines(Path.Combine(Work, "space.rdk"), {"HEADER CONDUCTOR DATA, RADK", "     -1, PANEL.10, SPACE.1, 0.0300", "     -2, BOX.10, SPACE.1, 0.0100"})
+        Dim Radks As New ThermalModel With {.FileName = Path.Combine(Work, "space.rdk"), .FileType = "C&R_OUT"}
+        Radks.ReadRadkFile()
+        Main.Dispose()
+        Assert.Equal(3, Radks.tmmNodes.Count)
+        Assert.Equal(0.03F, Radks.tmmNodes("PANEL.10").CapValue, 5)
+        Assert.Equal(0.04F, Radks.tmmNodes("SPACE.1").CapValue, 5)
+    End Sub
 #End Region
 
 #Region "Rules"
