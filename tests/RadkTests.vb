@@ -290,6 +290,22 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' A conductor that follows a one-way conductor (node J written -20) gets its own nodes.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelInput_ConductorAfterAOneWayConductorKeepsItsNodes()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        File.WriteAllText(Path.Combine(Work, "model.inp"), File.ReadAllText(Path.Combine(Work, "model.inp")).Replace("        1, 10, 20, 0.5", "        1, 10, -20, 0.5" & vbLf & "        2, 20, 10, 0.1"))
+        Dim Model As New ThermalModel With {.FileName = Path.Combine(Work, "model.inp"), .FileType = "C&R_OUT"}
+        tarpGlobals.IsRunning = True
+        Model.ReadModel(True, True)
+        tarpGlobals.IsRunning = False
+        Main.Dispose()
+        Dim C = Model.tmmConductors(1)
+        Assert.Equal("PANEL.2 PANEL.20-PANEL.10", C.Submodel & C.CondNo & " " & C.SubmodelI & C.NodeI & "-" & C.SubmodelJ & C.NodeJ)
+    End Sub
+
+    ''' <summary>
     ''' A radk file whose conductors all end on SPACE.1 reads too: SPACE.1 sums both of them.
     ''' </summary>
     <Fact>
