@@ -306,6 +306,28 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' A C&amp;R_CSR model (SIZES, NODTRE and CONDTRE: submodel WALL, nodes 1 and 2, conductor 5)
+    ''' whose CONDTRE holds bytes after its conductors reads to its end.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelInput_ReadsACsrModelWithBytesAfterItsConductors()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        For Each F In {({"SIZES", 1, 0, 0, 0, 0, 0, 0, 2, 1}.Concat(Enumerable.Repeat(Of Object)(0, 22))).ToArray,
+                       New Object() {"NODTRE", 0, "WALL", 2, 0, 0, 0, 1, 1, 2, 2}, New Object() {"CONDTRE", 0, "WALL", 1, 0, 5, 0, 1, 2, 0}}
+            Using W As New BinaryWriter(File.Create(Path.Combine(Work, CStr(F(0)))))
+                For Each V In F.Skip(1)
+                    If TypeOf V Is String Then W.Write(CStr(V).PadRight(32).ToCharArray) Else W.Write(CLng(V))
+                Next
+            End Using
+        Next
+        Dim Model As New ThermalModel With {.FileName = Path.Combine(Work, "SIZES"), .FileType = "C&R_CSR"}
+        Model.ReadModel(True, True)
+        Main.Dispose()
+        Dim C = Model.tmmConductors(0)
+        Assert.Equal("WALL.5 WALL.1-WALL.2 1", C.Submodel & C.CondNo & " " & C.SubmodelI & C.NodeI & "-" & C.SubmodelJ & C.NodeJ & " " & Model.tmmConductors.Count)
+    End Sub
+
+    ''' <summary>
     ''' A radk file whose conductors all end on SPACE.1 reads too: SPACE.1 sums both of them.
     ''' </summary>
     <Fact>
