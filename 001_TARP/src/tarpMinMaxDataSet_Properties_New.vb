@@ -187,8 +187,8 @@ Friend Class tarpMinMaxDataSet_Properties_New
         Time_To.SelectedIndex = CurrentDataSet.ConvertTimeTo
         ' If the dataset's format belongs to a family hidden by the preferences, that family is
         ' switched on so the list built below contains the dataset's own format. Only these exact
-        ' names are matched. Any other SourceFormat, such as "C&R_SAV", "FLUINT", "COVeR" or
-        ' "DESKTOP", switches on the Miscellaneous family instead.
+        ' names are matched. Any other SourceFormat, such as "C&R_SAV", "FLUINT" or "COVeR",
+        ' switches on the Miscellaneous family instead.
         Select Case CurrentDataSet.SourceFormat
             Case "C&R_OUT"
                 If tarpSession.tarpPreference.IncludeSINDA85 <> 1 Then MsgBox("C&R_OUT format detected, but C&R_OUT formats not currently displayed.  Enabling C&R_OUT formats") : tarpSession.tarpPreference.IncludeSINDA85 = 1
@@ -204,7 +204,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
                 If tarpSession.tarpPreference.IncludeTMG <> 1 Then MsgBox("TMG format detected, but TMG formats not currently displayed.  Enabling TMG formats") : tarpSession.tarpPreference.IncludeTMG = 1
             Case "TSS"
                 If tarpSession.tarpPreference.IncludeTSS <> 1 Then MsgBox("TSS format detected, but TSS formats not currently displayed.  Enabling TSS formats") : tarpSession.tarpPreference.IncludeTSS = 1
-            Case "RadCad"
+            Case "RadCad", "DESKTOP"
                 If tarpSession.tarpPreference.IncludeDesktop <> 1 Then MsgBox("RadCad format detected, but RadCad formats not currently displayed.  Enabling RadCad formats") : tarpSession.tarpPreference.IncludeDesktop = 1
             Case Else
                 If tarpSession.tarpPreference.IncludeMisc <> 1 Then MsgBox("Miscellaneous format detected, but Miscellaneous formats not currently displayed.  Enabling Miscellaneous formats") : tarpSession.tarpPreference.IncludeMisc = 1
@@ -401,9 +401,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
                         If CurrentDataSet.OutputTimeStepsBool(i) = False Then Timestep_List.SetSelected(i, False)
                     End If
                 End If
-                ' OutputTimeStepsBool must have at least NoTimesteps entries, or this index is out
-                ' of range.
-                Timestep_List.SetSelected(i, CurrentDataSet.OutputTimeStepsBool(i))
+                If i <= CurrentDataSet.OutputTimeStepsBool.GetUpperBound(0) Then Timestep_List.SetSelected(i, CurrentDataSet.OutputTimeStepsBool(i))
                 ' A timestep is marked as part of the last cycle only if it lies in LastCycleStart
                 ' to LastCycleEnd and is also selected for output.
                 If i >= CurrentDataSet.LastCycleStart And i <= CurrentDataSet.LastCycleEnd And Timestep_List.GetSelected(i) Then
@@ -502,9 +500,9 @@ Friend Class tarpMinMaxDataSet_Properties_New
             ' then trimmed to the selected count. For example, with 10 timesteps and 3 selected,
             ' entries 1 to 3 are filled and the upper bound becomes 3.
             ReDim .OutputTimeSteps(Me.Timestep_List.Items.Count)
+            ' A selection array shorter than the list is grown to hold an entry for every row.
+            ReDim Preserve .OutputTimeStepsBool(Math.Max(.OutputTimeStepsBool.GetUpperBound(0), Me.Timestep_List.Items.Count - 1))
             For i = 0 To Me.Timestep_List.Items.Count - 1
-                ' This writes into OutputTimeStepsBool without resizing it. The array must already
-                ' hold at least Items.Count entries.
                 .OutputTimeStepsBool(i) = Me.Timestep_List.GetSelected(i)
                 If .OutputTimeStepsBool(i) Then
                     .OutputTimeSteps(OutPutTimeStepCounter) = Me.Timestep_List.Items.Item(i).ToString
@@ -817,7 +815,7 @@ Err_Renamed:
                         .ConvertParam1To = tarpSession.tarpPreference.DefaultTempUnits
                         .ConvertParam2From = -1
                         .ConvertParam2To = -1
-                    Case "Q", "QS", "QA", "QE", "QI", "QR", "F"
+                    Case "Q", "QS", "QA", "QE", "QI", "QR", "F", "QS""", "QA""", "QE"""
                         .ConvertParam1From = tarpSession.tarpPreference.DefaultHeatUnits
                         .ConvertParam1To = tarpSession.tarpPreference.DefaultHeatUnits
                         .ConvertParam2From = -1
@@ -860,7 +858,7 @@ Err_Renamed:
                             Param1_To.Items.Add(.ConversionUnits(j, i))
                         End If
                     Next
-                Case "Q", "QS", "QA", "QE", "QR", "QI", "Q"""
+                Case "Q", "QS", "QA", "QE", "QR", "QI", "Q""", "QS""", "QA""", "QE"""
                     Me.Val_Conversion1.Text = "Heat Load"
                     j = 2
                     For i = 0 To UBound(.ConversionUnits, 2)
@@ -1223,7 +1221,7 @@ Finished:
                     End If
                     If .OutputTimeStepsBool.GetUpperBound(0) = 0 Then
                         Timestep_List.SetSelected(i, True)
-                    Else
+                    ElseIf i <= .OutputTimeStepsBool.GetUpperBound(0) Then
                         Timestep_List.SetSelected(i, .OutputTimeStepsBool(i))
                     End If
                     If i >= .LastCycleStart And i <= .LastCycleEnd And Timestep_List.GetSelected(i) Then
@@ -1282,9 +1280,7 @@ Finished:
 
                 Last_Orbit_Definition.Items.Clear()
 
-                ' A fresh array of exactly NoTimesteps entries replaces the stored one. The Closed
-                ' handler writes OutputTimeStepsBool(i) for every list item without resizing it,
-                ' so it relies on this length.
+                ' A fresh array of exactly NoTimesteps entries replaces the stored one.
                 Dim OutputTimeStepsBool(.NoTimesteps - 1) As Boolean
                 For i = 0 To .NoTimesteps - 1
                     OutputTimeStepsBool(i) = Timestep_List.GetSelected(i)
@@ -1329,10 +1325,10 @@ Finished:
                 End If
             Next
             If Not BeginI = -1 Then
-                CurrentDataSet.LastCycleStart = BeginI + 1
+                CurrentDataSet.LastCycleStart = BeginI
             End If
             If Not EndI = -1 Then
-                CurrentDataSet.LastCycleEnd = EndI + 1
+                CurrentDataSet.LastCycleEnd = EndI
             End If
         End With
 
