@@ -56,7 +56,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                                     .ConvertParam1To = tarpSession.tarpPreference.DefaultTempUnits
                                     .ConvertParam2From = -1
                                     .ConvertParam2To = -1
-                                Case "Q", "QS", "QA", "QE", "QI", "QR", "F"
+                                Case "Q", "QS", "QA", "QE", "QI", "QR", "F", "QS""", "QA""", "QE"""
                                     .ConvertParam1From = tarpSession.tarpPreference.DefaultHeatUnits
                                     .ConvertParam1To = tarpSession.tarpPreference.DefaultHeatUnits
                                     .ConvertParam2From = -1
@@ -108,7 +108,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                                 Me.Param1_To.Items.Add(Existing_Record.ConversionUnits(x, i))
                             End If
                         Next
-                    Case "Q", "QS", "QA", "QE", "QI", "QR", "Q"""
+                    Case "Q", "QS", "QA", "QE", "QI", "QR", "Q""", "QS""", "QA""", "QE"""
                         Me.Val_Conversion1.Text = "Heat Load"
                         Dim x As Integer = 2
                         For i = 0 To UBound(Existing_Record.ConversionUnits, 2)
@@ -201,7 +201,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                                     .ConvertParam1To = tarpSession.tarpPreference.DefaultTempUnits
                                     .ConvertParam2From = -1
                                     .ConvertParam2To = -1
-                                Case "Q", "QS", "QA", "QE", "QI", "QR", "F"
+                                Case "Q", "QS", "QA", "QE", "QI", "QR", "F", "QS""", "QA""", "QE"""
                                     .ConvertParam1From = tarpSession.tarpPreference.DefaultHeatUnits
                                     .ConvertParam1To = tarpSession.tarpPreference.DefaultHeatUnits
                                     .ConvertParam2From = -1
@@ -245,7 +245,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                                 Me.Param1_To.Items.Add(Existing_Record.ConversionUnits(x, i))
                             End If
                         Next
-                    Case "Q", "QS", "QA", "QE", "QI", "QR", "Q"""
+                    Case "Q", "QS", "QA", "QE", "QI", "QR", "Q""", "QS""", "QA""", "QE"""
                         Me.Val_Conversion1.Text = "Heat Load"
                         Dim x As Integer = 2
                         For i = 0 To UBound(Existing_Record.ConversionUnits, 2)
