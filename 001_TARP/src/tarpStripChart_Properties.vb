@@ -375,18 +375,21 @@ Friend Class tarpStripChart_Properties
 		' keeps the repeated calls from OK, Leave and Closed quiet.
 		If Plot_Sheet.Text = Plot_Sheet.Tag.ToString Then Exit Sub
 		Dim SheetText As String = Plot_Sheet.Text
-			' These three characters are rejected while the typed text is kept. Name clashes
-			' further down instead revert the text to the chart's current name.
+			' A rejected name, here or in the checks further down, reverts the text to the
+			' chart's current name.
 			If InStr(1, SheetText, ":") Then
 				MsgBox("Character "":"" is not allowed in Sheet names or Group/Parameter names")
+				Plot_Sheet.Text = CurrentPlot.SheetName
 				Cancel = True
 			Else
 				If InStr(1, SheetText, "\") Then
 					MsgBox("Character ""\"" is not allowed in Sheet names or Group/Parameter names")
+					Plot_Sheet.Text = CurrentPlot.SheetName
 					Cancel = True
 				Else
 					If InStr(1, SheetText, "*") Then
 						MsgBox("Character ""*"" is not allowed in Sheet names or Group/Parameter names")
+						Plot_Sheet.Text = CurrentPlot.SheetName
 						Cancel = True
 					Else
 						' Names must be unique across datasets, plots, tables, graphical tables,
@@ -443,6 +446,12 @@ Friend Class tarpStripChart_Properties
 								GoTo Exit_here
 							End If
 						Next
+						If SheetText = "" Then
+							MsgBox("Sheet names cannot be empty")
+							Plot_Sheet.Text = CurrentPlot.SheetName
+							Cancel = True
+							GoTo Exit_here
+						End If
 						If (SheetText.IndexOf("/") = -1) And (SheetText.IndexOf("\") = -1) And (SheetText.IndexOf("*") = -1) And (SheetText.IndexOf("?") = -1) And (SheetText.IndexOf("[") = -1) And (SheetText.IndexOf("]") = -1) Then
 						Else
 							MsgBox("The following characters are not allowed in Excel sheet names: / \ ? * [ and ]")
@@ -499,17 +508,17 @@ Exit_here:
                 Case 4 : SeriesData.MarkerForeColor = Marker_ForeColor.Text
                 Case 5 : SeriesData.MarkerBackColor = Marker_BackColor.Text
                 Case 6
-                    ' Marker_Size and Marker_Freq have a minimum of 1 and the default maximum of
-                    ' 100, so a valid value always fits in a Byte. Text that is not numeric falls
-                    ' back to 3 for size and 1 for frequency.
-                    If Common.IsNumericPlus(Marker_Size.Text) Then
+                    ' Typed text can lie outside the boxes' range until they validate it, and
+                    ' CType to Byte throws outside 0-255. Text that is not numeric or out of range
+                    ' falls back to 3 for size and 1 for frequency.
+                    If Common.IsNumericPlus(Marker_Size.Text) AndAlso CDbl(Marker_Size.Text) >= -0.5 AndAlso CDbl(Marker_Size.Text) < 255.5 Then
                         SeriesData.MarkerSize = CType(Marker_Size.Text, Byte)
                     Else
                         SeriesData.MarkerSize = 3
                     End If
                 Case 7 : SeriesData.MarkerShadow = CBool(IIf(Shadow.CheckState = CheckState.Checked, True, False))
                 Case 8
-                    If Common.IsNumericPlus(Marker_Freq.Text) Then
+                    If Common.IsNumericPlus(Marker_Freq.Text) AndAlso CDbl(Marker_Freq.Text) >= -0.5 AndAlso CDbl(Marker_Freq.Text) < 255.5 Then
                         SeriesData.MarkerFrequency = CType(Marker_Freq.Text, Byte)
                     Else
                         SeriesData.MarkerFrequency = 1
@@ -776,7 +785,9 @@ Exit_here:
             'Draw the icon
             imgList.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
             'Write the item text
-            e.Graphics.DrawString(cbo.Items(e.Index).ToString, fnt, New SolidBrush(clr), e.Bounds.Left + 4 + imgList.ImageSize.Width, e.Bounds.Top + 2)
+            Using brsh As New SolidBrush(clr)
+                e.Graphics.DrawString(cbo.Items(e.Index).ToString, fnt, brsh, e.Bounds.Left + 4 + imgList.ImageSize.Width, e.Bounds.Top + 2)
+            End Using
         End If
 
     End Sub
