@@ -284,7 +284,9 @@ Partial Class tarpTable_Properties
             LocalImages.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
             ' The image sits 2 px in and the text starts 4 px plus the image width in. For
             ' example, a 16 px image puts the text at Left + 20.
-            e.Graphics.DrawString(combo.Items(e.Index).ToString(), f, New SolidBrush(b), e.Bounds.Left + 4 + LocalImages.ImageSize.Width, e.Bounds.Top + 2)
+            Using tbrush As New SolidBrush(b)
+                e.Graphics.DrawString(combo.Items(e.Index).ToString(), f, tbrush, e.Bounds.Left + 4 + LocalImages.ImageSize.Width, e.Bounds.Top + 2)
+            End Using
         End If
     End Sub
 
