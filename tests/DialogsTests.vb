@@ -494,22 +494,24 @@ Public Class DialogsTests
     End Sub
 
     ''' <summary>
-    ''' Last cycle rows chosen and left keep their place when an output timestep changes after.
+    ''' Last cycle rows chosen and left keep their place when an output timestep changes after, in
+    ''' the data set and the min/max data set dialogs.
     ''' </summary>
     <Fact>
     Public Sub DataSetDialog_KeepsTheChosenLastCycleRows()
         Dim Main As tarpMain = StartMain()
-        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
-        GiveTimesteps(DataSet, 5)
-        Dim Dialog As Form = Open("tarpDataSet_Properties", DataSet, tarpSession.tarpPreferences)
-        Dim LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
-        LastCycle.SetSelected(1, True)
-        LastCycle.SetSelected(2, True)
-        Raise(LastCycle, "OnValidating", New CancelEventArgs)
-        Ctl(Of ListBox)(Dialog, "Timestep_List").SetSelected(4, False)
-        Dialog.Close()
-        Assert.Equal(1, DataSet.LastCycleStart)
-        Assert.Equal(2, DataSet.LastCycleEnd)
+        For Each DataSet As tarpSession.tarpDataSetCollection.tarpDataSet In {tarpSession.tarpDataSets(Main.AddItem("DataSets")), tarpSession.tarpMinMaxDataSets(Main.AddItem("MinMaxDataSets"))}
+            GiveTimesteps(DataSet, 5)
+            Dim Dialog As Form = Open(If(TypeOf DataSet Is tarpSession.tarpMinMaxDataSetCollection.tarpMinMaxDataSet, "tarpMinMaxDataSet_Properties_New", "tarpDataSet_Properties"), DataSet, tarpSession.tarpPreferences)
+            Dim LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
+            LastCycle.SetSelected(1, True)
+            LastCycle.SetSelected(2, True)
+            Raise(LastCycle, "OnValidating", New CancelEventArgs)
+            Ctl(Of ListBox)(Dialog, "Timestep_List").SetSelected(4, False)
+            Dialog.Close()
+            Assert.Equal(1, DataSet.LastCycleStart)
+            Assert.Equal(2, DataSet.LastCycleEnd)
+        Next
         Main.Dispose()
     End Sub
 
