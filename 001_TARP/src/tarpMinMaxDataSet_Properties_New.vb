@@ -679,6 +679,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
             End If
             NoMatch = NoMatch + 1
         Loop Until NoMatch = 101
+        CurrentFile.Close()
         If Not NoMatch = 101 Then UserFormat.Text = CurrentDataSet.SourceFormat & "-" & CurrentDataSet.SourceParameter
         If Is_Volatile = False Then
             Exit Sub
@@ -733,6 +734,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
         Exit Sub
 
 Err_Renamed:
+        If Not IsNothing(CurrentFile) Then CurrentFile.Close()
         ' Error numbers 76 and 55 are the runtime's "Path not found" and "File already open".
         If Err.Number = 76 Then
             MsgBox("Path not Found..Unable to load nodes into Filter Listbox..")
@@ -1107,6 +1109,7 @@ Finished:
                 End If
                 NoMatch = NoMatch + 1
             Loop Until NoMatch = 101
+            CurrentFile.Close()
             ' UserFormat is updated only when a header rule matched. Changing it here fires
             ' UserFormat_SelectedIndexChanged with Initializing False, which resets the conversion
             ' units to the preference defaults for the new parameter.
@@ -1246,7 +1249,7 @@ Finished:
         If Me.Initializing Then Exit Sub
 
         If VB6.GetItemString(Param2_From, 0) = "N/A" Then
-            CurrentDataSet.ConvertParam1From = Param2_From.SelectedIndex - 1
+            CurrentDataSet.ConvertParam2From = Param2_From.SelectedIndex - 1
             If Param2_From.SelectedIndex = 0 Then
                 'UPGRADE_WARNING: Couldn't resolve default property of object CurrentDataSet.ConvertParam2To. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 CurrentDataSet.ConvertParam2To = -1
