@@ -774,6 +774,7 @@ ErrHandler:
                 If i = 0 Then
                     Exit Do
                 End If
+                TextStream(i).Close()
                 i = i - 1
                 Continue Do
             Else
@@ -817,7 +818,7 @@ ErrHandler:
                     If IncludeFile Like ".\*" Or IncludeFile Like "./*" Then
                         IncludeFile = FSO2.GetParentFolderName(InputFile) & IncludeFile.Substring(1)
                     End If
-                    IncludeFile.Replace("/", "\")
+                    IncludeFile = IncludeFile.Replace("/", "\")
                     Station = 0
                     k = 0
                     ' SINDA85 include lines may end in ",k" or ",station:k". For example, "INCLUDE
@@ -850,7 +851,7 @@ ErrHandler:
                         End If
                     ElseIf FileType = "SINDA/G" And IncludeFile.LastIndexOf(" ") <> -1 Then
                         WorkStr2 = IncludeFile.Substring(IncludeFile.LastIndexOf(" ") + 1)
-                        IncludeFile = IncludeFile.Substring(1, IncludeFile.IndexOf(" ") - 1).Trim
+                        IncludeFile = IncludeFile.Substring(0, IncludeFile.IndexOf(" ")).Trim
                         If WorkStr2.IndexOf(" ") = -1 Then
                             Station = 1
                             k = CInt(WorkStr2)
@@ -879,12 +880,13 @@ ErrHandler:
                             Station = Station - 1
                             IncludeFile = IncludeFile.Substring(3)
                         Loop
-                        IncludeFile = ""
+                        WorkStr1 = ""
                         For k = 0 To Station
-                            IncludeFile = IncludeFile & StreamInputs(k) & "\"
+                            WorkStr1 = WorkStr1 & StreamInputs(k) & "\"
                         Next
+                        IncludeFile = WorkStr1 & IncludeFile
                         i += 1
-                        TextStream(i) = OpenStreamReader(FSO2.GetParentFolderName(InputFile) & "\" & IncludeFile, True, True, True)
+                        TextStream(i) = OpenStreamReader(IncludeFile, True, True, True)
                     Else
                         MsgBox("Include File " & IncludeFile & " not found")
                         Stop
@@ -920,6 +922,12 @@ ErrHandler:
                    "at line number " & Err.Erl)
 
         End If
+        If Not IsNothing(TextStream) Then
+            For k = 0 To Math.Min(CInt(i), UBound(TextStream))
+                If Not IsNothing(TextStream(k)) Then TextStream(k).Close()
+            Next
+        End If
+        If Not IsNothing(TextStreamOut) AndAlso Not IsNothing(TextStreamOut(0)) Then TextStreamOut(0).Close()
 
         ErrorEncountered = True
 
@@ -954,12 +962,15 @@ ErrHandler:
         ' Skips further comment and FAC lines on the shared stream, which the caller then never
         ' sees.
         Do Until InputStr.Substring(0, 1).ToUpper <> "C"
-            InputStr = TextStream.ReadLine.Trim
+            InputStr = TextStream.ReadLine
             If IsNothing(InputStr) Then
                 Exit Sub
             End If
+            InputStr = InputStr.Trim
             Do Until InputStr.ToUpper Like "FAC*" = False
-                InputStr = TextStream.ReadLine.Trim
+                InputStr = TextStream.ReadLine
+                If IsNothing(InputStr) Then Exit Sub
+                InputStr = InputStr.Trim
             Loop
         Loop
         If InputStr.IndexOf("$") <> -1 Then
@@ -1022,11 +1033,12 @@ ErrHandler:
                 ' and spaces are removed from each added line.
                 Do Until (BasicStr.GetUpperBound(0) + 1) Mod 2 = 0 ' Multistring Conductor statement
                     InputStr = InputStr.Trim
-                    NumStr = TextStream.ReadLine.Trim
+                    NumStr = TextStream.ReadLine
                     If IsNothing(NumStr) Then
                         MsgBox("End of file reached prior to multi-line conductor being completed")
                         Exit Sub
                     End If
+                    NumStr = NumStr.Trim
                     If NumStr.IndexOf("$") <> -1 Then
                         NumStr = NumStr.Substring(0, NumStr.IndexOf("$")).Trim
                     End If
@@ -1185,8 +1197,8 @@ ErrHandler:
                     If CInt(NodeNum) < 0 AndAlso CInt(BasicStr(2)) > 0 Then BasicStr(2) = "-" & BasicStr(2)
                     For Index = 1 To BasicStr(1)
                         ' Each item is numbered start + (Index - 1) * step, and both node ends
-                        ' advance by their own increments. For example, "GEN10,3,1,1,1,2,1" gives
-                        ' 10 (1-2), 11 (2-3) and 12 (3-4).
+                        ' advance by their own increments. For example, "GEN10,3,1,1,1,2,1,0.5"
+                        ' gives 10 (1-2), 11 (2-3) and 12 (3-4), each with conductance 0.5.
                         tmmConductors.Add(CurrentSubmodel & (CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
                         With tmmConductors(tmmConductors.Count - 1)
                             .CondNo = CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))
@@ -1205,7 +1217,7 @@ ErrHandler:
                                 .SubmodelJ = BasicStr(5).Substring(0, BasicStr(5).IndexOf(".") + 1)
                                 .NodeJ = CInt(BasicStr(5).Substring(BasicStr(5).IndexOf(".") + 1)) + CInt(BasicStr(6)) * (Index - 1)
                             End If
-                            .CondExpression = BasicStr(3)
+                            .CondExpression = BasicStr(7)
                             .CondGenerationType = "GEN"
                             If .CondNo < 0 Then
                                 .CondType = "R"
@@ -1752,10 +1764,11 @@ ErrHandler:
             CurrentSubmodel &= "."
         End If
         Do Until InputStr.Substring(0).ToUpper <> "C" And InputStr.Substring(0, 10) <> "       REM"
-            InputStr = TextStream.ReadLine().Trim
+            InputStr = TextStream.ReadLine()
             If IsNothing(InputStr) Then
                 Exit Sub
             End If
+            InputStr = InputStr.Trim
         Loop
         If InputStr.IndexOf("$") <> -1 Then
             CommentStr = InputStr.Substring(InputStr.IndexOf("$") + 1).Trim
@@ -1940,7 +1953,7 @@ ErrHandler:
                             StrExpression = CurrentSubmodel & StrExpression
                         End If
                         ' Combines the two products as a reciprocal sum, 1/(1/x + 1/y).
-                        .CapExpression = "1./(1./" & StrExpression & ")+1./("
+                        .CapExpression = "1./(1./(" & StrExpression & ")+1./("
                         StrExpression = BasicStr(4) & "*" & BasicStr(5)
                         If StrExpression Like "A#*" Or StrExpression Like "A(#*)" Then
                             StrExpression = CurrentSubmodel & StrExpression
@@ -1975,7 +1988,7 @@ ErrHandler:
                             If StrExpression Like "A#*" Or StrExpression Like "A(#*)" Then
                                 StrExpression = CurrentSubmodel & StrExpression
                             End If
-                            .CapExpression = "1./(1./" & StrExpression & ")+1./("
+                            .CapExpression = "1./(1./(" & StrExpression & ")+1./("
                             StrExpression = BasicStr(6) & "*" & BasicStr(7)
                             If StrExpression Like "A#*" Or StrExpression Like "A(#*)" Then
                                 StrExpression = CurrentSubmodel & StrExpression
@@ -2037,7 +2050,7 @@ ErrHandler:
                             If StrExpression Like "A#*" Or StrExpression Like "A(#*)" Then
                                 StrExpression = CurrentSubmodel & StrExpression
                             End If
-                            .CapExpression = "1./(1./" & StrExpression & ")+1./("
+                            .CapExpression = "1./(1./(" & StrExpression & ")+1./("
                             StrExpression = BasicStr(6) & "*" & BasicStr(7)
                             If StrExpression Like "A#*" Or StrExpression Like "A(#*)" Then
                                 StrExpression = CurrentSubmodel & StrExpression
