@@ -40,7 +40,9 @@ Partial Public Class ThermalModel
             If IsNothing(InputStr) Then Exit Sub
             InputStr = InputStr.Trim()
             Do While InputStr.ToUpper Like "FAC*"
-                InputStr = TextStream.ReadLine.Trim() 'read next line
+                InputStr = TextStream.ReadLine() 'read next line
+                If IsNothing(InputStr) Then Exit Sub
+                InputStr = InputStr.Trim()
             Loop
         Loop
         ' Everything after the first $ is cut off before parsing, so commas inside the comment
