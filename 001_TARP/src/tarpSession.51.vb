@@ -376,7 +376,7 @@ Partial Public Class tarpSession
                                     TC2 = CSng(Temps.GetDataPoint(ConductorJ, DataPosition).ToString)
                                     ' When the step lies past the conductor data, the first
                                     ' conductor value is used instead.
-                                    If TimeStepNo > Conds.NoTimesteps Then
+                                    If DataPosition >= Conds.NoTimesteps Then
                                         InterzoneFlow = Conds.GetDataPoint(ConductorK, 0)
                                     Else
                                         InterzoneFlow = Conds.GetDataPoint(ConductorK, DataPosition)
