@@ -115,6 +115,7 @@ Partial Public Class tarpSession
                                     If IJSub = -1 Then IJSub = Conds.GetNodeIndex(.Submodel.Trim & .CondNo)
                                     If IJSub = -1 Then
                                         MsgBox("Conductor: " & .Submodel.Trim & .CondNo & " not found...")
+                                        Continue For
                                     End If
                                     TimeStepNo = 0
                                     ' Tloop walks every stored time step, but TimeStepNo counts
@@ -131,7 +132,7 @@ Partial Public Class tarpSession
                                             ' Past the last conductance time step, the first
                                             ' column is used, so the conductance is held constant
                                             ' from then on.
-                                            If Tloop > Conds.NoTimesteps Then
+                                            If TimeStepNo >= Conds.NoTimesteps Then
                                                 CondValue = Conds.GetDataPoint(IJSub, 0)
                                             Else
                                                 CondValue = Conds.GetDataPoint(IJSub, TimeStepNo)
@@ -255,6 +256,7 @@ errhandler:
                                     If IJSub = -1 Then IJSub = Conds.GetNodeIndex(.Submodel.Trim & .CondNo)
                                     If IJSub = -1 Then
                                         MsgBox("Conductor: " & .Submodel.Trim & .CondNo & " not found...")
+                                        Continue For
                                     End If
                                     TimeStepNo = 0
                                     For Tloop As Integer = 0 To Temps.NoTimesteps - 1
@@ -262,7 +264,7 @@ errhandler:
 
                                             TempI = CSng(Temps.GetDataPoint(j4, TimeStepNo).ToString)
                                             TempJ = CSng(Temps.GetDataPoint(k5, TimeStepNo).ToString)
-                                            If Tloop > Conds.NoTimesteps Then
+                                            If TimeStepNo >= Conds.NoTimesteps Then
                                                 CondValue = Conds.GetDataPoint(IJSub, 0)
                                             Else
                                                 CondValue = Conds.GetDataPoint(IJSub, TimeStepNo)
@@ -379,6 +381,7 @@ errhandler:
                                     If IJSub = -1 Then IJSub = Conds.GetNodeIndex(.Submodel.Trim & .CondNo)
                                     If IJSub = -1 Then
                                         MsgBox("Conductor: " & .Submodel.Trim & .CondNo & " not found...")
+                                        Continue For
                                     End If
                                     TimeStepNo = 0
                                     For Tloop As Integer = 0 To Temps.NoTimesteps - 1
@@ -386,7 +389,7 @@ errhandler:
 
                                             TempI = CSng(Temps.GetDataPoint(j4, TimeStepNo).ToString)
                                             TempJ = CSng(Temps.GetDataPoint(k5, TimeStepNo).ToString)
-                                            If Tloop > Conds.NoTimesteps Then
+                                            If TimeStepNo >= Conds.NoTimesteps Then
                                                 CondValue = Conds.GetDataPoint(IJSub, 0)
                                             Else
                                                 CondValue = Conds.GetDataPoint(IJSub, TimeStepNo)
