@@ -139,12 +139,13 @@ Partial Public Class tarpSession
                                 CN = Conds.GetNodeIndex(tmp.Submodel.Trim() & Math.Abs(tmp.CondNo))
                                 ' The conductor name is tried first with the absolute number, then
                                 ' with the signed one. If both fail, the message is shown and the
-                                ' timestep loop still runs with CN = -1.
+                                ' conductor is skipped.
                                 If CN = -1 Then
                                     CN = Conds.GetNodeIndex(tmp.Submodel.Trim() & tmp.CondNo)
                                 End If
                                 If CN = -1 Then
                                     MsgBox("Conductor: " & tmp.Submodel.Trim() & tmp.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 'For each timestep (that is outputted to BLAST)
                                 ts = 0
@@ -163,12 +164,12 @@ Partial Public Class tarpSession
                                         ' back to Single by the late conversion that Option Strict
                                         ' Off allows.
                                         Qj = Temps.GetDataPoint(J, ts).ToString()
-                                        ' This compares k, which counts all steps, with
-                                        ' Conds.NoTimesteps. Once k is greater, column 0 is
+                                        ' This compares ts, the column read, with
+                                        ' Conds.NoTimesteps. Once ts reaches it, column 0 is
                                         ' reused, so a conductor table with one step acts as a
-                                        ' constant conductance. With NoTimesteps = 1, k = 0 and k
-                                        ' = 1 read column ts, and k = 2 onward read column 0.
-                                        If k > Conds.NoTimesteps Then
+                                        ' constant conductance. With NoTimesteps = 1, every ts
+                                        ' reads column 0.
+                                        If ts >= Conds.NoTimesteps Then
                                             ConductorValue = Conds.GetDataPoint(CN, 0)
                                         Else
                                             ConductorValue = Conds.GetDataPoint(CN, ts)
@@ -352,6 +353,7 @@ L0:
                                 End If
                                 If CN = -1 Then
                                     MsgBox("Conductor: " & tmp.Submodel.Trim() & tmp.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 'For each timestep (that is outputted to BLAST)
                                 ts = 0
@@ -365,9 +367,9 @@ L0:
                                         'Qi,= is just a place holder for when Qj is calculated at the same time
                                         Qi = Temps.GetDataPoint(I, ts).ToString()
                                         Qj = Temps.GetDataPoint(J, ts).ToString()
-                                        ' Once k exceeds Conds.NoTimesteps, column 0 is reused as
+                                        ' Once ts reaches Conds.NoTimesteps, column 0 is reused as
                                         ' a constant conductance.
-                                        If k > Conds.NoTimesteps Then
+                                        If ts >= Conds.NoTimesteps Then
                                             ConductorValue = Conds.GetDataPoint(CN, 0)
                                         Else
                                             ConductorValue = Conds.GetDataPoint(CN, ts)
@@ -539,6 +541,7 @@ L0:
                                 End If
                                 If CN = -1 Then
                                     MsgBox("Conductor: " & tmp.Submodel.Trim() & tmp.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 'For each timestep (that is outputted to BLAST)
                                 ts = 0
@@ -552,9 +555,9 @@ L0:
                                         'Qi,= is just a place holder for when Qj is calculated at the same time
                                         Qi = Temps.GetDataPoint(I, ts).ToString()
                                         Qj = Temps.GetDataPoint(J, ts).ToString()
-                                        ' Once k exceeds Conds.NoTimesteps, column 0 is reused as
+                                        ' Once ts reaches Conds.NoTimesteps, column 0 is reused as
                                         ' a constant conductance.
-                                        If k > Conds.NoTimesteps Then
+                                        If ts >= Conds.NoTimesteps Then
                                             ConductorValue = Conds.GetDataPoint(CN, 0)
                                         Else
                                             ConductorValue = Conds.GetDataPoint(CN, ts)
