@@ -124,6 +124,7 @@ Partial Public Class tarpSession
                                 End If
                                 If CondArrayIndex = -1 Then
                                     MsgBox("Conductor: " & C.Submodel.Trim & C.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 J = 0
                                 For I = 0 To Temps.NoTimesteps - 1
@@ -131,7 +132,7 @@ Partial Public Class tarpSession
                                         NIVal = Temps.GetDataPoint(NI, J).ToString
                                         NJVal = Temps.GetDataPoint(NJ, J).ToString
                                         'CondFactor is M_seconds
-                                        If I > Conds.NoTimesteps Then
+                                        If J >= Conds.NoTimesteps Then
                                             CondFactor = Conds.GetDataPoint(CondArrayIndex, 0)
                                         Else
                                             CondFactor = Conds.GetDataPoint(CondArrayIndex, J)
@@ -186,8 +187,7 @@ Partial Public Class tarpSession
                 ' filled.
                 SubmodelGofJDone = True
                 Exit Sub
-' Any runtime error after On Error lands here, including a conductor row of -1 that was reported
-' as not found but still read.
+' Any runtime error after On Error lands here.
 HandleError:
                 MsgBox("Error in BHF.MakeSubmodelHeatFlowsGofJ" & Err.Description)
                 SubmodelGofJDone = True
@@ -296,6 +296,7 @@ HandleError:
                                 End If
                                 If CondArrayIndex = -1 Then
                                     MsgBox("Conductor: " & C.Submodel.Trim & C.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 J = 0
                                 For I = 0 To Temps.NoTimesteps - 1
@@ -303,7 +304,7 @@ HandleError:
                                         NIVal = Temps.GetDataPoint(NI, J).ToString
                                         NJVal = Temps.GetDataPoint(NJ, J).ToString
                                         'CondFactor is M_seconds
-                                        If I > Conds.NoTimesteps Then
+                                        If J >= Conds.NoTimesteps Then
                                             CondFactor = Conds.GetDataPoint(CondArrayIndex, 0)
                                         Else
                                             CondFactor = Conds.GetDataPoint(CondArrayIndex, J)
@@ -453,6 +454,7 @@ HandleError:
                                 End If
                                 If CondArrayIndex = -1 Then
                                     MsgBox("Conductor: " & C.Submodel.Trim & C.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 J = 0
                                 For I = 0 To Temps.NoTimesteps - 1
@@ -460,7 +462,7 @@ HandleError:
                                         NIVal = Temps.GetDataPoint(NI, J).ToString
                                         NJVal = Temps.GetDataPoint(NJ, J).ToString
                                         'CondFactor is M_seconds
-                                        If I > Conds.NoTimesteps Then
+                                        If J >= Conds.NoTimesteps Then
                                             CondFactor = Conds.GetDataPoint(CondArrayIndex, 0)
                                         Else
                                             CondFactor = Conds.GetDataPoint(CondArrayIndex, J)
