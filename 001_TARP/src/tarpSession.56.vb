@@ -139,6 +139,7 @@ Partial Public Class tarpSession
                                 End If
                                 If k = -1 Then
                                     MsgBox("Conductor: " & Conductor.Submodel.Trim & Conductor.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 'Now initiate loop through time...
                                 R9 = 0
@@ -154,10 +155,10 @@ Partial Public Class tarpSession
                                     Heat0 = CSng(Temps.GetDataPoint(F, R9).ToString) 'User node being investigated.
                                     Heat1 = CSng(Temps.GetDataPoint(JnodeIndex, R9).ToString) 'Available node (present in input arrays)...
 
-                                    ' The full step index j is compared with the conductance set's
-                                    ' step count. Past that count, column 0 is used as a constant
+                                    ' The time column R9 is compared with the conductance set's
+                                    ' step count. From that count on, column 0 is used as a constant
                                     ' value.
-                                    If j > Conds.NoTimesteps Then
+                                    If R9 >= Conds.NoTimesteps Then
                                         Cond = Conds.GetDataPoint(k, 0) 'Cond time varying - use element value if extends beyond last time step...
                                     Else
                                         Cond = Conds.GetDataPoint(k, R9)
