@@ -272,7 +272,7 @@ MinorGroupNames(myGroupIndexJ).ToUpper = "ENC STRUCTURE") OrElse (MinorGroupName
                                             NodeTempJ = CType(ValueStr.ToString, Single)
                                             ' Past the conductance data's step count, the value at
                                             ' step 0 is used.
-                                            If j > Conds.NoTimesteps Then
+                                            If j >= Conds.NoTimesteps Then
                                                 CondValue = Conds.GetDataPoint(CondNo, 0) 'DATASETCHANGE
                                             Else
                                                 CondValue = Conds.GetDataPoint(CondNo, j) 'DATASETCHANGE
