@@ -119,7 +119,7 @@ L0:
                                     ' signed one.
                                     n3 = Conds.GetNodeIndex(c.Submodel.Trim & Math.Abs(c.CondNo))
                                     If n3 = -1 Then n3 = Conds.GetNodeIndex(c.Submodel.Trim & c.CondNo)
-                                    If n3 = -1 Then MsgBox("Conductor: " & c.Submodel.Trim & c.CondNo & " not found...")
+                                    If n3 = -1 Then MsgBox("Conductor: " & c.Submodel.Trim & c.CondNo & " not found...") : Continue For
                                     ' k counts only output timesteps, so the second array index is
                                     ' the output step number, not i.
                                     k = 0
@@ -129,7 +129,7 @@ L0:
                                             tempsJ = CSng(Temps.GetDataPoint(ISJ, i).ToString)
                                             ' Past the saved conductance steps, the first step's
                                             ' conductance is used.
-                                            If i > Conds.NoTimesteps Then
+                                            If i >= Conds.NoTimesteps Then
                                                 cond = Conds.GetDataPoint(n3, 0)
                                             Else
                                                 cond = Conds.GetDataPoint(n3, i)
@@ -272,13 +272,13 @@ L0:
                                 If ICI <> ICJ Then
                                     n3 = Conds.GetNodeIndex(c.Submodel.Trim & Math.Abs(c.CondNo))
                                     If n3 = -1 Then n3 = Conds.GetNodeIndex(c.Submodel.Trim & c.CondNo)
-                                    If n3 = -1 Then MsgBox("Conductor: " & c.Submodel.Trim & c.CondNo & " not found...")
+                                    If n3 = -1 Then MsgBox("Conductor: " & c.Submodel.Trim & c.CondNo & " not found...") : Continue For
                                     k = 0
                                     For i = 0 To Temps.NoTimesteps - 1
                                         If Temps.OutputTimeStepsBool(i) Then
                                             tempsI = CSng(Temps.GetDataPoint(ISI, i).ToString)
                                             tempsJ = CSng(Temps.GetDataPoint(ISJ, i).ToString)
-                                            If i > Conds.NoTimesteps Then
+                                            If i >= Conds.NoTimesteps Then
                                                 cond = Conds.GetDataPoint(n3, 0)
                                             Else
                                                 cond = Conds.GetDataPoint(n3, i)
