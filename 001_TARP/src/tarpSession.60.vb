@@ -131,7 +131,7 @@ Inherits Control
                                 ' Submodel "S." with CondNo -7 tries "S.7", then "S.-7".
                                 CondI = Conds.GetNodeIndex(TC.Submodel.Trim & Abs(TC.CondNo))
                                 If CondI = -1 Then CondI = Conds.GetNodeIndex(TC.Submodel.Trim & TC.CondNo)
-                                If CondI = -1 Then MsgBox("Conductor: " & TC.Submodel.Trim & TC.CondNo & " not found...")
+                                If CondI = -1 Then MsgBox("Conductor: " & TC.Submodel.Trim & TC.CondNo & " not found...") : Continue For
 
 
                                 ' CondNode counts only the steps flagged in OutputTimeStepsBool,
@@ -142,10 +142,10 @@ Inherits Control
                                     If Temps.OutputTimeStepsBool(Timestep) Then
                                         TempI = CSng(Temps.GetDataPoint(SubI, Timestep).ToString)
                                         TempJ = CSng(Temps.GetDataPoint(SubJ, Timestep).ToString)
-                                        ' Steps past Conds.NoTimesteps read the conductance at
+                                        ' Steps at or beyond Conds.NoTimesteps read the conductance at
                                         ' step 0, so a conductance set with fewer steps than the
                                         ' temperatures still gives a value.
-                                        If Timestep > Conds.NoTimesteps Then
+                                        If Timestep >= Conds.NoTimesteps Then
                                             Ej = Conds.GetDataPoint(CondI, 0)
                                         Else
                                             Ej = Conds.GetDataPoint(CondI, Timestep)
@@ -308,7 +308,7 @@ L0:
                             If gi <> gj Then
                                 CondI = Conds.GetNodeIndex(TC.Submodel.Trim & Abs(TC.CondNo))
                                 If CondI = -1 Then CondI = Conds.GetNodeIndex(TC.Submodel.Trim & TC.CondNo)
-                                If CondI = -1 Then MsgBox("Conductor: " & TC.Submodel.Trim & TC.CondNo & " not found...")
+                                If CondI = -1 Then MsgBox("Conductor: " & TC.Submodel.Trim & TC.CondNo & " not found...") : Continue For
 
 
                                 CondNode = 0
@@ -316,7 +316,7 @@ L0:
                                     If Temps.OutputTimeStepsBool(Timestep) Then
                                         TempI = CSng(Temps.GetDataPoint(SubI, Timestep).ToString)
                                         TempJ = CSng(Temps.GetDataPoint(SubJ, Timestep).ToString)
-                                        If Timestep > Conds.NoTimesteps Then
+                                        If Timestep >= Conds.NoTimesteps Then
                                             Ej = Conds.GetDataPoint(CondI, 0)
                                         Else
                                             Ej = Conds.GetDataPoint(CondI, Timestep)
