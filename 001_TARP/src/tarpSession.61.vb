@@ -140,6 +140,7 @@ Partial Public Class tarpSession
                                 End If
                                 If CondAIndex = -1 Then
                                     MsgBox("Conductor: " & curCon.Submodel.Trim & curCon.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 ' ITimeStep counts only the timesteps flagged for output, so the
                                 ' second array index is the output step, not the raw timestep.
@@ -148,9 +149,9 @@ Partial Public Class tarpSession
                                     If Temps.OutputTimeStepsBool(TimeStep) Then
                                         TimeStepA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
                                         TimeStepB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
-                                        ' When TimeStep exceeds Conds.NoTimesteps, the conductance
-                                        ' at step 0 is used.
-                                        If TimeStep > Conds.NoTimesteps Then
+                                        ' When TimeStep is at or beyond Conds.NoTimesteps, the
+                                        ' conductance at step 0 is used.
+                                        If TimeStep >= Conds.NoTimesteps Then
                                             curdiffQ = Conds.GetDataPoint(CondAIndex, 0)
                                         Else
                                             curdiffQ = Conds.GetDataPoint(CondAIndex, TimeStep)
@@ -305,6 +306,7 @@ eh:
                                 End If
                                 If CondAIndex = -1 Then
                                     MsgBox("Conductor: " & curCon.Submodel.Trim & curCon.CondNo & " not found...")
+                                    Continue For
                                 End If
                                 ' Counts output timesteps only, matching the second index of
                                 ' Sub3GroupHeatFlowsH.
@@ -313,7 +315,7 @@ eh:
                                     If Temps.OutputTimeStepsBool(TimeStep) Then
                                         TimeStepA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
                                         TimeStepB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
-                                        If TimeStep > Conds.NoTimesteps Then
+                                        If TimeStep >= Conds.NoTimesteps Then
                                             curdiffQ = Conds.GetDataPoint(CondAIndex, 0)
                                         Else
                                             curdiffQ = Conds.GetDataPoint(CondAIndex, TimeStep)
