@@ -152,10 +152,10 @@ Partial Public Class tarpSession
                                     If CondIndex = -1 Then    'no reference conductor found
                                         CondIndex = Me.Conds.GetNodeIndex(.Submodel.Trim & .CondNo)
                                     End If
-                                    ' The message does not stop processing; the steps below still
-                                    ' run with CondIndex = -1.
+                                    ' After the message the conductor is skipped.
                                     If CondIndex = -1 Then
                                         MsgBox("Conductor: " & .Submodel.Trim & .CondNo & " not found...")
+                                        Continue For
                                     End If
                                     ' TimeIndex counts only output steps, so the time dimension of
                                     ' the result is compacted. If the flags are True, False, True,
@@ -166,10 +166,9 @@ Partial Public Class tarpSession
                                             Ti3 = Me.Temps.GetDataPoint(GIndexI, i).ToString
                                             Tj3 = Me.Temps.GetDataPoint(GIndexJ, i).ToString
 
-                                            ' Steps past Conds.NoTimesteps reuse the conductor
-                                            ' value from step 0. A step equal to Conds.NoTimesteps
-                                            ' still reads step i.
-                                            If (i) > Me.Conds.NoTimesteps Then
+                                            ' Steps at or beyond Conds.NoTimesteps reuse the
+                                            ' conductor value from step 0.
+                                            If (i) >= Me.Conds.NoTimesteps Then
                                                 heatCapacity = Me.Conds.GetDataPoint(CondIndex, 0)
                                             Else
                                                 heatCapacity = Me.Conds.GetDataPoint(CondIndex, i)
@@ -351,6 +350,7 @@ E:
                                     End If
                                     If CondIndex = -1 Then
                                         MsgBox("Conductor: " & .Submodel.Trim & .CondNo & " not found...")
+                                        Continue For
                                     End If
                                     TimeIndex = 0
                                     For i As Integer = 0 To Temps.NoTimesteps - 1
@@ -358,7 +358,7 @@ E:
                                             Ti3 = Me.Temps.GetDataPoint(GIndexI, i).ToString
                                             Tj3 = Me.Temps.GetDataPoint(GIndexJ, i).ToString
 
-                                            If (i) > Me.Conds.NoTimesteps Then
+                                            If (i) >= Me.Conds.NoTimesteps Then
                                                 heatCapacity = Me.Conds.GetDataPoint(CondIndex, 0)
                                             Else
                                                 heatCapacity = Me.Conds.GetDataPoint(CondIndex, i)
