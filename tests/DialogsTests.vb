@@ -558,6 +558,12 @@ Public Class DialogsTests
         Ctl(Of Button)(Dialog, "ModifyAction").PerformClick()
         Dialog.Close()
         Assert.Equal({"MAIN.1, MAIN.5"}, Manipulation.FromRange.Skip(1).ToArray)
+        Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & ".trp")
+        Ctl(Of TextBox)(Main, "ExcelOutputFile").Text = Path.ChangeExtension(File, ".xlsx")
+        Main.SaveSession(File)
+        Main.OpenSession(File)
+        Assert.Equal({"MAIN.1, MAIN.5"}, tarpSession.tarpRadkManipulations(Manipulation.SheetName).FromRange.Skip(1).ToArray)
+        IO.File.Delete(File)
         Main.Dispose()
     End Sub
 
