@@ -324,14 +324,15 @@ Public Class DataRuleTests
 
     ''' <summary>
     ''' An arithmetic node listed after diffusion nodes of higher numbers: each node keeps
-    ''' its own values once the submodel's nodes are sorted.
+    ''' its own values once the submodel's nodes are sorted, and a node that comes back to its
+    ''' first value reads that value again.
     ''' </summary>
     <Fact>
     Public Sub NodesListedOutOfNumberOrderKeepTheirValues()
         Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "order.out")
         Dim Lines As New List(Of String) From {" TRANSIENT"}
-        For Each Time As String() In {({"0.000000", "15", "18"}), ({"100.0000", "16", "20"})}
-            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  100.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
+        For Each Time As String() In {({"0.000000", "15", "18"}), ({"100.0000", "16", "20"}), ({"200.0000", "15", "21"})}
+            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  200.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
                             " T     5=   " & Time(1) & ".00000     T     6=   " & Time(2) & ".00000", " ARITHMETIC NODES IN ASCENDING NODE NUMBER ORDER", " T     1=   30.00000"})
         Next
         File.WriteAllText(Output, String.Join(vbLf, Lines) & vbLf)
@@ -342,31 +343,9 @@ Public Class DataRuleTests
         Finally
             Answer.Stop()
         End Try
-        Assert.Equal(New Double() {30, 30}, RowValues(Temps, "WALL.1", 2))
-        Assert.Equal(New Double() {15, 16}, RowValues(Temps, "WALL.5", 2))
-        Assert.Equal(New Double() {18, 20}, RowValues(Temps, "WALL.6", 2))
-    End Sub
-
-    ''' <summary>
-    ''' A node that changes and then comes back to its first value reads that value again.
-    ''' </summary>
-    <Fact>
-    Public Sub ANodeBackAtItsFirstValueReadsIt()
-        Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "back.out")
-        Dim Lines As New List(Of String) From {" TRANSIENT"}
-        For Each Time As String() In {({"0.000000", "15"}), ({"100.0000", "16"}), ({"200.0000", "15"})}
-            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  200.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
-                            " T     1=   " & Time(1) & ".00000     T     2=   12.00000"})
-        Next
-        File.WriteAllText(Output, String.Join(vbLf, Lines) & vbLf)
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False), Temps As List(Of String())
-        Try
-            AddDataSet("Temps", Output)
-            Temps = MakeWorkbook(Folder)("Temps")
-        Finally
-            Answer.Stop()
-        End Try
-        Assert.Equal(New Double() {15, 16, 15}, RowValues(Temps, "WALL.1", 3))
+        Assert.Equal(New Double() {30, 30, 30}, RowValues(Temps, "WALL.1", 3))
+        Assert.Equal(New Double() {15, 16, 15}, RowValues(Temps, "WALL.5", 3))
+        Assert.Equal(New Double() {18, 20, 21}, RowValues(Temps, "WALL.6", 3))
     End Sub
 
     <Fact>
