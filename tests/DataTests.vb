@@ -161,6 +161,23 @@ Public Class DataJobTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A node listed twice in its only group stays in that group once.
+    ''' </summary>
+    <Fact>
+    Public Sub ANodeListedTwiceInItsOnlyGroupStaysInIt()
+        Dim Folder As String = NewRun()
+        Dim Config As String = InstallTemplate(Folder)
+        Try
+            AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+            tarpSession.tarpGroups.Add("Panel")
+            tarpSession.tarpGroups("Panel").NodesInGroup = New String() {"", "PANEL.1", "PANEL.1"}
+            Assert.Equal(New Double() {20, 22}, RowValues(MakeWorkbook(Folder)("Temps"), "PANEL", 2))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MinMaxDataSetIsTheEnvelopeOverTheOutputFiles()
         Dim Folder As String = NewRun()
@@ -205,6 +222,27 @@ Public Class DataJobTests
         End With
         Book = MakeWorkbook(Folder)
         Assert.Equal(New Double() {22, 21}, RowValues(Book("MaxTemps"), "PANEL.1", 2))
+    End Sub
+
+    ''' <summary>
+    ''' A plot series on a node the data set lacks is reported and left out; the series after it
+    ''' keep their styles and legend settings, and the plot is made whole.
+    ''' </summary>
+    <Fact>
+    Public Sub APlotLeavesOutASeriesWhoseNodeIsMissing()
+        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        AddTemps(Folder)
+        tarpSession.tarpPlots.Add("Plot1")
+        tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("Temps", "PANEL.9"), Series("Temps", "PANEL.3"), Series("Temps", "BOX.10")}
+        tarpSession.tarpPlots("Plot1").SeriesData(3).DontShowInLegend = 1
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal({"DataSet was found, but specified node (PANEL.9) was not found in DataSet (Temps)"}, Messages)
+        Assert.Equal({"Temps:PANEL.3", "Temps:BOX.10"}, ChartSeries(Book("Chart: Plot1")).Select(Function(Row) Row(0)))
     End Sub
 End Class
 
@@ -282,6 +320,32 @@ Public Class DataRuleTests
         Assert.Equal(New Double() {15, 16, 17}, RowValues(Temps, "WALL.1", 3))
         Assert.Equal(New Double() {18, 20, 21}, RowValues(Temps, "WALL.2", 3))
         Assert.Equal(New Double() {12, 13, 14}, RowValues(Temps, "WALL.3", 3))
+    End Sub
+
+    ''' <summary>
+    ''' An arithmetic node listed after diffusion nodes of higher numbers: each node keeps
+    ''' its own values once the submodel's nodes are sorted, and a node that comes back to its
+    ''' first value reads that value again.
+    ''' </summary>
+    <Fact>
+    Public Sub NodesListedOutOfNumberOrderKeepTheirValues()
+        Dim Folder As String = NewRun(), Output As String = Path.Combine(Folder, "order.out")
+        Dim Lines As New List(Of String) From {" TRANSIENT"}
+        For Each Time As String() In {({"0.000000", "15", "18"}), ({"100.0000", "16", "20"}), ({"200.0000", "15", "21"})}
+            Lines.AddRange({" PROBLEM TIME =  " & Time(0) & "     VS. TIMEND =  200.0000", " SUBMODEL NAME = WALL", " DIFFUSION NODES IN ASCENDING NODE NUMBER ORDER",
+                            " T     5=   " & Time(1) & ".00000     T     6=   " & Time(2) & ".00000", " ARITHMETIC NODES IN ASCENDING NODE NUMBER ORDER", " T     1=   30.00000"})
+        Next
+        File.WriteAllText(Output, String.Join(vbLf, Lines) & vbLf)
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False), Temps As List(Of String())
+        Try
+            AddDataSet("Temps", Output)
+            Temps = MakeWorkbook(Folder)("Temps")
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal(New Double() {30, 30, 30}, RowValues(Temps, "WALL.1", 3))
+        Assert.Equal(New Double() {15, 16, 15}, RowValues(Temps, "WALL.5", 3))
+        Assert.Equal(New Double() {18, 20, 21}, RowValues(Temps, "WALL.6", 3))
     End Sub
 
     <Fact>
@@ -394,6 +458,22 @@ Public Class DataRuleTests
         Calc.Start()
         Assert.True(Calc.Join(10000))
         Assert.Equal(Temps.LocalGroupList, Empty.LocalGroupList)
+    End Sub
+
+    ''' <summary>
+    ''' A difference of two temperatures converted from C to F takes the scale but not the offset.
+    ''' </summary>
+    <Fact>
+    Public Sub ADifferenceParameterTakesTheUnitScaleButNotTheOffset()
+        Dim Folder As String = NewRun(), Temps = ReadOutput(Folder, "twosub.out", "T")
+        tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
+        tarpSession.tarpParameters("Spread").NodesInParameter = New String() {"", "PANEL.3", "PANEL.1"}
+        Temps.LocalParameters = tarpSession.tarpParameters
+        Temps.ConvertParam1From = 0 : Temps.ConvertParam1To = 1
+        Temps.CalculateLocalGroupsAndParameters(False, Nothing, Nothing)
+        Assert.Equal("°F", Temps.ConversionUnits(1, 1))
+        Assert.Equal(36.0, Temps.LocalParameterData(0, 0), 3)
+        Assert.Equal(37.8, Temps.LocalParameterData(0, 1), 3)
     End Sub
 
     ''' <summary>
@@ -556,6 +636,34 @@ Public Class DataSessionTests
         Assert.Equal(New Double() {40.5}, RowValues(MakeWorkbook(Folder)("Temps"), "PANEL.40", 1))
     End Sub
 
+    ''' <summary>
+    ''' A data set on a file in a folder named after the solver reopens on that file.
+    ''' </summary>
+    <Fact>
+    Public Sub ADataSetInASolverNamedFolderReopensOnItsFile()
+        Dim Folder As String = NewRun(), Solver As String = Path.Combine(Folder, "SINDA85")
+        Directory.CreateDirectory(Solver)
+        File.Move(Path.Combine(Folder, "twosub.out"), Path.Combine(Solver, "twosub.out"))
+        AddDataSet("Temps", Path.Combine(Solver, "twosub.out"))
+        Reopen(Folder)
+        Assert.Equal(5, tarpSession.tarpDataSets("Temps").NoNodes)
+    End Sub
+
+    ''' <summary>
+    ''' A plot title that ends in "=" reopens whole.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotTitlesEndingInAnEqualsSignReopen()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpPlots.Add("Plot")
+        tarpSession.tarpPlots("Plot").Title = "Temperature at t="
+        tarpSession.tarpDynamicPlots.Add("Dyn")
+        tarpSession.tarpDynamicPlots("Dyn").Title = "Heat at t="
+        Reopen(Folder)
+        Assert.Equal("Temperature at t=", tarpSession.tarpPlots("Plot").Title)
+        Assert.Equal("Heat at t=", tarpSession.tarpDynamicPlots("Dyn").Title)
+    End Sub
+
     <Fact>
     Public Sub AMinMaxDataSetReopensWithItsFiles()
         Dim Folder As String = NewRun()
@@ -563,5 +671,26 @@ Public Class DataSessionTests
         Reopen(Folder)
         Assert.Equal(5, tarpSession.tarpMinMaxDataSets("Temps").NoNodes)
         Assert.Equal(New Double() {22, 24}, RowValues(MakeWorkbook(Folder)("MaxTemps"), "PANEL.1", 2))
+    End Sub
+
+    ''' <summary>
+    ''' A session whose only group chain runs five levels deep opens whole: the plot after the
+    ''' groups is found in the session tree.
+    ''' </summary>
+    <Fact>
+    Public Sub ASessionWithGroupsFiveLevelsDeepOpensWhole()
+        Dim Folder As String = NewRun(), Lines As New List(Of String)
+        For Each Pair As String() In {({"A", "Root"}), ({"B", "A"}), ({"C", "B"}), ({"D", "C"}), ({"E", "D"})}
+            Lines.AddRange({"[Group]", "  GroupName=" & Pair(0), "  ParentName=" & Pair(1), "  Nodes=", ""})
+        Next
+        File.WriteAllLines(Path.Combine(Folder, "deep.trp"), Lines.Concat({"[Plot]", "  SheetName = Deep", ""}))
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "deep.trp"))
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal({"Deep"}, tarpSession.tarpPlots.Cast(Of tarpSession.tarpPlotCollection.tarpPlot).Select(Function(Plot) Plot.SheetName))
     End Sub
 End Class

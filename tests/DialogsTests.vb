@@ -40,6 +40,20 @@ Public Class DialogsTests
         GetType(Control).GetMethod(OnEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
     End Sub
 
+    ''' <summary>
+    ''' Closes each message box that opens while the returned timer runs, as a user presses OK.
+    ''' </summary>
+    Private Shared Function CloseMessages() As Timer
+        Dim T As New Timer With {.Interval = 100}
+        AddHandler T.Tick, Sub()
+                               For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                   If F.GetType.Name = "MessageBoxForm" Then F.Close()
+                               Next
+                           End Sub
+        T.Start()
+        Return T
+    End Function
+
     Private Shared Function TempFile(Name As String) As String
         Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & "_" & Name)
         IO.File.WriteAllText(File, "x")
@@ -167,6 +181,47 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A camera value is typed sign first, and the view takes the number.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupAlbumDialog_TakesANegativeCameraValue()
+        Dim Main As tarpMain = StartMain()
+        Dim Album = tarpSession.tarpGroupAlbums(Main.AddItem("GroupAlbums"))
+        Dim Dialog As New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Ctl(Of Button)(Dialog, "btnAddGroupView").PerformClick()
+        For Each Typed As String In {"-", "-5"}
+            Ctl(Of TextBox)(Dialog, "txtCameraX").Text = Typed
+        Next
+        Dialog.Close()
+
+        Assert.Equal(-5.0F, Album.GroupViews(1).CameraX)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Reopened, the album has no view chosen; Delete and a typed view name leave its views alone.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupAlbumDialog_KeepsItsViewsWhileNoneIsChosen()
+        Dim Main As tarpMain = StartMain()
+        Dim Album = tarpSession.tarpGroupAlbums(Main.AddItem("GroupAlbums"))
+        Dim Dialog As New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Ctl(Of Button)(Dialog, "btnAddGroupView").PerformClick()
+        Ctl(Of Button)(Dialog, "btnAddGroupView").PerformClick()
+        Dialog.Close()
+        Dialog = New tarpGroupAlbum_Properties(Album, tarpSession.tarpGroups)
+        Dialog.Show()
+        Raise(Ctl(Of ListBox)(Dialog, "lstViewList"), "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Ctl(Of TextBox)(Dialog, "txtViewName").Text = "Top"
+        Dialog.Close()
+
+        Assert.Equal({"", "NewGroupView1", "NewGroupView2"}, Album.GroupViews.Select(Function(View) View.GroupViewName).ToArray)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub PlotDialogs_SaveTheirTitleOnOK()
         Dim Main As tarpMain = StartMain()
@@ -182,6 +237,49 @@ Public Class DialogsTests
         Assert.Equal("Orbit temperatures", Plot.Title)
         Assert.Equal("Orbit temperatures", DynamicPlot.Title)
         Assert.Equal("Orbit temperatures", StripChart.Title)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A rejected sheet name, one with ":" or an empty one, is not saved on OK.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotDialogs_KeepTheirSheetNameWhenATypedOneIsRejected()
+        Dim Main As tarpMain = StartMain()
+        Dim Plot = tarpSession.tarpPlots(Main.AddItem("Plots"))
+        Dim DynamicPlot = tarpSession.tarpDynamicPlots(Main.AddItem("DynamicPlots"))
+        Dim Names() As String = {Plot.SheetName, DynamicPlot.SheetName}
+        Dim Messages As Timer = CloseMessages()
+        For Each Typed As String In {"Orbit:1", ""}
+            For Each Dialog As Form In {Open("tarpPlot_Properties", Plot), Open("tarpDynamicPlot_Properties", DynamicPlot)}
+                Ctl(Of TextBox)(Dialog, "Plot_Sheet").Text = Typed
+                Ctl(Of Button)(Dialog, "OK").PerformClick()
+            Next
+            Assert.Equal(Names, {Plot.SheetName, DynamicPlot.SheetName})
+        Next
+        Messages.Stop()
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A marker size typed past the box's range and not yet validated does not stop OK.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotDialogs_SaveOnOKWithAMarkerSizeTypedPastItsRange()
+        Dim Main As tarpMain = StartMain()
+        Dim Plot = tarpSession.tarpPlots(Main.AddItem("Plots"))
+        Dim DynamicPlot = tarpSession.tarpDynamicPlots(Main.AddItem("DynamicPlots"))
+        For Each Item In New Object() {Plot, DynamicPlot}
+            Item.SeriesData = {Nothing, New tarpSession.tarpPlotCollection.tarpPlotSeries With {.NodeNo = "MAIN.1", .PrimaryAxis = True}}
+        Next
+        For Each Dialog As Form In {Open("tarpPlot_Properties", Plot), Open("tarpDynamicPlot_Properties", DynamicPlot)}
+            Ctl(Of NumericUpDown)(Dialog, "Marker_Size").Controls.OfType(Of TextBox).First.Text = "300"
+            Ctl(Of TextBox)(Dialog, "Plot_Title").Text = "Orbit temperatures"
+            Ctl(Of Button)(Dialog, "OK").PerformClick()
+        Next
+
+        Assert.Equal("Orbit temperatures", Plot.Title)
+        Assert.Equal("Orbit temperatures", DynamicPlot.Title)
         Main.Dispose()
     End Sub
 
@@ -245,6 +343,27 @@ Public Class DialogsTests
 
         Assert.Equal(DataSet.SheetName, Table.UserPoint1.SheetName)
         Assert.Equal("TS(2)", Table.UserPoint1.TimeStep)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A user point whose size box was cleared is still saved on close.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphicalTableDialog_StoresAUserPointWhoseSizeWasCleared()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Main.AddItem("DataSets"))
+        GiveTimesteps(DataSet, 3)
+        Dim Table = tarpSession.tarpGraphicalTables(Main.AddItem("GraphicalTables"))
+        Dim Dialog As New tarpGraphicalTable_Properties(Table)
+        Dialog.Show()
+        For Each Box As String In {"UP1_Sheet", "UP1_Timestep", "UP1_Symbol", "UP1_ForeColor", "UP1_BackColor"}
+            Ctl(Of ComboBox)(Dialog, Box).SelectedIndex = If(Box = "UP1_Sheet", 0, 1)
+        Next
+        Ctl(Of NumericUpDown)(Dialog, "UP1_Size").Controls.OfType(Of TextBox).First.Text = ""
+        Dialog.Close()
+
+        Assert.Equal("TS(1)", Table.UserPoint1.TimeStep)
         Main.Dispose()
     End Sub
 
@@ -371,6 +490,80 @@ Public Class DialogsTests
         Dialog.Close()
         Assert.Equal(4, DataSet.LastCycleStart)
         Assert.Equal(4, DataSet.LastCycleEnd)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Last cycle rows chosen and left keep their place when an output timestep changes after, in
+    ''' the data set and the min/max data set dialogs.
+    ''' </summary>
+    <Fact>
+    Public Sub DataSetDialog_KeepsTheChosenLastCycleRows()
+        Dim Main As tarpMain = StartMain()
+        For Each DataSet As tarpSession.tarpDataSetCollection.tarpDataSet In {tarpSession.tarpDataSets(Main.AddItem("DataSets")), tarpSession.tarpMinMaxDataSets(Main.AddItem("MinMaxDataSets"))}
+            GiveTimesteps(DataSet, 5)
+            Dim Dialog As Form = Open(If(TypeOf DataSet Is tarpSession.tarpMinMaxDataSetCollection.tarpMinMaxDataSet, "tarpMinMaxDataSet_Properties_New", "tarpDataSet_Properties"), DataSet, tarpSession.tarpPreferences)
+            Dim LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
+            LastCycle.SetSelected(1, True)
+            LastCycle.SetSelected(2, True)
+            Raise(LastCycle, "OnValidating", New CancelEventArgs)
+            Ctl(Of ListBox)(Dialog, "Timestep_List").SetSelected(4, False)
+            Dialog.Close()
+            Assert.Equal(1, DataSet.LastCycleStart)
+            Assert.Equal(2, DataSet.LastCycleEnd)
+        Next
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The derived data set dialog keeps its stored last cycle and small difference; last cycle
+    ''' rows chosen and left keep their place when an output timestep changes after.
+    ''' </summary>
+    <Fact>
+    Public Sub DerivedDataSetDialog_KeepsItsLastCycleAndSmallDifference()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSet = tarpSession.tarpDerivedDataSets(Main.AddItem("DerivedDataSets"))
+        GiveTimesteps(DataSet, 5)
+        DataSet.LastCycleStart = 1 : DataSet.LastCycleEnd = 2
+        DataSet.SmallDifference = 0.123456F
+        Dim Dialog As Form = Open("tarpDerivedDataSet_Properties", DataSet, tarpSession.tarpPreferences)
+        Dim Output As ListBox = Ctl(Of ListBox)(Dialog, "Timestep_List"), LastCycle As ListBox = Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition")
+        Output.SetSelected(4, False)
+        Assert.Equal({1, 2}, LastCycle.SelectedIndices.Cast(Of Integer).ToArray)
+        LastCycle.SetSelected(3, True)
+        Raise(LastCycle, "OnValidating", New CancelEventArgs)
+        Output.SetSelected(0, False)
+        Dialog.Close()
+        Assert.Equal(1, DataSet.LastCycleStart)
+        Assert.Equal(3, DataSet.LastCycleEnd)
+        Assert.Equal(0.123456F, DataSet.SmallDifference)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A from-range holding a space outlasts Modify and the close; Delete with no action chosen
+    ''' leaves the list as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkManipulationDialog_KeepsAFromRangeWithASpace()
+        Dim Main As tarpMain = StartMain()
+        Dim Manipulation = tarpSession.tarpRadkManipulations(Main.AddItem("RadkManipulations"))
+        Dim Dialog As New tarpRadkManipulation_Properties(Manipulation)
+        Dialog.Show()
+        Ctl(Of RadioButton)(Dialog, "ActionDelete").Checked = True
+        Ctl(Of TextBox)(Dialog, "RangeI").Text = "MAIN.1, MAIN.5"
+        Ctl(Of Button)(Dialog, "AddAction").PerformClick()
+        Ctl(Of Button)(Dialog, "DeleteAction").PerformClick()
+        Ctl(Of ListBox)(Dialog, "ActionList").SelectedIndex = 0
+        Ctl(Of Button)(Dialog, "ModifyAction").PerformClick()
+        Dialog.Close()
+        Assert.Equal({"MAIN.1, MAIN.5"}, Manipulation.FromRange.Skip(1).ToArray)
+        Dim File As String = Path.Combine(Path.GetTempPath(), "DialogsTests_" & Guid.NewGuid.ToString("N") & ".trp")
+        Ctl(Of TextBox)(Main, "ExcelOutputFile").Text = Path.ChangeExtension(File, ".xlsx")
+        Main.SaveSession(File)
+        Main.OpenSession(File)
+        Assert.Equal({"MAIN.1, MAIN.5"}, tarpSession.tarpRadkManipulations(Manipulation.SheetName).FromRange.Skip(1).ToArray)
+        IO.File.Delete(File)
         Main.Dispose()
     End Sub
 

@@ -187,6 +187,23 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' Filtered to the one node PANEL.10 at one level, the .bhf keeps that node's neighbours
+    ''' and not BOX.20, two conductors away.
+    ''' </summary>
+    <Fact>
+    Public Sub BinaryHeatMap_FilterOnOneNodeKeepsItsSubnetwork()
+        Dim Work As String = NewWork("bhf")
+        File.WriteAllText(Path.Combine(Work, "bhf.trp"), File.ReadAllText(Path.Combine(Work, "bhf.trp")).Replace("NodeSubNetwork=", "NodeSubNetwork=PANEL.10"))
+        Dim Main As tarpMain = StartMain(Work, "bhf")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Path.Combine(Work, "model.bhf"))
+        Assert.NotEqual(-1, Map.Temps.GetNodeIndex("PANEL.20"))
+        Assert.Equal(-1, Map.Temps.GetNodeIndex("BOX.20"))
+    End Sub
+
+    ''' <summary>
     ''' Heat, temperature and conductance tables of the Panel group's links, heat into Panel.
     ''' </summary>
     <Fact>
@@ -271,6 +288,59 @@ Public Class RadkTests
         Assert.Equal("PANEL.20 BOX.20 K", Radks.tmmConductors(2).SubmodelI & Radks.tmmConductors(2).NodeI & " " & Radks.tmmConductors(2).SubmodelJ & Radks.tmmConductors(2).NodeJ & " " & Radks.tmmConductors(2).CondType)
         Main.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' A conductor that follows a one-way conductor (node J written -20) gets its own nodes.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelInput_ConductorAfterAOneWayConductorKeepsItsNodes()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        File.WriteAllText(Path.Combine(Work, "model.inp"), File.ReadAllText(Path.Combine(Work, "model.inp")).Replace("        1, 10, 20, 0.5", "        1, 10, -20, 0.5" & vbLf & "        2, 20, 10, 0.1"))
+        Dim Model As New ThermalModel With {.FileName = Path.Combine(Work, "model.inp"), .FileType = "C&R_OUT"}
+        tarpGlobals.IsRunning = True
+        Model.ReadModel(True, True)
+        tarpGlobals.IsRunning = False
+        Main.Dispose()
+        Dim C = Model.tmmConductors(1)
+        Assert.Equal("PANEL.2 PANEL.20-PANEL.10", C.Submodel & C.CondNo & " " & C.SubmodelI & C.NodeI & "-" & C.SubmodelJ & C.NodeJ)
+    End Sub
+
+    ''' <summary>
+    ''' A C&amp;R_CSR model (SIZES, NODTRE and CONDTRE: submodel WALL, nodes 1 and 2, conductor 5)
+    ''' whose CONDTRE holds bytes after its conductors reads to its end.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelInput_ReadsACsrModelWithBytesAfterItsConductors()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        For Each F In {({"SIZES", 1, 0, 0, 0, 0, 0, 0, 2, 1}.Concat(Enumerable.Repeat(Of Object)(0, 22))).ToArray,
+                       New Object() {"NODTRE", 0, "WALL", 2, 0, 0, 0, 1, 1, 2, 2}, New Object() {"CONDTRE", 0, "WALL", 1, 0, 5, 0, 1, 2, 0}}
+            Using W As New BinaryWriter(File.Create(Path.Combine(Work, CStr(F(0)))))
+                For Each V In F.Skip(1)
+                    If TypeOf V Is String Then W.Write(CStr(V).PadRight(32).ToCharArray) Else W.Write(CLng(V))
+                Next
+            End Using
+        Next
+        Dim Model As New ThermalModel With {.FileName = Path.Combine(Work, "SIZES"), .FileType = "C&R_CSR"}
+        Model.ReadModel(True, True)
+        Main.Dispose()
+        Dim C = Model.tmmConductors(0)
+        Assert.Equal("WALL.5 WALL.1-WALL.2 1", C.Submodel & C.CondNo & " " & C.SubmodelI & C.NodeI & "-" & C.SubmodelJ & C.NodeJ & " " & Model.tmmConductors.Count)
+    End Sub
+
+    ''' <summary>
+    ''' A radk file whose conductors all end on SPACE.1 reads too: SPACE.1 sums both of them.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkFile_ConductorsAllToOneNodeSumOnIt()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork("")
+        File.WriteAllLines(Path.Combine(Work, "space.rdk"), {"HEADER CONDUCTOR DATA, RADK", "     -1, PANEL.10, SPACE.1, 0.0300", "     -2, BOX.10, SPACE.1, 0.0100"})
+        Dim Radks As New ThermalModel With {.FileName = Path.Combine(Work, "space.rdk"), .FileType = "C&R_OUT"}
+        Radks.ReadRadkFile()
+        Main.Dispose()
+        Assert.Equal(3, Radks.tmmNodes.Count)
+        Assert.Equal(0.03F, Radks.tmmNodes("PANEL.10").CapValue, 5)
+        Assert.Equal(0.04F, Radks.tmmNodes("SPACE.1").CapValue, 5)
+    End Sub
 #End Region
 
 #Region "Rules"
@@ -298,6 +368,51 @@ Public Class RadkTests
         Assert.Contains("  -1004,         20,          1, 0.0250", File.ReadAllLines(Path.Combine(Work, "copy.rdk")))
         Assert.Equal(File.ReadAllText(Path.Combine(Work, "model.rdk")), File.ReadAllText(Path.Combine(Work, "copy.bak")))
         Assert.False(File.Exists(Path.Combine(Work, "copy.rdkbak")))
+    End Sub
+
+    ''' <summary>
+    ''' Two actions listing to one sheet share its csv file: the second adds to it and the run
+    ''' goes on.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkActions_TwoListsToOneSheetShareIt()
+        Dim Work As String = NewWork("actions"), Answer As Timer = AnswerDialogs(Function(Dialog) False), Sheet As List(Of String())
+        File.WriteAllText(Path.Combine(Work, "actions.trp"), File.ReadAllText(Path.Combine(Work, "actions.trp")).Replace("  Action=SUBSTITUTE", "  Action=LIST To EXCEL Panel For conductors With NodeI/J=BOX.10 And NodeJ/I=*" & vbLf & "  Action=SUBSTITUTE"))
+        File.Copy(Path.Combine(Work, "model.rdk"), Path.Combine(Work, "copy.rdk"))
+        Dim Main As tarpMain = StartMain(Work, "actions")
+        Try
+            Sheet = MakeWorkbook(Work)("Panel")
+        Finally
+            Answer.Stop()
+            Main.Dispose()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal({"-1001", "PANEL.10", "BOX.10", "0.002"}, Sheet(1))
+        Assert.Equal({"-1002", "PANEL.10", "SPACE.1", "0.03"}, Sheet(2))
+    End Sub
+
+    ''' <summary>
+    ''' A renumbered conductor is renumbered in VARIABLES too, in both branches, with or without a
+    ''' space before its "=", and a call that grows past 72 characters goes on a continuation line.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkManipulation_RenumbersTheVariablesToo()
+        Dim Work As String = NewWork(""), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        File.WriteAllLines(Path.Combine(Work, "vars.rdk"), {"HEADER CONDUCTOR DATA, RADK", "     -1001, PANEL.10, BOX.10, 0.0020", "     -1002, PANEL.10, SPACE.1, 0.0300",
+                                                           "HEADER VARIABLES 1, RADK", "      IF(NSOL.LE.1) THEN", "M       G1001= 0.0020", "      ELSE", "M       G1001 = 0.0020",
+                                                           "M       CALL DA11MC(TIMEN, PANEL.10, SPACE.1, 0.0300, ARRAY1002, G1002 )", "      ENDIF"})
+        File.WriteAllText(Path.Combine(Work, "vars.trp"), File.ReadAllText(Path.Combine(DataDir, "radk.trp")).Replace("%DIR%/model.rdk", "%WORK%/vars.rdk").Replace("%WORK%", Work).Replace("OutputOnlyConductorData=True", "OutputOnlyConductorData=False"))
+        Dim Main As tarpMain = StartMain(Work, "vars")
+        Try
+            MakeWorkbook(Work)
+        Finally
+            Answer.Stop()
+            Main.Dispose()
+        End Try
+        Assert.Empty(Messages)
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "out.rdk"))
+        Assert.Equal({"M          IF(NSOL.LE.1) THEN", "M            G500= 0.0020 * 2", "M          ELSE", "M            G500= 0.0020 * 2",
+                      "M            CALL DA11MC(TIMEN,PANEL.10, SPACE.1, 0.0300, ", "M    1                  ARRAY1002 * 2, G501 )", "M          ENDIF"}, Lines.Skip(Array.IndexOf(Lines, "HEADER VARIABLES 1, RADK") + 1))
     End Sub
 
     ''' <summary>

@@ -187,8 +187,8 @@ Friend Class tarpMinMaxDataSet_Properties_New
         Time_To.SelectedIndex = CurrentDataSet.ConvertTimeTo
         ' If the dataset's format belongs to a family hidden by the preferences, that family is
         ' switched on so the list built below contains the dataset's own format. Only these exact
-        ' names are matched. Any other SourceFormat, such as "C&R_SAV", "FLUINT", "COVeR" or
-        ' "DESKTOP", switches on the Miscellaneous family instead.
+        ' names are matched. Any other SourceFormat, such as "C&R_SAV", "FLUINT" or "COVeR",
+        ' switches on the Miscellaneous family instead.
         Select Case CurrentDataSet.SourceFormat
             Case "C&R_OUT"
                 If tarpSession.tarpPreference.IncludeSINDA85 <> 1 Then MsgBox("C&R_OUT format detected, but C&R_OUT formats not currently displayed.  Enabling C&R_OUT formats") : tarpSession.tarpPreference.IncludeSINDA85 = 1
@@ -204,7 +204,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
                 If tarpSession.tarpPreference.IncludeTMG <> 1 Then MsgBox("TMG format detected, but TMG formats not currently displayed.  Enabling TMG formats") : tarpSession.tarpPreference.IncludeTMG = 1
             Case "TSS"
                 If tarpSession.tarpPreference.IncludeTSS <> 1 Then MsgBox("TSS format detected, but TSS formats not currently displayed.  Enabling TSS formats") : tarpSession.tarpPreference.IncludeTSS = 1
-            Case "RadCad"
+            Case "RadCad", "DESKTOP"
                 If tarpSession.tarpPreference.IncludeDesktop <> 1 Then MsgBox("RadCad format detected, but RadCad formats not currently displayed.  Enabling RadCad formats") : tarpSession.tarpPreference.IncludeDesktop = 1
             Case Else
                 If tarpSession.tarpPreference.IncludeMisc <> 1 Then MsgBox("Miscellaneous format detected, but Miscellaneous formats not currently displayed.  Enabling Miscellaneous formats") : tarpSession.tarpPreference.IncludeMisc = 1
@@ -401,9 +401,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
                         If CurrentDataSet.OutputTimeStepsBool(i) = False Then Timestep_List.SetSelected(i, False)
                     End If
                 End If
-                ' OutputTimeStepsBool must have at least NoTimesteps entries, or this index is out
-                ' of range.
-                Timestep_List.SetSelected(i, CurrentDataSet.OutputTimeStepsBool(i))
+                If i <= CurrentDataSet.OutputTimeStepsBool.GetUpperBound(0) Then Timestep_List.SetSelected(i, CurrentDataSet.OutputTimeStepsBool(i))
                 ' A timestep is marked as part of the last cycle only if it lies in LastCycleStart
                 ' to LastCycleEnd and is also selected for output.
                 If i >= CurrentDataSet.LastCycleStart And i <= CurrentDataSet.LastCycleEnd And Timestep_List.GetSelected(i) Then
@@ -502,9 +500,9 @@ Friend Class tarpMinMaxDataSet_Properties_New
             ' then trimmed to the selected count. For example, with 10 timesteps and 3 selected,
             ' entries 1 to 3 are filled and the upper bound becomes 3.
             ReDim .OutputTimeSteps(Me.Timestep_List.Items.Count)
+            ' A selection array shorter than the list is grown to hold an entry for every row.
+            ReDim Preserve .OutputTimeStepsBool(Math.Max(.OutputTimeStepsBool.GetUpperBound(0), Me.Timestep_List.Items.Count - 1))
             For i = 0 To Me.Timestep_List.Items.Count - 1
-                ' This writes into OutputTimeStepsBool without resizing it. The array must already
-                ' hold at least Items.Count entries.
                 .OutputTimeStepsBool(i) = Me.Timestep_List.GetSelected(i)
                 If .OutputTimeStepsBool(i) Then
                     .OutputTimeSteps(OutPutTimeStepCounter) = Me.Timestep_List.Items.Item(i).ToString
@@ -681,6 +679,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
             End If
             NoMatch = NoMatch + 1
         Loop Until NoMatch = 101
+        CurrentFile.Close()
         If Not NoMatch = 101 Then UserFormat.Text = CurrentDataSet.SourceFormat & "-" & CurrentDataSet.SourceParameter
         If Is_Volatile = False Then
             Exit Sub
@@ -735,6 +734,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
         Exit Sub
 
 Err_Renamed:
+        If Not IsNothing(CurrentFile) Then CurrentFile.Close()
         ' Error numbers 76 and 55 are the runtime's "Path not found" and "File already open".
         If Err.Number = 76 Then
             MsgBox("Path not Found..Unable to load nodes into Filter Listbox..")
@@ -817,7 +817,7 @@ Err_Renamed:
                         .ConvertParam1To = tarpSession.tarpPreference.DefaultTempUnits
                         .ConvertParam2From = -1
                         .ConvertParam2To = -1
-                    Case "Q", "QS", "QA", "QE", "QI", "QR", "F"
+                    Case "Q", "QS", "QA", "QE", "QI", "QR", "F", "QS""", "QA""", "QE"""
                         .ConvertParam1From = tarpSession.tarpPreference.DefaultHeatUnits
                         .ConvertParam1To = tarpSession.tarpPreference.DefaultHeatUnits
                         .ConvertParam2From = -1
@@ -860,7 +860,7 @@ Err_Renamed:
                             Param1_To.Items.Add(.ConversionUnits(j, i))
                         End If
                     Next
-                Case "Q", "QS", "QA", "QE", "QR", "QI", "Q"""
+                Case "Q", "QS", "QA", "QE", "QR", "QI", "Q""", "QS""", "QA""", "QE"""
                     Me.Val_Conversion1.Text = "Heat Load"
                     j = 2
                     For i = 0 To UBound(.ConversionUnits, 2)
@@ -1109,6 +1109,7 @@ Finished:
                 End If
                 NoMatch = NoMatch + 1
             Loop Until NoMatch = 101
+            CurrentFile.Close()
             ' UserFormat is updated only when a header rule matched. Changing it here fires
             ' UserFormat_SelectedIndexChanged with Initializing False, which resets the conversion
             ' units to the preference defaults for the new parameter.
@@ -1223,7 +1224,7 @@ Finished:
                     End If
                     If .OutputTimeStepsBool.GetUpperBound(0) = 0 Then
                         Timestep_List.SetSelected(i, True)
-                    Else
+                    ElseIf i <= .OutputTimeStepsBool.GetUpperBound(0) Then
                         Timestep_List.SetSelected(i, .OutputTimeStepsBool(i))
                     End If
                     If i >= .LastCycleStart And i <= .LastCycleEnd And Timestep_List.GetSelected(i) Then
@@ -1248,7 +1249,7 @@ Finished:
         If Me.Initializing Then Exit Sub
 
         If VB6.GetItemString(Param2_From, 0) = "N/A" Then
-            CurrentDataSet.ConvertParam1From = Param2_From.SelectedIndex - 1
+            CurrentDataSet.ConvertParam2From = Param2_From.SelectedIndex - 1
             If Param2_From.SelectedIndex = 0 Then
                 'UPGRADE_WARNING: Couldn't resolve default property of object CurrentDataSet.ConvertParam2To. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 CurrentDataSet.ConvertParam2To = -1
@@ -1282,9 +1283,7 @@ Finished:
 
                 Last_Orbit_Definition.Items.Clear()
 
-                ' A fresh array of exactly NoTimesteps entries replaces the stored one. The Closed
-                ' handler writes OutputTimeStepsBool(i) for every list item without resizing it,
-                ' so it relies on this length.
+                ' A fresh array of exactly NoTimesteps entries replaces the stored one.
                 Dim OutputTimeStepsBool(.NoTimesteps - 1) As Boolean
                 For i = 0 To .NoTimesteps - 1
                     OutputTimeStepsBool(i) = Timestep_List.GetSelected(i)
@@ -1329,10 +1328,10 @@ Finished:
                 End If
             Next
             If Not BeginI = -1 Then
-                CurrentDataSet.LastCycleStart = BeginI + 1
+                CurrentDataSet.LastCycleStart = BeginI
             End If
             If Not EndI = -1 Then
-                CurrentDataSet.LastCycleEnd = EndI + 1
+                CurrentDataSet.LastCycleEnd = EndI
             End If
         End With
 

@@ -58,15 +58,15 @@ Partial Public Class tarpSession
                     If Line.IndexOf("=") = -1 Then Exit Sub
 
                     sParam = Trim(Line.Substring(0, Line.IndexOf("=")))
-                    If Line Like "*=" Then
+                    If Line.Substring(Line.IndexOf("=") + 1) = "" Then
                         sValue = ""
                     Else
                         ' Unlike tarpRadkCompare, the value is not trimmed here, so spaces after
                         ' "=" are kept.
                         sValue = Line.Substring(Line.IndexOf("=") + 1)
                     End If
-                    ' Any "SINDA85" in a value is read as "C&R_OUT".
-                    sValue = sValue.Replace("SINDA85", "C&R_OUT")
+                    ' Any "SINDA85" in a value but a file name is read as "C&R_OUT".
+                    If Not sParam Like "*RadkFile" Then sValue = sValue.Replace("SINDA85", "C&R_OUT")
                     Select Case sParam
                         Case "SheetName"
                             SheetName = sValue
@@ -131,12 +131,12 @@ Partial Public Class tarpSession
                                 sValue = sValue.Substring(25).Trim
                                 Value(Action.GetUpperBound(0)) = sValue.Substring(0, sValue.IndexOf("For conductors") - 1).Trim
                             End If
-                            ' This runs for every action. Continuing the example, "I/J 1-10 J/I
-                            ' 20-30" gives FromRange "1-10", up to the next space, and ToRange
-                            ' "20-30", all text after "J/I ". Comment, Delete, RemoveSubmodel and
-                            ' Sum store no Value, so their Value entry stays Nothing.
+                            ' This runs for every action. "With NodeI/J=1, 5 And NodeJ/I=20-30"
+                            ' gives FromRange "1, 5", up to " And NodeJ/I=", and ToRange "20-30",
+                            ' all text after "J/I=". Comment, Delete, RemoveSubmodel and Sum
+                            ' store no Value, so their Value entry stays Nothing.
                             sValue = sValue.Substring(sValue.IndexOf("I/J") + 4).Trim
-                            FromRange(Action.GetUpperBound(0)) = sValue.Substring(0, sValue.IndexOf(" ")).Trim
+                            FromRange(Action.GetUpperBound(0)) = sValue.Substring(0, sValue.IndexOf(" And NodeJ/I=")).Trim
                             sValue = sValue.Substring(sValue.IndexOf("J/I") + 4).Trim
                             ToRange(Action.GetUpperBound(0)) = sValue
                         Case "OutputOnlyConductorData"
@@ -330,12 +330,12 @@ Err_Renamed:
                     If IsNothing(Line) Then Exit Do
                     If Line.IndexOf("=") = -1 Then Exit Do
                     sParam = Line.Substring(0, Line.IndexOf("=")).Trim
-                    If Line.Trim Like "*=" Then
+                    If Line.Substring(Line.IndexOf("=") + 1).Trim = "" Then
                         sValue = ""
                     Else
                         sValue = Line.Substring(Line.IndexOf("=") + 1).Trim
                     End If
-                    sValue = sValue.Replace("SINDA85", "C&R_OUT")
+                    If Not sParam Like "RadkFilename?" Then sValue = sValue.Replace("SINDA85", "C&R_OUT")
                     Select Case sParam
                         Case "SheetName"
                             SheetName = sValue
