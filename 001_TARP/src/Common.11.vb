@@ -213,6 +213,20 @@ Partial Module Common
 WayBad:     MsgBox("Error in CompareValues (String)" & vbCrLf & Value1 & vbCrLf & Value2)
         Exit Function
     End Function
+
+    ''' <summary>
+    ''' True when a key in First..Last outside the run RunFirst..RunLast sorts strictly between
+    ''' the run's first and last keys, so it fits on neither side of the run and the sorts'
+    ''' sorted-run shortcut can't be taken.
+    ''' </summary>
+    Public Function KeyFallsInsideRun(ByRef SortArray() As String, ByVal First As Integer, ByVal Last As Integer,
+                                      ByVal RunFirst As Integer, ByVal RunLast As Integer, ByVal CompareMethod As CompareOptions) As Boolean
+        For i As Integer = First To Last
+            If (i < RunFirst OrElse i > RunLast) AndAlso CompareValues(SortArray(i), SortArray(RunFirst), ">", CompareMethod) _
+                AndAlso CompareValues(SortArray(i), SortArray(RunLast), "<", CompareMethod) Then Return True
+        Next
+        Return False
+    End Function
     Public Function BinarySearch(ByRef TestValue As Integer, ByRef LookupedArray(,) As Integer,
                                  Optional ByVal CompareMethod As CompareOptions = CompareOptions.LongThenString,
                                  Optional ByRef LookupIndexFor2D As Int16 = -1,

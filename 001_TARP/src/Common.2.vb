@@ -108,16 +108,7 @@ Partial Module Common
                                         Next
                                         ' A key outside the run that falls strictly between the
                                         ' run's first and last keys fits on neither side of it.
-                                        If MultiStringTest Then
-                                            For i = First To Last
-                                                If (i < LargestBlockStart OrElse i > LargestBlockEnd) _
-                                                    AndAlso CompareValues(SortArray(i), SortArray(LargestBlockStart), ">", CompareOptions.LongThenString) _
-                                                    AndAlso CompareValues(SortArray(i), SortArray(LargestBlockEnd), "<", CompareOptions.LongThenString) Then
-                                                    MultiStringTest = False
-                                                    Exit For
-                                                End If
-                                            Next
-                                        End If
+                                        If MultiStringTest AndAlso KeyFallsInsideRun(SortArray, First, Last, LargestBlockStart, LargestBlockEnd, CompareOptions.LongThenString) Then MultiStringTest = False
                                     End If
                                     If MultiStringTest Then
                                         Dim LowSortIndex As Integer = 0

@@ -149,16 +149,7 @@ Namespace TARP
                         Next i
                         ' A key outside the run that falls strictly between the run's first and
                         ' last keys fits in neither block, so the general sort runs instead.
-                        If FlagForLargeSort Then
-                            For i = First To Last
-                                If (i < StartOfBlock OrElse i > EndOfBlock) _
-                                    AndAlso CompareValues(SortArray(i), SortArray(StartOfBlock), ">", CompareOptions.LongThenString) _
-                                    AndAlso CompareValues(SortArray(i), SortArray(EndOfBlock), "<", CompareOptions.LongThenString) Then
-                                    FlagForLargeSort = False
-                                    Exit For
-                                End If
-                            Next i
-                        End If
+                        If FlagForLargeSort AndAlso KeyFallsInsideRun(SortArray, First, Last, StartOfBlock, EndOfBlock, CompareOptions.LongThenString) Then FlagForLargeSort = False
                     End If
 
                     If FlagForLargeSort Then

@@ -206,14 +206,7 @@ Partial Module Common
                                             Next k
                                             ' Keys outside the run that sort strictly between its
                                             ' first and last keys cannot go before or after it.
-                                            For k = First To Last
-                                                If k < BeginningIndex Or k > EndIndex Then
-                                                    If CompareValues(SortArray(k), SortArray(BeginningIndex), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(k), SortArray(EndIndex), "<", CompareOptions.LongThenString) Then
-                                                        IsConsecutive = False
-                                                        Exit For
-                                                    End If
-                                                End If
-                                            Next k
+                                            If KeyFallsInsideRun(SortArray, First, Last, BeginningIndex, EndIndex, CompareOptions.LongThenString) Then IsConsecutive = False
                                         End If
                                         If IsConsecutive Then
                                             FirstOfIndex = 0

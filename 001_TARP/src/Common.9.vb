@@ -320,13 +320,7 @@ ErrHandler:
                         Next
                         ' Elements outside the run that sort strictly between its first and last
                         ' elements cannot go before or after it.
-                        For i = First To Last
-                            If (i < BestFirst Or i > BestLast) AndAlso CompareValues(SortArray(i), SortArray(BestFirst), ">", CompareMethod) _
-                                AndAlso CompareValues(SortArray(i), SortArray(BestLast), "<", CompareMethod) Then
-                                TestForLargeSortedArray = False
-                                Exit For
-                            End If
-                        Next
+                        If KeyFallsInsideRun(SortArray, First, Last, BestFirst, BestLast, CompareMethod) Then TestForLargeSortedArray = False
                     End If
                     If TestForLargeSortedArray Then
                         'Copy the pieces out of order to temp arrays

@@ -460,13 +460,7 @@ SearchAgain:
                         Next
                         ' Elements outside the run that sort strictly between its first and
                         ' last elements cannot go before or after it.
-                        For CurIdx = First To Last
-                            If (CurIdx < BestSortStart Or CurIdx > BestSortend) AndAlso CompareValues(SortArray(CurIdx), SortArray(BestSortStart), ">", CompareOptions.LongThenString) _
-                                AndAlso CompareValues(SortArray(CurIdx), SortArray(BestSortend), "<", CompareOptions.LongThenString) Then
-                                CheckSortAscending = False
-                                Exit For
-                            End If
-                        Next
+                        If KeyFallsInsideRun(SortArray, First, Last, BestSortStart, BestSortend, CompareOptions.LongThenString) Then CheckSortAscending = False
                     End If
                     If CheckSortAscending Then
                         Dim lowend As Integer = 0
