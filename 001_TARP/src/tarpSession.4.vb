@@ -71,7 +71,7 @@ Partial Public Class tarpSession
                 Select Case tarpDataSets(i).SourceFormat
                     Case "C&R_OUT", "C&R_SAV", "C&R_CSR", "SINDA/G", "TAK", "ESABLK"
                     Case Else
-                        msg &= "FATAL " & tarpDataSets(i).SourceFormat & " is not supported for HeatMaps" & vbCrLf
+                        msg &= "FATAL: " & tarpDataSets(i).SourceFormat & " is not supported for HeatMaps" & vbCrLf
                 End Select
                 If i = 0 Then tarpDataSets(i).SourceParameter = "T"
                 If i = 1 Then tarpDataSets(i).SourceParameter = "Q"
@@ -84,7 +84,7 @@ Partial Public Class tarpSession
                 Select Case tarpDataSets(i).SourceFormat
                     Case "C&R_OUT", "C&R_SAV", "C&R_CSR", "SINDA/G", "TAK", "ESABLK"
                     Case Else
-                        msg &= "FATAL " & tarpDataSets(i).SourceFormat & " is not supported for HeatMaps" & vbCrLf
+                        msg &= "FATAL: " & tarpDataSets(i).SourceFormat & " is not supported for HeatMaps" & vbCrLf
                 End Select
                 If i = 0 Then tarpDataSets(i).SourceParameter = "T"
                 If i = 1 Then tarpDataSets(i).SourceParameter = "Q"
@@ -103,7 +103,7 @@ Partial Public Class tarpSession
                 msg &= "FATAL: Input File or Description file not specified" & vbCrLf
             Else
                 If AdditionalFiles.DescriptionFile <> "" AndAlso Not FSO.FileExists(AdditionalFiles.DescriptionFile) Then
-                    msg &= "FATAL: Description file " & AdditionalFiles.DescriptionFile & " not found"
+                    msg &= "FATAL: Description file " & AdditionalFiles.DescriptionFile & " not found" & vbCrLf
                 ElseIf AdditionalFiles.InputFileA <> "" AndAlso Not FSO.FileExists(AdditionalFiles.InputFileA) Then
                     msg &= "FATAL: Input File " & AdditionalFiles.InputFileA & " not found" & vbCrLf
                 End If
@@ -233,7 +233,7 @@ Partial Public Class tarpSession
                     End If
 
                     If k = tarpDataSets.Count Then
-                        msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & tarpTables(i).SourceSheets(j).Substring(0, tarpTables(i).SourceSheets(j).IndexOf(" - ")) & " which could not be found"
+                        msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & tarpTables(i).SourceSheets(j).Substring(0, tarpTables(i).SourceSheets(j).IndexOf(" - ")) & " which could not be found" & vbCrLf
                         If AutoDelete Then tarpTables(i).SourceSheets(j) = "~DELETE~"
                     End If
 
@@ -243,8 +243,8 @@ Partial Public Class tarpSession
                     If tarpTables(i).SourceSheets(j).Substring(tarpTables(i).SourceSheets(j).IndexOf(" - ") + 3) = "NodeInfo" Then
                         k = 0
                     End If
-                    If k = tarpDataSets.Count Then
-                        msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & tarpTables(i).SourceSheets(j).Substring(tarpTables(i).SourceSheets(j).IndexOf(" - ") + 3) & " which could not be found"
+                    If k = tarpDataSets.Count And tarpTables(i).SourceSheets(j) <> "~DELETE~" Then
+                        msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & tarpTables(i).SourceSheets(j).Substring(tarpTables(i).SourceSheets(j).IndexOf(" - ") + 3) & " which could not be found" & vbCrLf
                         If AutoDelete Then tarpTables(i).SourceSheets(j) = "~DELETE~"
                     End If
                 ElseIf tarpTables(i).SourceSheets(j) Like "Min(*)" Or tarpTables(i).SourceSheets(j) Like "Max(*)" Then
@@ -256,7 +256,7 @@ Partial Public Class tarpSession
                             If mmDataSets(k) = tarpDataSets(m).SheetName Then Exit For
                         Next
                         If m = tarpDataSets.Count Then
-                            msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & mmDataSets(k) & " which could not be found"
+                            msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & mmDataSets(k) & " which could not be found" & vbCrLf
                             If AutoDelete Then tarpTables(i).SourceSheets(j) = "~DELETE~"
                         End If
                     Next
@@ -306,7 +306,7 @@ Partial Public Class tarpSession
                         found = True
                     End If
                     If Not found Then
-                        msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & tarpTables(i).SourceSheets(j) & " which could not be found"
+                        msg &= "TABLE " & tarpTables(i).SheetName & ": Column " & j & " references DataSet " & tarpTables(i).SourceSheets(j) & " which could not be found" & vbCrLf
                         If AutoDelete Then tarpTables(i).SourceSheets(j) = "~DELETE~"
                     End If
                 End If
@@ -405,6 +405,8 @@ Partial Public Class tarpSession
                         Else
                             msg &= "RADKCOMPARE " & tarpRadkCompares(i).SheetName & ": RadkFileA " & tarpRadkCompares(i).RadkFilenameA & " not found" & vbCrLf
                         End If
+                    Else
+                        msg &= "RADKCOMPARE " & tarpRadkCompares(i).SheetName & ": RadkFileA " & tarpRadkCompares(i).RadkFilenameA & " not found" & vbCrLf
                     End If
                 End If
             End If
@@ -418,6 +420,8 @@ Partial Public Class tarpSession
                         Else
                             msg &= "RADKCOMPARE " & tarpRadkCompares(i).SheetName & ": RadkFileB " & tarpRadkCompares(i).RadkFilenameB & " not found" & vbCrLf
                         End If
+                    Else
+                        msg &= "RADKCOMPARE " & tarpRadkCompares(i).SheetName & ": RadkFileB " & tarpRadkCompares(i).RadkFilenameB & " not found" & vbCrLf
                     End If
                 End If
             End If
