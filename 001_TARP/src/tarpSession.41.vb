@@ -76,13 +76,13 @@ Partial Public Class tarpSession
                             OutputRadkFile = sValue
                         Case "CondNoWidth"
                             ' A non-numeric width falls back to 20.
-                            CondNoWidth = IIf(IsNumericPlus(sValue), CLng(sValue), 20)
+                            CondNoWidth = If(IsNumericPlus(sValue), CLng(sValue), 20)
                         Case "NodeIWidth"
-                            NodeIWidth = IIf(IsNumericPlus(sValue), CLng(sValue), 20)
+                            NodeIWidth = If(IsNumericPlus(sValue), CLng(sValue), 20)
                         Case "NodeJWidth"
-                            NodeJWidth = IIf(IsNumericPlus(sValue), CLng(sValue), 20)
+                            NodeJWidth = If(IsNumericPlus(sValue), CLng(sValue), 20)
                         Case "CondValWidth"
-                            CondValWidth = IIf(IsNumericPlus(sValue), CLng(sValue), 20)
+                            CondValWidth = If(IsNumericPlus(sValue), CLng(sValue), 20)
                         Case "Action"
                             ' Each Action line grows all four arrays by one so they stay parallel.
                             ' They must already be allocated before the first Action line, since
@@ -165,6 +165,12 @@ Err_Renamed:
                 Clone = New tarpRadkManipulationCollection.tarpRadkManipulation
                 With Clone
                     .SheetName = SheetName
+                    .InputRadkFile = InputRadkFile
+                    .OutputRadkFile = OutputRadkFile
+                    .Action = If(Action Is Nothing, Nothing, Action.Clone)
+                    .ToRange = If(ToRange Is Nothing, Nothing, ToRange.Clone)
+                    .FromRange = If(FromRange Is Nothing, Nothing, FromRange.Clone)
+                    .Value = If(Value Is Nothing, Nothing, Value.Clone)
                     .CondNoWidth = CondNoWidth
                     .NodeIWidth = NodeIWidth
                     .NodeJWidth = NodeJWidth
