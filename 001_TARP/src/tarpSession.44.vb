@@ -216,6 +216,7 @@ PROC_ERR:
                 Clone = New tarpBackload
 
                 With Clone
+                    .SheetName = SheetName
                     .TempOffset = TempOffset
                     .StefanBoltzman = StefanBoltzman
                     .StartingArrayNo = StartingArrayNo
