@@ -166,6 +166,25 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' The same heat file as Heat1 and Heat2; PANEL.10 has no steady-state heat but heats later,
+    ''' PANEL.20 is constant. Each heat node keeps its transient call, which pairs its heat time
+    ''' array with the node's own array.
+    ''' </summary>
+    <Fact>
+    Public Sub Backload_EachHeatNodeKeepsItsCall()
+        Dim Work As String = NewWork("backload"), Trp As String = Path.Combine(Work, "backload.trp")
+        File.WriteAllLines(Path.Combine(Work, "heat.csv"), {"Node,SS,0,50", "PANEL.10,0.0,2.0,4.0", "PANEL.20,1.0,1.0,1.0"})
+        File.WriteAllText(Trp, File.ReadAllText(Trp).Replace(DataDir & "/heat.csv", Work & "/heat.csv").Replace("HeatRateFilename2=", "HeatRateFilename2=" & Work & "/heat.csv").Replace("HeatRateFormat2=", "HeatRateFormat2=CSV"))
+        Dim Main As tarpMain = StartMain(Work, "backload")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "case.bl"))
+        Dim Calls = Lines.Where(Function(l) l.Contains("DA11MC") And l.Contains(", HT")).Select(Function(l) String.Join(" ", l.Substring(l.IndexOf("TIMEN, ") + 7).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
+        Assert.Equal({"A4, A5, 1.0, HT5) $ Node PANEL.10", "A4, A6, 1.0, HT6) $ Node PANEL.20", "A7, A8, 1.0, HT8) $ Node PANEL.10", "A7, A9, 1.0, HT9) $ Node PANEL.20"}, Calls)
+        Assert.Contains("M     PANEL.Q10 = PANEL.Q10 + HT5 + HT8", Lines)
+    End Sub
+
+    ''' <summary>
     ''' The .bhf holds temperatures, heats, conductances and the network, and reads back.
     ''' </summary>
     <Fact>

@@ -25,7 +25,7 @@ Partial Public Class tarpSession
 
 
                 Dim fso As New Common.FSO2(), ts As StreamWriterPlus
-                Dim i As Integer, j As Integer, BLMax As Single, rc As Integer
+                Dim i As Integer, j As Integer, BLMax As Single, rc As Integer, k As Integer
                 Dim StartArb As Integer
                 Dim TSVals() As String
                 Dim TimeArray() As Object
@@ -102,7 +102,7 @@ Partial Public Class tarpSession
                             ReDim TSVals(BLNodeList.GetUpperBound(0))
                             For i = 0 To BLNodeList.GetUpperBound(0)
                                 ReDim OutputList(BLValueList.GetUpperBound(1))
-                                If BLValueList.GetUpperBound(1) = 0 Then ReDim OutputList(BLNodeList.GetUpperBound(1))
+                                If BLValueList.GetUpperBound(1) = 0 Then ReDim OutputList(0)
                                 BLMax = 0.0
                                 ' A non-numeric scale falls back to "1.0". With Option Strict Off,
                                 ' the string is converted to a number in the multiplication.
@@ -190,9 +190,9 @@ Partial Public Class tarpSession
                                             .WriteLine("C")
                                             StartArb = StartArb + 1
                                         Else
-                                            ' Zeroing a dropped heat node makes its first data
-                                            ' point fail the "> 0.0" checks in the later blocks,
-                                            ' so that node also takes no HT number there.
+                                            ' Zeroing a dropped heat node makes it fail the
+                                            ' 1e-20 peak checks in the later blocks, so that
+                                            ' node also takes no HT number there.
                                             For j = 0 To Heat1DataSet.NoTimesteps - 1
                                                 Heat1DataSet.SetDataPoint(Op1, j, 0.0)
                                             Next
@@ -218,8 +218,8 @@ Partial Public Class tarpSession
                                         If Heat2DataSet.TimeSteps(0) = "SS" Then ReDim OutputList(Heat2DataSet.NoTimesteps - 2)
                                         BLMax = 0.0
                                         For j = IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0) To Heat2DataSet.NoTimesteps - 1
-                                            OutputList(j - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(i, j) * HeatRateScale2
                                             Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
+                                            OutputList(j - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(Op1, j) * HeatRateScale2
                                             If Heat2DataSet.GetDataPoint(Op1, j) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(Op1, j)
                                         Next
                                         If BLMax > 1.0E-20 Then
@@ -240,7 +240,7 @@ Partial Public Class tarpSession
                             ReDim TSVals(BLNodeList.GetUpperBound(0))
                             StartArb = StartingArrayNo
                             For i = 0 To BLNodeList.GetUpperBound(0)
-                                TSVals(rc) = TSVals(rc) & " + HT" & StartArb
+                                TSVals(i) = TSVals(i) & " + HT" & StartArb
                                 If IsNumericPlus(BLNodeList(0)) Then
                                     TSVals(i) = "M" & VB.Space(5) & "Q" & BLNodeList(i) & " = Q" & BLNodeList(i)
                                 Else
@@ -273,17 +273,21 @@ Partial Public Class tarpSession
                                     End If
 
                                     .WriteLine(cmdString)
-                                    ' Written nodes use up a number only when transient arrays
-                                    ' exist. With no transient cycle, the numbers are left free
-                                    ' for the steady-state HT values.
-                                    If TempDataSet.LastCycleStart <> -1 Or TempDataSet.LastCycleEnd <> -1 Then
-                                        StartArb = StartArb + 1
-                                    End If
+                                End If
+                                ' Nodes that kept a transient array use up a number only when
+                                ' transient arrays exist. With no transient cycle, the numbers are
+                                ' left free for the steady-state HT values.
+                                If TempDataSet.LastCycleStart <> -1 Or TempDataSet.LastCycleEnd <> -1 Then
+                                    BLMax = 0.0
+                                    For j = 0 To BLValueList.GetUpperBound(1)
+                                        If BLValueList(i, j) > BLMax Then BLMax = BLValueList(i, j)
+                                    Next
+                                    If BLMax > 1.0E-20 Then StartArb = StartArb + 1
                                 End If
                             Next
                             ' This skips one more number, the one the Heat1 time array takes in
                             ' the transient numbering.
-                            If TempDataSet.LastCycleStart <> -1 Or TempDataSet.LastCycleEnd <> -1 Then
+                            If (TempDataSet.LastCycleStart <> -1 Or TempDataSet.LastCycleEnd <> -1) And fso.FileExists(HeatRateFilename1) = True Then
                                 StartArb = StartArb + 1
                             End If
 
@@ -297,7 +301,11 @@ Partial Public Class tarpSession
                                     rc = BinarySearch(Heat1DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If rc <> -1 Then
                                         Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                        If Heat1DataSet.GetDataPoint(Op1, 0) > 0.0 Then
+                                        BLMax = 0.0
+                                        For k = 0 To Heat1DataSet.NoTimesteps - 1
+                                            If Heat1DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat1DataSet.GetDataPoint(Op1, k)
+                                        Next
+                                        If BLMax > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat1DataSet.GetDataPoint(Op1, 0) * HeatRateScale1
                                             ' Padding to 80 characters puts the "$ Node" trailing
                                             ' comment at column 81. Longer lines are left
@@ -330,12 +338,16 @@ Partial Public Class tarpSession
                                     rc = BinarySearch(Heat2DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If rc <> -1 Then
                                         Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                        If Heat2DataSet.GetDataPoint(i, 0) > 0.0 Then
+                                        BLMax = 0.0
+                                        For k = 0 To Heat2DataSet.NoTimesteps - 1
+                                            If Heat2DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(Op1, k)
+                                        Next
+                                        If BLMax > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat2DataSet.GetDataPoint(Op1, 0) * HeatRateScale2
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(rc)
                                             .WriteLine(cmdString)
-                                            If TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1 And TempDataSet.SSIndex <> -1 Then TSVals(rc) = TSVals(rc) & " + HT" & StartArb & " * " & HeatRateScale2
+                                            If TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1 And TempDataSet.SSIndex <> -1 Then TSVals(rc) = TSVals(rc) & " + HT" & StartArb
                                             StartArb = StartArb + 1
                                         End If
                                     End If
@@ -399,7 +411,11 @@ Partial Public Class tarpSession
                                     j = BinarySearch(Heat1DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If j <> -1 Then
                                         Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                        If Heat1DataSet.GetDataPoint(Op1, 0) > 0.0 Then
+                                        BLMax = 0.0
+                                        For k = 0 To Heat1DataSet.NoTimesteps - 1
+                                            If Heat1DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat1DataSet.GetDataPoint(Op1, k)
+                                        Next
+                                        If BLMax > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "CALL DA11MC(" & Heat1DataSet.TimeSteps(Heat1DataSet.NoTimesteps - 1) & ", TIMEN, A" & rc & ", A" & StartArb & ", 1.0, HT" & StartArb & ")"
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(j)
@@ -421,7 +437,11 @@ Partial Public Class tarpSession
                                     j = BinarySearch(Heat2DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If j <> -1 Then
                                         Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                        If Heat2DataSet.GetDataPoint(Op1, 0) > 0.0 Then
+                                        BLMax = 0.0
+                                        For k = 0 To Heat2DataSet.NoTimesteps - 1
+                                            If Heat2DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(Op1, k)
+                                        Next
+                                        If BLMax > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "CALL DA11MC(" & Heat2DataSet.TimeSteps(Heat2DataSet.NoTimesteps - 1) & ", TIMEN, A" & rc & ", A" & StartArb & ", 1.0, HT" & StartArb & ")"
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(j)
@@ -456,6 +476,7 @@ Partial Public Class tarpSession
                 End If
 
 HandleError:
+                If Not IsNothing(ts) Then CType(ts, StreamWriterPlus).Close()
                 MsgBox("Error encountered in Backload.OutputBackload")
                 Exit Sub
             End Sub
