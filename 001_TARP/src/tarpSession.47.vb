@@ -320,6 +320,7 @@ Partial Public Class tarpSession
                 Exit Sub
 
 ErrorHandler:
+                If Not IsNothing(ofile) Then ofile.Close()
                 MsgBox("Error encountered in Backload.OutputBackload")
                 Exit Sub
 
@@ -370,7 +371,7 @@ ErrorHandler:
                 MessageBox.Show("Invalid Index")
             Else
                 ' The tree node is removed before the list entry.
-                TreeViewControl.Nodes.Remove(GetNodeFromName(SheetName))
+                If Not IsNothing(TreeViewControl) Then TreeViewControl.Nodes.Remove(GetNodeFromName(SheetName))
                 List.RemoveAt(Index)
             End If
 
