@@ -42,18 +42,16 @@ Partial Public Class tarpSession
                     End If
                 End If
 
-            ' An existing set is reused rather than replaced. If the tag does not match, data from
-            ' an earlier call stays in it and only SheetName is reset.
-            If IsNothing(Temps) Then
-                Temps = New tarpDataSetCollection.tarpDataSet
-            End If
+            ' A new set is made on each call. If the tag does not match, it stays empty and only
+            ' SheetName is set.
+            Temps = New tarpDataSetCollection.tarpDataSet
             Temps.SheetName = "Temp"
                 With Temps
                     BinaryHeatMapOffset = 0
                     ' FileMode.Open throws if the file is missing. This stream only peeks at the
                     ' tag byte and is closed on both branches. The reader is then given the file
                     ' name, not this handle.
-                    FS = New FileStream(CoverFilename, FileMode.Open)
+                    FS = New FileStream(CoverFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     ' The first block must start at byte 0. Each later block starts where the
                     ' previous header length left the offset. For example, if the temperature
                     ' header reports 4096, the heat tag is looked for at byte 4096.
@@ -69,9 +67,9 @@ Partial Public Class tarpSession
                         ' SourceParameter is set only when the block was found. A skipped set
                         ' keeps whatever value it had before.
                         .SourceParameter = "T"
-                        If .NoNodes > 1 Then
-                            ' The header length is added only when the set has more than one node.
-                            ' With one node or none the offset stays on this block's tag byte, so
+                        If .NoNodes > 0 Then
+                            ' The header length is added only when the set has at least one node.
+                            ' With none the offset stays on this block's tag byte, so
                             ' every later tag test reads that same byte, fails, and leaves its set
                             ' and the network unread.
                             BinaryHeatMapOffset = BinaryHeatMapOffset + .ReadHeaderFromBINFile(CoverFilename, BinaryHeatMapOffset, True)
@@ -87,21 +85,19 @@ Partial Public Class tarpSession
                     End If
                 End If
 
-                If IsNothing(Heats) Then
-                    Heats = New tarpDataSetCollection.tarpDataSet
-                End If
+                Heats = New tarpDataSetCollection.tarpDataSet
                 Heats.SheetName = "Heat"
                 With Heats
-                    FS = New FileStream(CoverFilename, FileMode.Open)
+                    FS = New FileStream(CoverFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset
                     ' Looked for at the offset the temperature block left, or at byte 0 if that
-                    ' block was absent or had one node or none.
+                    ' block was absent or had no nodes.
                     If FS.ReadByte = 1 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename, BinaryHeatMapOffset)
                         .SheetName = "Heat"
                         .SourceParameter = "Q"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset = BinaryHeatMapOffset + .ReadHeaderFromBINFile(CoverFilename, BinaryHeatMapOffset, True)
                         End If
                     Else
@@ -115,14 +111,12 @@ Partial Public Class tarpSession
                     End If
                 End If
 
-                If IsNothing(Conds) Then
-                    Conds = New tarpDataSetCollection.tarpDataSet
-                End If
+                Conds = New tarpDataSetCollection.tarpDataSet
                 ' The label is "Conds" here but "Cond" after a successful read, so the sheet name
                 ' shows whether the block was found.
                 Conds.SheetName = "Conds"
                 With Conds
-                    FS = New FileStream(CoverFilename, FileMode.Open)
+                    FS = New FileStream(CoverFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset
                     ' Looked for after the heat block, under the same rule.
                     If FS.ReadByte = 2 Then
@@ -130,7 +124,7 @@ Partial Public Class tarpSession
                         .ReadDataFromBINFile(CoverFilename, BinaryHeatMapOffset)
                         .SheetName = "Cond"
                         .SourceParameter = "G"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset = BinaryHeatMapOffset + .ReadHeaderFromBINFile(CoverFilename, BinaryHeatMapOffset, True)
                         End If
                     Else
@@ -143,12 +137,10 @@ Partial Public Class tarpSession
                         coverGlobals.CoverLogStream.Flush()
                     End If
                 End If
-                If IsNothing(Caps) Then
-                    Caps = New tarpDataSetCollection.tarpDataSet
-                End If
+                Caps = New tarpDataSetCollection.tarpDataSet
                 Caps.SheetName = "Cap"
                 With Caps
-                    FS = New FileStream(CoverFilename, FileMode.Open)
+                    FS = New FileStream(CoverFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset
                     ' The capacitance tag is 12, not 3. It is the last data set before the network
                     ' block.
@@ -157,7 +149,7 @@ Partial Public Class tarpSession
                         .ReadDataFromBINFile(CoverFilename, BinaryHeatMapOffset)
                         .SheetName = "Cap"
                         .SourceParameter = "C"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset = BinaryHeatMapOffset + .ReadHeaderFromBINFile(CoverFilename, BinaryHeatMapOffset, True)
                         End If
                     Else
@@ -173,7 +165,7 @@ Partial Public Class tarpSession
 
                 ' The network block has no header step of its own. It is read at whatever offset
                 ' the data sets left.
-                FS = New FileStream(CoverFilename, FileMode.Open)
+                FS = New FileStream(CoverFilename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 FS.Position = BinaryHeatMapOffset
                 Dim NetworkFlag As Integer = FS.ReadByte
                 ' Either 11 or 16 marks a network block. Any other byte, including -1 at end of
@@ -181,8 +173,11 @@ Partial Public Class tarpSession
                 If NetworkFlag = 11 Or NetworkFlag = 16 Then
                     FS.Close()
                     tarpGlobals.IsRunning = True
-                    ' Reads into the TMMNetwork instance already held by the field; this method
-                    ' does not create one. IsRunning is True only for the duration of the read.
+                    ' Reads into the TMMNetwork instance held by the field, creating one if an
+                    ' earlier load cleared it. IsRunning is True only for the duration of the read.
+                    If IsNothing(TMMNetwork) Then
+                        TMMNetwork = New ThermalModel
+                    End If
                     TMMNetwork.ReadFromBinaryFile(CoverFilename, BinaryHeatMapOffset)
                     tarpGlobals.IsRunning = False
                 Else
@@ -242,22 +237,21 @@ Partial Public Class tarpSession
                 ' Sheet names carry the file number, except the conductance sets, which are both
                 ' named "Conds".
                 Temps1.SheetName = "Temp1"
-                Dim FlagByte As Byte
+                Dim FlagByte As Integer
                 With Temps1
                     ' Offsets 1 and 2 advance independently, so the same set can sit at different
                     ' positions in the two files.
                     BinaryHeatMapOffset1 = 0
-                    FS = New FileStream(CoverFilename1, FileMode.Open)
+                    FS = New FileStream(CoverFilename1, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset1
                     ' The tag test is the same as in LoadBHFData: 0 for temperatures, 1 heat, 2
                     ' conductance, 12 capacitance, 11 or 16 network.
                     If FS.ReadByte = 0 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename1, BinaryHeatMapOffset1)
-                        ' The same rule holds per file: a set with one node or none leaves that
-                        ' file's offset on the current tag, and the rest of that file's chain is
-                        ' skipped.
-                        If .NoNodes > 1 Then
+                        ' The same rule holds per file: a set with no nodes leaves that file's
+                        ' offset on the current tag, and the rest of that file's chain is skipped.
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset1 = BinaryHeatMapOffset1 + .ReadHeaderFromBINFile(CoverFilename1, BinaryHeatMapOffset1, True)
                         End If
                     Else
@@ -277,12 +271,12 @@ Partial Public Class tarpSession
                 Temps2.SheetName = "Temp2"
                 With Temps2
                     BinaryHeatMapOffset2 = 0
-                    FS = New FileStream(CoverFilename2, FileMode.Open)
+                    FS = New FileStream(CoverFilename2, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset2
                     If FS.ReadByte = 0 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename2, BinaryHeatMapOffset2)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset2 = BinaryHeatMapOffset2 + .ReadHeaderFromBINFile(CoverFilename2, BinaryHeatMapOffset2, True)
                         End If
                     Else
@@ -301,12 +295,12 @@ Partial Public Class tarpSession
                 End If
                 Heats1.SheetName = "Heat1"
                 With Heats1
-                    FS = New FileStream(CoverFilename1, FileMode.Open)
+                    FS = New FileStream(CoverFilename1, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset1
                     If FS.ReadByte = 1 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename1, BinaryHeatMapOffset1)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset1 = BinaryHeatMapOffset1 + .ReadHeaderFromBINFile(CoverFilename1, BinaryHeatMapOffset1, True)
                         End If
                     Else
@@ -325,12 +319,12 @@ Partial Public Class tarpSession
                 End If
                 Heats2.SheetName = "Heat2"
                 With Heats2
-                    FS = New FileStream(CoverFilename2, FileMode.Open)
+                    FS = New FileStream(CoverFilename2, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset2
                     If FS.ReadByte = 1 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename2, BinaryHeatMapOffset2)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset2 = BinaryHeatMapOffset2 + .ReadHeaderFromBINFile(CoverFilename2, BinaryHeatMapOffset2, True)
                         End If
                     Else
@@ -349,12 +343,12 @@ Partial Public Class tarpSession
                 End If
                 Conds1.SheetName = "Conds"
                 With Conds1
-                    FS = New FileStream(CoverFilename1, FileMode.Open)
+                    FS = New FileStream(CoverFilename1, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset1
                     If FS.ReadByte = 2 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename1, BinaryHeatMapOffset1)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset1 = BinaryHeatMapOffset1 + .ReadHeaderFromBINFile(CoverFilename1, BinaryHeatMapOffset1, True)
                         End If
                     Else
@@ -373,12 +367,12 @@ Partial Public Class tarpSession
                 End If
                 Conds2.SheetName = "Conds"
                 With Conds2
-                    FS = New FileStream(CoverFilename2, FileMode.Open)
+                    FS = New FileStream(CoverFilename2, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset2
                     If FS.ReadByte = 2 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename2, BinaryHeatMapOffset2)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset2 = BinaryHeatMapOffset2 + .ReadHeaderFromBINFile(CoverFilename2, BinaryHeatMapOffset2, True)
                         End If
                     Else
@@ -398,12 +392,12 @@ Partial Public Class tarpSession
                 ' Capacitances are the last data sets in each file's chain.
                 Caps1.SheetName = "Cap1"
                 With Caps1
-                    FS = New FileStream(CoverFilename1, FileMode.Open)
+                    FS = New FileStream(CoverFilename1, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset1
                     If FS.ReadByte = 12 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename1, BinaryHeatMapOffset1)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset1 = BinaryHeatMapOffset1 + .ReadHeaderFromBINFile(CoverFilename1, BinaryHeatMapOffset1, True)
                         End If
                     Else
@@ -422,12 +416,12 @@ Partial Public Class tarpSession
                 End If
                 Caps2.SheetName = "Cap2"
                 With Caps2
-                    FS = New FileStream(CoverFilename2, FileMode.Open)
+                    FS = New FileStream(CoverFilename2, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     FS.Position = BinaryHeatMapOffset2
                     If FS.ReadByte = 12 Then
                         FS.Close()
                         .ReadDataFromBINFile(CoverFilename2, BinaryHeatMapOffset2)
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             BinaryHeatMapOffset2 = BinaryHeatMapOffset2 + .ReadHeaderFromBINFile(CoverFilename2, BinaryHeatMapOffset2, True)
                         End If
                     Else
@@ -448,7 +442,7 @@ Partial Public Class tarpSession
 
 
                 ' File 1's network is read at the offset its own four sets reached.
-                FS = New FileStream(CoverFilename1, FileMode.Open)
+                FS = New FileStream(CoverFilename1, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 FS.Position = BinaryHeatMapOffset1
             FlagByte = FS.ReadByte
                 ' The two network tags are tested with Or. That is fine here because both sides
@@ -470,7 +464,7 @@ Partial Public Class tarpSession
                 End If
 
             ' File 2's network is read independently at the offset its own four sets reached.
-            FS = New FileStream(CoverFilename2, FileMode.Open)
+            FS = New FileStream(CoverFilename2, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             FS.Position = BinaryHeatMapOffset2
             FlagByte = FS.ReadByte
                 If FlagByte = 11 Or FlagByte = 16 Then
