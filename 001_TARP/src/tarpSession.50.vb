@@ -324,7 +324,11 @@ Partial Public Class tarpSession
 
                 'Now compress the subnetwork node definitions list
                 tmm.CompressSubNetwork(CondSubNodes)
-                NoLinks = tmm.tmmConductors.Count
+                For i = 0 To tmm.tmmConductors.Count - 1
+                    If tmm.tmmConductors(i).CondNo <> 0 Then
+                        NoLinks = NoLinks + 1
+                    End If
+                Next
 
                 fs.Position = fs.Length
                 ' Block header: a byte tag of 11, a byte count of submodel names, then the
