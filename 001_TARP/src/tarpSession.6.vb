@@ -550,7 +550,7 @@ Partial Public Class tarpSession
                             ' rows, so the rows below stay where they are. Refresh with
                             ' BackgroundQuery False finishes before the next statement, so the
                             ' delete and Kill that follow act on data already on the sheet.
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(2, 1))
+                            With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(2, 1))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -578,7 +578,7 @@ Partial Public Class tarpSession
                             ' Deleting QueryTables(1) removes the query object, while the imported
                             ' values stay (SaveData). This relies on the import just made being
                             ' the only query table on the sheet.
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            xlsheet.QueryTables(1).Delete()
                             msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
                             LogStream.WriteLine(msg)
 
@@ -691,7 +691,7 @@ Partial Public Class tarpSession
 
                             ' The weights import from row 2 into the column right after the five
                             ' group columns, ColCount + 1.
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(2, ColCount + 1))
+                            With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(2, ColCount + 1))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -716,7 +716,7 @@ Partial Public Class tarpSession
                                 .TextFileOtherDelimiter = "|"
                                 .Refresh(BackgroundQuery:=False)
                             End With
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            xlsheet.QueryTables(1).Delete()
                             msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
                             LogStream.WriteLine(msg)
 
@@ -789,7 +789,7 @@ Partial Public Class tarpSession
                                 msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Names/Values Query"
                                 LogStream.WriteLine(msg)
 
-                                With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + ColumnOffset, LeftColumnCount))
+                                With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + ColumnOffset, LeftColumnCount))
                                     .Name = "Data1"
                                     .FieldNames = True
                                     .RowNumbers = False
@@ -818,7 +818,7 @@ Partial Public Class tarpSession
                                 ' The parameter rows that follow are placed below the group rows
                                 ' just imported.
                                 NodeRowOffset = NodeRowOffset + BufferedLineCount
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                xlsheet.QueryTables(1).Delete()
                                 ' Resizes columns A to IV after the group names arrive.
                                 xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
                                 msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
@@ -830,11 +830,10 @@ Partial Public Class tarpSession
                         End If
                     End If
 
-                    ' Parameter values are written only when the list has more than one entry and
-                    ' the first is set, so a list with a single entry produces no parameter rows
-                    ' here.
+                    ' Parameter values are written only when the list has at least one entry and
+                    ' the first is set.
                     If Not IsNothing(.LocalParameterList) Then
-                        If .LocalParameterList.GetUpperBound(0) > 0 Then
+                        If .LocalParameterList.GetUpperBound(0) >= 0 Then
                             If Not IsNothing(.LocalParameterList(0)) Then
 
                                 Status.Panels(0).Text = (.SheetName + ":Generating Parameter Values")
@@ -938,7 +937,7 @@ Partial Public Class tarpSession
 
                                     LogStream.WriteLine(msg)
 
-                                    With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + ColumnOffset, LeftColumnCount))
+                                    With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + ColumnOffset, LeftColumnCount))
                                         .Name = "Data1"
                                         .FieldNames = True
                                         .RowNumbers = False
@@ -964,7 +963,7 @@ Partial Public Class tarpSession
                                         .Refresh(BackgroundQuery:=False)
                                     End With
 
-                                    xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                    xlsheet.QueryTables(1).Delete()
                                     NodeRowOffset = NodeRowOffset + BufferedLineCount
                                     msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Deleted Parameter Value Query"
                                     LogStream.WriteLine(msg)
@@ -1260,7 +1259,7 @@ Partial Public Class tarpSession
                         If FileLen(BatchTextStream.Filename) > 0 Then
 
                             'Query imports the group names into the left columns
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" + BatchTextStream.Filename, Destination:=xlsheet.cells(FirstNodeRow + ColumnOffset, LeftColumnCount))
+                            With xlsheet.querytables.Add(Connection:="TEXT;" + BatchTextStream.Filename, Destination:=xlsheet.cells(FirstNodeRow + ColumnOffset, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -1288,7 +1287,7 @@ Partial Public Class tarpSession
 
                             ' The imported hierarchy rows stay on the sheet after the query table
                             ' and its file are removed.
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            xlsheet.QueryTables(1).Delete()
                             Kill(BatchTextStream.Filename)
                         Else
                             Kill(BatchTextStream.Filename)
@@ -1389,7 +1388,7 @@ Partial Public Class tarpSession
                     BatchTextStream.Close()
                     If FileLen(BatchTextStream.Filename) > 0 Then
 
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" + BatchTextStream.Filename, Destination:=xlsheet.cells(NodeStartRow, LeftColumnCount))
+                        With xlsheet.querytables.Add(Connection:="TEXT;" + BatchTextStream.Filename, Destination:=xlsheet.cells(NodeStartRow, LeftColumnCount))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -1414,7 +1413,7 @@ Partial Public Class tarpSession
                             .TextFileOtherDelimiter = "|"
                             .Refresh(BackgroundQuery:=False)
                         End With
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        xlsheet.QueryTables(1).Delete()
                         Kill(BatchTextStream.Filename)
                     Else
                         Kill(BatchTextStream.Filename)
@@ -1485,6 +1484,8 @@ ErrorHandler:
         MsgBox("Error occurred in tarpSession.CreateGroupsOnDataSheets" + ControlChars.NewLine + "Last known checkpoint was " + msg + ControlChars.NewLine + " on sheet " + CurrentDataSet.SheetName + ControlChars.NewLine + Err.Description + ControlChars.NewLine + "at line number " + CStr(Err.Erl))
         LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDataSheets" + ControlChars.NewLine + "Last known checkpoint was " + msg + ControlChars.NewLine + " on sheet " + CurrentDataSet.SheetName + ControlChars.NewLine + Err.Description + ControlChars.NewLine + "at line number " + CStr(Err.Erl))
         ErrorEncountered = True
+        If Not IsNothing(DatasetGroupListing) Then DatasetGroupListing.Close()
+        If Not IsNothing(BatchTextStream) Then BatchTextStream.Close()
     End Sub
 End Class
 End Namespace
