@@ -350,6 +350,7 @@ ErrorHandler:
                 Dim lastnode As Int32
                 Dim i, j, k As Int32
 
+                Try
                 fs = New FileStream(filename, FileMode.OpenOrCreate)
                 w = New BinaryWriter(fs)
 
@@ -449,6 +450,7 @@ ErrorHandler:
                     Next
                 Next
 
+                Finally
                 If Not IsNothing(w) Then
                     w.Close()
                 End If
@@ -456,6 +458,7 @@ ErrorHandler:
                 If Not IsNothing(fs) Then
                     fs.Close()
                 End If
+                End Try
 
 
             End Sub
@@ -475,6 +478,7 @@ ErrorHandler:
                 Dim i, j, k As Int32
 
                 ' FileMode.Open throws if the file does not exist.
+                Try
                 fs = New FileStream(filename, FileMode.Open)
                 r = New BinaryReader(fs)
 
@@ -572,6 +576,7 @@ ErrorHandler:
                     Next
                 Next
 
+                Finally
                 If Not IsNothing(r) Then
                     r.Close()
                 End If
@@ -579,6 +584,7 @@ ErrorHandler:
                 If Not IsNothing(fs) Then
                     fs.Close()
                 End If
+                End Try
 
             End Sub
 
