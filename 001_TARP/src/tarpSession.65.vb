@@ -30,6 +30,7 @@ Partial Public Class tarpSession
                 ' FileMode.Create truncates an existing file of the same name.
                 Dim fs As New FileStream(filename, FileMode.Create)
                 Dim BW As New BinaryWriter(fs)
+                Try
 
                 ' The readers take this back with ReadInt32, so it has to remain a 4-byte integer.
                 BW.Write(Temps.NoTimesteps)
@@ -267,6 +268,7 @@ Partial Public Class tarpSession
                 fs.Position = i
 
 
+                Finally
                 ' Closing the BinaryWriter flushes its buffered output and also closes the stream
                 ' beneath it. The second Close on fs then does nothing further.
                 If Not IsNothing(BW) Then
@@ -276,6 +278,7 @@ Partial Public Class tarpSession
                 If Not IsNothing(fs) Then
                     fs.Close()
                 End If
+                End Try
 
             End Sub
 
@@ -289,6 +292,7 @@ Partial Public Class tarpSession
                 ' FileMode.Open throws if the file does not exist.
                 Dim fs As New FileStream(filename, FileMode.Open)
                 Dim BR As New BinaryReader(fs)
+                Try
 
 
                 ' The stored timestep count replaces the one on Temps, and later code sees the
@@ -406,6 +410,7 @@ Partial Public Class tarpSession
                 Next gg
 
 
+                Finally
                 If Not IsNothing(BR) Then
                     BR.Close()
                 End If
@@ -413,6 +418,7 @@ Partial Public Class tarpSession
                 If Not IsNothing(fs) Then
                     fs.Close()
                 End If
+                End Try
 
             End Sub
 
@@ -424,6 +430,7 @@ Partial Public Class tarpSession
 
                 Dim fs As New FileStream(filename, FileMode.Open)
                 Dim BR As New BinaryReader(fs)
+                Try
 
 
                 ' As with the group reader, the timestep count on Temps is replaced by the file's
@@ -536,6 +543,7 @@ Partial Public Class tarpSession
                 Next gg
 
 
+                Finally
                 If Not IsNothing(BR) Then
                     BR.Close()
                 End If
@@ -543,6 +551,7 @@ Partial Public Class tarpSession
                 If Not IsNothing(fs) Then
                     fs.Close()
                 End If
+                End Try
 
             End Sub
 
@@ -555,6 +564,7 @@ Partial Public Class tarpSession
 
                 Dim fs As New FileStream(filename, FileMode.Create)
                 Dim BW As New BinaryWriter(fs)
+                Try
 
                 ' The readers take this back with ReadInt32, so it has to remain a 4-byte integer.
                 BW.Write(Temps.NoTimesteps)
@@ -767,6 +777,7 @@ Partial Public Class tarpSession
                 fs.Position = i
 
 
+                Finally
                 ' Closing the BinaryWriter flushes it and closes the underlying stream as well.
                 If Not IsNothing(BW) Then
                     BW.Close()
@@ -775,6 +786,7 @@ Partial Public Class tarpSession
                 If Not IsNothing(fs) Then
                     fs.Close()
                 End If
+                End Try
 
             End Sub
 
