@@ -266,7 +266,7 @@ Namespace TARP
                                         Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                         Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, 0, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                     Case 5
-                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, 0, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, 0, -1)
+                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, 0, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                         MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, 0, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                         SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSubSubmodelGroupNames, 0, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                         Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
@@ -350,20 +350,20 @@ Namespace TARP
                                             ' Walk back over equal names so the scan below starts
                                             ' at this node's first conductor. The loop stops one
                                             ' entry before the run, and the +1 below steps back
-                                            ' onto it. When the walk ends at index 0, no step is
-                                            ' undone and the scan starts at 0.
+                                            ' onto it. When the walk ends at index 0, the step is
+                                            ' undone only when entry 0 belongs to another node.
                                             While (NodeIndexI >= 0) AndAlso (CondNodeIMaster(NodeIndexI) = NodeStr)
                                                 If NodeIndexI = 0 Then Exit While
                                                 NodeIndexI = NodeIndexI - 1
                                                 If NodeIndexI = 0 Then Exit While
                                             End While
-                                            If (NodeIndexI <> 0) AndAlso (NodeIndexI <> CondNodeIMaster.GetUpperBound(0)) Then
+                                            If CondNodeIMaster(NodeIndexI) <> NodeStr Then
                                                 NodeIndexI = NodeIndexI + 1
                                             End If
 
                                             While (NodeIndexI <= CondNodeIMaster.GetUpperBound(0)) AndAlso (CondNodeIMaster(NodeIndexI) = NodeStr)
                                                 CondIndexI = CondLinks(CondNodeICondIndex(NodeIndexI)).CondIndex
-                                                If (NodeIndexI <> -1) And (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
+                                                If (NodeIndexI <> -1) And (CondIndexI <> -1) Then
                                                     NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex)
                                                     NodeRegionIndexJ = BinarySearch(NodeStrB, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                                     ' This compares positions in the sorted node-name
@@ -394,7 +394,7 @@ Namespace TARP
                                                                 TempValI = CType(StartHeatSingle.ToString, Single)
                                                                 StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
                                                                 TempValJ = CType(StartHeatSingle.ToString, Single)
-                                                                If SubmodelIndex <= Conds.NoTimesteps Then
+                                                                If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                     CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                 Else
                                                                     CondVal = Conds.GetDataPoint(CondIndexI, 0)
@@ -448,7 +448,7 @@ Namespace TARP
                                                 NodeIndexJ = NodeIndexJ - 1
                                                 If NodeIndexJ = 0 Then Exit While
                                             End While
-                                            If (NodeIndexJ <> 0) AndAlso (NodeIndexJ <> CondNodeJMaster.GetUpperBound(0)) Then
+                                            If CondNodeJMaster(NodeIndexJ) <> NodeStr Then
                                                 NodeIndexJ = NodeIndexJ + 1
                                             End If
                                             ' Here the selected node is the J end, so its own
@@ -463,7 +463,7 @@ Namespace TARP
 
                                             While (NodeIndexJ <= CondNodeJMaster.GetUpperBound(0)) AndAlso (CondNodeJMaster(NodeIndexJ) = NodeStr)
                                                 CondIndexI = CondLinks(CondNodeJCondIndex(NodeIndexJ)).CondIndex
-                                                If (NodeIndexI <> -1) And (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
+                                                If (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
                                                     NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex)
                                                     NodeRegionIndexI = BinarySearch(NodeStrB, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                                     If NodeRegionIndexI <> NodeRegionIndexJ Then
@@ -479,7 +479,7 @@ Namespace TARP
                                                                 TempValI = CType(StartHeatSingle.ToString, Single)
                                                                 StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
                                                                 TempValJ = CType(StartHeatSingle.ToString, Single)
-                                                                If SubmodelIndex <= Conds.NoTimesteps Then
+                                                                If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                     CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                 Else
                                                                     CondVal = Conds.GetDataPoint(CondIndexI, 0)
@@ -642,14 +642,14 @@ Namespace TARP
                                             Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                         Case 4
                                             MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
                                             SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
                                             Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
                                             Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                         Case 5
-                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, 0, NetworkMajorGroupNames.GetUpperBound(0) - 1, 0, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
-                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
+                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
                                             Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
                                             Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                     End Select
@@ -725,13 +725,13 @@ Namespace TARP
                                                     NodeIndexI = NodeIndexI - 1
                                                     If NodeIndexI = 0 Then Exit While
                                                 End While
-                                                If (NodeIndexI <> 0) AndAlso (NodeIndexI <> CondNodeIMaster.GetUpperBound(0)) Then
+                                                If CondNodeIMaster(NodeIndexI) <> NodeStr Then
                                                     NodeIndexI = NodeIndexI + 1
                                                 End If
 
                                                 While (NodeIndexI <= CondNodeIMaster.GetUpperBound(0)) AndAlso (CondNodeIMaster(NodeIndexI) = NodeStr)
                                                     CondIndexI = CondLinks(CondNodeICondIndex(NodeIndexI)).CondIndex
-                                                    If (NodeIndexI <> -1) And (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
+                                                    If (NodeIndexI <> -1) And (CondIndexI <> -1) Then
                                                         NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex)
                                                         NodeGroupIndexJ = BinarySearch(NodeStrB, NodeGroupNames, 0, -1, 0, -1)
                                                         If NodeGroupIndexI <> NodeGroupIndexJ Then
@@ -755,7 +755,7 @@ Namespace TARP
                                                                     TempValI = CType(StartHeatSingle.ToString, Single)
                                                                     StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
                                                                     TempValJ = CType(StartHeatSingle.ToString, Single)
-                                                                    If SubmodelIndex <= Conds.NoTimesteps Then
+                                                                    If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                         CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                     Else
                                                                         CondVal = Conds.GetDataPoint(CondIndexI, 0)
@@ -847,7 +847,7 @@ Namespace TARP
                                                     NodeIndexJ = NodeIndexJ - 1
                                                     If NodeIndexJ = 0 Then Exit While
                                                 End While
-                                                If (NodeIndexJ <> 0) AndAlso (NodeIndexJ <> CondNodeJMaster.GetUpperBound(0)) Then
+                                                If CondNodeJMaster(NodeIndexJ) <> NodeStr Then
                                                     NodeIndexJ = NodeIndexJ + 1
                                                 End If
                                                 NodeGroupIndexJ = BinarySearch(NodeStr, NodeGroupNames, 0, -1, 0, -1)
@@ -867,7 +867,7 @@ Namespace TARP
 
                                                 While (NodeIndexJ <= CondNodeJMaster.GetUpperBound(0)) AndAlso (CondNodeJMaster(NodeIndexJ) = NodeStr)
                                                     CondIndexI = CondLinks(CondNodeJCondIndex(NodeIndexJ)).CondIndex
-                                                    If (NodeIndexI <> -1) And (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
+                                                    If (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
                                                         NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex)
                                                         NodeGroupIndexI = BinarySearch(NodeStrB, NodeGroupNames, 0, -1, 0, -1)
                                                         If NodeGroupIndexI <> NodeGroupIndexJ Then
@@ -891,7 +891,7 @@ Namespace TARP
                                                                     TempValI = CType(StartHeatSingle.ToString, Single)
                                                                     StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
                                                                     TempValJ = CType(StartHeatSingle.ToString, Single)
-                                                                    If SubmodelIndex <= Conds.NoTimesteps Then
+                                                                    If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                         CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                     Else
                                                                         CondVal = Conds.GetDataPoint(CondIndexI, 0)
@@ -1003,7 +1003,7 @@ Namespace TARP
                                             NodeIndexI = NodeIndexI - 1
                                             If NodeIndexI = 0 Then Exit While
                                         End While
-                                        If (NodeIndexI <> 0) AndAlso (NodeIndexI <> CondNodeIMaster.GetUpperBound(0)) Then
+                                        If CondNodeIMaster(NodeIndexI) <> NodeStr Then
                                             NodeIndexI = NodeIndexI + 1
                                         End If
 
@@ -1091,7 +1091,7 @@ Namespace TARP
                                             NodeIndexJ = NodeIndexJ - 1
                                             If NodeIndexJ = 0 Then Exit While
                                         End While
-                                        If (NodeIndexJ <> 0) AndAlso (NodeIndexJ <> CondNodeJMaster.GetUpperBound(0)) Then
+                                        If CondNodeJMaster(NodeIndexJ) <> NodeStr Then
                                             NodeIndexJ = NodeIndexJ + 1
                                         End If
 
@@ -1231,7 +1231,7 @@ Namespace TARP
                                 TSortColumn(TextMatrixColI) = TextMatrix(3, TSortColumnIndex(TextMatrixColI))
                             Case Else
                                 SortByValue = "Type then Heat"
-                                TSortColumn(TextMatrixColI) = TextMatrix(5, TSortColumnIndex(TextMatrixColI))
+                                TSortColumn(TextMatrixColI) = TextMatrix(4, TSortColumnIndex(TextMatrixColI))
                         End Select
                     Next TextMatrixColI
 
