@@ -100,7 +100,8 @@ localerror:
 
                             Dim nsheet As Microsoft.Office.Interop.Excel.Worksheet = CType(XLBook.Worksheets.Add(), Microsoft.Office.Interop.Excel.Worksheet)
                             ' Excel limits sheet names to 31 characters. The prompt repeats until
-                            ' the entry fits, and a blank entry falls back to the subnetwork name.
+                            ' the entry fits, and a blank entry falls back to the subnetwork name,
+                            ' cut to 31 characters.
                             If Len(SheetName & "_" & HeatMapData.NodeSubNetwork(tSubNetwork)) < 32 Then
                                 ' If the name is already used in the workbook, Excel raises an
                                 ' error, and that error ends the run through the handler.
@@ -113,7 +114,7 @@ localerror:
                                                           HeatMapData.NodeSubNetwork(tSubNetwork), "SheetName too long...")
                                 Loop While Len(tSheetName) > 31
                                 If IsNothing(tSheetName) OrElse tSheetName.Trim = "" Then
-                                    tSheetName = HeatMapData.NodeSubNetwork(tSubNetwork)
+                                    tSheetName = Microsoft.VisualBasic.Left(HeatMapData.NodeSubNetwork(tSubNetwork), 31)
                                 End If
                                 nsheet.Name = tSheetName
                             End If
