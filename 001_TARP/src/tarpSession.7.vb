@@ -107,8 +107,8 @@ Partial Public Class tarpSession
 
         Dim AdditionalOffset As Byte = 0
         AdditionalOffset = 1
-        ' Hierarchy files always carry five group columns in this method.
-        GroupColumnCount = 5
+        ' Hierarchy files carry one group column per column left of the weighting column, at most five.
+        GroupColumnCount = Min(5, LeftColumnCount - AdditionalOffset)
         SetIndex = DataSetIndex
         CurrentDataSet = tarpDerivedDataSets(SetIndex)
         With CurrentDataSet
@@ -451,6 +451,7 @@ Partial Public Class tarpSession
                         Next m
 
                         t1.Close()
+                        FoundFile = True
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
@@ -570,7 +571,7 @@ Partial Public Class tarpSession
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & WeightingFileName, Destination:=Sheet.cells(2, GroupColumnCount + 1))
+                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & WeightingFileName, Destination:=Sheet.cells(2, LeftColumnCount))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -695,9 +696,9 @@ Partial Public Class tarpSession
 
                     End If
 
-                    ' Runs only when the parameter list has more than one entry and its first
+                    ' Runs only when the parameter list has at least one entry and its first
                     ' entry is set.
-                    If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) > 0 AndAlso Not IsNothing(.LocalParameterList(0)) Then
+                    If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) >= 0 AndAlso Not IsNothing(.LocalParameterList(0)) Then
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Parameter Value File"
                         tarpGlobals.LogStream.WriteLine(Temp)
@@ -1195,7 +1196,7 @@ Partial Public Class tarpSession
                         ' it becomes an empty array with upper bound -1.
                         ReDim Preserve .LocalGroupList(GroupListCount - 1)
 
-                        Progress.Value = 0
+                        If FormOutput Then Progress.Value = 0
                         Sheet.Columns("A:D").EntireColumn.AutoFit()
 
                         ' Leaves one empty slot, which the lookup step below either refills or
@@ -1256,16 +1257,15 @@ Partial Public Class tarpSession
                             ' also reaches these rows.
                             LastRow = LastRow + 1
 
-                            ' Status and Progress are used here whatever FormOutput says, so they
-                            ' must be supplied whenever parameters are loaded.
-                            If Int((m + 1) / tarpParameters.Count * 100) > ProgressValue + ProgressStep Then
+                            ' Status and Progress are updated only when FormOutput is set.
+                            If FormOutput AndAlso Int((m + 1) / tarpParameters.Count * 100) > ProgressValue + ProgressStep Then
                                 ProgressValue = ProgressValue + ProgressStep
                                 Status.Panels(2).Text = ProgressValue.ToString & "%"
                                 Status.Refresh()
                                 Progress.Value = ProgressValue
                             End If
                         Next m
-                        Progress.Value = 0
+                        If FormOutput Then Progress.Value = 0
                     Else
                         ReDim .LocalParameterList(0)
                     End If
@@ -1331,11 +1331,11 @@ Partial Public Class tarpSession
                     Sheet.Rows("1:1").EntireRow.Hidden = True
                 End If
 
-                ' Deletes the node rows, starting at row 3, and shifts the group and parameter
+                ' Deletes the node rows, starting at the row below the header, and shifts the group and parameter
                 ' rows up, leaving only the aggregated rows.
                 If .DoNotOutputNodalData Then
                     With xlbook.Worksheets(.SheetName)
-                        .Range(.Rows(3), .Rows(3 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                        .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                     End With
                 End If
 
@@ -1358,6 +1358,8 @@ Er:
         ' ErrorEncountered is set for the caller; changes already made to the workbook remain.
         MsgBox("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & CurrentDataSet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         tarpGlobals.LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & CurrentDataSet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        If Not IsNothing(t1) Then t1.Close()
+        If Not IsNothing(t2) Then t2.Close()
         ErrorEncountered = True
     End Sub   'CreateGroupsOnDerivedDataSetSheets
 #End Region
