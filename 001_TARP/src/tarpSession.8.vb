@@ -816,10 +816,10 @@ Nextgrp:
                             End If
                         End If
 
-                        ' Needs at least two entries and a non-Nothing first entry. A one-entry
-                        ' list, including the sentinel set at 1146 and 1220, skips the parameter
+                        ' Needs at least one entry and a non-Nothing first entry. The sentinel
+                        ' set at 1146 and 1220, a single Nothing entry, skips the parameter
                         ' import.
-                        If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) > 0 AndAlso
+                        If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) >= 0 AndAlso
                             Not IsNothing(.LocalParameterList(0)) Then
 
                             'Parameters
@@ -1522,8 +1522,8 @@ FinishedProcessTimeSteps:
 ErrHandler:
         ' The handler shows and logs the last checkpoint and sets ErrorEncountered. The sub then
         ' returns normally, so callers must check ErrorEncountered to detect a failure.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & MinDSheet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & MinDSheet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         ErrorEncountered = True
 
     End Sub
