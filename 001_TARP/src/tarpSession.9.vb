@@ -177,7 +177,7 @@ Partial Public Class tarpSession
                         ' These limit checks only log. The cell is still written.
                         If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Min"
+                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Min"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Min"
                         ' The row part of each reference has no number, so after FillDown every
                         ' formula reads its own node row.
@@ -188,7 +188,7 @@ Partial Public Class tarpSession
                         OffsetRow = OffsetRow + 1
                         If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Avg"
+                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Avg"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Avg"
                         .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
@@ -197,7 +197,7 @@ Partial Public Class tarpSession
                         OffsetRow = OffsetRow + 1
                         If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Max"
+                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Max"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Max"
                         .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
@@ -206,7 +206,7 @@ Partial Public Class tarpSession
                         OffsetRow = OffsetRow + 1
                         If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMin"
+                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMin"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMin"
                         ' INDEX looks up the label row over the last cycle. MATCH with 0 is an
                         ' exact match, so ties report the first column that reaches the minimum.
@@ -218,7 +218,7 @@ Partial Public Class tarpSession
                         OffsetRow = OffsetRow + 1
                         If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMax"
+                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMax"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMax"
                         .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & WSType.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
@@ -227,7 +227,7 @@ Partial Public Class tarpSession
                         OffsetRow = OffsetRow + 1
                         If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Delta"
+                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Delta"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Delta"
                         ' Delta is the last-cycle maximum minus the minimum, each with the same
                         ' blank-cell fallback.
