@@ -263,7 +263,7 @@ Partial Public Class tarpSession
                     ' is stored at slot IndexForNodeJ instead of the conductor's own slot, and the
                     ' sort near the end is skipped. Otherwise J keys are stored in conductor order
                     ' and sorted afterwards.
-                    If .tmmConductors(0).IndexForNodeJ <> 0 And .tmmConductors(1).IndexForNodeJ <> 0 Then
+                    If .tmmConductors.Count > 1 AndAlso .tmmConductors(0).IndexForNodeJ <> 0 AndAlso .tmmConductors(1).IndexForNodeJ <> 0 Then
                         bCondJIsReversed = True
                     End If
 
@@ -514,7 +514,7 @@ Partial Public Class tarpSession
 
                     ' This must be the same test as in MakeCondLinks so both halves place J keys
                     ' the same way.
-                    If .tmmConductors(0).IndexForNodeJ <> 0 And .tmmConductors(1).IndexForNodeJ <> 0 Then
+                    If .tmmConductors.Count > 1 AndAlso .tmmConductors(0).IndexForNodeJ <> 0 AndAlso .tmmConductors(1).IndexForNodeJ <> 0 Then
                         bCondJIsReversed = True
                     End If
 
