@@ -146,7 +146,7 @@ Partial Public Class tarpSession
                 ' Node/Groups pair, Label pair), each group holding three series.
                 .Merge()
                 .Value2 = "User Input"
-                .HorizontalAlignment = HorizontalAlignment.Center
+                .HorizontalAlignment = XlHAlign.xlHAlignCenter
                 .Font.Size = 14
                 .Font.Italic = True
                 .Font.Bold = True
@@ -347,7 +347,7 @@ Partial Public Class tarpSession
             With xlSheet.Range("A8:R8")
                 .Merge()
                 .Value2 = "DATA FILL-IN BELOW - DO NOT MODIFY"
-                .HorizontalAlignment = HorizontalAlignment.Center
+                .HorizontalAlignment = XlHAlign.xlHAlignCenter
                 .Font.Size = 14
                 .Font.Italic = True
                 .Font.Bold = True
