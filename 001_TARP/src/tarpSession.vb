@@ -221,6 +221,7 @@ bye:
                + Err.Description + vbCrLf _
                + "Please contact Product Support at help@support.example" + vbCrLf _
                + "Restoring original session file")
+        If Not IsNothing(TextStream) Then TextStream.Close()
         ' If no file existed before the save, there is no backup, and the partly written file
         ' stays in place.
         If FSO.FileExists(SessionFile + ".bak") Then
