@@ -189,6 +189,28 @@ Public Class DataJobTests
     End Sub
 
     ''' <summary>
+    ''' A min/max set over a single output file holds that file's envelope.
+    ''' </summary>
+    <Fact>
+    Public Sub MinMaxDataSetOverOneFileIsItsEnvelope()
+        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        tarpSession.tarpMinMaxDataSets.Add("Temps")
+        With tarpSession.tarpMinMaxDataSets("Temps")
+            .SourceFiles = New String() {Path.Combine(Folder, "twosub.out")}
+            .SourceFile = .SourceFiles(0)
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal(New Double() {22}, RowValues(Book("MaxTemps"), "PANEL.1", 1))
+        Assert.Equal(New Double() {20}, RowValues(Book("MinTemps"), "PANEL.1", 1))
+    End Sub
+
+    ''' <summary>
     ''' Each file is cut to the chosen timesteps, both the files read on the workbook's thread and
     ''' those read on the second one: by a time window, or by a selection of one flag per
     ''' timestep as a session keeps it. A node a file lacks leaves its cell blank.

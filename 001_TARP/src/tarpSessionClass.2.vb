@@ -106,11 +106,11 @@ Partial Public Class tarpSession
                             Status.Panels(0).Text = SheetName & ":Processing MinMax (" & MinDataSet.TimeSteps(FileCNT) & ")..."
                             ' The status shows the share of all files, while the bar doubles it
                             ' because only half the files are read here. Example with 10 files at
-                            ' FileCNT 3: status 30%, check value 60, bar Int(3 / 9 * 200) = 66.
+                            ' FileCNT 3: status 30%, check value 60, bar Int(3 / 10 * 200) = 60.
                             ' The check keeps values above 100 away from the bar.
                             Status.Panels(2).Text = Int((FileCNT / (SourceFiles.GetUpperBound(0) + 1)) * 100).ToString & "%"
                             If Int((FileCNT / (SourceFiles.GetUpperBound(0) + 1)) * 100 * 2) <= 100 Then
-                                Progress.Value = Int((FileCNT / (SourceFiles.GetUpperBound(0))) * 100 * 2)
+                                Progress.Value = Int((FileCNT / (SourceFiles.GetUpperBound(0) + 1)) * 100 * 2)
                             End If
                         End If
                     End If
@@ -349,7 +349,7 @@ Partial Public Class tarpSession
                                     MaxDataSet.NoOutputTimeSteps = TmpDataSet.NoOutputTimeSteps
                                     MinDataSet.NodeList(k) = TmpDataSet.NodeListSorted(k)
                                     MinDataSet.NodeListSorted(k) = TmpDataSet.NodeListSorted(k)
-                                    MaxDataSet.OutputNodeList(k) = TmpDataSet.NodeListSorted(k)
+                                    MinDataSet.OutputNodeList(k) = TmpDataSet.NodeListSorted(k)
                                     MinDataSet.VaryingNodeList(k) = TmpDataSet.NodeListSorted(k)
                                     MinDataSet.VaryingNodeIndexes(k) = k
                                     MinDataSet.NoNodes = TmpDataSet.NoNodes
@@ -411,7 +411,7 @@ Partial Public Class tarpSession
                 ' Blocks until the background thread ends, so nothing below runs while it is still
                 ' working. On Error in this routine covers only code on this thread, not errors
                 ' raised on that one.
-                While Thread1.IsAlive
+                While Thread1 IsNot Nothing AndAlso Thread1.IsAlive
                 End While
 
                 'Set additional dataset parameters 
