@@ -218,6 +218,26 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' A temperature row that ends in a comma, as a spreadsheet saves it, still gives its units and
+    ''' its conversion.
+    ''' </summary>
+    <Fact>
+    Public Sub UnitConversionFile_ARowEndingInACommaStillConverts()
+        StartMain().Dispose()
+        Dim Saved As String = tarpSession.AdditionalFiles.UnitConversionFile
+        Dim Table As String = Path.Combine(Path.GetTempPath(), "StartTests_" & Guid.NewGuid.ToString("N") & ".csv")
+        File.WriteAllText(Table, "Temperature,C,F,1.8,32," & vbLf)
+        Try
+            tarpSession.AdditionalFiles.UnitConversionFile = Table
+            Dim DataSet As New tarpSession.tarpDataSetCollection.tarpDataSet
+            Assert.Equal("°F", DataSet.ConversionUnits(1, 1))
+            Assert.Equal(212.0F, 100 * DataSet.ConversionArray(1, 0, 1, 0) + DataSet.ConversionArray(1, 0, 1, 1), 3)
+        Finally
+            tarpSession.AdditionalFiles.UnitConversionFile = Saved
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The start puts the shipped workbook templates in a user folder that lacks them, in the form
     ''' the workbook run opens them: TARP.xlsm, and HeatMap.xlsm with the Map1 and Map2 sheets the
     ''' heat map run writes to. A template already there is kept.

@@ -111,7 +111,7 @@ Partial Public Class tarpSession
             ElseIf RemoveIndex > Count - 1 Or RemoveIndex < 0 Then
                 MessageBox.Show("Invalid Index")
             Else
-                TreeViewControl.Nodes.Remove(GetNodeFromName(SheetName))
+                If Not IsNothing(TreeViewControl) Then TreeViewControl.Nodes.Remove(GetNodeFromName(SheetName))
                 List.RemoveAt(RemoveIndex)
             End If
         End Sub
@@ -300,6 +300,7 @@ Partial Public Class tarpSession
                     If Not fso.FileExists(AdditionalFiles.UnitConversionFile) Then Exit Sub
 
                     conversionFile = OpenStreamReader(AdditionalFiles.UnitConversionFile, True, True, True)
+                    Try
                     While True
                         LineIn = conversionFile.ReadLine
                         If IsNothing(LineIn) Then
@@ -339,7 +340,7 @@ Partial Public Class tarpSession
                                 If sArrayConvert(b) = "C" Then
                                     sArrayConvert(b) = "°C"
                                 End If
-                                If Asc(sArrayConvert(b).substring(0, 1)) = 63 Then
+                                If CStr(sArrayConvert(b)) <> "" AndAlso Asc(sArrayConvert(b).substring(0, 1)) = 63 Then
                                     sArrayConvert(b) = "°" & sArrayConvert(b).substring(1)
                                 End If
                             Next
@@ -362,7 +363,7 @@ Partial Public Class tarpSession
                                 b = b + 1
                             Loop Until b > 9
                             If b = 10 Then
-                                If g > UBound(ConversionUnits, 2) Then
+                                If g < 0 Or g > UBound(ConversionUnits, 2) Then
                                     MsgBox("Maximum number of units reached!  Please contact software vendor")
                                     Exit Sub
                                 End If
@@ -383,7 +384,7 @@ Partial Public Class tarpSession
                                 b = b + 1
                             Loop Until b > 9
                             If b = 10 Then
-                                If v > UBound(ConversionUnits, 2) Then
+                                If v < 0 Or v > UBound(ConversionUnits, 2) Then
                                     MsgBox("Maximum number of units reached!  Please contact software vendor")
                                     Exit Sub
                                 End If
@@ -415,7 +416,9 @@ Partial Public Class tarpSession
                             End If
                         End If
                     End While
-                    conversionFile.Close()
+                    Finally
+                        conversionFile.Close()
+                    End Try
                     conversionFile = Nothing
 
 
