@@ -82,7 +82,7 @@ Partial Public Class tarpSession
                             ' A varying match becomes a global index: the stored
                             ' VaryingNodeIndexes entry plus the number of constant nodes, because
                             ' constant nodes take the low indexes.
-                            CurrentNodeIndex = VaryingNodeIndexes(CurrentNodeIndex) + IIf(IsNothing(ConstantNodeList) OrElse ConstantNodeList.GetUpperBound(0) = -1 OrElse IsNothing(ConstantNodeIndexes(0)), 0, ConstantNodeIndexes.GetUpperBound(0) + 1)
+                            CurrentNodeIndex = VaryingNodeIndexes(CurrentNodeIndex) + IIf(IsNothing(ConstantNodeList) OrElse ConstantNodeList.GetUpperBound(0) = -1 OrElse IsNothing(ConstantNodeList(0)), 0, ConstantNodeIndexes.GetUpperBound(0) + 1)
                             GoTo ExitFunction
                         End If
                     End If
