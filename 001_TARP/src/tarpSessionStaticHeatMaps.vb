@@ -436,6 +436,7 @@ GoNow:
 
                 Exit Sub
 ErrHandler:
+                IsRunning = False
                 VB.MsgBox("Error occurred in tarpStaticHeatmap.ReadFromSession" & vbCrLf & "Last line read was " & TextLine & vbCrLf & Err.Description & vbCrLf & "Please contact CalteBex at support@mail.example")
             End Sub
 
