@@ -83,13 +83,13 @@ Namespace TARP
                                 CondLinks(i).CondNo = .tmmConductors(i).Submodel.Replace(".", "").Trim & "." & .tmmConductors(i).CondNo.ToString
                                 CondLinks(i).NodeIIndex = Temps.GetNodeIndex(CondNodeIMaster(i))
 
-                                If CondLinks(i).NodeIIndex = -1 Then
+                                If CondLinks(i).NodeIIndex = -1 AndAlso Diagnostics.Debugger.IsAttached Then
                                     Diagnostics.Debugger.Break()
                                 End If
 
                                 CondLinks(i).NodeJIndex = Temps.GetNodeIndex(CondNodeJMaster(i))
 
-                                If CondLinks(i).NodeJIndex = -1 Then
+                                If CondLinks(i).NodeJIndex = -1 AndAlso Diagnostics.Debugger.IsAttached Then
                                     Diagnostics.Debugger.Break()
                                 End If
 
