@@ -156,12 +156,12 @@ Partial Friend Class tarpTable_Properties
                 Global_BackColor_8.Items.Add(ColorNames(x))
             Next
 
-            Condition1_ForeColor.SelectedText = "White"
-            Condition1_BackColor.SelectedText = "Red"
-            Condition2_ForeColor.SelectedText = "Black"
-            Condition2_BackColor.SelectedText = "Yellow"
-            Condition3_ForeColor.SelectedText = "Red"
-            Condition3_BackColor.SelectedText = "White"
+            Condition1_ForeColor.SelectedItem = "White"
+            Condition1_BackColor.SelectedItem = "Red"
+            Condition2_ForeColor.SelectedItem = "Black"
+            Condition2_BackColor.SelectedItem = "Yellow"
+            Condition3_ForeColor.SelectedItem = "Red"
+            Condition3_BackColor.SelectedItem = "White"
 
             ' With OwnerDrawFixed, an item shows only as a DrawItem handler paints it.
             Condition1_ForeColor.DrawMode = DrawMode.OwnerDrawFixed
