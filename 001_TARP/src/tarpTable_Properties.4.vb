@@ -77,7 +77,7 @@ Partial Class tarpTable_Properties
             If Not Me.CurrentLimitFile = "" Then
 
                 Parameters1.Items.Add("Limit")
-                Parameters2.Items.Add("Limit")
+                If Not Parameters2.Items.Contains("Limit") Then Parameters2.Items.Add("Limit")
 
                 ' Open file and read 1st line
 
@@ -85,6 +85,7 @@ Partial Class tarpTable_Properties
                 Dim Str_buffer As String
                 ' Only the first line is read, because it holds the limit names.
                 Str_buffer = reader.ReadLine
+                reader.Close()
                 Dim numFound As Integer
 
                 Dim strArray() As String
@@ -116,6 +117,7 @@ Partial Class tarpTable_Properties
                 Dim reader As Common.StreamReaderPlus = Common.OpenStreamReader(Me.CurrentLimitFile, True, True, True)
                 Dim Str_buffer As String
                 Str_buffer = reader.ReadLine
+                reader.Close()
                 Dim numFound As Integer
 
                 Dim strArray() As String
@@ -153,6 +155,7 @@ Partial Class tarpTable_Properties
                 Dim reader As Common.StreamReaderPlus = Common.OpenStreamReader(Me.CurrentLimitFile, True, True, True)
                 Dim Str_buffer As String
                 Str_buffer = reader.ReadLine
+                reader.Close()
                 Dim numFound As Integer
 
                 Dim strArray() As String
@@ -180,6 +183,7 @@ Partial Class tarpTable_Properties
                 Dim reader As Common.StreamReaderPlus = Common.OpenStreamReader(Me.CurrentLimitFile, True, True, True)
                 Dim Str_buffer As String
                 Str_buffer = reader.ReadLine
+                reader.Close()
                 Dim numFound As Integer
 
                 Dim strArray() As String
@@ -333,7 +337,7 @@ Partial Class tarpTable_Properties
 
             If IsNothing(Parameters2.SelectedItem) Then
                 Timesteps_Label2.Enabled = False
-            ElseIf Parameters2.SelectedItem.ToString = "Limit" Then
+            ElseIf Parameters2.SelectedItem.ToString = "Limit" Or Parameters2.SelectedItem.ToString = "TimeToHiOrLow" Then
                 Timesteps2.Visible = False
                 Limits2.Visible = True
                 Timesteps_Label2.Text = "Limits 2"
