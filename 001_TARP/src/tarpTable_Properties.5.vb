@@ -110,13 +110,13 @@ Partial Friend Class tarpTable_Properties
                         If (Me.Condition3_ForeColor.SelectedItem.ToString <> "Default" OrElse Me.Condition3_BackColor.SelectedItem.ToString <> "Default") AndAlso Me.Condition3_Compare.SelectedIndex <> -1 AndAlso Me.Condition3_Limit.SelectedIndex <> -1 AndAlso Common.IsNumericPlus(Me.Condition3_Margin.Text) Then
                             Me.Table_Preview.Rows(2).Cells(Me.Table_Preview.CurrentCell.ColumnIndex).Value = Me.Condition3_Compare.SelectedItem.ToString + Me.Condition3_Limit.SelectedItem.ToString + "+" + Me.Condition3_Margin.Text + "=" + Me.Condition3_ForeColor.SelectedIndex.ToString + ";" + Me.Condition3_BackColor.SelectedIndex.ToString
                             Me.CurrentTable.Conditional3(Me.Table_Preview.CurrentCell.ColumnIndex) = Me.Table_Preview.Rows(2).Cells(Me.Table_Preview.CurrentCell.ColumnIndex).Value
-                        Else
-                            ' An incomplete condition 3 is cleared without a prompt, since no
-                            ' lower rule depends on it.
+                        ElseIf Me.Condition3_ForeColor.SelectedItem.ToString = "Default" AndAlso Me.Condition3_BackColor.SelectedItem.ToString = "Default" Then
+                            ' Condition 3 set back to default colours is cleared without a prompt,
+                            ' since no lower rule depends on it.
                             Me.Table_Preview.Rows(2).Cells(Me.Table_Preview.CurrentCell.ColumnIndex).Value = ""
                             Me.CurrentTable.Conditional3(Me.Table_Preview.CurrentCell.ColumnIndex) = ""
                         End If
-                    Else
+                    ElseIf Me.Condition2_ForeColor.SelectedItem.ToString = "Default" AndAlso Me.Condition2_BackColor.SelectedItem.ToString = "Default" Then
                         'if condition two is set back to default and a condition two value exists...
                         If Me.Table_Preview.Rows(1).Cells(Me.Table_Preview.CurrentCell.ColumnIndex).Value <> "" Then
                             If Me.Table_Preview.Rows(2).Cells(Me.Table_Preview.CurrentCell.ColumnIndex).Value <> "" Then
@@ -148,7 +148,7 @@ Partial Friend Class tarpTable_Properties
                             End If
                         End If
                     End If
-                Else
+                ElseIf Me.Condition1_ForeColor.SelectedItem.ToString = "Default" AndAlso Me.Condition1_BackColor.SelectedItem.ToString = "Default" Then
                     'if a combo box is being set and only the default value is selected...
                     'if there is no condition one value, condition one and two can be empty.  
                     If Me.Table_Preview.Rows(0).Cells(Me.Table_Preview.CurrentCell.ColumnIndex).Value <> "" Then
