@@ -12,8 +12,8 @@ Partial Friend Class tarpTable_Properties
         Dim SheetName As String
         SheetName = Sheet_Name.Text
         ' Tag must hold the last accepted name before validation runs. The match is
-        ' case-sensitive, so a name that differs only in case still runs every check below,
-        ' including the one against tarpTables, which holds this table's own entry.
+        ' case-sensitive, so a name that differs only in case still runs every check below; the
+        ' one against tarpTables skips this table's own entry.
         If Sheet_Name.Text = Sheet_Name.Tag.ToString Then
             Exit Sub
         End If
@@ -37,7 +37,7 @@ Partial Friend Class tarpTable_Properties
             End If
         Next index
         For index = 0 To tarpTables.Count - 1
-            If tarpTables(index).SheetName.ToUpper = SheetName.ToUpper Then
+            If tarpTables(index).SheetName <> CurrentTable.SheetName AndAlso tarpTables(index).SheetName.ToUpper = SheetName.ToUpper Then
                 MsgBox(SheetName & " already exists as a Table")
                 Sheet_Name.Text = CurrentTable.SheetName
                 Cancel = True
