@@ -27,6 +27,7 @@ Partial Friend Class tarpTable_Properties
         ' The sample grid uses a white fill and freezes its first row, so row 0 passes the Frozen
         ' check below.
         If sender.name = "PredefinedTableSample" Then
+            bg.Dispose()
             bg = New SolidBrush(Color.White)
             If sender.rows.count > 0 Then
                 sender.Rows(0).Frozen = True
@@ -39,7 +40,7 @@ Partial Friend Class tarpTable_Properties
         r = 0
         ' The preview's header row is row 3 when row 2 is frozen, otherwise row 0.
         If sender.name = "Table_Preview" Then
-            If sender.rows(2).frozen Then
+            If sender.rows.count > 2 AndAlso sender.rows(2).frozen Then
                 r = 3
             End If
         End If
@@ -97,7 +98,7 @@ Partial Friend Class tarpTable_Properties
                     End If
                     ' When the run's start has scrolled out of view and the first visible cell is
                     ' too narrow for its text, the run is repainted from this cell rightwards.
-                    If c > 1 AndAlso sender.GetCellDisplayRectangle(c, k, True).Width <> 0 AndAlso
+                    If c > 0 AndAlso sender.GetCellDisplayRectangle(c, k, True).Width <> 0 AndAlso
                         sender.GetCellDisplayRectangle(c - 1, k, True).Width = 0 AndAlso
                         sender.GetCellDisplayRectangle(c, k, True).Width < e.Graphics.MeasureString(sender.rows(k).cells(c).value, fnt).Width Then
                         MV0 = sender.Rows(k).Cells(c).Value
@@ -127,9 +128,15 @@ Partial Friend Class tarpTable_Properties
             End If
         Next
         Me.ResumeLayout()
+        pn.Dispose()
+        pt.Dispose()
+        bg.Dispose()
         Exit Sub
 EH:
         Me.ResumeLayout()
+        pn.Dispose()
+        pt.Dispose()
+        bg.Dispose()
     End Sub
 End Class
 End Namespace
