@@ -81,6 +81,37 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' A file name that is last on the command line and does not exist is left out: the run
+    ''' goes on with the other files (rack.out's temperatures still make rack.cvr).
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_MissingLastFile_ConvertsTheOthers()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}missing.out", Folder))
+        ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}rack.out -R {0}missing.rdk", Folder))
+        Assert.True(File.Exists(Path.Combine(Folder, "rack.cvr")))
+    End Sub
+
+    ''' <summary>
+    ''' An empty command line and the help switches print the usage.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_NoParametersOrHelp_PrintsUsage()
+        Dim Out As TextWriter = Console.Out
+        Try
+            For Each Line In {"", "-h", "/h", "/?"}
+                Dim Written As New StringWriter
+                Console.SetOut(Written)
+                ToCVR.ToCVR.ConvertFiles(Line)
+                Assert.Contains("Usage: ToCSV.exe", Written.ToString)
+            Next
+        Finally
+            Console.SetOut(Out)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' COVeR opens the .cvr that ToCVR writes as a user picks it in its data selection dialog
     ''' (answered from a timer): the network holds the model's conductors, a node's plot shows
     ''' its temperatures, capacitances, backloads and sinks, and its heat flow grid the flows

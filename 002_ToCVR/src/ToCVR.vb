@@ -134,7 +134,7 @@ Module ToCVR
         End If
         Console.WriteLine(CMDline)
 
-        If CMDline.Trim = "" Then
+        If CMDline.Trim = "" Or CMDline.Trim = "TOCVR" Then
             Console.WriteLine("TOCVR.EXE")
             Console.WriteLine("--------------------------------------------------------------------------------")
             Console.WriteLine("ERROR: No Parameters or Input Files Specified")
@@ -152,8 +152,8 @@ Module ToCVR
             Console.WriteLine("--------------------------------------------------------------------------------")
             Exit Sub
         End If
-        If CMDline.Trim = "/?" Or CMDline.Trim = "-?" Or CMDline.Trim = "/h" Or CMDline.Trim = "-h" Or _
-           CMDline.Trim = "/help" Or CMDline.Trim = "-help" Then
+        If CMDline.Trim = "TOCVR /?" Or CMDline.Trim = "TOCVR -?" Or CMDline.Trim = "TOCVR /h" Or CMDline.Trim = "TOCVR -H" Or _
+           CMDline.Trim = "TOCVR /help" Or CMDline.Trim = "TOCVR -HELP" Then
             Console.WriteLine("TOCVR.EXE")
             Console.WriteLine("--------------------------------------------------------------------------------")
             Console.WriteLine("Usage: ToCSV.exe -parameter1 filename1 [-parameter2 filename2] ...")
@@ -188,7 +188,7 @@ Module ToCVR
                 bumpspot = CMDline.Length
             End If
 
-            Do Until FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
+            Do Until bumpspot = -1 OrElse FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
                 bumpspot = CMDline.IndexOf(" ", bumpspot + 1)
                 If bumpspot = -1 Then ' last guy is not separated by "-"
                     If FileBase.FileExists(CMDline.Substring(space2 + 1)) Then
@@ -214,7 +214,7 @@ Module ToCVR
                 bumpspot = CMDline.Length
             End If
 
-            Do Until FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
+            Do Until bumpspot = -1 OrElse FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
                 bumpspot = CMDline.IndexOf(" ", bumpspot + 1)
                 If bumpspot = -1 Then ' last guy is not separated by "-"
                     If FileBase.FileExists(CMDline.Substring(space2 + 1)) Then
@@ -241,7 +241,7 @@ Module ToCVR
                 bumpspot = CMDline.Length
             End If
 
-            Do Until FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
+            Do Until bumpspot = -1 OrElse FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
                 bumpspot = CMDline.IndexOf(" ", bumpspot + 1)
                 If bumpspot = -1 Then ' last guy is not separated by "-"
                     If FileBase.FileExists(CMDline.Substring(space2 + 1)) Then
@@ -268,7 +268,7 @@ Module ToCVR
                 bumpspot = CMDline.Length
             End If
 
-            Do Until FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
+            Do Until bumpspot = -1 OrElse FileBase.FileExists(CMDline.Substring(space2 + 1, bumpspot - space2 - 1))
                 bumpspot = CMDline.IndexOf(" ", bumpspot + 1)
                 If bumpspot = -1 Then ' last guy is not separated by "-"
                     If FileBase.FileExists(CMDline.Substring(space2 + 1)) Then
@@ -507,7 +507,7 @@ Module ToCVR
 
         Dim mytmm As New ThermalModel
         If Not TMMinfile = "" Then
-            If FileBase.FileExists(TMMinfile) Then
+            If FileBase.FileExists(TMMinfile) AndAlso Not String.IsNullOrEmpty(CoverFilename) AndAlso FileBase.FileExists(CoverFilename) Then
                 mytmm.FileName = TMMinfile
                 mytmm.FileType = CVRformat
                 mytmm.ReadModel(True, True, True)
@@ -659,12 +659,14 @@ Module ToCVR
                 .HeatRateFilename1 = EnvHeatFile
                 .HeatRateFormat1 = AutoDetermineFormat(.HeatRateFilename1, "")
                 If .HeatRateFormat1 = "-" Then
-                    Stop
+                    Console.WriteLine("ERROR: Heat rate file format could not be identified")
+                    Exit Sub
                 Else
                     If Not .HeatRateFormat1.IndexOf("-") = -1 Then
                         .HeatRateFormat1 = .HeatRateFormat1.Substring(0, .HeatRateFormat1.IndexOf("-"))
                     Else
-                        Stop
+                        Console.WriteLine("ERROR: Heat rate file format could not be identified")
+                        Exit Sub
                     End If
                 End If
                 .OutputFilename = Path.Combine(COVeRScratchDirectory, "Temp.bl")
