@@ -9,9 +9,10 @@ Partial Public Class tarpDataSet
         ' A Nothing file name returns with no field changed.
         If IsNothing(FileName) Then GoTo Quit1
         Dim FS As System.IO.FileStream
-        FS = New FileStream(FileName, FileMode.Open)
+        FS = New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
         Dim BinReader As System.IO.BinaryReader
         BinReader = New System.IO.BinaryReader(FS)
+        Try
         ' Location is the byte offset of this block's header within the file.
         BinReader.BaseStream.Position = CLng(Location)
         Dim FileType As Byte, FileDataType As Byte, NoSubmodels As Byte, NoFixedNodes As Integer, NoVaryingNodes As Integer
@@ -256,9 +257,13 @@ zzz312:
         Next
         ReDim OutputNodeList(NoNodes - 1)
         For i As Integer = 0 To NoNodes - 1
-            OutputNodeList(i) = OutputNodeList(i)
+            OutputNodeList(i) = NodeList(i)
         Next
 End If
+        Finally
+            BinReader.Close()
+            FS.Close()
+        End Try
         Exit Sub
 Quit1:
     End Sub
@@ -267,9 +272,10 @@ Quit1:
 
         If IsNothing(FileName) Then GoTo Quit1
         Dim FS As System.IO.FileStream
-        FS = New FileStream(FileName, FileMode.Open)
+        FS = New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.Read)
         Dim BinReader As System.IO.BinaryReader
         BinReader = New System.IO.BinaryReader(FS)
+        Try
         BinReader.BaseStream.Position = Location
         Dim FileType As Byte, FileDataType As Byte, NoSubmodels As Byte, NoFixedNodes As Integer, NoVaryingNodes As Integer
         Dim NoTimesteps As Short
@@ -363,16 +369,17 @@ Quit1:
             VaryingNodeNos(i) = BinReader.ReadInt32
         Next
 
-        TimeSteps(0) = CStr(BinReader.ReadSingle)
+        Dim ValueSize As Integer = CInt(IIf(FileDataType = 1 Or FileDataType = 3, 8, 4))
+        TimeSteps(0) = ReadTimeStr(BinReader, ValueSize)
         'set the BinReader pointer after all the Constant Data at i = 0
-        BinReader.BaseStream.Position = BinReader.BaseStream.Position + (NoFixedNodes + NoVaryingNodes) * 4
+        BinReader.BaseStream.Position = BinReader.BaseStream.Position + (NoFixedNodes + NoVaryingNodes) * ValueSize
         'read in time data at i = 1:NoTimesteps-1 only (Constant data doesn't change with time)
 
         For i As Integer = 1 To NoTimesteps - 1
-            TimeSteps(i) = CStr(BinReader.ReadSingle)
+            TimeSteps(i) = ReadTimeStr(BinReader, ValueSize)
             'move the BinReader pointer after the Varying data only 
             'because the Constant data doesn't change with time
-            BinReader.BaseStream.Position = BinReader.BaseStream.Position + NoVaryingNodes * 4
+            BinReader.BaseStream.Position = BinReader.BaseStream.Position + NoVaryingNodes * ValueSize
         Next
 
         'close the file (if file is open for a long time, may run into command line length
@@ -420,15 +427,24 @@ Quit1:
             Next
             ReDim OutputNodeList(NoNodes - 1)
             For ii = 0 To NoNodes - 1
-                OutputNodeList(ii) = OutputNodeList(ii)
+                OutputNodeList(ii) = NodeList(ii)
             Next
         End If
         ' The result is the block length in bytes measured from Location. A result of 0 means
         ' FileName was Nothing and nothing was read.
         ReadHeaderFromBINFile = CInt(TotalLength)
+        Finally
+            BinReader.Close()
+            FS.Close()
+        End Try
         Exit Function
 Quit1:
         ReadHeaderFromBINFile = 0
+    End Function
+
+    Private Shared Function ReadTimeStr(ByVal BinReader As BinaryReader, ByVal ValueSize As Integer) As String
+        If ValueSize = 8 Then Return CStr(BinReader.ReadDouble)
+        Return CStr(BinReader.ReadSingle)
     End Function
 
     ''' <summary>
@@ -601,7 +617,7 @@ Quit1:
 
             'loooop through the .NodeList (Note: this NodeList corresponds to the NodesToOutputList noting that the minus sign, if  any
             'in front of the NodeName has been removed in the NodesToOutput list
-            For ii = 0 To .NodeList.GetUpperBound(0)
+            For ii = 0 To .NoNodes - 1
                 tempNodeStr = CStr(IIf(.NodeList(ii).Substring(0, 1) = "-", _
                  .NodeList(ii).Substring(1), .NodeList(ii)))
                 If Not BinarySearch(tempNodeStr, NodesToOutput) = -1 Then
@@ -694,6 +710,11 @@ Quit1:
                 Next
             Next
 
+            If VaryingCounter > 0 Then QuickSort(.VaryingNodeList, 0, VaryingCounter - 1, True, CompareOptions.LongThenString, _
+             .VaryingNodeIndexes, Nothing, Nothing, Nothing, -1, False)
+            If ConstantCounter > 0 Then QuickSort(.ConstantNodeList, 0, ConstantCounter - 1, True, CompareOptions.LongThenString, .ConstantData, _
+             Nothing, Nothing, Nothing, -1, False)
+
             NewConstantNodeList = Nothing
             NewConstantNodeIndexes = Nothing
             NewConstantData = Nothing
@@ -705,6 +726,7 @@ Quit1:
             ' NodeList and its parallel arrays keep their old length, and only their first NoNodes
             ' entries are meaningful after this.
             .NoNodes = ConstantCounter + VaryingCounter
+            NodeStrIndexes = Nothing
         End With
         Exit Sub
 Quiterr:
