@@ -268,9 +268,9 @@ Friend Class tarpBackload
             ' The key is trimmed to remove the two-space indent, but the value is not, so spaces
             ' after "=" stay part of the value.
             SessionVariable = Trim(SessionLine.Substring(0, SessionLine.IndexOf("=")))
-            ' A line ending in "=" gives an empty value instead of a Substring past the end of the
-            ' line.
-            If SessionLine Like "*=" Then
+            ' A line with nothing after its first "=" gives an empty value instead of a Substring
+            ' past the end of the line.
+            If SessionLine.Substring(SessionLine.IndexOf("=") + 1) = "" Then
                 SessionValue = ""
             Else
                 SessionValue = SessionLine.Substring(SessionLine.IndexOf("=") + 1)
