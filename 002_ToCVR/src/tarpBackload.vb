@@ -1184,8 +1184,8 @@ ErrorHandler:
                             If Heat2DataSet.TimeSteps(0) = "SS" Then ReDim OutputList(Heat2DataSet.NoTimesteps - 2)
                             NodeValue = 0
                             For TimeIndex = IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0) To Heat2DataSet.NoTimesteps - 1
-                                OutputList(TimeIndex - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(Index, TimeIndex)
                                 NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
+                                OutputList(TimeIndex - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 'Generate max value for this Node. We only add to output if != to 0
                                 If CType(Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex), Single) > NodeValue Then
                                     NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
@@ -1212,7 +1212,7 @@ ErrorHandler:
                 ' for the HT terms.
                 OutputTimeArrayNo = StartingArrayNo
                 For Index = 0 To BLNodeList.GetUpperBound(0)
-                    TimesteppedBLNodes(CheckNodeIndex) = TimesteppedBLNodes(CheckNodeIndex) & " + HT" & OutputTimeArrayNo
+                    TimesteppedBLNodes(Index) = TimesteppedBLNodes(Index) & " + HT" & OutputTimeArrayNo
                     If Common.IsNumericPlus(BLNodeList(0)) Then
                         TimesteppedBLNodes(Index) = "M" & Space(5) & "Q" & BLNodeList(Index) & " = Q" & BLNodeList(Index)
                     Else
@@ -1249,14 +1249,19 @@ ErrorHandler:
                             OutputString = "M" & Space(7) & Common.ReplaceString(BLNodeList(Index), ".", ".Q") & " = " & BLValueList(Index, 0).ToString
                         End If
                         .WriteLine(OutputString)
-
-                        ' Numbering moves on only when transient arrays were written, so it stays
-                        ' aligned with them.
-                        If Not (TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1) Then OutputTimeArrayNo = OutputTimeArrayNo + 1
+                    End If
+                    ' Numbering moves on only for nodes whose transient array was written, so it
+                    ' stays aligned with them.
+                    If Not (TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1) Then
+                        NodeValue = 0
+                        For TimeIndex = 0 To BLValueList.GetUpperBound(1)
+                            If CType(BLValueList(Index, TimeIndex), Single) > NodeValue Then NodeValue = BLValueList(Index, TimeIndex)
+                        Next
+                        If NodeValue > 0.00000000000000000001 Then OutputTimeArrayNo = OutputTimeArrayNo + 1
                     End If
                 Next
 
-                If Not (TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1) Then OutputTimeArrayNo = OutputTimeArrayNo + 1
+                If Not (TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1) And FSO.FileExists(HeatRateFilename1) Then OutputTimeArrayNo = OutputTimeArrayNo + 1
 
                 'Heat1 (1/2) code
                 'Display SS Heats from Heat1.csv File
@@ -1273,8 +1278,13 @@ ErrorHandler:
                         'Process Heat1 Data Display (if heat1 data exists for this Timestep)
                         If CheckNodeIndex <> -1 Then
                             NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
-                            ' Only positive steady-state heat rates are written.
-                            If Heat1DataSet.GetDataPoint(NodeIndex, 0) > 0 Then
+                            ' A node is written when any of its heat rates is above 1E-20, as in
+                            ' the array section.
+                            NodeValue = 0
+                            For TimeIndex = 0 To Heat1DataSet.NoTimesteps - 1
+                                If Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
+                            Next
+                            If NodeValue > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "HT" & OutputTimeArrayNo & " = " & Heat1DataSet.GetDataPoint(NodeIndex, 0)
                                 ' Pads to column 80 so the "$" comment starts in a fixed column.
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
@@ -1311,7 +1321,11 @@ ErrorHandler:
                         'Process Heat2 Data Display (if heat2 data exists for this Timestep)
                         If CheckNodeIndex <> -1 Then
                             NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
-                            If Heat2DataSet.GetDataPoint(Index, 0) > 0 Then
+                            NodeValue = 0
+                            For TimeIndex = 0 To Heat2DataSet.NoTimesteps - 1
+                                If Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
+                            Next
+                            If NodeValue > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "HT" & OutputTimeArrayNo & " = " & Heat2DataSet.GetDataPoint(NodeIndex, 0)
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
                                 OutputString = OutputString & "$ Node " & BLNodeList(CheckNodeIndex)
@@ -1382,7 +1396,11 @@ ErrorHandler:
                         CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
                         If CheckNodeIndex <> -1 Then 'NodeListIndex gives us the index of this node to the BLNodeList. If this node IS in the BLNodeList, we create an output string, if the node ISN'T in the List, we don't bother trying to output a Backload (Heat1) string
                             NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
-                            If Heat1DataSet.GetDataPoint(NodeIndex, 0) > 0.0 Then
+                            NodeValue = 0
+                            For TimeIndex = 0 To Heat1DataSet.NoTimesteps - 1
+                                If Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
+                            Next
+                            If NodeValue > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "CALL DA11MC(" & Heat1DataSet.TimeSteps(Heat1DataSet.NoTimesteps - 1) & ", TIMEN, A" & ArrayNo & ", A" & OutputTimeArrayNo & ", 1.0, HT" & OutputTimeArrayNo & ")"
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
                                 OutputString = OutputString & "$ Node " & BLNodeList(CheckNodeIndex)
@@ -1410,7 +1428,11 @@ ErrorHandler:
 
                         If CheckNodeIndex <> -1 Then 'NodeListIndex gives us the index of this node to the BLNodeList. If this node IS in the BLNodeList, we create an output string, if the node ISN'T in the List, we don't bother trying to output a Backload (Heat2) string
                             NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
-                            If Heat2DataSet.GetDataPoint(NodeIndex, 0) > 0.0 Then
+                            NodeValue = 0
+                            For TimeIndex = 0 To Heat2DataSet.NoTimesteps - 1
+                                If Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
+                            Next
+                            If NodeValue > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "CALL DA11MC(" & Heat2DataSet.TimeSteps(Heat2DataSet.NoTimesteps - 1) & ", TIMEN, A" & ArrayNo & ", A" & OutputTimeArrayNo & ", 1.0, HT" & OutputTimeArrayNo & ")"
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
                                 OutputString = OutputString & "$ Node " & BLNodeList(CheckNodeIndex)
