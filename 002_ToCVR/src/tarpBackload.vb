@@ -1752,6 +1752,7 @@ ErrorHandler:
         Dim Count As Long
 
         With Output
+            .SheetName = SheetName
             .TempOffset = TempOffset
             .StefanBoltzman = StefanBoltzman
             .StartingArrayNo = StartingArrayNo
