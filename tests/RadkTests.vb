@@ -140,6 +140,18 @@ Public Class RadkTests
         Assert.Equal(7, Sheet.Count)
     End Sub
 
+    ''' <summary>
+    ''' Check Definitions reports a compare file named by a full path that is not there.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkCompare_AMissingFileByFullPathIsReported()
+        Dim Work As String = NewWork("compare"), Main As tarpMain = StartMain(Work, "compare")
+        tarpSession.tarpRadkCompares(0).RadkFilenameA = Work & "\missing.rdk"
+        Dim Result As String = tarpGlobals.CurSession.CheckDefinitions(True)
+        Main.Dispose()
+        Assert.Contains("RADKCOMPARE Compare: RadkFileA " & Work & "\missing.rdk not found" & vbCrLf, Result)
+    End Sub
+
     <Fact>
     Public Sub Backload_WritesBackloadAndSinkFilesAndTheBackloadSheet()
         Dim Work As String = NewWork("backload"), Main As tarpMain = StartMain(Work, "backload")
