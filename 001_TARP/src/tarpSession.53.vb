@@ -72,6 +72,7 @@ Partial Public Class tarpSession
                             Else
                                 k5 = Temps.GetNodeIndex(SubJIstr)
                             End If
+                            If j4 = -1 Or k5 = -1 Then PrevSubI = ""
                             If (((j4 <> -1) And (k5 <> -1))) Then
                                 If PrevSubI <> SubIStr Then
                                     If NSubIndex(j4) = -1 Then
@@ -147,7 +148,7 @@ Partial Public Class tarpSession
                                                 ' For radiation the one-way flags only raise a
                                                 ' message. Both directions are still accumulated
                                                 ' below.
-                                                If iNode Or jNode Then
+                                                If (iNode Or jNode) And TimeStepNo = 0 Then
                                                     MsgBox("Error Processing one-way conductors")
                                                 End If
                                                 HeatFlowI = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
@@ -156,7 +157,7 @@ Partial Public Class tarpSession
                                                 Sub3SubmodelGroupHeatFlows(2, TimeStepNo, jsubgroup, isubgroup) += CondValue
                                                 Sub3SubmodelGroupHeatFlows(3, TimeStepNo, jsubgroup, isubgroup) -= HeatFlowI
                                             ElseIf .CondType = "Rk" Then
-                                                If iNode Or jNode Then
+                                                If (iNode Or jNode) And TimeStepNo = 0 Then
                                                     MsgBox("Error Processing one-way conductors")
                                                 End If
                                                 HeatFlowI = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
@@ -224,6 +225,7 @@ errhandler:
                             Else
                                 k5 = Temps.GetNodeIndex(SubJIstr)
                             End If
+                            If j4 = -1 Or k5 = -1 Then PrevSubI = ""
                             If (((j4 <> -1) And (k5 <> -1))) Then
                                 If PrevSubI <> SubIStr Then
                                     If NSubIndex(j4) = -1 Then
@@ -276,7 +278,7 @@ errhandler:
                                                 If Not jNode Then Sub3SubmodelGroupHeatFlowsB(0, TimeStepNo, jsubgroup, isubgroup) += CondValue
                                                 If Not jNode Then Sub3SubmodelGroupHeatFlowsB(1, TimeStepNo, jsubgroup, isubgroup) -= HeatFlowI
                                             ElseIf .CondType = "R" Then
-                                                If iNode Or jNode Then
+                                                If (iNode Or jNode) And TimeStepNo = 0 Then
                                                     MsgBox("Error Processing one-way conductors")
                                                 End If
                                                 HeatFlowI = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
@@ -285,7 +287,7 @@ errhandler:
                                                 Sub3SubmodelGroupHeatFlowsB(2, TimeStepNo, jsubgroup, isubgroup) += CondValue
                                                 Sub3SubmodelGroupHeatFlowsB(3, TimeStepNo, jsubgroup, isubgroup) -= HeatFlowI
                                             ElseIf .CondType = "Rk" Then
-                                                If iNode Or jNode Then
+                                                If (iNode Or jNode) And TimeStepNo = 0 Then
                                                     MsgBox("Error Processing one-way conductors")
                                                 End If
                                                 HeatFlowI = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
@@ -349,6 +351,7 @@ errhandler:
                             Else
                                 k5 = Temps.GetNodeIndex(SubJIstr)
                             End If
+                            If j4 = -1 Or k5 = -1 Then PrevSubI = ""
                             If (((j4 <> -1) And (k5 <> -1))) Then
                                 If PrevSubI <> SubIStr Then
                                     If NSubIndex(j4) = -1 Then
@@ -401,7 +404,7 @@ errhandler:
                                                 If Not jNode Then Sub3SubmodelGroupHeatFlowsC(0, TimeStepNo, jsubgroup, isubgroup) += CondValue
                                                 If Not jNode Then Sub3SubmodelGroupHeatFlowsC(1, TimeStepNo, jsubgroup, isubgroup) -= HeatFlowI
                                             ElseIf .CondType = "R" Then
-                                                If iNode Or jNode Then
+                                                If (iNode Or jNode) And TimeStepNo = 0 Then
                                                     MsgBox("Error Processing one-way conductors")
                                                 End If
                                                 HeatFlowI = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
@@ -410,7 +413,7 @@ errhandler:
                                                 Sub3SubmodelGroupHeatFlowsC(2, TimeStepNo, jsubgroup, isubgroup) += CondValue
                                                 Sub3SubmodelGroupHeatFlowsC(3, TimeStepNo, jsubgroup, isubgroup) -= HeatFlowI
                                             ElseIf .CondType = "Rk" Then
-                                                If iNode Or jNode Then
+                                                If (iNode Or jNode) And TimeStepNo = 0 Then
                                                     MsgBox("Error Processing one-way conductors")
                                                 End If
                                                 HeatFlowI = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
