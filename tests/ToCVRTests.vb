@@ -66,6 +66,23 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' An output of one node (RACK.5, T 20 then 25, Q 3 then 4) gives one-node temperature and
+    ''' heat blocks: the heat block after the temperatures still reads back.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_OneNodeOutput_ReadsBackEveryBlock()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar, Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        File.WriteAllText(Folder & "one.out", String.Join(vbLf, {"                         S I N D A / F L U I N T", "",
+            " SUBMODEL NAME = RACK", " PROBLEM TIME =     0.0000 VS. TIMEND =   100.0000", " NUMBER OF ITERATIONS = 3 VS. NLOOPT= 100", " DIFFUSION NODES", " T     5=    20.000", " Q     5=    3.0000", "",
+            " SUBMODEL NAME = RACK", " PROBLEM TIME =   100.0000 VS. TIMEND =   100.0000", " NUMBER OF ITERATIONS = 4 VS. NLOOPT= 100", " DIFFUSION NODES", " T     5=    25.000", " Q     5=    4.0000", ""}))
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-TQ {0}one.out", Folder))
+        Map.LoadBHFData(Folder & "one.cvr")
+        Assert.Equal(25.0F, Map.Temps.GetDataPoint(Map.Temps.GetNodeIndex("RACK.5"), 1))
+        Assert.Equal(4.0F, Map.Heats.GetDataPoint(Map.Heats.GetNodeIndex("RACK.5"), 1))
+    End Sub
+
+    ''' <summary>
     ''' A heat rate output whose records start at time 0 with no steady record (rack.hrt: RACK.5's
     ''' Q 10, 12, 14 at 0, 100, 200) counts from its first record: RACK.5 sees WALL.1 (rack.rdk,
     ''' 0.005) at 15, 16, 17 C, so its sink at 0 is ((Rad(0.005, 15) + 10) / 0.005 / sigma)^1/4
