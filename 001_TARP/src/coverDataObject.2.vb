@@ -145,9 +145,9 @@ Partial Public Class coverDataObject
                         .SheetName = "Temp"
                         .SourceParameter = "T"
                         ' Bfilepos moves on by the count the header read returns, so the next pass
-                        ' reads the following block's type byte. It moves only when more than one
-                        ' node was loaded.
-                        If .NoNodes > 1 Then
+                        ' reads the following block's type byte. It moves only when a node was
+                        ' loaded.
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
@@ -166,7 +166,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Heat"
                         .SourceParameter = "Q"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
@@ -185,7 +185,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Cond"
                         .SourceParameter = "G"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
@@ -204,7 +204,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Cap"
                         .SourceParameter = "C"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
@@ -246,7 +246,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "EnvHeat"
                         .SourceParameter = "Env"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
@@ -265,7 +265,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Backload"
                         .SourceParameter = "BL"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
@@ -284,7 +284,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "EqSinks"
                         .SourceParameter = "Sink"
-                        If .NoNodes > 1 Then
+                        If .NoNodes > 0 Then
                             Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                         End If
                     End With
