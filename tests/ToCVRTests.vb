@@ -66,15 +66,12 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
-    ''' An output of one node (RACK.5, T 20 then 25, Q 3 then 4) gives one-node temperature and
-    ''' heat blocks: the heat block after the temperatures still reads back.
+    ''' An output of one node (one.out: RACK.5, T 20 then 25, Q 3 then 4) gives one-node
+    ''' temperature and heat blocks: the heat block after the temperatures still reads back.
     ''' </summary>
     <Fact>
     Public Sub ConvertFiles_OneNodeOutput_ReadsBackEveryBlock()
         Dim Folder As String = Inputs() & Path.DirectorySeparatorChar, Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
-        File.WriteAllText(Folder & "one.out", String.Join(vbLf, {"                         S I N D A / F L U I N T", "",
-            " SUBMODEL NAME = RACK", " PROBLEM TIME =     0.0000 VS. TIMEND =   100.0000", " NUMBER OF ITERATIONS = 3 VS. NLOOPT= 100", " DIFFUSION NODES", " T     5=    20.000", " Q     5=    3.0000", "",
-            " SUBMODEL NAME = RACK", " PROBLEM TIME =   100.0000 VS. TIMEND =   100.0000", " NUMBER OF ITERATIONS = 4 VS. NLOOPT= 100", " DIFFUSION NODES", " T     5=    25.000", " Q     5=    4.0000", ""}))
         ToCVR.ToCVR.COVeRScratchDirectory = Folder
         ToCVR.ToCVR.ConvertFiles(String.Format("-TQ {0}one.out", Folder))
         Map.LoadBHFData(Folder & "one.cvr")
@@ -163,6 +160,23 @@ Public Class ToCVRTests
             Row = FlowRow(Flows, "SPACE.1", "R")
             Assert.Equal(0.031, CDbl(GridCell(Flows, Row, 6)), 5)
             Assert.Equal(Rad(0.031, -270) - Rad(0.031, 20), CDbl(GridCell(Flows, Row, 7)), 1)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' COVeR opens the .cvr of a one-node output (one.out) and reads its heat block, which
+    ''' follows the one-node temperature block.
+    ''' </summary>
+    <Fact>
+    Public Sub Cover_OpensOneNodeCvrFile_ReadsEveryBlock()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-TQ {0}one.out", Folder))
+        Dim Cover As COVeR = OpenCover(Nothing, Folder & "one.cvr")
+        Try
+            Assert.Equal(4.0F, coverGlobals.CoverData.Heats.GetDataPoint(coverGlobals.CoverData.Heats.GetNodeIndex("RACK.5"), 1))
         Finally
             CloseCover(Cover)
         End Try
