@@ -200,7 +200,7 @@ Partial Public Class tarpSession
                                                 Sub3SubmodelGroupHeatFlowsD(1, ts, JGroup, IGroup) -= ConductorHF
                                             End If
                                         ElseIf tmp.CondType = "R" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -213,7 +213,7 @@ Partial Public Class tarpSession
                                             Sub3SubmodelGroupHeatFlowsD(2, ts, JGroup, IGroup) += ConductorValue
                                             Sub3SubmodelGroupHeatFlowsD(3, ts, JGroup, IGroup) -= ConductorHF
                                         ElseIf tmp.CondType = "Rk" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -394,7 +394,7 @@ L0:
                                                 Sub3SubmodelGroupHeatFlowsE(1, ts, JGroup, IGroup) -= ConductorHF
                                             End If
                                         ElseIf tmp.CondType = "R" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -404,7 +404,7 @@ L0:
                                             Sub3SubmodelGroupHeatFlowsE(2, ts, JGroup, IGroup) += ConductorValue
                                             Sub3SubmodelGroupHeatFlowsE(3, ts, JGroup, IGroup) -= ConductorHF
                                         ElseIf tmp.CondType = "Rk" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -582,7 +582,7 @@ L0:
                                                 Sub3SubmodelGroupHeatFlowsF(1, ts, JGroup, IGroup) -= ConductorHF
                                             End If
                                         ElseIf tmp.CondType = "R" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -592,7 +592,7 @@ L0:
                                             Sub3SubmodelGroupHeatFlowsF(2, ts, JGroup, IGroup) += ConductorValue
                                             Sub3SubmodelGroupHeatFlowsF(3, ts, JGroup, IGroup) -= ConductorHF
                                         ElseIf tmp.CondType = "Rk" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
