@@ -147,7 +147,7 @@ Partial Public Class tarpSession
                                             ' A radiation conductor with a negative node only
                                             ' raises a message. Both sides still receive the sums
                                             ' below.
-                                            If IZero Or JZero Then
+                                            If (IZero Or JZero) And J = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             ' Both temperatures are shifted by Toffset before the
@@ -163,7 +163,7 @@ Partial Public Class tarpSession
                                             Sub3SubmodelGroupHeatFlowsG(2, J, CT, CurSGroup) += CondFactor
                                             Sub3SubmodelGroupHeatFlowsG(3, J, CT, CurSGroup) -= QK
                                         ElseIf C.CondType = "Rk" Then
-                                            If IZero Or JZero Then
+                                            If (IZero Or JZero) And J = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             QK = -CondFactor * SigmaVal * (((NIVal) + Toffset) ^ 4 - ((NJVal) + Toffset) ^ 4)
@@ -316,7 +316,7 @@ HandleError:
                                             If Not JZero Then Sub3SubmodelGroupHeatFlowsH(0, J, CT, CurSGroup) += CondFactor
                                             If Not JZero Then Sub3SubmodelGroupHeatFlowsH(1, J, CT, CurSGroup) -= QK
                                         ElseIf C.CondType = "R" Then
-                                            If IZero Or JZero Then
+                                            If (IZero Or JZero) And J = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             QK = -CondFactor * SigmaVal * (((NIVal) + Toffset) ^ 4 - ((NJVal) + Toffset) ^ 4)
@@ -325,7 +325,7 @@ HandleError:
                                             Sub3SubmodelGroupHeatFlowsH(2, J, CT, CurSGroup) += CondFactor
                                             Sub3SubmodelGroupHeatFlowsH(3, J, CT, CurSGroup) -= QK
                                         ElseIf C.CondType = "Rk" Then
-                                            If IZero Or JZero Then
+                                            If (IZero Or JZero) And J = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             QK = -CondFactor * SigmaVal * (((NIVal) + Toffset) ^ 4 - ((NJVal) + Toffset) ^ 4)
@@ -474,7 +474,7 @@ HandleError:
                                             If Not JZero Then Sub3SubmodelGroupHeatFlowsI(0, J, CT, CurSGroup) += CondFactor
                                             If Not JZero Then Sub3SubmodelGroupHeatFlowsI(1, J, CT, CurSGroup) -= QK
                                         ElseIf C.CondType = "R" Then
-                                            If IZero Or JZero Then
+                                            If (IZero Or JZero) And J = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             QK = -CondFactor * SigmaVal * (((NIVal) + Toffset) ^ 4 - ((NJVal) + Toffset) ^ 4)
@@ -483,7 +483,7 @@ HandleError:
                                             Sub3SubmodelGroupHeatFlowsI(2, J, CT, CurSGroup) += CondFactor
                                             Sub3SubmodelGroupHeatFlowsI(3, J, CT, CurSGroup) -= QK
                                         ElseIf C.CondType = "Rk" Then
-                                            If IZero Or JZero Then
+                                            If (IZero Or JZero) And J = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             QK = -CondFactor * SigmaVal * (((NIVal) + Toffset) ^ 4 - ((NJVal) + Toffset) ^ 4)
