@@ -184,7 +184,7 @@ Partial Public Class tarpSession
                                     ElseIf Conductor.CondType = "R" Then
                                         ' Radiative one-way conductors are reported but still
                                         ' booked in both directions.
-                                        If ONE_WAY_FROM Or ONE_WAY_TO Then MsgBox("Error Processing one-way conductors")
+                                        If (ONE_WAY_FROM Or ONE_WAY_TO) And R9 = 0 Then MsgBox("Error Processing one-way conductors")
                                         'Radiant Link
                                         Step0 = -Cond * coverGlobals.SigmaVal * ((Heat0 + coverGlobals.Toffset) ^ 4 - (Heat1 + coverGlobals.Toffset) ^ 4)
                                         ' Layers 2 and 3 hold R conductance and flow. Rk uses
@@ -194,7 +194,7 @@ Partial Public Class tarpSession
                                         Sub3SubmodelGroupHeatFlowsJ(2, R9, JnodeSubID, FnodeSubID) += Cond
                                         Sub3SubmodelGroupHeatFlowsJ(3, R9, JnodeSubID, FnodeSubID) -= Step0
                                     ElseIf Conductor.CondType = "Rk" Then
-                                        If ONE_WAY_FROM Or ONE_WAY_TO Then MsgBox("Error Processing one-way conductors")
+                                        If (ONE_WAY_FROM Or ONE_WAY_TO) And R9 = 0 Then MsgBox("Error Processing one-way conductors")
                                         'Radiant Link
                                         Step0 = -Cond * coverGlobals.SigmaVal * ((Heat0 + coverGlobals.Toffset) ^ 4 - (Heat1 + coverGlobals.Toffset) ^ 4)
                                         Sub3SubmodelGroupHeatFlowsJ(4, R9, FnodeSubID, JnodeSubID) += Cond
