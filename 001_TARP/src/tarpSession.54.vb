@@ -83,6 +83,7 @@ Partial Public Class tarpSession
                         'If we are changing Submodels, get new index
                         If Insubmodel <> DofJ Then
                             I = Temps.GetNodeIndex(DofJ)
+                            Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
@@ -302,6 +303,7 @@ L0:
                         'If we are changing Submodels, get new index
                         If Insubmodel <> DofJ Then
                             I = Temps.GetNodeIndex(DofJ)
+                            Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
@@ -490,6 +492,7 @@ L0:
                         'If we are changing Submodels, get new index
                         If Insubmodel <> DofJ Then
                             I = Temps.GetNodeIndex(DofJ)
+                            Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
