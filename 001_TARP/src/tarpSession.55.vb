@@ -70,6 +70,7 @@ Partial Public Class tarpSession
                         If CurCondKey <> CurKeyI Then
                             'if key has changed since last reading do new find
                             NI = Temps.GetNodeIndex(CurKeyI)
+                            CurCondKey = ""
                         End If
                         ' First tries the row after the previous J node, which matches when
                         ' conductors list J nodes in Temps order. Otherwise it does a full lookup.
@@ -250,6 +251,7 @@ HandleError:
                         If CurCondKey <> CurKeyI Then
                             'if key has changed since last reading do new find
                             NI = Temps.GetNodeIndex(CurKeyI)
+                            CurCondKey = ""
                         End If
                         ' Same J-node shortcut as in the G method: try the next Temps row, then
                         ' fall back to a full lookup.
@@ -408,6 +410,7 @@ HandleError:
                         If CurCondKey <> CurKeyI Then
                             'if key has changed since last reading do new find
                             NI = Temps.GetNodeIndex(CurKeyI)
+                            CurCondKey = ""
                         End If
                         ' Same J-node shortcut as in the G method: try the next Temps row, then
                         ' fall back to a full lookup.
