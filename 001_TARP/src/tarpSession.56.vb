@@ -79,6 +79,7 @@ Partial Public Class tarpSession
 
                         If LastFnodestr <> FnodeStr Then
                             F = Temps.GetNodeIndex(FnodeStr)
+                            LastFnodestr = ""
                         End If
                         'Next check to see if next J node index may be the next index position to start...
                         If JnodeIndex + 1 <> Temps.NoNodes Then
