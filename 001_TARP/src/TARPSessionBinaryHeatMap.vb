@@ -117,6 +117,7 @@ L0:
                         If PreviousNodeIGroupName <> NodeIGroupName Then
                             'Removed NodeGroup lookup...Using Submodel names now instead 20111201(v15014)
                             FromNodeIGroupName = Temps.GetNodeIndex(NodeIGroupName)
+                            PreviousNodeIGroupName = ""
                         End If
                         ' m keeps the J node index from the previous conductor. When J nodes
                         ' arrive in node order, checking m + 1 first avoids a full lookup. When m
@@ -319,6 +320,7 @@ L0:
                         'Removed NodeGroup lookup...Using Submodel names now instead 20111201(v15014)
                         If PreviousNodeIGroupName <> NodeIGroupName Then
                             FromNodeIGroupName = Temps.GetNodeIndex(NodeIGroupName)
+                            PreviousNodeIGroupName = ""
                         End If
                         If (m + 1) <> Temps.NoNodes Then
                             If NodeJGroupName = Temps.GetNodeStr(m + 1) Then
