@@ -83,6 +83,7 @@ Inherits Control
                         CondModelJ = TC.SubmodelJ.Trim & TC.NodeJ.ToString.Replace("-", "")
                         If LastCondModelI <> CondModelI Then
                             SubI = Temps.GetNodeIndex(CondModelI)
+                            LastCondModelI = ""
                         End If
                         ' Fast path for J nodes that follow in Temps order: if the next index
                         ' holds the J name, it is taken without a search. The NoNodes check stops
@@ -273,6 +274,7 @@ L0:
                         CondModelJ = TC.SubmodelJ.Trim & TC.NodeJ.ToString.Replace("-", "")
                         If LastCondModelI <> CondModelI Then
                             SubI = Temps.GetNodeIndex(CondModelI)
+                            LastCondModelI = ""
                         End If
                         If SubJ + 1 <> Temps.NoNodes AndAlso CondModelJ = Temps.GetNodeStr(SubJ + 1) Then
                             SubJ = SubJ + 1
