@@ -96,6 +96,7 @@ Partial Public Class tarpSession
                             curNodeJ = .SubmodelJ.Trim & .NodeJ.ToString.Replace("-", "")
                             If curNodeI <> CurCon Then 'NodeI different than previous node... 
                                 GIndexI = Me.Temps.GetNodeIndex(curNodeI)
+                                CurCon = ""
                             End If
 
                             ' Fast path: the J node is first assumed to be the node right after
@@ -113,7 +114,7 @@ Partial Public Class tarpSession
                             End If
 
                             ' Conductors with either node missing from Temps are skipped entirely
-                            ' and change neither cache.
+                            ' and leave the group cache as it is.
                             If GIndexI <> -1 And GIndexJ <> -1 Then
                                 'Find Group Indeces and place data
                                 'Group Indeces are found through a search of the Node index file
@@ -308,6 +309,7 @@ E:
                             curNodeJ = .SubmodelJ.Trim & .NodeJ.ToString.Replace("-", "")
                             If curNodeI <> CurCon Then 'NodeI different than previous node... 
                                 GIndexI = Me.Temps.GetNodeIndex(curNodeI)
+                                CurCon = ""
                             End If
 
                             If GIndexJ + 1 <> Temps.NoNodes Then
