@@ -209,6 +209,37 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' A conductor whose J node has no temperatures is skipped, and the next conductor from the
+    ''' node before it still takes that node's temperatures. The 31 conductors put BOX.2 (BOX.10
+    ''' to PANEL.10, G = 0.25), PANEL.1 from PANEL.20 to a node the output lacks, then BOX.2
+    ''' again in each slice of submodel workers D to J, after ten PANEL.1 inside PANEL.
+    ''' </summary>
+    <Fact>
+    Public Sub SubmodelHeatFlowsAfterASkippedConductor()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Nodes() As String = tarpGlobals.tmmNodeList
+        Try
+            Dim Load As Threading.Thread = Member(coverGlobals.CoverData, "MakeSubmodelHeatFlowsThread")
+            If Load IsNot Nothing Then Load.Join()
+            With coverGlobals.CoverData.BHF
+                Dim Conductors = .TMMNetwork.tmmConductors.Cast(Of ThermalModel.tmmConductorsCollection.tmmConductor).ToArray
+                Dim Box2 = Conductors.First(Function(c) c.Submodel = "BOX." And c.CondNo = 2), Panel1 = Conductors.First(Function(c) c.Submodel = "PANEL." And c.CondNo = 1)
+                tarpGlobals.tmmNodeList = Nodes.Concat({"BOX.99"}).ToArray
+                Dim Lost As New ThermalModel.tmmConductorsCollection.tmmConductor With {.SubmodelIndex = Panel1.SubmodelIndex, .CondNo = 1, .CondType = "L", .NodeIIndex = Panel1.NodeJIndex, .NodeJIndex = Nodes.Length}
+                .TMMNetwork.tmmConductors.Clear()
+                For i As Integer = 0 To 30
+                    CType(.TMMNetwork.tmmConductors, IList).Add(If(i < 10, Panel1, {Box2, Lost, Box2}((i - 10) Mod 3)))
+                Next
+                .MakeSubmodelHeatFlowsAthruJ()
+                ' 14 times the -2.5 W from BOX.10 (30) to PANEL.10 (20) at time 0.
+                Assert.Equal(-35.0!, .MajorSubmodelGroupHeatFlows(1, 0, 0, 1))
+            End With
+        Finally
+            tarpGlobals.tmmNodeList = Nodes
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A .cvr file whose extension is in capitals (MODEL.CVR) keeps its contents when the idle
     ''' group and submodel heat flow panels are clicked: the heat flows go to MODEL.chf and
     ''' MODELSub.chf beside it.
