@@ -255,6 +255,7 @@ Partial Public Class tarpSession
                 Exit Sub
 
 MsgOnError:
+                IsRunning = False
                 MsgBox("Error occurred in tarpBinaryHeatmap.ReadFromSession" & Chr(13) & Chr(10) & "Last line read was " & CurrInputLine & Chr(13) & Chr(10) & Err.Description & Chr(13) & Chr(10) & "Please contact Contoso Analytics at support@contoso.example")
             End Sub
 
