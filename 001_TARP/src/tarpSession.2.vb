@@ -878,6 +878,7 @@ FixX2:
 ' Any runtime error in this method lands here. The message shows the last checkpoint and the last
 ' line read, and the method ends with whatever was loaded so far left in place.
 TroubleShoot:
+        tarpGlobals.IsRunning = False
         MsgBox("Error occurred in tarpSession.ReadSession" & vbCrLf & _
                "Last known checkpoint was " & DebugText & vbCrLf & _
                "Last line read was " & TextLine & vbCrLf & _
