@@ -528,10 +528,18 @@ Public Class RadkTests
             Assert.Equal("2.25", H(1, Panel))
             Map.SetHeatFlowData("", "", "Panel", 1, "Type then Heat", 0, True, 7)
             Assert.Equal({"0.003", "0.003"}, {Map.HeatFlowData(Box + 8, Panel), Map.HeatFlowData(Panel + 8, Box)})
+            ' A node's grid lists every link of the node, also when the node's run in the sorted
+            ' conductor ends starts at entry 1: BOX.20 is only a J end, after BOX.10.
+            Map.SetHeatFlowData("BOX.20", "", "", 0, "Type then Node", 0, True, 0)
+            H = Map.HeatFlowData
+            Assert.Equal(9, H.GetUpperBound(0))
+            Assert.Equal({"BOX.10", "L", "1.00000", "-5.000"}, {H(7, 3), H(7, 4), H(7, 5), H(7, 6)})
+            Assert.Equal({"BOX.10", "R", "PANEL.20", "R"}, {H(8, 3), H(8, 4), H(9, 3), H(9, 4)})
         Finally
             coverGlobals.ShowTemperatures = Shown(0) : coverGlobals.ShowConductances = Shown(1) : coverGlobals.ShowHeatFlows = Shown(2)
         End Try
         Main.Dispose()
     End Sub
+
 #End Region
 End Class
