@@ -541,5 +541,26 @@ Public Class RadkTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' COVeR links a network of a single conductor.
+    ''' </summary>
+    <Fact>
+    Public Sub CondLinks_LinkANetworkOfOneConductor()
+        Dim Work As String = NewWork("heatmap"), Main As tarpMain = StartMain(Work, "heatmap")
+        Dim Map = tarpSession.tarpStaticHeatmaps(0).HeatMapData, Nodes As Boolean = coverGlobals.HFCalculateNodes
+        File.WriteAllLines(Path.Combine(Work, "one.inp"), {"HEADER NODE DATA, PANEL", "       10, 20.0, 1.5", "       20, 25.0, 1.5", "HEADER CONDUCTOR DATA, PANEL", "        1, 10, 20, 0.5"})
+        Map.TMMInputFile = Path.Combine(Work, "one.inp")
+        tarpGlobals.IsRunning = True
+        Map.LoadData(True, tarpGlobals.CurSession.Status, tarpGlobals.CurSession.Progress)
+        tarpGlobals.IsRunning = False
+        Assert.Equal(1, Map.TMMNetwork.tmmConductors.Count)
+        Try
+            coverGlobals.HFCalculateNodes = True
+            Map.MakeCondLinks()
+        Finally
+            coverGlobals.HFCalculateNodes = Nodes
+        End Try
+        Main.Dispose()
+    End Sub
 #End Region
 End Class
