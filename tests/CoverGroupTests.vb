@@ -240,6 +240,21 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' A .chf file cut short fails to read back, and is then free to be written again.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatFlowCacheCutShortIsReleased()
+        Dim Chf As String = Path.Combine(Path.GetTempPath(), "CoverGroupTests_" & Guid.NewGuid.ToString("N") & ".chf")
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.Temps = New tarpSession.tarpDataSetCollection.tarpDataSet
+        File.WriteAllBytes(Chf, BitConverter.GetBytes(1).Concat(BitConverter.GetBytes(0)).ToArray)
+        Assert.ThrowsAny(Of Exception)(Sub() Map.ReadGroupHeatFlowsFromBINSparse(Chf))
+        Using Again As New FileStream(Chf, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+        File.Delete(Chf)
+    End Sub
+
+    ''' <summary>
     ''' A .cvr file whose extension is in capitals (MODEL.CVR) keeps its contents when the idle
     ''' group and submodel heat flow panels are clicked: the heat flows go to MODEL.chf and
     ''' MODELSub.chf beside it.
