@@ -149,7 +149,7 @@ StartOFLoop:
                         For Counter = 0 To ValidUnitSplit - 1
                             If TempArray(Counter) = "F" Then TempArray(Counter) = "°F"
                             If TempArray(Counter) = "C" Then TempArray(Counter) = "°C"
-                            If Asc(TempArray(Counter).Substring(0, 1)) = 63 Then TempArray(Counter) = "°" & TempArray(Counter).Substring(1)
+                            If TempArray(Counter) <> "" AndAlso Asc(TempArray(Counter).Substring(0, 1)) = 63 Then TempArray(Counter) = "°" & TempArray(Counter).Substring(1)
                         Next Counter
                     End If
 
