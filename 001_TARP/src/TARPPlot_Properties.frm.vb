@@ -521,7 +521,7 @@ Partial Friend Class tarpPlot_Properties
 			Next i
 
 			For i = 0 To tarpSession.tarpPlots.Count - 1
-				If tarpSession.tarpPlots(i).SheetName.ToUpper = tmp.ToUpper Then
+				If tarpSession.tarpPlots(i).SheetName <> CurrentPlot.SheetName AndAlso tarpSession.tarpPlots(i).SheetName.ToUpper = tmp.ToUpper Then
                     MsgBox(tmp & " already exists as a Plot")
 					Plot_Sheet.Text = CurrentPlot.SheetName
 					Cancel = True
