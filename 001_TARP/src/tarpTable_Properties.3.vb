@@ -268,7 +268,6 @@ Partial Class tarpTable_Properties
     Private Sub ImageCombo_DrawItem(sender As Object, e As System.Windows.Forms.DrawItemEventArgs) Handles Global_BackColor_1.DrawItem, Global_ForeColor_1.DrawItem, Global_BackColor_8.DrawItem, Global_ForeColor_8.DrawItem, Global_BackColor_4.DrawItem, Global_ForeColor_4.DrawItem, Global_BackColor_7.DrawItem, Global_ForeColor_7.DrawItem, Global_BackColor_3.DrawItem, Global_ForeColor_3.DrawItem, Global_BackColor_6.DrawItem, Global_ForeColor_6.DrawItem, Global_BackColor_2.DrawItem, Global_ForeColor_2.DrawItem, Global_BackColor_5.DrawItem, Global_ForeColor_5.DrawItem, Condition1_ForeColor.DrawItem, Condition1_BackColor.DrawItem, Condition2_ForeColor.DrawItem, Condition2_BackColor.DrawItem, Condition3_ForeColor.DrawItem, Condition3_BackColor.DrawItem
         Dim LocalImages As ImageList = TextColorImages
         Dim combo As ComboBox = CType(sender, ComboBox)
-        Dim img As Image
 
         ' Text color: black, or white when the item is selected.
         Dim b As System.Drawing.Color = System.Drawing.Color.FromKnownColor(System.Drawing.KnownColor.Black)
@@ -278,7 +277,6 @@ Partial Class tarpTable_Properties
         Dim f As Font = e.Font
         ' Index is -1 when there is no item to draw, and then nothing is painted.
         If e.Index >= 0 Then
-            img = LocalImages.Images(e.Index)
             e.DrawBackground()
             e.DrawFocusRectangle()
             LocalImages.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
