@@ -756,7 +756,6 @@ EventExitSub:
         Dim Listbox As System.Windows.Forms.ComboBox
         Dim NewColor As System.Drawing.Color
         Dim NewFont As System.Drawing.Font
-        Dim NewImage As System.Drawing.Image
         If sender.Name = "Line_Style" Then
             Imagelist = LineTypeImages
             Listbox = Line_Style
@@ -784,7 +783,6 @@ EventExitSub:
         End If
         NewFont = e.Font
         If e.Index >= 0 Then
-            NewImage = Imagelist.Images(e.Index)
             e.DrawBackground()
             e.DrawFocusRectangle()
             Imagelist.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
