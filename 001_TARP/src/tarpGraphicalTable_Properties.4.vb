@@ -349,7 +349,6 @@ Partial Public Class tarpGraphicalTable_Properties
             UP1_BackColor.DrawItem, UP2_BackColor.DrawItem, Up3_BackColor.DrawItem, UP4_BackColor.DrawItem, UP5_BackColor.DrawItem, UP6_BackColor.DrawItem,
             Line_Color.DrawItem, Line_Weight.DrawItem, UP5_ForeColor.DrawItem, UP6_ForeColor.DrawItem
         ' Uses the images to draw the list items
-        Dim curImg As Image
         Dim brush As Color
         Dim fnt As Font
         Dim imglist As ImageList
@@ -389,7 +388,6 @@ Partial Public Class tarpGraphicalTable_Properties
         End If
 
         ' draw the background
-        curImg = imglist.Images(e.Index)
         e.DrawBackground()
         e.DrawFocusRectangle()
 
