@@ -486,7 +486,7 @@ Exit_here:
 		Next
 	End Sub
 
-	Private Sub Axis_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XMin.SelectedIndexChanged, XMax.SelectedIndexChanged, XMajor.TextChanged, XMinor.TextChanged, Plot_Title.TextChanged
+	Private Sub Axis_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XMin.SelectedIndexChanged, XMax.SelectedIndexChanged, XMin.TextChanged, XMax.TextChanged, XMajor.TextChanged, XMinor.TextChanged, Plot_Title.TextChanged
         PlotChanged = True
 	End Sub
 
@@ -832,7 +832,7 @@ Exit_here:
             If Set_Back_to_None_for_NonFillable.CheckState = CheckState.Checked AndAlso (Marker_Symbol.Text = "X" Or Marker_Symbol.Text = "Dash" Or Marker_Symbol.Text = "Minus" Or Marker_Symbol.Text = "Plus" Or Marker_Symbol.Text = "Star") Then
                 Marker_BackColor.Text = "None"
             Else
-                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked Then Line_Color.Text = Marker_BackColor.Text
+                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked AndAlso Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then Line_Color.Text = Marker_BackColor.Text
                 If Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then Marker_ForeColor.Text = Marker_BackColor.Text
             End If
         End If
@@ -843,6 +843,16 @@ Exit_here:
 
     Private Sub NoCharts_ValueChanged(sender As Object, e As EventArgs) Handles NoCharts.TextChanged
         Dim K, Start As Integer
+        ' Pending edits of the selected series are written while the rows in Tag still match.
+        If SeriesPropertyChanged AndAlso Not IsNothing(CurrentPlot) AndAlso Not IsNothing(Series_List.Tag) Then
+            Dim argString1 As String = Series_List.Tag.ToString
+            Dim argc As Boolean = True
+            Dim N As Integer
+            Dim Parts() As String = Common.ParseString(argString1, ",", N, argc)
+            For K = 1 To N - 1
+                UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(K)) + 1))
+            Next K
+        End If
         If SeriesChartNo.Text.Trim <> "" Then
             Start = CInt(SeriesChartNo.Text)
         Else
@@ -875,6 +885,8 @@ Exit_here:
                 End If
             Next K
             ReDim Preserve CurrentPlot.SeriesData(J - 1)
+            Series_List.Tag = ""
+            SeriesPropertyChanged = False
             Series_List.Items.Clear()
             For K = 1 To CurrentPlot.SeriesData.GetUpperBound(0) 'For each series, add the source variable and the node number to the list
                 Series_List.Items.Add(CurrentPlot.SeriesData(K).SourceSheetName & ":" & CurrentPlot.SeriesData(K).NodeNo & " (" & CurrentPlot.SeriesData(K).ChartLocation.ToString & ")")
