@@ -747,7 +747,6 @@ Exit_here:
     End Sub
     Private Sub ImageCombo_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles Line_Style.DrawItem, Line_Color.DrawItem, Line_Weight.DrawItem, Marker_Symbol.DrawItem, Marker_ForeColor.DrawItem, Marker_BackColor.DrawItem
 
-        Dim img As Image
         Dim clr As Color
         Dim fnt As Font
         Dim imgList As System.Windows.Forms.ImageList
@@ -779,7 +778,6 @@ Exit_here:
         ' e.Index is -1 when there is no item to draw, such as an empty edit area, so nothing is
         ' painted then.
         If e.Index >= 0 Then
-            img = imgList.Images(e.Index)
             e.DrawBackground() 'Draw a white background if item is not selected and blue background if item is selected
             e.DrawFocusRectangle() 'Draw focus rectangle if item selected
             'Draw the icon
