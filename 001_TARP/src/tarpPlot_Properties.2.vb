@@ -333,7 +333,7 @@ Partial Friend Class tarpPlot_Properties
             Or (Marker_Symbol.Text = "Star")) Then
                 Marker_BackColor.Text = "None"
             Else
-                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked Then
+                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked AndAlso Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then
                     Line_Color.Text = Marker_BackColor.Text
                 End If
                 If Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then
