@@ -866,7 +866,7 @@ EventExitSub:
                 'These markers can't have a fill color
                 Marker_BackColor.Text = "None"
             Else
-                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked Then
+                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked AndAlso Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then
                     Line_Color.Text = Marker_BackColor.Text
                 End If
                 If Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then
