@@ -613,10 +613,10 @@ EventExitSub:
 	End Sub
 
 	''' <summary>
-	''' Min and Max boxes raise this on a selection change; the division boxes and the title raise
-	''' it on any text change.
+	''' Min and Max boxes raise this on a selection change or typed text; the division boxes and
+	''' the title raise it on any text change.
 	''' </summary>
-	Private Sub Axis_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XMin.SelectedIndexChanged, XMax.SelectedIndexChanged, XMajor.TextChanged, XMinor.TextChanged, YMin.SelectedIndexChanged, YMax.SelectedIndexChanged, YMajor.TextChanged, YMinor.TextChanged, SecYMin.SelectedIndexChanged, SecYMax.SelectedIndexChanged, SecYMajor.TextChanged, SecYMinor.TextChanged, Plot_Title.TextChanged
+	Private Sub Axis_Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XMin.SelectedIndexChanged, XMax.SelectedIndexChanged, XMin.TextChanged, XMax.TextChanged, XMajor.TextChanged, XMinor.TextChanged, YMin.SelectedIndexChanged, YMax.SelectedIndexChanged, YMin.TextChanged, YMax.TextChanged, YMajor.TextChanged, YMinor.TextChanged, SecYMin.SelectedIndexChanged, SecYMax.SelectedIndexChanged, SecYMin.TextChanged, SecYMax.TextChanged, SecYMajor.TextChanged, SecYMinor.TextChanged, Plot_Title.TextChanged
 		PlotChanged = True
 	End Sub
 	
