@@ -262,6 +262,28 @@ Public Class DialogsTests
     End Sub
 
     ''' <summary>
+    ''' A plot's or a table's sheet name changed only in letter case is taken on OK.
+    ''' </summary>
+    <Fact>
+    Public Sub PlotAndTableDialogs_TakeASheetNameChangedOnlyInCase()
+        Dim Main As tarpMain = StartMain()
+        Main.AddItem("DataSets")
+        Dim Plot = tarpSession.tarpPlots(Main.AddItem("Plots"))
+        Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
+        Dim Typed() As String = {Plot.SheetName.ToUpper, Table.SheetName.ToUpper}
+        Dim Messages As Timer = CloseMessages()
+        Dim Dialog As Form = Open("tarpPlot_Properties", Plot)
+        Ctl(Of TextBox)(Dialog, "Plot_Sheet").Text = Typed(0)
+        Ctl(Of Button)(Dialog, "OK").PerformClick()
+        Dialog = Open("tarpTable_Properties", Table)
+        Ctl(Of TextBox)(Dialog, "Sheet_Name").Text = Typed(1)
+        Ctl(Of Button)(Dialog, "OK").PerformClick()
+        Messages.Stop()
+        Assert.Equal(Typed, {Plot.SheetName, Table.SheetName})
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' A marker size typed past the box's range and not yet validated does not stop OK.
     ''' </summary>
     <Fact>
