@@ -84,7 +84,7 @@ Public Class tarpSession
             If FSO2.FolderExists(FSO2.GetParentFolderName(Filename)) Then
             ElseIf CheckSessionDir Then
                 If Filename Like "*\*" Then
-                    Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & Filename
+                    Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & FSO2.GetFileName(Filename)
                     Filename = CollapseDoubledSeparators(Filename)
                 Else
                     Filename = FSO2.GetParentFolderName(CurSession.SessionFilename) & "\" & FSO2.GetFileName(Filename)
