@@ -80,6 +80,19 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' A conductor line that starts in column one and carries a $ comment keeps its number:
+    ''' BOX's conductor 10 is in the network.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_ConductorInColumnOneWithComment_IsInTheNetwork()
+        Dim Folder As String = Inputs(), Inp As String = Path.Combine(Folder, "model.inp")
+        File.WriteAllText(Inp, File.ReadAllText(Inp).Replace("        2, 10, PANEL.10, 0.25" & vbLf, "        2, 10, PANEL.10, 0.25" & vbLf & "10, 20, PANEL.20, 0.1 $ column one" & vbLf))
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Converted(Folder))
+        Assert.Contains(10, Enumerable.Range(0, Map.TMMNetwork.tmmConductors.Count).Select(Function(i) Map.TMMNetwork.tmmConductors(i).CondNo))
+    End Sub
+
+    ''' <summary>
     ''' A heat rate output whose records start at time 0 with no steady record (rack.hrt: RACK.5's
     ''' Q 10, 12, 14 at 0, 100, 200) counts from its first record: RACK.5 sees WALL.1 (rack.rdk,
     ''' 0.005) at 15, 16, 17 C, so its sink at 0 is ((Rad(0.005, 15) + 10) / 0.005 / sigma)^1/4

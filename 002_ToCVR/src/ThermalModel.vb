@@ -99,7 +99,7 @@ Public Class ThermalModel
             Dim i As Integer
             Dim RemoveIndex As Integer
             For i = 0 To Count - 1
-                If Me(i).Submodel & "." & Me(i).CondNo.ToString = CondID Then
+                If Me(i).Submodel & Me(i).CondNo.ToString = CondID Then
                     RemoveIndex = i
                     Exit For
                 End If
@@ -123,7 +123,7 @@ Public Class ThermalModel
         Default Public ReadOnly Property Item(ByVal CondID As String) As tmmConductor
             Get
                 For i = 0 To Count - 1
-                    If CType(List(i), tmmConductor).Submodel & "." & CType(List(i), tmmConductor).CondNo = CondID Then
+                    If CType(List(i), tmmConductor).Submodel & CType(List(i), tmmConductor).CondNo = CondID Then
                         Return List(i)
                     End If
                 Next
@@ -289,7 +289,7 @@ Public Class ThermalModel
                     ElseIf Header = "REGISTER DATA" Then
                         If DataStr.IndexOf("$") <> -1 Then DataStr = DataStr.Substring(0, DataStr.IndexOf("$"))
                         DataStr = DataStr.ToUpper.Trim
-                        If DataStr.Substring(0, 4) = "INT:" Then DataStr = DataStr.Substring(4).Trim
+                        If DataStr.StartsWith("INT:") Then DataStr = DataStr.Substring(4).Trim
                         If DataStr.IndexOf("=") <> -1 Then
                             ' Each "NAME = value" pair goes into the parallel arrays at index j,
                             ' upper-cased and trimmed.
@@ -451,8 +451,7 @@ Public Class ThermalModel
                 End If
             Loop
             ModelStream.Close()
-            ' The temporary file is only deleted on this path; the error handler leaves it in
-            ' place.
+            ' The temporary file is deleted here, and also by the error handler.
             Kill(FSO2.GetParentFolderName(FileName) & "\" & FSO2.GetBaseName(FileName) & "_Expanded.tmp")
         End With
 
@@ -460,6 +459,8 @@ Public Class ThermalModel
 ' Reports the last line, header and submodel seen so the failing input can be found. Nothing is
 ' raised to the caller, and items parsed before the failure stay in the collections.
 ErrHandler:
+        If Not IsNothing(ModelStream) Then ModelStream.Close()
+        If FSO2.FileExists(FSO2.GetParentFolderName(FileName) & "\" & FSO2.GetBaseName(FileName) & "_Expanded.tmp") Then Kill(FSO2.GetParentFolderName(FileName) & "\" & FSO2.GetBaseName(FileName) & "_Expanded.tmp")
         MsgBox("Error reading thermal model: " & FSO2.GetBaseName(FileName) & vbCrLf & _
             "Last known InputStr was: " & vbCrLf & _
             DataStr & vbCrLf & _
@@ -678,7 +679,7 @@ CleanUp:
         Return Nothing
 ErrHandler:
         Stop
-        Resume
+        Resume CleanUp
     End Function
 
     ''' <summary>
@@ -975,7 +976,7 @@ ErrHandler:
         Loop
         If InputStr.IndexOf("$") <> -1 Then
             CommentStr = InputStr.Substring(InputStr.IndexOf("$") + 1).Trim
-            InputStr = InputStr.Substring(1, InputStr.IndexOf("$") - 1).Trim
+            InputStr = InputStr.Substring(0, InputStr.IndexOf("$")).Trim
         End If
         ' Removes every space and upper-cases, so fields are split on commas only.
         InputStr = ReplaceString(InputStr, " ", "").ToUpper
@@ -1360,7 +1361,7 @@ ErrHandler:
                             End If
                             ' Combines the two products as a reciprocal sum, 1/(1/x + 1/y).
                             .CondExpression = "1./(1./(" & NumStr & ") + " & "1./("
-                            NumStr = BasicStr(8) & "*" & BasicStr(9)
+                            NumStr = BasicStr(9) & "*" & BasicStr(10)
                             If NumStr Like "A#*" Or NumStr Like "A(#*)" Then
                                 NumStr = CurrentSubmodel & NumStr
                             End If
@@ -1763,7 +1764,7 @@ ErrHandler:
         If CurrentSubmodel <> "" Then
             CurrentSubmodel &= "."
         End If
-        Do Until InputStr.Substring(0).ToUpper <> "C" And InputStr.Substring(0, 10) <> "       REM"
+        Do Until InputStr.Substring(0).ToUpper <> "C" And Not InputStr.StartsWith("       REM")
             InputStr = TextStream.ReadLine()
             If IsNothing(InputStr) Then
                 Exit Sub
@@ -1772,7 +1773,7 @@ ErrHandler:
         Loop
         If InputStr.IndexOf("$") <> -1 Then
             CommentStr = InputStr.Substring(InputStr.IndexOf("$") + 1).Trim
-            InputStr = InputStr.Substring(1, InputStr.IndexOf("$") - 1).Trim
+            InputStr = InputStr.Substring(0, InputStr.IndexOf("$")).Trim
         End If
         InputStr = ReplaceString(InputStr, " ", "").ToUpper
         If InputStr.Substring(3, 1) = "," And IsNumericPlus(InputStr.Substring(0, 3)) = False Then
@@ -1912,7 +1913,7 @@ ErrHandler:
                 Case "SIM", "SPM"
                     If CInt(NodeNum) < 0 AndAlso CInt(BasicStr(2)) > 0 Then BasicStr(2) = "-" & BasicStr(2)
                     For Index = 1 To BasicStr(1)
-                        tmmNodes.Add(CurrentSubmodel & (CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
+                        tmmNodes.Add(CurrentSubmodel & Math.Abs(CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
                         With tmmNodes(tmmNodes.Count - 1)
                             .NodeNo = CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))
                             .Submodel = CurrentSubmodel
@@ -1979,7 +1980,7 @@ ErrHandler:
                 Case "DIM", "DPM"
                     If CInt(NodeNum) < 0 AndAlso CInt(BasicStr(2)) > 0 Then BasicStr(2) = "-" & BasicStr(2)
                     For Index = 1 To BasicStr(1)
-                        tmmNodes.Add(CurrentSubmodel & (CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
+                        tmmNodes.Add(CurrentSubmodel & Math.Abs(CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
                         With tmmNodes(tmmNodes.Count - 1)
                             .NodeNo = CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))
                             .Submodel = CurrentSubmodel
@@ -2041,7 +2042,7 @@ ErrHandler:
                 Case "BIM"
                     If CInt(NodeNum) < 0 AndAlso CInt(BasicStr(2)) > 0 Then BasicStr(2) = "-" & BasicStr(2)
                     For Index = 1 To BasicStr(1)
-                        tmmNodes.Add(CurrentSubmodel & (CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
+                        tmmNodes.Add(CurrentSubmodel & Math.Abs(CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))).ToString)
                         With tmmNodes(tmmNodes.Count - 1)
                             .NodeNo = CInt(NodeNum) + (Index - 1) * CInt(BasicStr(2))
                             .Submodel = CurrentSubmodel
