@@ -688,7 +688,7 @@ Partial Public Class tarpSession
 
                 ReDim OutputNodeList(NoNodes - 1)
                 For i = 0 To NoNodes - 1
-                    OutputNodeList(i) = OutputNodeList(i)
+                    OutputNodeList(i) = NodeList(i)
                 Next i
 
                 If FormOutput Then
