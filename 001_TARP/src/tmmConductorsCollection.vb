@@ -18,7 +18,7 @@ Partial Public Class ThermalModel
             Dim i As Integer
             Dim RemoveIndex As Integer
             For i = 0 To Count - 1
-                If Me(i).Submodel & "." & Me(i).CondNo.ToString = CondID Then
+                If Me(i).Submodel & Me(i).CondNo.ToString = CondID Then
                     RemoveIndex = i
                     Exit For
                 End If
