@@ -41,8 +41,8 @@ Partial Public Class ThermalModel
             CurrentSubmodel &= "."
         End If
         ' Comment lines are read past, so the record parsed is the first line that fails this
-        ' test. A line shorter than ten characters raises an error here and goes to Err_Handler.
-        While InputStr.Substring(0).ToUpper = "C" Or InputStr.Substring(0, 10) = "       REM"
+        ' test.
+        While InputStr.Substring(0).ToUpper = "C" Or InputStr.StartsWith("       REM")
             InputStr = TextStream.ReadLine
             If IsNothing(InputStr) = True Then Exit Sub
             InputStr = InputStr.Trim
