@@ -209,13 +209,13 @@ Partial Public Class ThermalModel
                         .PreceedingComment = CurrentComment.Trim
                     End With
                 ' Field layout: start node, count, increment, temperature, then two capacitance
-                ' factors in fields 4 and 5. Unlike GEN, the ID here keeps the minus sign of a
+                ' factors in fields 4 and 5. As with GEN, the ID drops the minus sign of a
                 ' negative number.
                 Case "SIM", "SPM"
                     If CInt(NdStr) < 0 AndAlso CInt(ParseArray(2)) > 0 Then ParseArray(2) = "-" & ParseArray(2)
                     For I = 1 To CInt(ParseArray(1))
                         'If AbsNo >>> handled automatically
-                        tmmNodes.Add(CurrentSubmodel & (CInt(NdStr) + (I - 1) * CInt(ParseArray(2))).ToString)
+                        tmmNodes.Add(CurrentSubmodel & Math.Abs(CInt(NdStr) + (I - 1) * CInt(ParseArray(2))).ToString)
                         With tmmNodes(tmmNodes.Count - 1)
                             .NodeNo = CInt(NdStr) + (I - 1) * CInt(ParseArray(2))
                             .Submodel = CurrentSubmodel
@@ -280,7 +280,7 @@ Partial Public Class ThermalModel
                     If CInt(NdStr) < 0 AndAlso CInt(ParseArray(2)) > 0 Then ParseArray(2) = "-" & ParseArray(2)
                     For I = 1 To CInt(ParseArray(1))
                         'If AbsNo >>> handled automatically
-                        tmmNodes.Add(CurrentSubmodel & (CInt(NdStr) + (I - 1) * CInt(ParseArray(2))).ToString)
+                        tmmNodes.Add(CurrentSubmodel & Math.Abs(CInt(NdStr) + (I - 1) * CInt(ParseArray(2))).ToString)
                         With tmmNodes(tmmNodes.Count - 1)
                             .NodeNo = CInt(NdStr) + (I - 1) * CInt(ParseArray(2))
                             .Submodel = CurrentSubmodel
@@ -342,7 +342,7 @@ Partial Public Class ThermalModel
                     If CInt(NdStr) < 0 AndAlso CInt(ParseArray(2)) > 0 Then ParseArray(2) = "-" & ParseArray(2)
                     For I = 1 To CInt(ParseArray(1))
                         'If AbsNo >>> handled automatically
-                        tmmNodes.Add(CurrentSubmodel & (CInt(NdStr) + (I - 1) * CInt(ParseArray(2))).ToString)
+                        tmmNodes.Add(CurrentSubmodel & Math.Abs(CInt(NdStr) + (I - 1) * CInt(ParseArray(2))).ToString)
                         With tmmNodes(tmmNodes.Count - 1)
                             .NodeNo = CInt(NdStr) + (I - 1) * CInt(ParseArray(2))
                             .Submodel = CurrentSubmodel
