@@ -628,11 +628,10 @@ Partial Public Class ThermalModel
                                 stringHold = CurrentSubmodel & stringHold
                             End If
                             ' The two products are combined in series as 1/(1/(f7*f8) +
-                            ' 1/(f8*f9)). With fields 7, 8, 9 = 2, 3, 4, this gives 1./(1./(2*3) +
-                            ' 1./(3*4)), which evaluates to 4. Each product is qualified with the
-                            ' submodel prefix on its own.
+                            ' 1/(f9*f10)). Each product is qualified with the submodel prefix on
+                            ' its own.
                             .CondExpression = "1./(1./(" & stringHold & ") + 1./("
-                            stringHold = dataArray(8) & "*" & dataArray(9)
+                            stringHold = dataArray(9) & "*" & dataArray(10)
                             If stringHold Like "A#*" Or stringHold Like "A(#*)" Then
                                 stringHold = CurrentSubmodel & stringHold
                             End If
