@@ -458,7 +458,7 @@ Partial Public Class tarpSession
                         ' The file is split on "|" only, with a single quote as text qualifier.
                         ' xlOverwriteCells writes into existing cells without inserting rows. A
                         ' foreground refresh finishes the import before the file is killed.
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & GroupDefinitionFileName, Destination:=Sheet.cells(2, 1))
+                        With Sheet.querytables.Add(Connection:="TEXT;" & GroupDefinitionFileName, Destination:=Sheet.cells(2, 1))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -487,7 +487,7 @@ Partial Public Class tarpSession
                         ' Each import's query table is deleted before the next one is added, so
                         ' QueryTables(1) is always the table just created. The imported cell
                         ' values stay on the sheet after the delete.
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        Sheet.QueryTables(1).Delete()
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
 
@@ -571,7 +571,7 @@ Partial Public Class tarpSession
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & WeightingFileName, Destination:=Sheet.cells(2, LeftColumnCount))
+                        With Sheet.querytables.Add(Connection:="TEXT;" & WeightingFileName, Destination:=Sheet.cells(2, LeftColumnCount))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -597,7 +597,7 @@ Partial Public Class tarpSession
                             .Refresh(BackgroundQuery:=False)
                         End With
 
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        Sheet.QueryTables(1).Delete()
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
                         Kill(WeightingFileName)
@@ -657,7 +657,7 @@ Partial Public Class tarpSession
                             tarpGlobals.LogStream.WriteLine(Temp)
                             ' The level label lands in column LeftColumnCount, the name in the
                             ' group-key column next to it, and the values after that.
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & GroupNameValuesFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & GroupNameValuesFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -686,7 +686,7 @@ Partial Public Class tarpSession
                             ' Advancing LastRow places the parameter block directly under the
                             ' group rows.
                             LastRow = LastRow + Count
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
                             ' Autofit covers only columns A to IV, the first 256.
                             xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
                             Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
@@ -797,7 +797,7 @@ Partial Public Class tarpSession
                             Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
                             tarpGlobals.LogStream.WriteLine(Temp)
 
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & ParameterFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & ParameterFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -823,7 +823,7 @@ Partial Public Class tarpSession
                                 .Refresh(BackgroundQuery:=False)
                             End With
 
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
 
                             LastRow = LastRow + Count
 
@@ -1160,7 +1160,7 @@ Partial Public Class tarpSession
                         If FileLen(t2.Filename) > 0 Then
                             ' The hierarchy rows are imported from the saved start row, with level
                             ' labels in column LeftColumnCount.
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(NoParentGroups + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(NoParentGroups + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -1186,7 +1186,7 @@ Partial Public Class tarpSession
                                 .Refresh(BackgroundQuery:=False)
                             End With
 
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
                             Kill(t2.Filename)
                         Else
                             Kill(t2.Filename)
@@ -1274,7 +1274,7 @@ Partial Public Class tarpSession
                     If FileLen(t2.Filename) > 0 Then
                         ' The parameter lookups are imported from StartOffset, below the group
                         ' rows.
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(StartOffset, LeftColumnCount))
+                        With Sheet.querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(StartOffset, LeftColumnCount))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -1300,7 +1300,7 @@ Partial Public Class tarpSession
                             .Refresh(BackgroundQuery:=False)
                         End With
 
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        Sheet.QueryTables(1).Delete()
                         Kill(t2.Filename)
 
                     Else
