@@ -544,7 +544,7 @@ Partial Public Class tarpSession
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
                                 LogStream.WriteLine(strHierarchy)
 
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, 1))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, 1))
 
                                 With qt
                                     .Name = "Data1"
@@ -582,7 +582,7 @@ Partial Public Class tarpSession
                                 End With
 
                                 'This line deletes the querytable from the active worksheet
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
 
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
                                 LogStream.WriteLine(strHierarchy)
@@ -668,7 +668,7 @@ Nextstep:
 
                                 'Below here no longer pertains to GMS Interop
 
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, ColumnCount + 1))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, ColumnCount + 1))
 
                                 With qt
                                     .Name = "Data1"
@@ -697,7 +697,7 @@ Nextstep:
                                 End With
 
                                 'This line deletes the querytable from the active worksheet
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
 
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
                                 LogStream.WriteLine(strHierarchy)
@@ -771,7 +771,7 @@ Nextgrp:
                                     ' the data columns. Example: LeftColumnCount 3 gives level in
                                     ' C, name in D and values from E. Both sides skip steps whose
                                     ' OutputTimeStepsBool is False.
-                                    qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                    qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
 
                                     With qt
                                         .Name = "Data1"
@@ -804,7 +804,7 @@ Nextgrp:
                                     RowEnd += v
 
                                     'This line deletes the querytable from the active worksheet
-                                    xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                    Sheet.QueryTables(1).Delete()
                                     ' Fits the first 256 columns to their new content.
                                     xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
 
@@ -933,7 +933,7 @@ Nextgrp:
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
                                 LogStream.WriteLine(strHierarchy)
 
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -962,7 +962,7 @@ Nextgrp:
                                 End With
 
                                 'Delete Parameter Queries and Connections
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
 
                                 RowEnd += v
 
@@ -1286,7 +1286,7 @@ Nextgrp:
 
                                 ' Level words go in column LeftColumnCount and names in the next
                                 ' column, over the same rows the group value import used.
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + AdditionalOffset, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -1316,7 +1316,7 @@ Nextgrp:
                                 End With
 
                                 'This line deletes the querytable from the active worksheet
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
                                 Kill(TextStream.Filename)
                             Else
                                 'Kill File if Zero Length
@@ -1426,7 +1426,7 @@ Nextgrp:
                         TextStream.Close()
 
                         If FileLen(TextStream.Filename) > 0 Then
-                            qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(CurrentCol, LeftColumnCount))
+                            qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(CurrentCol, LeftColumnCount))
 
                             With qt
                                 .Name = "Data1"
@@ -1456,7 +1456,7 @@ Nextgrp:
                             End With
 
                             'This line deletes the querytable from the active worksheet
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
                             Kill(TextStream.Filename)
                         Else
                             'Kill File if Zero Length
