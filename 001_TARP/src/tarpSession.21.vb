@@ -496,7 +496,7 @@ Partial Public Class tarpSession
                                 ' False because the text file does not outlive this method.
                                 ' Deleting QueryTables(1) afterwards removes the table just added
                                 ' only when the sheet has no other query table.
-                                With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(2, 1))
+                                With ws.querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(2, 1))
                                     .Name = "Data1"
                                     .FieldNames = True
                                     .RowNumbers = False
@@ -523,7 +523,7 @@ Partial Public Class tarpSession
                                 End With
                                 'Close out the file that we just read in.
 
-                                xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).QueryTables(1).Delete()
+                                ws.QueryTables(1).Delete()
 
                                 With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName)
                                     'Add in the grouping lookup
@@ -682,7 +682,7 @@ Partial Public Class tarpSession
 
                                 BLSTextStream.Close()
 
-                                With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(2, LeftColumnOffset + 1))
+                                With ws.querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(2, LeftColumnOffset + 1))
                                     .Name = "Data1"
                                     .FieldNames = True
                                     .RowNumbers = False
@@ -709,7 +709,7 @@ Partial Public Class tarpSession
                                 End With
                                 'Close out the file that we just read in.
 
-                                xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).QueryTables(1).Delete()
+                                ws.QueryTables(1).Delete()
                                 ' The weighting file is removed once its values are on the sheet.
                                 Kill(BLSTextName)
 
@@ -773,7 +773,7 @@ Partial Public Class tarpSession
                                 ' parameter formulas use.
                                 If LineCount <> 0 Then
                                     'Load the group data into the excel file
-                                    With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount))
+                                    With ws.querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount))
                                         .Name = "Data1"
                                         .FieldNames = True
                                         .RowNumbers = False
@@ -802,7 +802,7 @@ Partial Public Class tarpSession
 
                                     ' offset the root point by the number of unattached groups that we just added
                                     UnattachedGroupLookupOffset = UnattachedGroupLookupOffset + LineCount
-                                    xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).QueryTables(1).Delete()
+                                    ws.QueryTables(1).Delete()
                                     ' Columns A to IV are the 256 columns of the older sheet size.
                                     xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).Columns("A:IV").EntireColumn.Autofit()
                                 End If
@@ -873,7 +873,7 @@ Partial Public Class tarpSession
                                     BLSTextStream.Close()
 
                                     If LineCount <> 0 Then
-                                        With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount))
+                                        With ws.querytables.Add(Connection:="TEXT;" & BLSTextName, Destination:=ws.cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount))
                                             .Name = "Data1"
                                             .FieldNames = True
                                             .RowNumbers = False
@@ -899,7 +899,7 @@ Partial Public Class tarpSession
                                             .Refresh(BackgroundQuery:=False)
                                         End With
                                         'Close out the file that we just read in.
-                                        xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).QueryTables(1).Delete()
+                                        ws.QueryTables(1).Delete()
                                         UnattachedGroupLookupOffset = UnattachedGroupLookupOffset + LineCount
                                     End If
                                     Kill(BLSTextName)
@@ -1279,7 +1279,7 @@ Partial Public Class tarpSession
                             If FileLen(GroupInfoStream.Filename) > 0 Then
                                 'Add in the grouping lookup (new group names, at current offset level, unattachedgrouplookup index)
 
-                                With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).querytables.Add(Connection:="TEXT;" & GroupInfoStream.Filename, Destination:=ws.cells(BeginOffset + AdditionalOffset, LeftColumnCount))
+                                With ws.querytables.Add(Connection:="TEXT;" & GroupInfoStream.Filename, Destination:=ws.cells(BeginOffset + AdditionalOffset, LeftColumnCount))
                                     .Name = "Data1"
                                     .FieldNames = True
                                     .RowNumbers = False
@@ -1306,7 +1306,7 @@ Partial Public Class tarpSession
                                 End With
                                 'Close out the file that we just read in.
 
-                                xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).QueryTables(1).Delete()
+                                ws.QueryTables(1).Delete()
                                 Kill(GroupInfoStream.Filename)
                             End If
 
@@ -1419,7 +1419,7 @@ Partial Public Class tarpSession
                         If FileLen(GroupInfoStream.Filename) > 0 Then
 
                             'Add in the grouping lookup
-                            With xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).querytables.Add(Connection:="TEXT;" & GroupInfoStream.Filename, Destination:=ws.cells(CalcFieldAddr, LeftColumnCount))
+                            With ws.querytables.Add(Connection:="TEXT;" & GroupInfoStream.Filename, Destination:=ws.cells(CalcFieldAddr, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -1445,7 +1445,7 @@ Partial Public Class tarpSession
                                 .Refresh(BackgroundQuery:=False)
                             End With
 
-                            xlbook.Worksheets(tarpSession.tarpDataSets(DataSetIndex).SheetName).QueryTables(1).Delete()
+                            ws.QueryTables(1).Delete()
                             Kill(GroupInfoStream.Filename)
                         End If
 
