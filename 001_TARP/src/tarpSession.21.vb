@@ -812,10 +812,10 @@ Partial Public Class tarpSession
                         End If
 
 
-                        ' Parameters are written only when the list has more than one entry and
+                        ' Parameters are written only when the list has at least one entry and
                         ' its first entry is set.
                         If Not IsNothing(LocalParameterList) Then
-                            If (LocalParameterList.GetUpperBound(0) > 0) Then
+                            If (LocalParameterList.GetUpperBound(0) >= 0) Then
                                 If (Not IsNothing(LocalParameterList(0))) Then
 
                                     'this is for putting in the parameters
