@@ -286,7 +286,7 @@ Partial Public Class tarpSession
 
                         ' The label row above the header carries the sheet column number. Example:
                         ' Min at column 41 is labelled "(41) Min".
-                        xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Min"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Min"
 
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Min"
@@ -300,7 +300,7 @@ Partial Public Class tarpSession
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
-                        xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Avg"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Avg"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Avg"
                         End With
@@ -311,7 +311,7 @@ Partial Public Class tarpSession
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
-                        xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Max"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Max"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Max"
                         End With
@@ -322,7 +322,7 @@ Partial Public Class tarpSession
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
-                        xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMin"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMin"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "TimeMin"
                         End With
@@ -337,7 +337,7 @@ Partial Public Class tarpSession
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
-                        xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMax"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMax"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "TimeMax"
                         End With
@@ -350,7 +350,7 @@ Partial Public Class tarpSession
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
-                        xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Delta"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Delta"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Delta"
                         End With
