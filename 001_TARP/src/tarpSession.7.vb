@@ -257,7 +257,7 @@ Partial Public Class tarpSession
 
                         ' The row above the header carries a column-number label such as "(15)
                         ' Min".
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Min"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Min"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Min"
                         ' RowChar and ColChar build R1C1 references. A reference that names only a
                         ' column stays on the formula's own row, so filling it down keeps each row
@@ -272,7 +272,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Avg"
                         Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",AVERAGE(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
@@ -283,7 +283,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Max"
                         Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
@@ -294,7 +294,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMin"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMin"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMin"
                         ' INDEX and MATCH with match type 0 return the header-row label of the
                         ' first column holding the minimum, so ties resolve to the earliest time
@@ -309,7 +309,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMax"
                         Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & "2" & ColChar & OffsetColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & FoundIndex & ":" & RowChar & HeaderRow & ColChar & NoIndexes & ",MATCH(MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ")," & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
@@ -320,7 +320,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Delta"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Delta"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Delta"
                         ' Both terms share the same blank fallback, so a row whose first
                         ' last-cycle cell is blank gets a Delta of 0.
