@@ -286,7 +286,7 @@ Partial Public Class tarpSession
                             ' Min", because the addition is done before the concatenation. Row
                             ' AdditionalOffset gets the plain name, and the formula goes into the
                             ' first node row only.
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Min"
                             ' The row part has no number, so the formula stays on its own row when
                             ' filled down. A blank first cell returns the fallback reference
@@ -304,7 +304,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Avg"
                             Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Avg Data")
@@ -319,7 +319,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Max"
                             Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Max Data")
@@ -334,7 +334,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMin"
                             ' INDEX reads the header row AdditionalOffset, which holds the time of
                             ' each column. MATCH with 0 returns the first exact match, so a tied
@@ -353,7 +353,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMax"
                             ' Same layout as TimeMin; a tied maximum also reports the earliest
                             ' column.
@@ -371,7 +371,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Delta"
                             ' Max minus Min over the same range. When the first range cell is
                             ' blank, both sides take the same fallback reference, so a numeric
