@@ -1452,11 +1452,10 @@ Partial Public Class tarpSession
 
                 'Delete the nodal data rows if the user does not want them output
                 If .DoNotOutputNodalData Then
-                    ' Rows 3 to 3 + NoOutputNodes - 1 are removed. These are the node rows when
-                    ' ColumnOffset is 2. The group and parameter rows move up, and Excel adjusts
-                    ' the references in their formulas.
+                    ' The node rows, from the row below the header, are removed. The group and
+                    ' parameter rows move up, and Excel adjusts the references in their formulas.
                     With xlbook.Worksheets(.SheetName)
-                        .Range(.Rows(3), .Rows(3 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                        .Range(.Rows(ColumnOffset + 1), .Rows(ColumnOffset + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                     End With
                 End If
 
