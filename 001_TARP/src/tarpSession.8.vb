@@ -1493,10 +1493,11 @@ Nextgrp:
                     End If
                     'Hide Nodal Rows
                     If .DoNotOutputNodalData Then
-                        ' Deletes NoOutputNodes rows starting at row 3 and shifts the group and
-                        ' parameter rows up. Example: 100 nodes remove rows 3 to 102.
+                        ' Deletes NoOutputNodes rows starting below the header row and shifts the
+                        ' group and parameter rows up. Example: 100 nodes under header row 2
+                        ' remove rows 3 to 102.
                         With xlbook.Worksheets(.SheetName)
-                            .Range(.Rows(3), .Rows(3 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                            .Range(.Rows(AdditionalOffset + 1), .Rows(AdditionalOffset + 1 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                         End With
                     End If
 
