@@ -1480,8 +1480,8 @@ ErrorHandler:
         ' msg holds the last checkpoint text, which is why every stage updates msg before it
         ' starts. The handler reports and logs the error, sets ErrorEncountered and returns
         ' without raising, so callers check ErrorEncountered.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnDataSheets" + ControlChars.NewLine + "Last known checkpoint was " + msg + ControlChars.NewLine + " on sheet " + CurrentDataSet.SheetName + ControlChars.NewLine + Err.Description + ControlChars.NewLine + "at line number " + CStr(Err.Erl))
-        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDataSheets" + ControlChars.NewLine + "Last known checkpoint was " + msg + ControlChars.NewLine + " on sheet " + CurrentDataSet.SheetName + ControlChars.NewLine + Err.Description + ControlChars.NewLine + "at line number " + CStr(Err.Erl))
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnDataSheets" + ControlChars.NewLine + "Last known checkpoint was " + msg + ControlChars.NewLine + " on sheet " + If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) + ControlChars.NewLine + Err.Description + ControlChars.NewLine + "at line number " + CStr(Err.Erl))
+        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDataSheets" + ControlChars.NewLine + "Last known checkpoint was " + msg + ControlChars.NewLine + " on sheet " + If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) + ControlChars.NewLine + Err.Description + ControlChars.NewLine + "at line number " + CStr(Err.Erl))
         ErrorEncountered = True
         If Not IsNothing(DatasetGroupListing) Then DatasetGroupListing.Close()
         If Not IsNothing(BatchTextStream) Then BatchTextStream.Close()
