@@ -1356,8 +1356,8 @@ Partial Public Class tarpSession
 Er:
         ' Temp holds the last logged checkpoint, which tells where the run stopped.
         ' ErrorEncountered is set for the caller; changes already made to the workbook remain.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & CurrentDataSet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        tarpGlobals.LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & CurrentDataSet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        tarpGlobals.LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         If Not IsNothing(t1) Then t1.Close()
         If Not IsNothing(t2) Then t2.Close()
         ErrorEncountered = True
