@@ -162,6 +162,31 @@ Public Class DataJobTests
     End Sub
 
     ''' <summary>
+    ''' A single parameter gets its row on data set and derived data set sheets alike.
+    ''' </summary>
+    <Fact>
+    Public Sub ASingleParameterGetsItsRowOnDataSetAndDerivedSheets()
+        Dim Folder As String = NewRun()
+        Dim Config As String = InstallTemplate(Folder)
+        Try
+            AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+            tarpSession.tarpDerivedDataSets.Add("Diff")
+            With tarpSession.tarpDerivedDataSets("Diff")
+                .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
+                .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+                .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+            End With
+            tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
+            tarpSession.tarpParameters("Spread").NodesInParameter = New String() {"", "PANEL.3", "PANEL.1"}
+            Dim Book = MakeWorkbook(Folder)
+            Assert.Equal(New Double() {20, 21}, RowValues(Book("Temps"), "Spread", 2))
+            Assert.Equal(New Double() {9, -5}, RowValues(Book("Diff"), "Spread", 2))
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A node listed twice in its only group stays in that group once.
     ''' </summary>
     <Fact>
