@@ -65,6 +65,7 @@ L0:
                             LastNodeJ = c.SubmodelJ.Trim & c.NodeJ.ToString.Replace("-", "")
                             If LastSubI <> LastNodeI Then
                                 ISI = Temps.GetNodeIndex(LastNodeI)
+                                LastSubI = ""
                             End If
                             ' First tries the index after the previous J, which hits when J nodes
                             ' arrive in Temps order, and falls back to a full lookup otherwise.
@@ -80,7 +81,7 @@ L0:
                                 ISJ = Temps.GetNodeIndex(LastNodeJ)
                             End If
                             ' Conductors with either end missing from Temps are skipped, and
-                            ' LastSubI is then left unchanged.
+                            ' LastSubI is then left empty if ISI was just looked up.
                             If ISI <> -1 And ISJ <> -1 Then
                                 If LastSubI <> LastNodeI Then
                                     If GroupIDI(ISI) = -1 Then
@@ -232,6 +233,7 @@ L0:
                             LastNodeJ = c.SubmodelJ.Trim & c.NodeJ.ToString.Replace("-", "")
                             If LastSubI <> LastNodeI Then
                                 ISI = Temps.GetNodeIndex(LastNodeI)
+                                LastSubI = ""
                             End If
                             If (ISJ + 1) <> Temps.NoNodes Then
                                 If LastNodeJ = Temps.GetNodeStr(ISJ + 1) Then
