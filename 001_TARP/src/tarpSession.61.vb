@@ -87,6 +87,7 @@ Partial Public Class tarpSession
                         cLNodeJ = curCon.SubmodelJ.Trim & curCon.NodeJ.ToString.Replace("-", "")
                         If NodeIndexA <> cLNodeI Then
                             NodeIIndex = Temps.GetNodeIndex(cLNodeI)
+                            NodeIndexA = ""
                         End If
                         ' Fast path for a J node that is the next node in Temps after the previous
                         ' J node. Otherwise a full lookup is done. The bound check stops the read
@@ -266,6 +267,7 @@ eh:
                         cLNodeJ = curCon.SubmodelJ.Trim & curCon.NodeJ.ToString.Replace("-", "")
                         If NodeIndexA <> cLNodeI Then
                             NodeIIndex = Temps.GetNodeIndex(cLNodeI)
+                            NodeIndexA = ""
                         End If
                         ' Same next-node fast path as in the G method.
                         If NodeJIndex + 1 <> Temps.NoNodes AndAlso cLNodeJ = Temps.GetNodeStr(NodeJIndex + 1) Then
