@@ -210,12 +210,13 @@ Public Class CoverGroupTests
 
     ''' <summary>
     ''' A conductor whose J node has no temperatures is skipped, and the next conductor from the
-    ''' node before it still takes that node's temperatures. The 31 conductors put BOX.2 (BOX.10
-    ''' to PANEL.10, G = 0.25), PANEL.1 from PANEL.20 to a node the output lacks, then BOX.2
-    ''' again in each slice of submodel workers D to J, after ten PANEL.1 inside PANEL.
+    ''' node before it still takes that node's temperatures and groups. After one PANEL.1 inside
+    ''' PANEL, the 31 conductors put BOX.2 (BOX.10 to PANEL.10, G = 0.25), PANEL.1 from PANEL.20
+    ''' to a node the output lacks, then BOX.2 again in each slice of workers A to J, for the
+    ''' submodel and for the group heat flows.
     ''' </summary>
     <Fact>
-    Public Sub SubmodelHeatFlowsAfterASkippedConductor()
+    Public Sub HeatFlowsAfterASkippedConductor()
         Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Nodes() As String = tarpGlobals.tmmNodeList
         Try
             Dim Load As Threading.Thread = Member(coverGlobals.CoverData, "MakeSubmodelHeatFlowsThread")
@@ -227,11 +228,14 @@ Public Class CoverGroupTests
                 Dim Lost As New ThermalModel.tmmConductorsCollection.tmmConductor With {.SubmodelIndex = Panel1.SubmodelIndex, .CondNo = 1, .CondType = "L", .NodeIIndex = Panel1.NodeJIndex, .NodeJIndex = Nodes.Length}
                 .TMMNetwork.tmmConductors.Clear()
                 For i As Integer = 0 To 30
-                    CType(.TMMNetwork.tmmConductors, IList).Add(If(i < 10, Panel1, {Box2, Lost, Box2}((i - 10) Mod 3)))
+                    CType(.TMMNetwork.tmmConductors, IList).Add(If(i = 0, Panel1, {Box2, Lost, Box2}((i - 1) Mod 3)))
                 Next
                 .MakeSubmodelHeatFlowsAthruJ()
-                ' 14 times the -2.5 W from BOX.10 (30) to PANEL.10 (20) at time 0.
-                Assert.Equal(-35.0!, .MajorSubmodelGroupHeatFlows(1, 0, 0, 1))
+                .MakeGroupHeatFlowsSub3AthruJ()
+                ' 20 times the 2.5 W from BOX.10 (30) to PANEL.10 (20) at time 0: from submodel
+                ' PANEL to BOX, and from group BOXES to PANELS.
+                Assert.Equal(-50.0!, .MajorSubmodelGroupHeatFlows(1, 0, 0, 1))
+                Assert.Equal(50.0!, .MinorGroupHeatFlows(1, 0, 1, 3))
             End With
         Finally
             tarpGlobals.tmmNodeList = Nodes
