@@ -140,6 +140,18 @@ Public Class RadkTests
         Assert.Equal(7, Sheet.Count)
     End Sub
 
+    ''' <summary>
+    ''' Check Definitions reports a compare file named by a full path that is not there.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkCompare_AMissingFileByFullPathIsReported()
+        Dim Work As String = NewWork("compare"), Main As tarpMain = StartMain(Work, "compare")
+        tarpSession.tarpRadkCompares(0).RadkFilenameA = Work & "\missing.rdk"
+        Dim Result As String = tarpGlobals.CurSession.CheckDefinitions(True)
+        Main.Dispose()
+        Assert.Contains("RADKCOMPARE Compare: RadkFileA " & Work & "\missing.rdk not found" & vbCrLf, Result)
+    End Sub
+
     <Fact>
     Public Sub Backload_WritesBackloadAndSinkFilesAndTheBackloadSheet()
         Dim Work As String = NewWork("backload"), Main As tarpMain = StartMain(Work, "backload")
@@ -163,6 +175,25 @@ Public Class RadkTests
         Dim Sink20() As Double = ArrayAfter(Path.Combine(Work, "case.snk"), "Eq Sink Array for Node PANEL.20")
         Row = Book("Panel_Snk").First(Function(r) r.Length > 7 AndAlso r(5) = "Minor")
         Assert.Equal(((0.032 * (Sink(0) + Toffset) ^ 4 + 0.026 * (Sink20(0) + Toffset) ^ 4) / 0.058) ^ 0.25 - Toffset, Double.Parse(Row(7), CultureInfo.InvariantCulture), 2)
+    End Sub
+
+    ''' <summary>
+    ''' The same heat file as Heat1 and Heat2; PANEL.10 has no steady-state heat but heats later,
+    ''' PANEL.20 is constant. Each heat node keeps its transient call, which pairs its heat time
+    ''' array with the node's own array.
+    ''' </summary>
+    <Fact>
+    Public Sub Backload_EachHeatNodeKeepsItsCall()
+        Dim Work As String = NewWork("backload"), Trp As String = Path.Combine(Work, "backload.trp")
+        File.WriteAllLines(Path.Combine(Work, "heat.csv"), {"Node,SS,0,50", "PANEL.10,0.0,2.0,4.0", "PANEL.20,1.0,1.0,1.0"})
+        File.WriteAllText(Trp, File.ReadAllText(Trp).Replace(DataDir & "/heat.csv", Work & "/heat.csv").Replace("HeatRateFilename2=", "HeatRateFilename2=" & Work & "/heat.csv").Replace("HeatRateFormat2=", "HeatRateFormat2=CSV"))
+        Dim Main As tarpMain = StartMain(Work, "backload")
+        MakeWorkbook(Work)
+        Main.Dispose()
+        Dim Lines() As String = File.ReadAllLines(Path.Combine(Work, "case.bl"))
+        Dim Calls = Lines.Where(Function(l) l.Contains("DA11MC") And l.Contains(", HT")).Select(Function(l) String.Join(" ", l.Substring(l.IndexOf("TIMEN, ") + 7).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)))
+        Assert.Equal({"A4, A5, 1.0, HT5) $ Node PANEL.10", "A4, A6, 1.0, HT6) $ Node PANEL.20", "A7, A8, 1.0, HT8) $ Node PANEL.10", "A7, A9, 1.0, HT9) $ Node PANEL.20"}, Calls)
+        Assert.Contains("M     PANEL.Q10 = PANEL.Q10 + HT5 + HT8", Lines)
     End Sub
 
     ''' <summary>
@@ -497,8 +528,37 @@ Public Class RadkTests
             Assert.Equal("2.25", H(1, Panel))
             Map.SetHeatFlowData("", "", "Panel", 1, "Type then Heat", 0, True, 7)
             Assert.Equal({"0.003", "0.003"}, {Map.HeatFlowData(Box + 8, Panel), Map.HeatFlowData(Panel + 8, Box)})
+            ' A node's grid lists every link of the node, also when the node's run in the sorted
+            ' conductor ends starts at entry 1: BOX.20 is only a J end, after BOX.10.
+            Map.SetHeatFlowData("BOX.20", "", "", 0, "Type then Node", 0, True, 0)
+            H = Map.HeatFlowData
+            Assert.Equal(9, H.GetUpperBound(0))
+            Assert.Equal({"BOX.10", "L", "1.00000", "-5.000"}, {H(7, 3), H(7, 4), H(7, 5), H(7, 6)})
+            Assert.Equal({"BOX.10", "R", "PANEL.20", "R"}, {H(8, 3), H(8, 4), H(9, 3), H(9, 4)})
         Finally
             coverGlobals.ShowTemperatures = Shown(0) : coverGlobals.ShowConductances = Shown(1) : coverGlobals.ShowHeatFlows = Shown(2)
+        End Try
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' COVeR links a network of a single conductor.
+    ''' </summary>
+    <Fact>
+    Public Sub CondLinks_LinkANetworkOfOneConductor()
+        Dim Work As String = NewWork("heatmap"), Main As tarpMain = StartMain(Work, "heatmap")
+        Dim Map = tarpSession.tarpStaticHeatmaps(0).HeatMapData, Nodes As Boolean = coverGlobals.HFCalculateNodes
+        File.WriteAllLines(Path.Combine(Work, "one.inp"), {"HEADER NODE DATA, PANEL", "       10, 20.0, 1.5", "       20, 25.0, 1.5", "HEADER CONDUCTOR DATA, PANEL", "        1, 10, 20, 0.5"})
+        Map.TMMInputFile = Path.Combine(Work, "one.inp")
+        tarpGlobals.IsRunning = True
+        Map.LoadData(True, tarpGlobals.CurSession.Status, tarpGlobals.CurSession.Progress)
+        tarpGlobals.IsRunning = False
+        Assert.Equal(1, Map.TMMNetwork.tmmConductors.Count)
+        Try
+            coverGlobals.HFCalculateNodes = True
+            Map.MakeCondLinks()
+        Finally
+            coverGlobals.HFCalculateNodes = Nodes
         End Try
         Main.Dispose()
     End Sub

@@ -66,6 +66,33 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' An output of one node (one.out: RACK.5, T 20 then 25, Q 3 then 4) gives one-node
+    ''' temperature and heat blocks: the heat block after the temperatures still reads back.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_OneNodeOutput_ReadsBackEveryBlock()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar, Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-TQ {0}one.out", Folder))
+        Map.LoadBHFData(Folder & "one.cvr")
+        Assert.Equal(25.0F, Map.Temps.GetDataPoint(Map.Temps.GetNodeIndex("RACK.5"), 1))
+        Assert.Equal(4.0F, Map.Heats.GetDataPoint(Map.Heats.GetNodeIndex("RACK.5"), 1))
+    End Sub
+
+    ''' <summary>
+    ''' A conductor line that starts in column one and carries a $ comment keeps its number:
+    ''' BOX's conductor 10 is in the network.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_ConductorInColumnOneWithComment_IsInTheNetwork()
+        Dim Folder As String = Inputs(), Inp As String = Path.Combine(Folder, "model.inp")
+        File.WriteAllText(Inp, File.ReadAllText(Inp).Replace("        2, 10, PANEL.10, 0.25" & vbLf, "        2, 10, PANEL.10, 0.25" & vbLf & "10, 20, PANEL.20, 0.1 $ column one" & vbLf))
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Converted(Folder))
+        Assert.Contains(10, Enumerable.Range(0, Map.TMMNetwork.tmmConductors.Count).Select(Function(i) Map.TMMNetwork.tmmConductors(i).CondNo))
+    End Sub
+
+    ''' <summary>
     ''' A heat rate output whose records start at time 0 with no steady record (rack.hrt: RACK.5's
     ''' Q 10, 12, 14 at 0, 100, 200) counts from its first record: RACK.5 sees WALL.1 (rack.rdk,
     ''' 0.005) at 15, 16, 17 C, so its sink at 0 is ((Rad(0.005, 15) + 10) / 0.005 / sigma)^1/4
@@ -78,6 +105,37 @@ Public Class ToCVRTests
         ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}rack.out -H {0}rack.hrt -R {0}rack.rdk -BS", Folder))
         Dim Sinks = ReadBack(Path.Combine(Folder, "rack.cvr"), "Sink")
         Assert.Equal({180.002, 198.101, 214.328}, Enumerable.Range(0, 3).Select(Function(t) Math.Round(CDbl(Sinks.GetDataPoint(Sinks.GetNodeIndex("RACK.5"), t)), 3)))
+    End Sub
+
+    ''' <summary>
+    ''' A file name that is last on the command line and does not exist is left out: the run
+    ''' goes on with the other files (rack.out's temperatures still make rack.cvr).
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_MissingLastFile_ConvertsTheOthers()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}missing.out", Folder))
+        ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}rack.out -R {0}missing.rdk", Folder))
+        Assert.True(File.Exists(Path.Combine(Folder, "rack.cvr")))
+    End Sub
+
+    ''' <summary>
+    ''' An empty command line and the help switches print the usage.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_NoParametersOrHelp_PrintsUsage()
+        Dim Out As TextWriter = Console.Out
+        Try
+            For Each Line In {"", "-h", "/h", "/?"}
+                Dim Written As New StringWriter
+                Console.SetOut(Written)
+                ToCVR.ToCVR.ConvertFiles(Line)
+                Assert.Contains("Usage: ToCSV.exe", Written.ToString)
+            Next
+        Finally
+            Console.SetOut(Out)
+        End Try
     End Sub
 
     ''' <summary>
@@ -115,6 +173,23 @@ Public Class ToCVRTests
             Row = FlowRow(Flows, "SPACE.1", "R")
             Assert.Equal(0.031, CDbl(GridCell(Flows, Row, 6)), 5)
             Assert.Equal(Rad(0.031, -270) - Rad(0.031, 20), CDbl(GridCell(Flows, Row, 7)), 1)
+        Finally
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' COVeR opens the .cvr of a one-node output (one.out) and reads its heat block, which
+    ''' follows the one-node temperature block.
+    ''' </summary>
+    <Fact>
+    Public Sub Cover_OpensOneNodeCvrFile_ReadsEveryBlock()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        ToCVR.ToCVR.ConvertFiles(String.Format("-TQ {0}one.out", Folder))
+        Dim Cover As COVeR = OpenCover(Nothing, Folder & "one.cvr")
+        Try
+            Assert.Equal(4.0F, coverGlobals.CoverData.Heats.GetDataPoint(coverGlobals.CoverData.Heats.GetNodeIndex("RACK.5"), 1))
         Finally
             CloseCover(Cover)
         End Try

@@ -756,7 +756,6 @@ EventExitSub:
         Dim Listbox As System.Windows.Forms.ComboBox
         Dim NewColor As System.Drawing.Color
         Dim NewFont As System.Drawing.Font
-        Dim NewImage As System.Drawing.Image
         If sender.Name = "Line_Style" Then
             Imagelist = LineTypeImages
             Listbox = Line_Style
@@ -784,7 +783,6 @@ EventExitSub:
         End If
         NewFont = e.Font
         If e.Index >= 0 Then
-            NewImage = Imagelist.Images(e.Index)
             e.DrawBackground()
             e.DrawFocusRectangle()
             Imagelist.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
@@ -868,7 +866,7 @@ EventExitSub:
                 'These markers can't have a fill color
                 Marker_BackColor.Text = "None"
             Else
-                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked Then
+                If Marker_Color_Same_As_Line.CheckState = CheckState.Checked AndAlso Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then
                     Line_Color.Text = Marker_BackColor.Text
                 End If
                 If Marker_Back_Same_As_Fore.CheckState = CheckState.Checked Then

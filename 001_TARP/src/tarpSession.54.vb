@@ -83,6 +83,7 @@ Partial Public Class tarpSession
                         'If we are changing Submodels, get new index
                         If Insubmodel <> DofJ Then
                             I = Temps.GetNodeIndex(DofJ)
+                            Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
@@ -200,7 +201,7 @@ Partial Public Class tarpSession
                                                 Sub3SubmodelGroupHeatFlowsD(1, ts, JGroup, IGroup) -= ConductorHF
                                             End If
                                         ElseIf tmp.CondType = "R" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -213,7 +214,7 @@ Partial Public Class tarpSession
                                             Sub3SubmodelGroupHeatFlowsD(2, ts, JGroup, IGroup) += ConductorValue
                                             Sub3SubmodelGroupHeatFlowsD(3, ts, JGroup, IGroup) -= ConductorHF
                                         ElseIf tmp.CondType = "Rk" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -302,6 +303,7 @@ L0:
                         'If we are changing Submodels, get new index
                         If Insubmodel <> DofJ Then
                             I = Temps.GetNodeIndex(DofJ)
+                            Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
@@ -394,7 +396,7 @@ L0:
                                                 Sub3SubmodelGroupHeatFlowsE(1, ts, JGroup, IGroup) -= ConductorHF
                                             End If
                                         ElseIf tmp.CondType = "R" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -404,7 +406,7 @@ L0:
                                             Sub3SubmodelGroupHeatFlowsE(2, ts, JGroup, IGroup) += ConductorValue
                                             Sub3SubmodelGroupHeatFlowsE(3, ts, JGroup, IGroup) -= ConductorHF
                                         ElseIf tmp.CondType = "Rk" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -490,6 +492,7 @@ L0:
                         'If we are changing Submodels, get new index
                         If Insubmodel <> DofJ Then
                             I = Temps.GetNodeIndex(DofJ)
+                            Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
@@ -582,7 +585,7 @@ L0:
                                                 Sub3SubmodelGroupHeatFlowsF(1, ts, JGroup, IGroup) -= ConductorHF
                                             End If
                                         ElseIf tmp.CondType = "R" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j
@@ -592,7 +595,7 @@ L0:
                                             Sub3SubmodelGroupHeatFlowsF(2, ts, JGroup, IGroup) += ConductorValue
                                             Sub3SubmodelGroupHeatFlowsF(3, ts, JGroup, IGroup) -= ConductorHF
                                         ElseIf tmp.CondType = "Rk" Then
-                                            If Iends Or Jends Then
+                                            If (Iends Or Jends) And ts = 0 Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             'Adjust by the Ti/Tj, flow is still i to j

@@ -107,8 +107,8 @@ Partial Public Class tarpSession
 
         Dim AdditionalOffset As Byte = 0
         AdditionalOffset = 1
-        ' Hierarchy files always carry five group columns in this method.
-        GroupColumnCount = 5
+        ' Hierarchy files carry one group column per column left of the weighting column, at most five.
+        GroupColumnCount = Min(5, LeftColumnCount - AdditionalOffset)
         SetIndex = DataSetIndex
         CurrentDataSet = tarpDerivedDataSets(SetIndex)
         With CurrentDataSet
@@ -257,7 +257,7 @@ Partial Public Class tarpSession
 
                         ' The row above the header carries a column-number label such as "(15)
                         ' Min".
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Min"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Min"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Min"
                         ' RowChar and ColChar build R1C1 references. A reference that names only a
                         ' column stays on the formula's own row, so filling it down keeps each row
@@ -272,7 +272,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Avg"
                         Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",AVERAGE(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
@@ -283,7 +283,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Max"
                         Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
@@ -294,7 +294,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMin"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMin"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMin"
                         ' INDEX and MATCH with match type 0 return the header-row label of the
                         ' first column holding the minimum, so ties resolve to the earliest time
@@ -309,7 +309,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMax"
                         Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & "2" & ColChar & OffsetColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & FoundIndex & ":" & RowChar & HeaderRow & ColChar & NoIndexes & ",MATCH(MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ")," & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
@@ -320,7 +320,7 @@ Partial Public Class tarpSession
                         If (LastColumn + IncludeCount) > 65536 Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1) > MaxCol Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxCol & " For Non-Transposed Data")
 
-                        Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Delta"
+                        If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Delta"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Delta"
                         ' Both terms share the same blank fallback, so a row whose first
                         ' last-cycle cell is blank gets a Delta of 0.
@@ -451,13 +451,14 @@ Partial Public Class tarpSession
                         Next m
 
                         t1.Close()
+                        FoundFile = True
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
                         ' The file is split on "|" only, with a single quote as text qualifier.
                         ' xlOverwriteCells writes into existing cells without inserting rows. A
                         ' foreground refresh finishes the import before the file is killed.
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & GroupDefinitionFileName, Destination:=Sheet.cells(2, 1))
+                        With Sheet.querytables.Add(Connection:="TEXT;" & GroupDefinitionFileName, Destination:=Sheet.cells(2, 1))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -486,7 +487,7 @@ Partial Public Class tarpSession
                         ' Each import's query table is deleted before the next one is added, so
                         ' QueryTables(1) is always the table just created. The imported cell
                         ' values stay on the sheet after the delete.
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        Sheet.QueryTables(1).Delete()
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
 
@@ -570,7 +571,7 @@ Partial Public Class tarpSession
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & WeightingFileName, Destination:=Sheet.cells(2, GroupColumnCount + 1))
+                        With Sheet.querytables.Add(Connection:="TEXT;" & WeightingFileName, Destination:=Sheet.cells(2, LeftColumnCount))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -596,7 +597,7 @@ Partial Public Class tarpSession
                             .Refresh(BackgroundQuery:=False)
                         End With
 
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        Sheet.QueryTables(1).Delete()
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
                         tarpGlobals.LogStream.WriteLine(Temp)
                         Kill(WeightingFileName)
@@ -656,7 +657,7 @@ Partial Public Class tarpSession
                             tarpGlobals.LogStream.WriteLine(Temp)
                             ' The level label lands in column LeftColumnCount, the name in the
                             ' group-key column next to it, and the values after that.
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & GroupNameValuesFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & GroupNameValuesFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -685,7 +686,7 @@ Partial Public Class tarpSession
                             ' Advancing LastRow places the parameter block directly under the
                             ' group rows.
                             LastRow = LastRow + Count
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
                             ' Autofit covers only columns A to IV, the first 256.
                             xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
                             Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
@@ -695,9 +696,9 @@ Partial Public Class tarpSession
 
                     End If
 
-                    ' Runs only when the parameter list has more than one entry and its first
+                    ' Runs only when the parameter list has at least one entry and its first
                     ' entry is set.
-                    If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) > 0 AndAlso Not IsNothing(.LocalParameterList(0)) Then
+                    If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) >= 0 AndAlso Not IsNothing(.LocalParameterList(0)) Then
 
                         Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Parameter Value File"
                         tarpGlobals.LogStream.WriteLine(Temp)
@@ -796,7 +797,7 @@ Partial Public Class tarpSession
                             Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
                             tarpGlobals.LogStream.WriteLine(Temp)
 
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & ParameterFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & ParameterFileName, Destination:=Sheet.cells(LastRow + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -822,7 +823,7 @@ Partial Public Class tarpSession
                                 .Refresh(BackgroundQuery:=False)
                             End With
 
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
 
                             LastRow = LastRow + Count
 
@@ -1159,7 +1160,7 @@ Partial Public Class tarpSession
                         If FileLen(t2.Filename) > 0 Then
                             ' The hierarchy rows are imported from the saved start row, with level
                             ' labels in column LeftColumnCount.
-                            With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(NoParentGroups + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(NoParentGroups + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -1185,7 +1186,7 @@ Partial Public Class tarpSession
                                 .Refresh(BackgroundQuery:=False)
                             End With
 
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
                             Kill(t2.Filename)
                         Else
                             Kill(t2.Filename)
@@ -1195,7 +1196,7 @@ Partial Public Class tarpSession
                         ' it becomes an empty array with upper bound -1.
                         ReDim Preserve .LocalGroupList(GroupListCount - 1)
 
-                        Progress.Value = 0
+                        If FormOutput Then Progress.Value = 0
                         Sheet.Columns("A:D").EntireColumn.AutoFit()
 
                         ' Leaves one empty slot, which the lookup step below either refills or
@@ -1256,16 +1257,15 @@ Partial Public Class tarpSession
                             ' also reaches these rows.
                             LastRow = LastRow + 1
 
-                            ' Status and Progress are used here whatever FormOutput says, so they
-                            ' must be supplied whenever parameters are loaded.
-                            If Int((m + 1) / tarpParameters.Count * 100) > ProgressValue + ProgressStep Then
+                            ' Status and Progress are updated only when FormOutput is set.
+                            If FormOutput AndAlso Int((m + 1) / tarpParameters.Count * 100) > ProgressValue + ProgressStep Then
                                 ProgressValue = ProgressValue + ProgressStep
                                 Status.Panels(2).Text = ProgressValue.ToString & "%"
                                 Status.Refresh()
                                 Progress.Value = ProgressValue
                             End If
                         Next m
-                        Progress.Value = 0
+                        If FormOutput Then Progress.Value = 0
                     Else
                         ReDim .LocalParameterList(0)
                     End If
@@ -1274,7 +1274,7 @@ Partial Public Class tarpSession
                     If FileLen(t2.Filename) > 0 Then
                         ' The parameter lookups are imported from StartOffset, below the group
                         ' rows.
-                        With xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(StartOffset, LeftColumnCount))
+                        With Sheet.querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(StartOffset, LeftColumnCount))
                             .Name = "Data1"
                             .FieldNames = True
                             .RowNumbers = False
@@ -1300,7 +1300,7 @@ Partial Public Class tarpSession
                             .Refresh(BackgroundQuery:=False)
                         End With
 
-                        xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                        Sheet.QueryTables(1).Delete()
                         Kill(t2.Filename)
 
                     Else
@@ -1331,11 +1331,11 @@ Partial Public Class tarpSession
                     Sheet.Rows("1:1").EntireRow.Hidden = True
                 End If
 
-                ' Deletes the node rows, starting at row 3, and shifts the group and parameter
+                ' Deletes the node rows, starting at the row below the header, and shifts the group and parameter
                 ' rows up, leaving only the aggregated rows.
                 If .DoNotOutputNodalData Then
                     With xlbook.Worksheets(.SheetName)
-                        .Range(.Rows(3), .Rows(3 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                        .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                     End With
                 End If
 
@@ -1356,8 +1356,10 @@ Partial Public Class tarpSession
 Er:
         ' Temp holds the last logged checkpoint, which tells where the run stopped.
         ' ErrorEncountered is set for the caller; changes already made to the workbook remain.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & CurrentDataSet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        tarpGlobals.LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & CurrentDataSet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        tarpGlobals.LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnDerivedDataSheets" & vbCrLf & "Last known checkpoint was " & Temp & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        If Not IsNothing(t1) Then t1.Close()
+        If Not IsNothing(t2) Then t2.Close()
         ErrorEncountered = True
     End Sub   'CreateGroupsOnDerivedDataSetSheets
 #End Region

@@ -286,7 +286,7 @@ Partial Public Class tarpSession
                             ' Min", because the addition is done before the concatenation. Row
                             ' AdditionalOffset gets the plain name, and the formula goes into the
                             ' first node row only.
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Min"
                             ' The row part has no number, so the formula stays on its own row when
                             ' filled down. A blank first cell returns the fallback reference
@@ -304,7 +304,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Avg"
                             Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Avg Data")
@@ -319,7 +319,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Max"
                             Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Max Data")
@@ -334,7 +334,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMin"
                             ' INDEX reads the header row AdditionalOffset, which holds the time of
                             ' each column. MATCH with 0 returns the first exact match, so a tied
@@ -353,7 +353,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMax"
                             ' Same layout as TimeMin; a tied maximum also reports the earliest
                             ' column.
@@ -371,7 +371,7 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Delta"
                             ' Max minus Min over the same range. When the first range cell is
                             ' blank, both sides take the same fallback reference, so a numeric
@@ -544,7 +544,7 @@ Partial Public Class tarpSession
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
                                 LogStream.WriteLine(strHierarchy)
 
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, 1))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, 1))
 
                                 With qt
                                     .Name = "Data1"
@@ -582,7 +582,7 @@ Partial Public Class tarpSession
                                 End With
 
                                 'This line deletes the querytable from the active worksheet
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
 
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
                                 LogStream.WriteLine(strHierarchy)
@@ -668,7 +668,7 @@ Nextstep:
 
                                 'Below here no longer pertains to GMS Interop
 
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, ColumnCount + 1))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, ColumnCount + 1))
 
                                 With qt
                                     .Name = "Data1"
@@ -697,7 +697,7 @@ Nextstep:
                                 End With
 
                                 'This line deletes the querytable from the active worksheet
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
 
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
                                 LogStream.WriteLine(strHierarchy)
@@ -771,7 +771,7 @@ Nextgrp:
                                     ' the data columns. Example: LeftColumnCount 3 gives level in
                                     ' C, name in D and values from E. Both sides skip steps whose
                                     ' OutputTimeStepsBool is False.
-                                    qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                    qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
 
                                     With qt
                                         .Name = "Data1"
@@ -804,7 +804,7 @@ Nextgrp:
                                     RowEnd += v
 
                                     'This line deletes the querytable from the active worksheet
-                                    xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                    Sheet.QueryTables(1).Delete()
                                     ' Fits the first 256 columns to their new content.
                                     xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
 
@@ -816,10 +816,10 @@ Nextgrp:
                             End If
                         End If
 
-                        ' Needs at least two entries and a non-Nothing first entry. A one-entry
-                        ' list, including the sentinel set at 1146 and 1220, skips the parameter
+                        ' Needs at least one entry and a non-Nothing first entry. The sentinel
+                        ' set at 1146 and 1220, a single Nothing entry, skips the parameter
                         ' import.
-                        If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) > 0 AndAlso
+                        If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) >= 0 AndAlso
                             Not IsNothing(.LocalParameterList(0)) Then
 
                             'Parameters
@@ -933,7 +933,7 @@ Nextgrp:
                                 strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
                                 LogStream.WriteLine(strHierarchy)
 
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -962,7 +962,7 @@ Nextgrp:
                                 End With
 
                                 'Delete Parameter Queries and Connections
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
 
                                 RowEnd += v
 
@@ -1286,7 +1286,7 @@ Nextgrp:
 
                                 ' Level words go in column LeftColumnCount and names in the next
                                 ' column, over the same rows the group value import used.
-                                qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + AdditionalOffset, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -1316,7 +1316,7 @@ Nextgrp:
                                 End With
 
                                 'This line deletes the querytable from the active worksheet
-                                xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                                Sheet.QueryTables(1).Delete()
                                 Kill(TextStream.Filename)
                             Else
                                 'Kill File if Zero Length
@@ -1426,7 +1426,7 @@ Nextgrp:
                         TextStream.Close()
 
                         If FileLen(TextStream.Filename) > 0 Then
-                            qt = xlbook.Worksheets(.SheetName).querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(CurrentCol, LeftColumnCount))
+                            qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(CurrentCol, LeftColumnCount))
 
                             With qt
                                 .Name = "Data1"
@@ -1456,7 +1456,7 @@ Nextgrp:
                             End With
 
                             'This line deletes the querytable from the active worksheet
-                            xlbook.Worksheets(.SheetName).QueryTables(1).Delete()
+                            Sheet.QueryTables(1).Delete()
                             Kill(TextStream.Filename)
                         Else
                             'Kill File if Zero Length
@@ -1493,10 +1493,11 @@ Nextgrp:
                     End If
                     'Hide Nodal Rows
                     If .DoNotOutputNodalData Then
-                        ' Deletes NoOutputNodes rows starting at row 3 and shifts the group and
-                        ' parameter rows up. Example: 100 nodes remove rows 3 to 102.
+                        ' Deletes NoOutputNodes rows starting below the header row and shifts the
+                        ' group and parameter rows up. Example: 100 nodes under header row 2
+                        ' remove rows 3 to 102.
                         With xlbook.Worksheets(.SheetName)
-                            .Range(.Rows(3), .Rows(3 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                            .Range(.Rows(AdditionalOffset + 1), .Rows(AdditionalOffset + 1 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                         End With
                     End If
 
@@ -1522,8 +1523,8 @@ FinishedProcessTimeSteps:
 ErrHandler:
         ' The handler shows and logs the last checkpoint and sets ErrorEncountered. The sub then
         ' returns normally, so callers must check ErrorEncountered to detect a failure.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & MinDSheet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & MinDSheet.SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         ErrorEncountered = True
 
     End Sub
