@@ -25,7 +25,7 @@ Partial Public Class tarpSession
 
 
                 Dim fso As New Common.FSO2(), ts As StreamWriterPlus
-                Dim i As Integer, j As Integer, BLMax As Single, rc As Integer, k As Integer
+                Dim i As Integer, j As Integer, BLMax As Single, rc As Integer
                 Dim StartArb As Integer
                 Dim TSVals() As String
                 Dim TimeArray() As Object
@@ -301,11 +301,7 @@ Partial Public Class tarpSession
                                     rc = BinarySearch(Heat1DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If rc <> -1 Then
                                         Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                        BLMax = 0.0
-                                        For k = 0 To Heat1DataSet.NoTimesteps - 1
-                                            If Heat1DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat1DataSet.GetDataPoint(Op1, k)
-                                        Next
-                                        If BLMax > 1.0E-20 Then
+                                        If PeakHeat(Heat1DataSet, Op1) > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat1DataSet.GetDataPoint(Op1, 0) * HeatRateScale1
                                             ' Padding to 80 characters puts the "$ Node" trailing
                                             ' comment at column 81. Longer lines are left
@@ -338,11 +334,7 @@ Partial Public Class tarpSession
                                     rc = BinarySearch(Heat2DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If rc <> -1 Then
                                         Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                        BLMax = 0.0
-                                        For k = 0 To Heat2DataSet.NoTimesteps - 1
-                                            If Heat2DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(Op1, k)
-                                        Next
-                                        If BLMax > 1.0E-20 Then
+                                        If PeakHeat(Heat2DataSet, Op1) > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat2DataSet.GetDataPoint(Op1, 0) * HeatRateScale2
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(rc)
@@ -411,11 +403,7 @@ Partial Public Class tarpSession
                                     j = BinarySearch(Heat1DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If j <> -1 Then
                                         Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                        BLMax = 0.0
-                                        For k = 0 To Heat1DataSet.NoTimesteps - 1
-                                            If Heat1DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat1DataSet.GetDataPoint(Op1, k)
-                                        Next
-                                        If BLMax > 1.0E-20 Then
+                                        If PeakHeat(Heat1DataSet, Op1) > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "CALL DA11MC(" & Heat1DataSet.TimeSteps(Heat1DataSet.NoTimesteps - 1) & ", TIMEN, A" & rc & ", A" & StartArb & ", 1.0, HT" & StartArb & ")"
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(j)
@@ -437,11 +425,7 @@ Partial Public Class tarpSession
                                     j = BinarySearch(Heat2DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If j <> -1 Then
                                         Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                        BLMax = 0.0
-                                        For k = 0 To Heat2DataSet.NoTimesteps - 1
-                                            If Heat2DataSet.GetDataPoint(Op1, k) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(Op1, k)
-                                        Next
-                                        If BLMax > 1.0E-20 Then
+                                        If PeakHeat(Heat2DataSet, Op1) > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "CALL DA11MC(" & Heat2DataSet.TimeSteps(Heat2DataSet.NoTimesteps - 1) & ", TIMEN, A" & rc & ", A" & StartArb & ", 1.0, HT" & StartArb & ")"
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(j)
@@ -480,6 +464,18 @@ HandleError:
                 MsgBox("Error encountered in Backload.OutputBackload")
                 Exit Sub
             End Sub
+
+            ''' <summary>
+            ''' The largest value of a node over all time steps of a heat data set. A node whose
+            ''' peak is not above 1E-20 takes no HT number.
+            ''' </summary>
+            Private Shared Function PeakHeat(ByVal HeatDataSet As tarpDataSetCollection.tarpDataSet, ByVal NodeIndex As Integer) As Single
+                Dim k As Integer
+                PeakHeat = 0.0
+                For k = 0 To HeatDataSet.NoTimesteps - 1
+                    If HeatDataSet.GetDataPoint(NodeIndex, k) > PeakHeat Then PeakHeat = HeatDataSet.GetDataPoint(NodeIndex, k)
+                Next
+            End Function
 
 
         End Class

@@ -107,7 +107,8 @@ Partial Public Class tarpSession
 
         Dim AdditionalOffset As Byte = 0
         AdditionalOffset = 1
-        ' Hierarchy files carry one group column per column left of the weighting column, at most five.
+        ' Hierarchy files carry one group column per column left of the weighting column, at
+        ' most five.
         GroupColumnCount = Min(5, LeftColumnCount - AdditionalOffset)
         SetIndex = DataSetIndex
         CurrentDataSet = tarpDerivedDataSets(SetIndex)
@@ -1331,8 +1332,8 @@ Partial Public Class tarpSession
                     Sheet.Rows("1:1").EntireRow.Hidden = True
                 End If
 
-                ' Deletes the node rows, starting at the row below the header, and shifts the group and parameter
-                ' rows up, leaving only the aggregated rows.
+                ' Deletes the node rows, starting at the row below the header, and shifts the group
+                ' and parameter rows up, leaving only the aggregated rows.
                 If .DoNotOutputNodalData Then
                     With xlbook.Worksheets(.SheetName)
                         .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)

@@ -1280,11 +1280,7 @@ ErrorHandler:
                             NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
                             ' A node is written when any of its heat rates is above 1E-20, as in
                             ' the array section.
-                            NodeValue = 0
-                            For TimeIndex = 0 To Heat1DataSet.NoTimesteps - 1
-                                If Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
-                            Next
-                            If NodeValue > 0.00000000000000000001 Then
+                            If PeakHeat(Heat1DataSet, NodeIndex) > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "HT" & OutputTimeArrayNo & " = " & Heat1DataSet.GetDataPoint(NodeIndex, 0)
                                 ' Pads to column 80 so the "$" comment starts in a fixed column.
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
@@ -1321,11 +1317,7 @@ ErrorHandler:
                         'Process Heat2 Data Display (if heat2 data exists for this Timestep)
                         If CheckNodeIndex <> -1 Then
                             NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
-                            NodeValue = 0
-                            For TimeIndex = 0 To Heat2DataSet.NoTimesteps - 1
-                                If Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
-                            Next
-                            If NodeValue > 0.00000000000000000001 Then
+                            If PeakHeat(Heat2DataSet, NodeIndex) > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "HT" & OutputTimeArrayNo & " = " & Heat2DataSet.GetDataPoint(NodeIndex, 0)
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
                                 OutputString = OutputString & "$ Node " & BLNodeList(CheckNodeIndex)
@@ -1396,11 +1388,7 @@ ErrorHandler:
                         CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
                         If CheckNodeIndex <> -1 Then 'NodeListIndex gives us the index of this node to the BLNodeList. If this node IS in the BLNodeList, we create an output string, if the node ISN'T in the List, we don't bother trying to output a Backload (Heat1) string
                             NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
-                            NodeValue = 0
-                            For TimeIndex = 0 To Heat1DataSet.NoTimesteps - 1
-                                If Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
-                            Next
-                            If NodeValue > 0.00000000000000000001 Then
+                            If PeakHeat(Heat1DataSet, NodeIndex) > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "CALL DA11MC(" & Heat1DataSet.TimeSteps(Heat1DataSet.NoTimesteps - 1) & ", TIMEN, A" & ArrayNo & ", A" & OutputTimeArrayNo & ", 1.0, HT" & OutputTimeArrayNo & ")"
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
                                 OutputString = OutputString & "$ Node " & BLNodeList(CheckNodeIndex)
@@ -1428,11 +1416,7 @@ ErrorHandler:
 
                         If CheckNodeIndex <> -1 Then 'NodeListIndex gives us the index of this node to the BLNodeList. If this node IS in the BLNodeList, we create an output string, if the node ISN'T in the List, we don't bother trying to output a Backload (Heat2) string
                             NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
-                            NodeValue = 0
-                            For TimeIndex = 0 To Heat2DataSet.NoTimesteps - 1
-                                If Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
-                            Next
-                            If NodeValue > 0.00000000000000000001 Then
+                            If PeakHeat(Heat2DataSet, NodeIndex) > 0.00000000000000000001 Then
                                 OutputString = "M" & Space(7) & "CALL DA11MC(" & Heat2DataSet.TimeSteps(Heat2DataSet.NoTimesteps - 1) & ", TIMEN, A" & ArrayNo & ", A" & OutputTimeArrayNo & ", 1.0, HT" & OutputTimeArrayNo & ")"
                                 If OutputString.Length < 80 Then OutputString = OutputString & Space(80 - OutputString.Length)
                                 OutputString = OutputString & "$ Node " & BLNodeList(CheckNodeIndex)
@@ -1743,8 +1727,20 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
+    ''' The largest value of a node over all time steps of a heat data set. A node whose peak is
+    ''' not above 1E-20 takes no HT number.
+    ''' </summary>
+    Private Shared Function PeakHeat(ByVal HeatDataSet As tarpDataSet, ByVal NodeIndex As Integer) As Single
+        Dim TimeIndex As Integer
+        PeakHeat = 0
+        For TimeIndex = 0 To HeatDataSet.NoTimesteps - 1
+            If HeatDataSet.GetDataPoint(NodeIndex, TimeIndex) > PeakHeat Then PeakHeat = HeatDataSet.GetDataPoint(NodeIndex, TimeIndex)
+        Next
+    End Function
+
+    ''' <summary>
     ''' Copies the settings only. Results and datasets are not copied, so Calculate must run on the
-    ''' copy before output. SheetName and DereferencedBLNodes keep the constructor values.
+    ''' copy before output. DereferencedBLNodes keeps the constructor value.
     ''' </summary>
     Public Function Clone() As tarpBackload
         '+=+=+=+=+=+=+=+=+=+=+    Copies the current object to a new tarpBackload
