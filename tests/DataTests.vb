@@ -86,6 +86,18 @@ Public Module DataTestRun
         End With
     End Sub
 
+    ''' <summary>
+    ''' Adds the derived data set Diff, twosub.out - twosub2.out, as its dialog does.
+    ''' </summary>
+    Public Sub AddDerivedDifference(ByVal Folder As String)
+        tarpSession.tarpDerivedDataSets.Add("Diff")
+        With tarpSession.tarpDerivedDataSets("Diff")
+            .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
+            .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
+            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+        End With
+    End Sub
+
     Public Function ReadOutput(ByVal Folder As String, ByVal FileName As String, ByVal Parameter As String) As tarpSession.tarpDataSetCollection.tarpDataSet
         Dim Result As New tarpSession.tarpDataSetCollection.tarpDataSet
         Result.SourceFile = Path.Combine(Folder, FileName)
@@ -118,12 +130,7 @@ Public Class DataJobTests
     <Fact>
     Public Sub DerivedDataSetsSubtractAndDifferentiate()
         Dim Folder As String = NewRun()
-        tarpSession.tarpDerivedDataSets.Add("Diff")
-        With tarpSession.tarpDerivedDataSets("Diff")
-            .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
-            .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
-            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
-        End With
+        AddDerivedDifference(Folder)
         tarpSession.tarpDerivedDataSets.Add("Rate")
         With tarpSession.tarpDerivedDataSets("Rate")
             .DerivedType = "dT/dt" : .SourceFileA = Path.Combine(Folder, "twosub.out")
@@ -170,12 +177,7 @@ Public Class DataJobTests
         Dim Config As String = InstallTemplate(Folder)
         Try
             AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
-            tarpSession.tarpDerivedDataSets.Add("Diff")
-            With tarpSession.tarpDerivedDataSets("Diff")
-                .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
-                .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
-                .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
-            End With
+            AddDerivedDifference(Folder)
             tarpSession.tarpParameters.Add("Spread", tarpSession.ParameterTypes.Difference)
             tarpSession.tarpParameters("Spread").NodesInParameter = New String() {"", "PANEL.3", "PANEL.1"}
             Dim Book = MakeWorkbook(Folder)

@@ -244,11 +244,8 @@ Public Class SheetRuleTests
     <Fact>
     Public Sub PlotSeriesOfADerivedDataSetReadTheDerivedSheet()
         Dim Folder As String = NewRun()
-        tarpSession.tarpDerivedDataSets.Add("Diff")
+        AddDerivedDifference(Folder)
         With tarpSession.tarpDerivedDataSets("Diff")
-            .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceFileB = Path.Combine(Folder, "twosub2.out")
-            .SourceFile = .SourceFileA : .SourceFormat = "C&R_OUT" : .SourceParameter = "T"
-            .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
             .LastCycleStart = 0 : .LastCycleEnd = 1
         End With
         tarpSession.tarpPlots.Add("Plot1")
