@@ -101,7 +101,7 @@ Partial Friend Class tarpPlot_Properties
                     Changed = True
                     UpdateFormFromSeries(CurrentPlot.SeriesData(i + 1))
                 End If
-                Series_List.Tag = CStr(Series_List.Tag.ToString & "," & i)
+                Series_List.Tag = Series_List.Tag.ToString & "," & i
             End If
         Next i
         SeriesPropertyChanged = False
@@ -119,7 +119,7 @@ Partial Friend Class tarpPlot_Properties
 			If Series_List.GetSelected(i) Then
 				' List labels follow "Sheet:Node (Pri)" or "Sheet:Node (Sec)", e.g. "Run1:42
 				' (Sec)".
-				Series_List.Items(i) = CStr(Source.Text & ":" & CurrentPlot.SeriesData(i + 1).NodeNo & IIf(CurrentPlot.SeriesData(i + 1).PrimaryAxis, " (Pri)", " (Sec)").ToString)
+				Series_List.Items(i) = Source.Text & ":" & CurrentPlot.SeriesData(i + 1).NodeNo & IIf(CurrentPlot.SeriesData(i + 1).PrimaryAxis, " (Pri)", " (Sec)").ToString
 			End If
 		Next i
 		InSeriesListSelection = False
@@ -139,7 +139,7 @@ Partial Friend Class tarpPlot_Properties
 		' fields stay enabled while any series ends up on the secondary axis.
 		For i = 0 To Series_List.Items.Count - 1
 			If Series_List.GetSelected(i) Then
-				Series_List.Items(i) = CStr(CurrentPlot.SeriesData(i + 1).SourceSheetName & ":" & CurrentPlot.SeriesData(i + 1).NodeNo & IIf(Secondary_Axis.CheckState = CheckState.Unchecked, " (Pri)", " (Sec)").ToString)
+				Series_List.Items(i) = CurrentPlot.SeriesData(i + 1).SourceSheetName & ":" & CurrentPlot.SeriesData(i + 1).NodeNo & IIf(Secondary_Axis.CheckState = CheckState.Unchecked, " (Pri)", " (Sec)").ToString
             ElseIf CurrentPlot.SeriesData(i + 1).PrimaryAxis = False Then
                 SecondaryAxisIsSelected = True
             End If
