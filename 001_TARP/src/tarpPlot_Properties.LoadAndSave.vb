@@ -345,10 +345,9 @@ Partial Friend Class tarpPlot_Properties
 	
 	Private Sub tarpPlot_Properties_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
 		
-		Dim cancel As Boolean
 		' The sheet name is validated first so a pending edit in Plot_Sheet is applied before the
 		' save prompt.
-		Plot_Sheet_Validating(Plot_Sheet, New System.ComponentModel.CancelEventArgs(cancel))
+		Plot_Sheet_Validating(Plot_Sheet, New System.ComponentModel.CancelEventArgs())
 		If PlotChanged Then
 			If MsgBox("Do you wish to save changes to " & OriginalPlot.SheetName & "?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then
 				CurrentPlot.CopyFrom(OriginalPlot,True)
@@ -360,9 +359,8 @@ Partial Friend Class tarpPlot_Properties
 	End Sub
 	Private Sub OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK.Click
 		
-		Dim cancel As Boolean
 		'Need to validate that group/parameter name is correct...
-		Plot_Sheet_Validating(Plot_Sheet, New System.ComponentModel.CancelEventArgs(cancel))
+		Plot_Sheet_Validating(Plot_Sheet, New System.ComponentModel.CancelEventArgs())
 		SavePlot()
 		' Cleared before Close so the Closed handler does not ask about saving again.
 		PlotChanged = False
@@ -473,8 +471,7 @@ Partial Friend Class tarpPlot_Properties
 	
 	Private Sub Plot_Sheet_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Plot_Sheet.Leave
 		
-		Dim cancel As Boolean
-		Plot_Sheet_Validating(Plot_Sheet, New System.ComponentModel.CancelEventArgs(cancel))
+		Plot_Sheet_Validating(Plot_Sheet, New System.ComponentModel.CancelEventArgs())
 		
 	End Sub
 	

@@ -91,11 +91,10 @@ syntaxerror:
         eventArgs.Cancel = Cancel
     End Sub
     Private Sub Sheet_Name_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Sheet_Name.Leave
-        Dim Cancel As Boolean
         ' A fresh args object is passed and its Cancel is never read, so leaving the box does not
         ' hold focus. A rejected name is still reverted to CurrentTable.SheetName. Once a name is
         ' accepted, Tag equals the text and this call returns at once.
-        Sheet_Name_Validating(Sheet_Name, New System.ComponentModel.CancelEventArgs(Cancel))
+        Sheet_Name_Validating(Sheet_Name, New System.ComponentModel.CancelEventArgs())
     End Sub
     Private Sub Clear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Clear.Click
         ' ReDim (0) leaves a one-element array with a default entry, not an empty one, so

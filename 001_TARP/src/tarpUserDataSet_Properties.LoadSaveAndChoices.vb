@@ -510,8 +510,7 @@ ErrorHandler:
         ' The main form's node list is cleared and rebuilt so that it reflects the changes just
         ' saved.
         tarpGlobals.MainForm.Working_Node_List.Items.Clear()
-        Dim e As New System.EventArgs
-        tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, e)
+        tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, New System.EventArgs())
     End Sub
 
     ''' <summary>
