@@ -70,7 +70,6 @@ Partial Friend Class tarpDerivedDataSet_Properties
             ' name changes.
             CurrentDerivedDataSet.SheetName = UserSheetName.Text
             TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
-            TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
         End If
 EventExitSub:
         eventArgs.Cancel = Value
