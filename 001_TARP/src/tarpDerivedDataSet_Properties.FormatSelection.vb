@@ -34,8 +34,6 @@ Partial Friend Class tarpDerivedDataSet_Properties
             If Sender.name = "UserFormatA" Then
 
                 With Existing_Record
-                    If .SourceFormatA <> Mid(UserFormatA.Text, 1, InStr(1, UserFormatA.Text, "-", vbTextCompare) - 1) Or .SourceParameterA <> Mid(UserFormatA.Text, InStr(1, UserFormatA.Text, "-", vbTextCompare) + 1) Then
-                    End If
                     ' The selector text must hold a hyphen. It is split at the first one, so
                     ' "SRC-T" gives format "SRC" and parameter "T". With no hyphen, InStr returns
                     ' 0 and Mid gets a length of -1, which raises an error.
@@ -187,8 +185,6 @@ Partial Friend Class tarpDerivedDataSet_Properties
                 ' SourceParameterB. The conversion fields it writes are the same ones branch A
                 ' uses.
                 With Existing_Record
-                    If .SourceFormatB <> Mid(UserFormatB.Text, 1, InStr(1, UserFormatB.Text, "-", vbTextCompare) - 1) Or .SourceParameterB <> Mid(UserFormatB.Text, InStr(1, UserFormatB.Text, "-", vbTextCompare) + 1) Then
-                    End If
                     .SourceFormatB = Mid(UserFormatB.Text, 1, InStr(1, UserFormatB.Text, "-", vbTextCompare) - 1)
                     .SourceParameterB = Mid(UserFormatB.Text, InStr(1, UserFormatB.Text, "-", vbTextCompare) + 1)
                     ' The same Initializing rule applies here. Only a user change resets the units

@@ -142,9 +142,6 @@ Partial Class tarpTable_Properties
                 End Try
             Next
             If j = 1001 Then GoTo 10             '***** if can't add columns, FORGET IT
-            If .Parameters.GetUpperBound(0) = 0 Or IsNothing(.Parameters(.Parameters.GetUpperBound(0))) Then
-            ElseIf .Parameters(.Parameters.GetUpperBound(0)) Like "* - *" Then
-            End If
 
             If NeedsConditional Then
                 Table_Preview.Rows.Clear()
