@@ -14,7 +14,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
     Private Sub UserSheetName_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles UserSheetName.Validating
         ' Cancel starts from the incoming value and is written back only at EventExitSub, so the
         ' GoTo exits must jump there rather than exit the sub.
-        Dim Value As Boolean = eventArgs.Cancel
+        Dim Cancel As Boolean = eventArgs.Cancel
         Dim New_Name As String
         Dim Index As Integer
         If Initializing Then Exit Sub
@@ -22,15 +22,15 @@ Partial Friend Class tarpDerivedDataSet_Properties
         If InStr(1, New_Name, ":") <> 0 Then
             MsgBox("Character "":"" is not allowed in Sheet names or Group/Parameter names")
             UserSheetName.Text = CurrentDerivedDataSet.SheetName
-            Value = True
+            Cancel = True
         ElseIf InStr(1, New_Name, "\") <> 0 Then
             MsgBox("Character ""\"" is not allowed in Sheet names or Group/Parameter names")
             UserSheetName.Text = CurrentDerivedDataSet.SheetName
-            Value = True
+            Cancel = True
         ElseIf InStr(1, New_Name, "*") <> 0 Then
             MsgBox("Character ""*"" is not allowed in Sheet names or Group/Parameter names")
             UserSheetName.Text = CurrentDerivedDataSet.SheetName
-            Value = True
+            Cancel = True
         Else
             For Index = 0 To tarpDataSets.Count - 1
                 ' The CurrentSheetName test lets a data set keep its own name, even with a change
@@ -38,7 +38,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                 If tarpDataSets(Index).SheetName.ToUpper = New_Name.ToUpper And tarpDataSets(Index).SheetName.ToUpper <> CurrentSheetName.ToUpper Then
                     MsgBox(UserSheetName.Text & " is already in use as a DataSet")
                     UserSheetName.Text = CurrentDerivedDataSet.SheetName
-                    Value = True
+                    Cancel = True
                     GoTo EventExitSub
                 End If
             Next Index
@@ -46,7 +46,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                 If tarpPlots(Index).SheetName.ToUpper = New_Name.ToUpper Then
                     MsgBox(UserSheetName.Text & " is already in use as a Plot")
                     UserSheetName.Text = CurrentDerivedDataSet.SheetName
-                    Value = True
+                    Cancel = True
                     GoTo EventExitSub
                 End If
             Next Index
@@ -54,7 +54,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                 If tarpTables(Index).SheetName.ToUpper = New_Name.ToUpper Then
                     MsgBox(UserSheetName.Text & " is already in use as a Table")
                     UserSheetName.Text = CurrentDerivedDataSet.SheetName
-                    Value = True
+                    Cancel = True
                     GoTo EventExitSub
                 End If
             Next Index
@@ -62,7 +62,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
                 If tarpGraphicalTables(Index).SheetName.ToUpper = New_Name.ToUpper Then
                     MsgBox(UserSheetName.Text & " is already in use as a GraphicalTable")
                     UserSheetName.Text = CurrentDerivedDataSet.SheetName
-                    Value = True
+                    Cancel = True
                     GoTo EventExitSub
                 End If
             Next Index
@@ -72,7 +72,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
             TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
         End If
 EventExitSub:
-        eventArgs.Cancel = Value
+        eventArgs.Cancel = Cancel
     End Sub
     ''' <summary>
     ''' Both time unit combos share this handler, and the sender's Name picks which index to store.

@@ -349,7 +349,7 @@ Partial Public Class tarpGraphicalTable_Properties
             UP1_BackColor.DrawItem, UP2_BackColor.DrawItem, Up3_BackColor.DrawItem, UP4_BackColor.DrawItem, UP5_BackColor.DrawItem, UP6_BackColor.DrawItem,
             Line_Color.DrawItem, Line_Weight.DrawItem, UP5_ForeColor.DrawItem, UP6_ForeColor.DrawItem
         ' Uses the images to draw the list items
-        Dim brush As Color
+        Dim textColor As Color
         Dim fnt As Font
         Dim imglist As ImageList
 
@@ -372,11 +372,11 @@ Partial Public Class tarpGraphicalTable_Properties
         Dim cmb As ComboBox = DirectCast(sender, ComboBox)
         ' Black text normally. White text when selected, so it stays readable on the highlight
         ' colour.
-        brush = Color.FromKnownColor(Drawing.KnownColor.Black)
+        textColor = Color.FromKnownColor(Drawing.KnownColor.Black)
 
         ' Determine if the item is selected
         If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
-            brush = Color.FromKnownColor(Drawing.KnownColor.White)
+            textColor = Color.FromKnownColor(Drawing.KnownColor.White)
         End If
 
         ' Get the font
@@ -395,7 +395,7 @@ Partial Public Class tarpGraphicalTable_Properties
         imglist.Draw(e.Graphics, e.Bounds.Left + 2, e.Bounds.Top + 2, e.Index)
 
         ' draw the string
-        Using textBrush As New SolidBrush(brush)
+        Using textBrush As New SolidBrush(textColor)
             e.Graphics.DrawString(cmb.Items(e.Index).ToString,
                 fnt,
                 textBrush,

@@ -380,12 +380,12 @@ Partial Friend Class tarpPlot_Properties
 	Sub SavePlot()
 		
 		Dim i As Integer
-        Dim PointPos As Integer
+        Dim EntryCount As Integer
         Dim ListItems() As String
 		
 		If SeriesPropertyChanged And Not IsNothing(Series_List.Tag) Then 
-            ListItems = ParseString(Series_List.Tag.ToString, ",", PointPos, True)
-			For i = 1 To PointPos - 1
+            ListItems = ParseString(Series_List.Tag.ToString, ",", EntryCount, True)
+			For i = 1 To EntryCount - 1
                 ' Each Tag entry is a zero-based Series_List row, and SeriesData is filled from
                 ' index 1, so row 0 maps to SeriesData(1). For example, Tag "0,2" updates
                 ' SeriesData(1) and SeriesData(3).
