@@ -121,7 +121,7 @@ Partial Public Class COVeR
                                 CoverGUILog(CoverGUIIndex) = "Canvas_MouseMove: Moving ConnectorText"
                                 If CoverGUILog(CoverGUIIndex) = CoverGUILog(CoverGUIIndex - 1) Then CoverGUIIndex = CoverGUIIndex - 1
                                 Dim MinDist As Single = 200000
-                                Dim MoveX, MoveY As Single
+                                Dim PathLength, DistanceAlongPath As Single
                                 Dim X, Y As Single
                                 ' PointLocations holds x in row 0 and y in row 1. A segment is
                                 ' vertical when both x values match and horizontal when both y
@@ -143,53 +143,53 @@ Partial Public Class COVeR
                                         End If
                                     End If
                                 Next j
-                                MoveX = 0
-                                ' MoveX is the total length of the vertical and horizontal
+                                PathLength = 0
+                                ' PathLength is the total length of the vertical and horizontal
                                 ' segments. Segments that are not axis-aligned are left out of it.
                                 For j = 0 To .PointLocations.GetUpperBound(1) - 1
                                     If .PointLocations(0, j) = .PointLocations(0, j + 1) Then
-                                        MoveX = MoveX + Math.Abs(.PointLocations(1, j) - .PointLocations(1, j + 1))
+                                        PathLength = PathLength + Math.Abs(.PointLocations(1, j) - .PointLocations(1, j + 1))
                                     ElseIf .PointLocations(1, j) = .PointLocations(1, j + 1) Then
-                                        MoveX = MoveX + Math.Abs(.PointLocations(0, j) - .PointLocations(0, j + 1))
+                                        PathLength = PathLength + Math.Abs(.PointLocations(0, j) - .PointLocations(0, j + 1))
                                     End If
                                 Next j
-                                MoveY = 0
+                                DistanceAlongPath = 0
                                 For j = 0 To .PointLocations.GetUpperBound(1) - 1
-                                    ' MoveY walks the path from its first point and sums whole
+                                    ' This walks the path from its first point and sums whole
                                     ' segment lengths until it reaches the segment within 10
                                     ' pixels of the snapped point, then adds only the part up to
                                     ' that point. Segments that are not axis-aligned add both
                                     ' their x and y extents.
                                     If .PointLocations(0, j) = .PointLocations(0, j + 1) And Math.Abs(.PointLocations(0, j + 1) - X) < 10 Then
                                         If .PointLocations(1, j) >= Y And Y >= .PointLocations(1, j + 1) Then
-                                            MoveY = MoveY + Math.Abs(.PointLocations(1, j) - Y)
+                                            DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(1, j) - Y)
                                             Exit For
                                         ElseIf .PointLocations(1, j) <= Y And Y <= .PointLocations(1, j + 1) Then
-                                            MoveY = MoveY + Math.Abs(.PointLocations(1, j) - Y)
+                                            DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(1, j) - Y)
                                             Exit For
                                         Else
-                                            MoveY = MoveY + Math.Abs(.PointLocations(1, j) - .PointLocations(1, j + 1))
+                                            DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(1, j) - .PointLocations(1, j + 1))
                                         End If
                                     ElseIf .PointLocations(1, j) = .PointLocations(1, j + 1) And Math.Abs(.PointLocations(1, j + 1) - Y) < 10 Then
                                         If .PointLocations(0, j) >= X And X >= .PointLocations(0, j + 1) Then
-                                            MoveY = MoveY + Math.Abs(.PointLocations(0, j) - X)
+                                            DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(0, j) - X)
                                             Exit For
                                         ElseIf .PointLocations(0, j) <= X And X <= .PointLocations(0, j + 1) Then
-                                            MoveY = MoveY + Math.Abs(.PointLocations(0, j) - X)
+                                            DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(0, j) - X)
                                             Exit For
                                         Else
-                                            MoveY = MoveY + Math.Abs(.PointLocations(0, j) - .PointLocations(0, j + 1))
+                                            DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(0, j) - .PointLocations(0, j + 1))
                                         End If
                                     Else
-                                        MoveY = MoveY + Math.Abs(.PointLocations(1, j) - .PointLocations(1, j + 1))
-                                        MoveY = MoveY + Math.Abs(.PointLocations(0, j) - .PointLocations(0, j + 1))
+                                        DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(1, j) - .PointLocations(1, j + 1))
+                                        DistanceAlongPath = DistanceAlongPath + Math.Abs(.PointLocations(0, j) - .PointLocations(0, j + 1))
                                     End If
                                 Next j
                                 ' The label position is the fraction of the path length at which
                                 ' the snapped point lies. For example, with segments of 100 and 50
                                 ' and the point 30 along the second, the result is 130 / 150,
                                 ' about 0.87. The clamp keeps the label off the path ends.
-                                .TextLocation = MoveY / MoveX
+                                .TextLocation = DistanceAlongPath / PathLength
                                 If .TextLocation < 0.05 Then .TextLocation = 0.05
                                 If .TextLocation > 0.95 Then .TextLocation = 0.95
                                 PictureBox1.Refresh()

@@ -17,7 +17,7 @@ Partial Public Class COVeR
         ''|		                                      Created:  2/4/2015 5:05:00 PM
         ''|		Modifications:                         Modified: 2/4/2015 5:05:00 PM
         ''+====================================================================
-        Dim cury As Single, curx As Single, cw As Single, ch As Single
+        Dim curx As Single, cury As Single, cw As Single, ch As Single
         Dim cellTextX As Single, cellTextY As Single
         Dim f As Font = sender.Font
         Dim gridForeColor As Object = sender.GridColor
@@ -27,9 +27,9 @@ Partial Public Class COVeR
         Else
             c1 = CType(gridForeColor, Color)
         End If
-        Dim blackPen As Brush = New SolidBrush(c1)
-        Dim fillpen As Brush = New SolidBrush(Color.LightGray)
-        Dim GridLinespen As Pen = New Pen(blackPen)
+        Dim gridBrush As Brush = New SolidBrush(c1)
+        Dim fillBrush As Brush = New SolidBrush(Color.LightGray)
+        Dim GridLinespen As Pen = New Pen(gridBrush)
         Dim j As Integer, rowUser As Integer, firstCol As Integer, prevCol As Integer, lastcol As Integer
         Dim prevBarValue As String = ""
         Dim numRowsCols As Integer
@@ -73,8 +73,8 @@ ErrorHandler:
                     ' Resumes layout before leaving so the SuspendLayout above stays balanced.
                     Me.ResumeLayout()
                     GridLinespen.Dispose()
-                    fillpen.Dispose()
-                    blackPen.Dispose()
+                    fillBrush.Dispose()
+                    gridBrush.Dispose()
                     If f IsNot sender.Font Then f.Dispose()
                     Exit Sub
                 End If
@@ -100,10 +100,10 @@ ErrorHandler:
                             prevBarValue = sender.Rows(rowUser).Cells(lastcol).Value
                         End If
                         If Not (prevCol = -1) Then
-                            ' cury holds the left edge and curx the top. The -1 lets the outline
+                            ' curx holds the left edge and cury the top. The -1 lets the outline
                             ' cover the grid line.
-                            cury = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Left - 1			'get the location of the label cell
-                            curx = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Top - 1				'using the column and row index
+                            curx = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Left - 1			'get the location of the label cell
+                            cury = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Top - 1				'using the column and row index
                             ch = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Height
                             cw = 0
                             ' Hidden or scrolled-off columns report width 0 and add nothing.
@@ -113,20 +113,20 @@ ErrorHandler:
                             Next
                             ' Clipped to the grid. Left 500, cw 200 and grid width 620 give cw =
                             ' 120.
-                            If (sender.width < cury + cw) Then cw = sender.width - cury
+                            If (sender.width < curx + cw) Then cw = sender.width - curx
                             ' A height of 0 means the row is not on screen.
                             If Not (ch = 0.0) Then
-                                e.Graphics.FillRectangle(fillpen, cury, curx, cw, ch)				'draw heat flow cell label
-                                e.Graphics.DrawLine(GridLinespen, cury, curx, cury, curx + ch)
-                                e.Graphics.DrawLine(GridLinespen, cury, curx, cury + cw, curx)
-                                e.Graphics.DrawLine(GridLinespen, cury + cw, curx + ch, cury, curx + ch)
-                                e.Graphics.DrawLine(GridLinespen, cury + cw, curx + ch, cury + cw, curx)
+                                e.Graphics.FillRectangle(fillBrush, curx, cury, cw, ch)				'draw heat flow cell label
+                                e.Graphics.DrawLine(GridLinespen, curx, cury, curx, cury + ch)
+                                e.Graphics.DrawLine(GridLinespen, curx, cury, curx + cw, cury)
+                                e.Graphics.DrawLine(GridLinespen, curx + cw, cury + ch, curx, cury + ch)
+                                e.Graphics.DrawLine(GridLinespen, curx + cw, cury + ch, curx + cw, cury)
                                 cellTextX = e.Graphics.MeasureString(prevBarValue, f).Width
                                 cellTextY = e.Graphics.MeasureString(prevBarValue, f).Height
                                 ' The caption is drawn only when it fits; otherwise the block
                                 ' stays blank.
                                 If (cellTextX <= cw) Then																'center label in cell
-                                    e.Graphics.DrawString(prevBarValue, f, Brushes.Black, cury + ((cw - cellTextX) / 2), curx + ((ch - cellTextY) / 2))
+                                    e.Graphics.DrawString(prevBarValue, f, Brushes.Black, curx + ((cw - cellTextX) / 2), cury + ((ch - cellTextY) / 2))
                                 End If
                             End If
                         End If
@@ -138,8 +138,8 @@ ErrorHandler:
                             sender.GetCellDisplayRectangle(lastcol, rowUser, True).Width < e.Graphics.MeasureString(sender.rows(rowUser).cells(lastcol).value, f).Width Then
                             prevBarValue = sender.Rows(rowUser).Cells(lastcol).Value
                             firstCol = lastcol
-                            cury = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Left - 1
-                            curx = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Top - 1
+                            curx = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Left - 1
+                            cury = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Top - 1
                             ch = sender.GetCellDisplayRectangle(firstCol, rowUser, True).Height
                             cw = sender.GetCellDisplayRectangle(firstCol, rowUser, True).width
                             For j = lastcol + 1 To sender.columns.count - 1
@@ -149,16 +149,16 @@ ErrorHandler:
                                     Exit For
                                 End If
                             Next
-                            e.Graphics.FillRectangle(fillpen, cury, curx, cw, ch)
-                            e.Graphics.DrawLine(GridLinespen, cury, curx, cury, curx + ch)
-                            e.Graphics.DrawLine(GridLinespen, cury, curx, cury + cw, curx)
-                            e.Graphics.DrawLine(GridLinespen, cury + cw, curx + ch, cury, curx + ch)
-                            e.Graphics.DrawLine(GridLinespen, cury + cw, curx + ch, cury + cw, curx)
+                            e.Graphics.FillRectangle(fillBrush, curx, cury, cw, ch)
+                            e.Graphics.DrawLine(GridLinespen, curx, cury, curx, cury + ch)
+                            e.Graphics.DrawLine(GridLinespen, curx, cury, curx + cw, cury)
+                            e.Graphics.DrawLine(GridLinespen, curx + cw, cury + ch, curx, cury + ch)
+                            e.Graphics.DrawLine(GridLinespen, curx + cw, cury + ch, curx + cw, cury)
                             cellTextX = e.Graphics.MeasureString(prevBarValue, f).Width
                             cellTextY = e.Graphics.MeasureString(prevBarValue, f).Height
                             ' No fit check here, so the centred caption may run past the block's
                             ' edges.
-                            e.Graphics.DrawString(prevBarValue, f, Brushes.Black, cury + ((cw - cellTextX) / 2), curx + ((ch - cellTextY) / 2))
+                            e.Graphics.DrawString(prevBarValue, f, Brushes.Black, curx + ((cw - cellTextX) / 2), cury + ((ch - cellTextY) / 2))
                         End If
                     Next				'move to next column
                 End If
@@ -166,8 +166,8 @@ ErrorHandler:
             Me.ResumeLayout()
         End If
         GridLinespen.Dispose()
-        fillpen.Dispose()
-        blackPen.Dispose()
+        fillBrush.Dispose()
+        gridBrush.Dispose()
         If f IsNot sender.Font Then f.Dispose()
     End Sub
 

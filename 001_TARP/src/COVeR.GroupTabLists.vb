@@ -496,8 +496,8 @@ ErrorHandler:
     End Sub
 
     Private Sub TreeView_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles GroupList.DragOver
-        Dim pX As Point
-        Dim pY As Point
+        Dim ScreenPoint As Point
+        Dim ClientPoint As Point
         Dim pN As String
         If IsRunning Then Exit Sub
         On Error GoTo ErrorHandler
@@ -509,13 +509,13 @@ ErrorHandler:
         CoverGUILog(CoverGUIIndex) = "GroupList_DragOver"
 
         ' DragEventArgs gives screen coordinates, and GetNodeAt needs tree client coordinates.
-        pX.X = e.X
-        pX.Y = e.Y
-        pY = GroupList.PointToClient(pX)
+        ScreenPoint.X = e.X
+        ScreenPoint.Y = e.Y
+        ClientPoint = GroupList.PointToClient(ScreenPoint)
         ' Hovering over empty tree space leaves the current selection as the drop target.
-        If IsNothing(GroupList.GetNodeAt(pY)) Then Exit Sub
+        If IsNothing(GroupList.GetNodeAt(ClientPoint)) Then Exit Sub
 
-        pN = GroupList.GetNodeAt(pY).Text
+        pN = GroupList.GetNodeAt(ClientPoint).Text
         ' Selecting the node under the pointer shows the user which group will receive the drop.
         GroupList.SelectedNode = GetNodeFromName(pN, GroupList, Nothing, False)
 

@@ -40,7 +40,7 @@ Namespace TARP
             Dim CurSelType As Byte
             Dim cIdx As Integer
             Dim CurrentTimeIndex As Integer
-            Dim CurrentTimeStep As String
+            Dim ColumnGroup As String
             Dim StartTime As Long
             Dim RowIndex As Integer
             Dim ColIndex As Integer
@@ -787,11 +787,11 @@ ErrHandler:
                                 ' row 9 and taken at the current timestep.
                                 For CurrentTimeIndex = 2 To CoverData.BHF.HeatFlowData.GetUpperBound(1) - 1
                                     'grab the heat for the group
-                                    CurrentTimeStep = CoverData.BHF.HeatFlowData(9, CurrentTimeIndex)
+                                    ColumnGroup = CoverData.BHF.HeatFlowData(9, CurrentTimeIndex)
                                     PlotProgress = "Finding Envs Index - Group" : EnvGroupIndex = -1
                                     If Not CoverData.EnvHeats.NoTimesteps < 0 Then
                                         For i = 0 To CoverData.EnvHeats.LocalGroupList.GetUpperBound(0)
-                                            If CoverData.EnvHeats.LocalGroupList(i).ToUpper = CurrentTimeStep.ToUpper And CoverData.EnvHeats.LocalGroupLevel(i) = CurGroupLevel - 1 Then EnvGroupIndex = i : Exit For
+                                            If CoverData.EnvHeats.LocalGroupList(i).ToUpper = ColumnGroup.ToUpper And CoverData.EnvHeats.LocalGroupLevel(i) = CurGroupLevel - 1 Then EnvGroupIndex = i : Exit For
                                         Next
                                     End If
                                     PlotProgress = "Finding Envs Value - Group"
@@ -813,10 +813,10 @@ ErrHandler:
                                                 End If
                                             Next
                                             If CurTimestep = "SS" OrElse CurTimestep = -99999 Then
-                                                SortedTS(0, CurrentTimeIndex) = CurrentTimeStep
+                                                SortedTS(0, CurrentTimeIndex) = ColumnGroup
                                                 SortedTS(1, CurrentTimeIndex) = Format(HeatTS(1, 0), "0.0000")
                                             Else
-                                                SortedTS(0, CurrentTimeIndex) = CurrentTimeStep
+                                                SortedTS(0, CurrentTimeIndex) = ColumnGroup
                                                 SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)), "0.0000")
                                             End If
                                         End If
@@ -901,18 +901,18 @@ ErrHandler:
                                 ReDim SortedTS(1, CoverData.BHF.HeatFlowData.GetUpperBound(1) - 1)
                                 For CurrentTimeIndex = 2 To CoverData.BHF.HeatFlowData.GetUpperBound(1) - 1
                                     'grab the heat for the group
-                                    CurrentTimeStep = CoverData.BHF.HeatFlowData(9, CurrentTimeIndex)
+                                    ColumnGroup = CoverData.BHF.HeatFlowData(9, CurrentTimeIndex)
                                     PlotProgress = "Finding Envs Index - SuperGroup" : EnvGroupIndex = -1
                                     If Not CoverData.EnvHeats.NoTimesteps < 0 Then
                                         For i = 0 To CoverData.EnvHeats.LocalGroupList.GetUpperBound(0)
-                                            If CoverData.EnvHeats.LocalGroupList(i).ToUpper = CurrentTimeStep.ToUpper And CoverData.EnvHeats.LocalGroupLevel(i) = CurSuperGroupLevel - 1 Then EnvGroupIndex = i : Exit For
+                                            If CoverData.EnvHeats.LocalGroupList(i).ToUpper = ColumnGroup.ToUpper And CoverData.EnvHeats.LocalGroupLevel(i) = CurSuperGroupLevel - 1 Then EnvGroupIndex = i : Exit For
                                         Next
                                         ' i past the upper bound means the loop ended with no
                                         ' match at the supergroup's own level. In that case a
                                         ' level-0 entry with the same name is used instead.
                                         If i = CoverData.EnvHeats.LocalGroupList.GetUpperBound(0) + 1 Then
                                             For i = 0 To CoverData.EnvHeats.LocalGroupList.GetUpperBound(0)
-                                                If CoverData.EnvHeats.LocalGroupList(i).ToUpper = CurrentTimeStep.ToUpper And CoverData.EnvHeats.LocalGroupLevel(i) = 0 Then EnvGroupIndex = i : Exit For
+                                                If CoverData.EnvHeats.LocalGroupList(i).ToUpper = ColumnGroup.ToUpper And CoverData.EnvHeats.LocalGroupLevel(i) = 0 Then EnvGroupIndex = i : Exit For
                                             Next
                                         End If
                                     End If
@@ -935,10 +935,10 @@ ErrHandler:
                                                 End If
                                             Next
                                             If CurTimestep = "SS" OrElse CurTimestep = -99999 Then
-                                                SortedTS(0, CurrentTimeIndex) = CurrentTimeStep
+                                                SortedTS(0, CurrentTimeIndex) = ColumnGroup
                                                 SortedTS(1, CurrentTimeIndex) = Format(HeatTS(1, 0), "0.0000")
                                             Else
-                                                SortedTS(0, CurrentTimeIndex) = CurrentTimeStep
+                                                SortedTS(0, CurrentTimeIndex) = ColumnGroup
                                                 SortedTS(1, CurrentTimeIndex) = Format(PiecewiseLinearInterpolation(HeatTS, CSng(CurTimestep)), "0.0000")
                                             End If
                                         End If
