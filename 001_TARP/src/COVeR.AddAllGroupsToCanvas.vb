@@ -256,7 +256,6 @@ L0:     If Err.Number Then
                             x = .Width * 1.5
                         Else
                             x = x + (.Width * 1.5)
-                            y = y
                         End If
                     End With
                 End If
@@ -306,7 +305,6 @@ L0:     If Err.Number Then
                             x = .Width * 1.5
                         Else
                             x = x + (.Width * 1.5)
-                            y = y
                         End If
                     End With
                 End If
@@ -372,7 +370,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         ' This leaves only the inner group search, so the next
@@ -433,7 +430,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -493,7 +489,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -552,7 +547,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -612,7 +606,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For

@@ -198,7 +198,6 @@ ErrorHandler:
                             XPointer = .Width * 1.5
                         Else
                             XPointer = XPointer + (.Width * 1.5)
-                            YPointer = YPointer
                         End If
 
                     End With
@@ -337,7 +336,6 @@ ErrorHandler:
                             XPointer = .Width * 1.5
                         Else
                             XPointer = XPointer + (.Width * 1.5)
-                            YPointer = YPointer
                         End If
 
                     End With
@@ -401,7 +399,6 @@ ErrorHandler:
                             XPointer = .Width * 1.5
                         Else
                             XPointer = XPointer + (.Width * 1.5)
-                            YPointer = YPointer
                         End If
                     End If
                 End With

@@ -84,7 +84,6 @@ Err_Handler:
             If CurrentGHM.SelectedType = "Connector" Then
                 ' The caption text is stored as the weight, as with colour and line type.
                 CurrentGHM.HMConnectors(CurrentGHM.SelectedObject).Weight = sender.text
-                sender.name()
 
                 UpdateUndoList()
                 PictureBox1.Refresh()

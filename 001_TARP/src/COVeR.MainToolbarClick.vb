@@ -170,7 +170,6 @@ ErrHandler:
                             tLeft = .Width * 1.5
                         Else
                             tLeft = tLeft + (.Width * 1.5)
-                            tTop = tTop
                         End If
                     End If
                 End With
