@@ -22,9 +22,8 @@ Partial Public Class COVeR
         If CoverKeystrokeIndex > CoverKeystrokeLog.GetUpperBound(0) Then CoverKeystrokeIndex = 1
         CoverKeystrokeLog(CoverKeystrokeIndex) = "GroupList_KeyUp: " & e.KeyValue
 
-        ' 46 is the Delete key code. The toolbar's Delete button handler is reused as if the
-        ' button had been clicked.
-        If e.KeyValue = 46 Then
+        ' The toolbar's Delete button handler is reused as if the button had been clicked.
+        If e.KeyValue = Keys.Delete Then
             Dim args As New System.Windows.Forms.ToolBarButtonClickEventArgs(GTB_Delete)
             GroupToolbar_ButtonClick(GTB_Delete, args)
         End If

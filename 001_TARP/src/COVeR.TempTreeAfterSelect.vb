@@ -167,7 +167,7 @@ ErrHandler:
                 ' supergroup levels 1 to 5.
                 If CurSubmodel <> "" Then
                     CurNodeOrGroup = CurSubmodel
-                    CurSelectionType = 1
+                    CurSelectionType = tarpSelectionType.TARPSub
                 ElseIf CurGroup <> "" Then
                     CurNodeOrGroup = CurGroup
                     CurSelectionType = 1 + CurGroupLevel
@@ -176,7 +176,7 @@ ErrHandler:
                     CurSelectionType = 10 + CurSuperGroupLevel
                 Else
                     CurNodeOrGroup = CurNode
-                    CurSelectionType = 0
+                    CurSelectionType = tarpSelectionType.TARPNode
                 End If
 
                 Select Case sender.name
