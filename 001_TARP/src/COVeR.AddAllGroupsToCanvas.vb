@@ -934,8 +934,7 @@ L0:     If Err.Number Then
 
                         ' TempTree_AfterSelect is called directly with TempTree.SelectedNode, and
                         ' the same marking pass then runs again after it.
-                        Dim ee As New TreeViewEventArgs(TempTree.SelectedNode)
-                        TempTree_AfterSelect(TempTree, ee)
+                        TempTree_AfterSelect(TempTree, New TreeViewEventArgs(TempTree.SelectedNode))
                         TempTree.Refresh()
                         For ii = 0 To TempTree.FullNodes.GetUpperBound(0)
                             If TempTree.FullNodes(ii).FullPath.ToUpper = "GROUPS\" & CoverData.Temps.LocalGroups(i).FullGroupName.ToUpper.Replace(":", "\") Then

@@ -23,8 +23,7 @@ Partial Public Class COVeR
         StillInTempTreeSelect = False
 Skip:   If Err.Number <> 0 Then
             If sr IsNot Nothing Then sr.Close()
-            Dim ErrMessage As String = "Error in COVeR_Load Method:" & vbCrLf & Err.Description
-            MsgBox(ErrMessage)
+            MsgBox("Error in COVeR_Load Method:" & vbCrLf & Err.Description)
             Exit Sub
         End If
         ' Nothing below changes this, so the initial load at the end always runs whether or not
@@ -446,8 +445,7 @@ Skip:   If Err.Number <> 0 Then
         If FileSystem.FileExists(CoverFilename) Or UseDefaults Then
             ' Runs the handler for toolbar button 1 directly, with event args built for that
             ' button, to perform the initial load without a user click.
-            Dim bteventargs As New ToolBarButtonClickEventArgs(ToolBar1.Buttons(1))
-            Call ToolBar1_ButtonClick(ToolBar1.Buttons(1), bteventargs)
+            Call ToolBar1_ButtonClick(ToolBar1.Buttons(1), New ToolBarButtonClickEventArgs(ToolBar1.Buttons(1)))
         End If
         PictureBox1.Refresh()
     End Sub

@@ -216,8 +216,7 @@ ErrorHandler:
                             TempTree.FullNodes(CurPosition).ForeColor = SystemColors.ControlText
                         End If
                     Next CurPosition
-                    Dim Tem As New TreeViewEventArgs(TempTree.SelectedNode)
-                    TempTree_AfterSelect(TempTree, Tem)
+                    TempTree_AfterSelect(TempTree, New TreeViewEventArgs(TempTree.SelectedNode))
                     TempTree.Refresh()
                     ' The same pass runs again after AfterSelect, so the clicked node's highlight
                     ' and SelectedNodes override whatever that call set.

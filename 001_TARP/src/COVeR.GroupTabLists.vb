@@ -24,8 +24,7 @@ Partial Public Class COVeR
 
         ' The toolbar's Delete button handler is reused as if the button had been clicked.
         If e.KeyValue = Keys.Delete Then
-            Dim args As New System.Windows.Forms.ToolBarButtonClickEventArgs(GTB_Delete)
-            GroupToolbar_ButtonClick(GTB_Delete, args)
+            GroupToolbar_ButtonClick(GTB_Delete, New System.Windows.Forms.ToolBarButtonClickEventArgs(GTB_Delete))
         End If
 
         Exit Sub
@@ -122,7 +121,6 @@ ErrorHandler:
     End Sub
 
     Private Sub NodesInGroup_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles NodesInGroup.KeyUp
-        Dim e_KeyCode As Integer
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
@@ -136,8 +134,7 @@ ErrorHandler:
         CoverKeystrokeLog(CoverKeystrokeIndex) = "NodesInGroup_KeyUp: " & CType(e.KeyCode, String)
 
 
-        e_KeyCode = e.KeyCode
-        If e_KeyCode = System.Windows.Forms.Keys.Delete Then
+        If e.KeyCode = System.Windows.Forms.Keys.Delete Then
             ' While IsRunning is set, Delete changes nothing.
             If IsRunning Then Exit Sub
             For i = 0 To CoverData.Groups.Count - 1

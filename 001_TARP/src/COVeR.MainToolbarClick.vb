@@ -58,10 +58,7 @@ ErrHandler:
 
         'Opens Help menu
         If e.Button.Tag = "Help" Then
-            Dim helpfile As String
-            helpfile = tarpSession.tarpPreference.HHHelpPath
-
-            OpenInProgram(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BRIRENEX\TARP_Help_v4.chm::COVeR_Help.htm", helpfile, "")
+            OpenInProgram(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\BRIRENEX\TARP_Help_v4.chm::COVeR_Help.htm", tarpSession.tarpPreference.HHHelpPath, "")
         End If
 
         'Loads/saves layout that will be associated with the model (.trp file)
