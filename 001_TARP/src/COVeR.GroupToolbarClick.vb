@@ -8,7 +8,7 @@ Partial Public Class COVeR
 
     Private Sub GroupToolbar_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles GroupToolbar.ButtonClick, CanvasToolBar.ButtonClick
         Dim oFSO2 As New FSO2
-        Dim oTServ2 As MSTreeView
+        Dim oSourceTree As MSTreeView
         Dim strParentName As String
         Dim iGroupIndex, i, iSelection As Integer
 
@@ -84,17 +84,17 @@ ErrHandler:
 
                     'assume only one item
                     Select Case sender.name
-                        ' Only these three toolbar names set oTServ2.
+                        ' Only these three toolbar names set oSourceTree.
                         Case "TempGroupToolBar"
-                            oTServ2 = TempTree
+                            oSourceTree = TempTree
                         Case "HeatGroupToolBar"
-                            oTServ2 = HeatTree
+                            oSourceTree = HeatTree
                         Case "CapGroupToolBar"
-                            oTServ2 = CapTree
+                            oSourceTree = CapTree
                     End Select
                     Me.Timer1.Start()
 
-                    With oTServ2
+                    With oSourceTree
                         strParentName = "Root"
                         ' The first selected node under "Groups\" becomes the parent, and the new
                         ' group goes to Root otherwise.
@@ -338,8 +338,8 @@ ErrHandler:
                     Exit Sub
 
                 ElseIf e.Button.Tag = "GroupsFromList" Then
-                    Dim oTestForm As New tarpAddMultiple
-                    With oTestForm
+                    Dim oAddMultipleForm As New tarpAddMultiple
+                    With oAddMultipleForm
                         .Text = "Add Multiple Groups..."
                         .ShowDialog()
                         Dim strLastLevelMinus1 As String = "Root"
