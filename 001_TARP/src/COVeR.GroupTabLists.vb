@@ -22,11 +22,9 @@ Partial Public Class COVeR
         If CoverKeystrokeIndex > CoverKeystrokeLog.GetUpperBound(0) Then CoverKeystrokeIndex = 1
         CoverKeystrokeLog(CoverKeystrokeIndex) = "GroupList_KeyUp: " & e.KeyValue
 
-        ' 46 is the Delete key code. The toolbar's Delete button handler is reused as if the
-        ' button had been clicked.
-        If e.KeyValue = 46 Then
-            Dim args As New System.Windows.Forms.ToolBarButtonClickEventArgs(GTB_Delete)
-            GroupToolbar_ButtonClick(GTB_Delete, args)
+        ' The toolbar's Delete button handler is reused as if the button had been clicked.
+        If e.KeyValue = Keys.Delete Then
+            GroupToolbar_ButtonClick(GTB_Delete, New System.Windows.Forms.ToolBarButtonClickEventArgs(GTB_Delete))
         End If
 
         Exit Sub
@@ -123,7 +121,6 @@ ErrorHandler:
     End Sub
 
     Private Sub NodesInGroup_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles NodesInGroup.KeyUp
-        Dim e_KeyCode As Integer
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
@@ -137,8 +134,7 @@ ErrorHandler:
         CoverKeystrokeLog(CoverKeystrokeIndex) = "NodesInGroup_KeyUp: " & CType(e.KeyCode, String)
 
 
-        e_KeyCode = e.KeyCode
-        If e_KeyCode = System.Windows.Forms.Keys.Delete Then
+        If e.KeyCode = System.Windows.Forms.Keys.Delete Then
             ' While IsRunning is set, Delete changes nothing.
             If IsRunning Then Exit Sub
             For i = 0 To CoverData.Groups.Count - 1
@@ -496,8 +492,8 @@ ErrorHandler:
     End Sub
 
     Private Sub TreeView_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles GroupList.DragOver
-        Dim pX As Point
-        Dim pY As Point
+        Dim ScreenPoint As Point
+        Dim ClientPoint As Point
         Dim pN As String
         If IsRunning Then Exit Sub
         On Error GoTo ErrorHandler
@@ -509,13 +505,13 @@ ErrorHandler:
         CoverGUILog(CoverGUIIndex) = "GroupList_DragOver"
 
         ' DragEventArgs gives screen coordinates, and GetNodeAt needs tree client coordinates.
-        pX.X = e.X
-        pX.Y = e.Y
-        pY = GroupList.PointToClient(pX)
+        ScreenPoint.X = e.X
+        ScreenPoint.Y = e.Y
+        ClientPoint = GroupList.PointToClient(ScreenPoint)
         ' Hovering over empty tree space leaves the current selection as the drop target.
-        If IsNothing(GroupList.GetNodeAt(pY)) Then Exit Sub
+        If IsNothing(GroupList.GetNodeAt(ClientPoint)) Then Exit Sub
 
-        pN = GroupList.GetNodeAt(pY).Text
+        pN = GroupList.GetNodeAt(ClientPoint).Text
         ' Selecting the node under the pointer shows the user which group will receive the drop.
         GroupList.SelectedNode = GetNodeFromName(pN, GroupList, Nothing, False)
 

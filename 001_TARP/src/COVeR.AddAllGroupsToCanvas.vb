@@ -256,7 +256,6 @@ L0:     If Err.Number Then
                             x = .Width * 1.5
                         Else
                             x = x + (.Width * 1.5)
-                            y = y
                         End If
                     End With
                 End If
@@ -306,7 +305,6 @@ L0:     If Err.Number Then
                             x = .Width * 1.5
                         Else
                             x = x + (.Width * 1.5)
-                            y = y
                         End If
                     End With
                 End If
@@ -372,7 +370,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         ' This leaves only the inner group search, so the next
@@ -433,7 +430,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -493,7 +489,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -552,7 +547,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -612,7 +606,6 @@ L0:     If Err.Number Then
                                                 x = .Width * 1.5
                                             Else
                                                 x = x + (.Width * 1.5)
-                                                y = y
                                             End If
                                         End With
                                         Exit For
@@ -941,8 +934,7 @@ L0:     If Err.Number Then
 
                         ' TempTree_AfterSelect is called directly with TempTree.SelectedNode, and
                         ' the same marking pass then runs again after it.
-                        Dim ee As New TreeViewEventArgs(TempTree.SelectedNode)
-                        TempTree_AfterSelect(TempTree, ee)
+                        TempTree_AfterSelect(TempTree, New TreeViewEventArgs(TempTree.SelectedNode))
                         TempTree.Refresh()
                         For ii = 0 To TempTree.FullNodes.GetUpperBound(0)
                             If TempTree.FullNodes(ii).FullPath.ToUpper = "GROUPS\" & CoverData.Temps.LocalGroups(i).FullGroupName.ToUpper.Replace(":", "\") Then
