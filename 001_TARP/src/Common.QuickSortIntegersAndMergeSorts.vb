@@ -258,7 +258,7 @@ ErrHandler:
         If GlobalTestForLarge And TestForLargeSortedBlock Then
             ' Requires CompareMethod 0, an ascending sort, a range that ends at the array's upper bound and starts at
             ' 0 or 1, and a "." in both end elements.
-            If CompareMethod = 0 AndAlso SortAscending AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso SortArray(First).IndexOf(".") <> -1 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
+            If CompareMethod = CompareOptions.LongThenString AndAlso SortAscending AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso SortArray(First).IndexOf(".") <> -1 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
                 Dim i As Long
                 Dim BestFirst As Integer
                 Dim BestLast As Integer

@@ -40,7 +40,7 @@ Partial Module Common
         ' and sorting each side of the block differently
         ' I added the following code with GlobalTestForLarge because Common Subroutines is very slow if run in the learning module
         ' with a large number of rules in the ruleset
-        If GlobalTestForLarge And TestForLargeSortedBlock AndAlso CompareMethod = 0 AndAlso Last = SortArray.GetUpperBound(0) Then
+        If GlobalTestForLarge And TestForLargeSortedBlock AndAlso CompareMethod = CompareOptions.LongThenString AndAlso Last = SortArray.GetUpperBound(0) Then
             ' The fast path is only tried for ranges that start at index 0 or 1.
             If First < 2 Then
                 If Not IsNothing(SortArray(First)) Then

@@ -49,7 +49,7 @@ Partial Module Common
         ' The block fast path runs only when both the module switch and this call's flag are True,
         ' the CompareOptions value is 0 and the sort is ascending.
         If GlobalTestForLarge And TestForLargeSortedBlock Then
-            If CompareMethod = 0 And SortAscending Then
+            If CompareMethod = CompareOptions.LongThenString And SortAscending Then
                 ' The reassembly below writes from index 0 up to GetUpperBound(0). That is why the
                 ' range must end at the array's last element and start at 0.
                 If Last = SortArray.GetUpperBound(0) Then

@@ -31,7 +31,7 @@ Partial Module OpenTD_Functions
                         ' TurnOffVisibilityOfAllEntities strips it off again.
                         ListString = "x" & TDObject.Connection.Handle
                         'This new code is for finding ALL nodes associated with the Surface/Solid element.
-                        j = BinarySearch(ListString, LocalLookupByHandle, 0, -1, 0, -1)
+                        j = BinarySearch(ListString, LocalLookupByHandle, CompareOptions.LongThenString, -1, 0, -1)
                         ' BinarySearch returns one matching index, but a handle owns several
                         ' nodes. Walk down to K2 and up to J2 to cover the whole run of equal
                         ' handles. This needs LocalLookupByHandle sorted by handle.
@@ -79,7 +79,7 @@ Partial Module OpenTD_Functions
                     Case "RCRECTANGLE", "RCDISK", "RCCYLINDER", "RCCONE", "RCSPHERE", "RCPARABOLOID", "RCTORUS", "RCELLIPSE", "RCELLIPSOID", "RCELLIPTICCONE", "RCELLIPTICCYLINDER", "RCELLIPTICCONE", "RCOFFSETPARABOLOID", "RCPARABOLICTROUGH", "RCOGIVE", "RCPOLYGON", "RCSCARFEDCYLINDER", "RCSCARFEDCONE", "RCMESHFD", "RCLINEARTRI2", "RCLINEARQUAD2", "RCQUADRATICTRI", "RCQUADRATICQUAD", "FDSOLIDBRICK", "FDSOLIDCONE", "FDSOLIDCYLINDER", "FDSOLIDSPHERE", "FDSOLIDELLIPSOID", "RCLINEARBRICK2", "RCLINEARPYRAMID2", "RCLINEARTET2", "RCLINEARWEDGE2", "RCQUADRATICBRICK", "RCQUADRATICPYRAMID", "RCQUADRATICTET", "RCQUADRATICWEDGE", "RCNODE"
                         ListString = "x" & TDObject.Connection.Handle
                         'This new code is for finding ALL nodes associated with the Surface/Solid element.
-                        j = BinarySearch(ListString, LookupByHandle, 0, -1, 0, -1)
+                        j = BinarySearch(ListString, LookupByHandle, CompareOptions.LongThenString, -1, 0, -1)
                         ' Same run walk as above, on the module-wide arrays. LookupByHandle must
                         ' be sorted, and ReturnByHandle must be parallel to it.
                         If Not j = -1 Then
@@ -136,8 +136,8 @@ Partial Module OpenTD_Functions
                         k += 1
                     Else
                         'We need to ignore ITEM if it is an MLI Node.
-                        If (NodeAssociationComplete AndAlso Not BinarySearch(tempgnds(j), MLINodeList, 0, -1, 0, -1) = -1) _
-                            OrElse (Not NodeAssociationComplete AndAlso Not BinarySearch(tempgnds(j), LocalMLINodelist, 0, -1, 0, -1) = -1) Then
+                        If (NodeAssociationComplete AndAlso Not BinarySearch(tempgnds(j), MLINodeList, CompareOptions.LongThenString, -1, 0, -1) = -1) _
+                            OrElse (Not NodeAssociationComplete AndAlso Not BinarySearch(tempgnds(j), LocalMLINodelist, CompareOptions.LongThenString, -1, 0, -1) = -1) Then
                             'Do Nothing- Ignore this item
                         Else
                             tempgnds(k) = tempgnds(j)

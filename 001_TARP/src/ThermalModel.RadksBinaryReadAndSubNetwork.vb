@@ -167,7 +167,7 @@ Partial Public Class ThermalModel
       FNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "").Replace("-", "")
       Duplicate = False
       If NumNodesinList > 0 Then
-        If BinarySearch(FNodeRadkString, tarpGlobals.tmmRadkNodeList, 0, -1, 0, -1) <> -1 Then
+        If BinarySearch(FNodeRadkString, tarpGlobals.tmmRadkNodeList, Common.CompareOptions.LongThenString, -1, 0, -1) <> -1 Then
           Duplicate = True
         End If
       End If
@@ -210,7 +210,7 @@ Partial Public Class ThermalModel
       TNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "").Replace("-", "")
       Duplicate = False
       If NumNodesinList > 0 Then
-        If BinarySearch(TNodeRadkString, tarpGlobals.tmmRadkNodeList, 0, -1, 0, -1) <> -1 Then
+        If BinarySearch(TNodeRadkString, tarpGlobals.tmmRadkNodeList, Common.CompareOptions.LongThenString, -1, 0, -1) <> -1 Then
           Duplicate = True
         End If
       End If
@@ -306,7 +306,7 @@ Partial Public Class ThermalModel
 
       FNodeRadkString = SubModels(SubModelNumInFile) & NodeI.ToString.Replace("---", "").Replace("-", "")
       ' NodeIIndex holds a position in the sorted tmmRadkNodeList, or -1 if the key is not there.
-      tmmConductors.Item(tmmConductors.Count - 1).NodeIIndex = BinarySearch(FNodeRadkString, tarpGlobals.tmmRadkNodeList, 0, -1, 0, -1)
+      tmmConductors.Item(tmmConductors.Count - 1).NodeIIndex = BinarySearch(FNodeRadkString, tarpGlobals.tmmRadkNodeList, Common.CompareOptions.LongThenString, -1, 0, -1)
 
       If ShortSubForm = True Then
         SubModelNumInFile = binary_reader.ReadInt16
@@ -315,7 +315,7 @@ Partial Public Class ThermalModel
       End If
       NodeJ = binary_reader.ReadInt32
       TNodeRadkString = SubModels(SubModelNumInFile) & NodeJ.ToString.Replace("---", "").Replace("-", "")
-      tmmConductors.Item(tmmConductors.Count - 1).NodeJIndex = BinarySearch(TNodeRadkString, tarpGlobals.tmmRadkNodeList, 0, -1, 0, -1)
+      tmmConductors.Item(tmmConductors.Count - 1).NodeJIndex = BinarySearch(TNodeRadkString, tarpGlobals.tmmRadkNodeList, Common.CompareOptions.LongThenString, -1, 0, -1)
 
       ModelRadkVal = binary_reader.ReadSingle()
       tmmConductors.Item(tmmConductors.Count - 1).CondValue = ModelRadkVal
@@ -498,9 +498,9 @@ TerminateModel1:
             StringKCond = tmmConductors.Item(CondCounter).Submodel & Abs(tmmConductors.Item(CondCounter).CondNo)
           End If
 
-          temp1 = BinarySearch(StringINode1, NodesToOutput, 0, -1, 0, -1)
-          temp2 = BinarySearch(StringJNode2, NodesToOutput, 0, -1, 0, -1)
-          temp3 = If(NumCondsBeforeLevel = 0, -1, BinarySearch(StringKCond, CondsToOutput, 0, -1, NumCondsBeforeLevel, -1))
+          temp1 = BinarySearch(StringINode1, NodesToOutput, Common.CompareOptions.LongThenString, -1, 0, -1)
+          temp2 = BinarySearch(StringJNode2, NodesToOutput, Common.CompareOptions.LongThenString, -1, 0, -1)
+          temp3 = If(NumCondsBeforeLevel = 0, -1, BinarySearch(StringKCond, CondsToOutput, Common.CompareOptions.LongThenString, -1, NumCondsBeforeLevel, -1))
 
           ' This skips conductors that touch no current node or were already taken.
           If ((temp1) = -1 And (temp2) = -1) Or ((temp3) <> -1) Then
@@ -517,7 +517,7 @@ TerminateModel1:
               'This condtion is satisfied for the first loop, so go to the next'
               GoTo TerminateCond
             ElseIf temp1 <> -1 Then
-              If BinarySearch(StringJNode2, FoundNodes, 0, -1, 0, -1) = -1 Then
+              If BinarySearch(StringJNode2, FoundNodes, Common.CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                 'One node not on list as a SubNetwork node, as a fixed node on boundary'
                 ' need to check to see if it's a boundary node'
                 For BoundaryNodesCounter = 0 To BoundaryNodes.GetUpperBound(0)
@@ -548,7 +548,7 @@ TerminateModel1:
                 End If
               End If
             ElseIf temp2 <> -1 Then
-              If BinarySearch(StringINode1, FoundNodes, 0, -1, 0, -1) = -1 Then
+              If BinarySearch(StringINode1, FoundNodes, Common.CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                 'One node not on list as a SubNetwork node, as a fixed node on boundary'
                 ' need to check to see if it's a boundary node'
                 For BoundaryNodesCounter = 0 To BoundaryNodes.GetUpperBound(0)
@@ -640,12 +640,12 @@ ErrorhandlerStart:
           ' The signed number is tried first, then its absolute value, which is the form
           ' FindSubNetwork builds.
           temp2 = tmmConductors.Item(i).CondNo.ToString
-          temp1 = BinarySearch(temp2, CondsToOutput, 0, -1, 0, -1)
+          temp1 = BinarySearch(temp2, CondsToOutput, Common.CompareOptions.LongThenString, -1, 0, -1)
           If temp1 <> -1 Then
             Foundit = True
           Else
             temp2 = Abs(tmmConductors.Item(i).CondNo).ToString
-            temp1 = BinarySearch(temp2, CondsToOutput, 0, -1, 0, -1)
+            temp1 = BinarySearch(temp2, CondsToOutput, Common.CompareOptions.LongThenString, -1, 0, -1)
             If temp1 <> -1 Then
               Foundit = True
             Else
@@ -654,12 +654,12 @@ ErrorhandlerStart:
           End If
         Else
           temp2 = tmmConductors.Item(i).Submodel & tmmConductors.Item(i).CondNo
-          temp1 = BinarySearch(temp2, CondsToOutput, 0, -1, 0, -1)
+          temp1 = BinarySearch(temp2, CondsToOutput, Common.CompareOptions.LongThenString, -1, 0, -1)
           If temp1 <> -1 Then
             Foundit = True
           Else
             temp2 = tmmConductors.Item(i).Submodel & Abs(tmmConductors.Item(i).CondNo)
-            temp1 = BinarySearch(temp2, CondsToOutput, 0, -1, 0, -1)
+            temp1 = BinarySearch(temp2, CondsToOutput, Common.CompareOptions.LongThenString, -1, 0, -1)
             If temp1 <> -1 Then
               Foundit = True
             Else

@@ -332,7 +332,7 @@ Partial Public Class tarpDataSet
                 ' The lookup runs on the sorted copy, and TempSubmodelListX then turns the hit
                 ' back into the name's position in SubmodelList. The names were written from
                 ' SubmodelList(1), so one less is its position in the name list written above.
-                SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, 0, -1, 0)
+                SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, CompareOptions.LongThenString, -1, 0)
                 If SubmodelIndex = -1 Then
                     Stop
                 End If
@@ -347,7 +347,7 @@ Partial Public Class tarpDataSet
                 ' Entry 0 is checked so the single "" placeholder produces no node record.
                 If VaryingNodeList(0) <> "" Then
                     CurrentNode = VaryingNodeList(j).Substring(0, VaryingNodeList(j).IndexOf(".")).Replace("-", "")
-                    SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, 0, -1, 0)
+                    SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, CompareOptions.LongThenString, -1, 0)
                     If SubmodelIndex = -1 Then
                         Stop
                     End If
@@ -359,14 +359,14 @@ Partial Public Class tarpDataSet
             Next
         Else
             For j = 0 To ConstantNodeList.GetUpperBound(0)
-                If BinarySearch(ConstantNodeList(j), VaryingNodeList, 0, -1, 0) = -1 Then
+                If BinarySearch(ConstantNodeList(j), VaryingNodeList, CompareOptions.LongThenString, -1, 0) = -1 Then
                     bw.Write(CType(NodeSubmodelsI(j), Byte))
                     bw.Write(CType(NodeNosI(j), Integer))
                 End If
             Next
 
             For j = 0 To ConstantNodeList.GetUpperBound(0)
-                If BinarySearch(ConstantNodeList(j), VaryingNodeList, 0, -1, 0) <> -1 Then
+                If BinarySearch(ConstantNodeList(j), VaryingNodeList, CompareOptions.LongThenString, -1, 0) <> -1 Then
                     bw.Write(CType(NodeSubmodelsI(j), Byte))
                     bw.Write(CType(NodeNosI(j), Integer))
                 End If
