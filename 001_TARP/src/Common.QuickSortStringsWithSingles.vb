@@ -92,7 +92,6 @@ Partial Module Common
                                         Dim Middle As String = SortArray(First).Substring(0, SortArray(First).IndexOf("."))
                                         Dim Middle2 As String
                                         Dim CheckAllValues As Boolean
-                                        Dim tempj As Integer
 
                                         ' Finds the longest stretch of consecutive keys that share
                                         ' the text before their first ".". Only a strictly longer
@@ -142,8 +141,7 @@ Partial Module Common
                                                 ' non-descending under LongThenString. One
                                                 ' descending pair sends the whole range to the
                                                 ' ordinary quicksort below.
-                                                tempj = tempBiggestFirst + 1
-                                                For i = tempj To tempBiggestLast
+                                                For i = tempBiggestFirst + 1 To tempBiggestLast
                                                     If CompareValues(SortArray(i - 1), SortArray(i), ">", CompareOptions.LongThenString) Then
                                                         CheckAllValues = False
                                                         Exit For

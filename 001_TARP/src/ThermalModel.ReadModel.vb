@@ -92,11 +92,7 @@ Partial Public Class ThermalModel
             For Index = 0 To tArr.GetUpperBound(0)
                 tArr(Index) = tArr(Index).Trim & "."
             Next
-            Dim StartField As Integer = 0
-            Dim EndField As Integer = tArr.GetUpperBound(0)
-            Dim Ascending As Boolean = True
-            Dim NumberCompare As CompareOptions = CompareOptions.LongThenString
-            QuickSort(tArr, StartField, EndField, Ascending, NumberCompare, "ReadModel:SubmodelsBuilt")
+            QuickSort(tArr, 0, tArr.GetUpperBound(0), True, CompareOptions.LongThenString, "ReadModel:SubmodelsBuilt")
         End If
 
         If ReadConductors Then tmmConductors.Capacity = 28000000
@@ -274,11 +270,7 @@ Partial Public Class ThermalModel
                                 Else
                                     TMMSubmodels(TMMSubmodels.GetUpperBound(0)) = CurSubmodel
                                 End If
-                                Dim StartField As Integer = 0
-                                Dim EndField As Integer = TMMSubmodels.GetUpperBound(0)
-                                Dim Ascending As Boolean = True
-                                Dim NumberCompare As CompareOptions = CompareOptions.LongThenString
-                                QuickSort(TMMSubmodels, StartField, EndField, Ascending, NumberCompare)
+                                QuickSort(TMMSubmodels, 0, TMMSubmodels.GetUpperBound(0), True, CompareOptions.LongThenString)
                             End If
                         End If
                     End If
@@ -311,13 +303,9 @@ Partial Public Class ThermalModel
         ' leaving empty arrays.
         ReDim Preserve tmpStr2(RegisterCount - 1), tmpStr3(RegisterCount - 1)
         If RegisterCount > 0 Then
-            Dim StartField As Integer = 0
-            Dim EndField As Integer = RegisterCount - 1
-            Dim Ascending As Boolean = False
-            Dim NumberCompare As CompareOptions = CompareOptions.LongThenString
             ' The names are sorted in descending order, and tmpStr3 is passed along so each value
             ' stays paired with its name.
-            QuickSort(tmpStr2, StartField, EndField, Ascending, NumberCompare, tmpStr3)
+            QuickSort(tmpStr2, 0, RegisterCount - 1, False, CompareOptions.LongThenString, tmpStr3)
         End If
 
         ' When a built list is given, it replaces SubmodelsNotBuilt. Every submodel found in the
@@ -449,11 +437,7 @@ Partial Public Class ThermalModel
             ' give the same key.
             TMMNodeList(Index) = tmmNodes.Item(Index).Submodel & tmmNodes.Item(Index).NodeNo.ToString.Replace("-", "")
         Next
-        Dim StartField2 As Integer = 0
-        Dim EndField2 As Integer = TMMNodeList.GetUpperBound(0)
-        Dim Ascending2 As Boolean = True
-        Dim NumberCompare2 As CompareOptions = CompareOptions.LongThenString
-        QuickSort(TMMNodeList, StartField2, EndField2, Ascending2, NumberCompare2)
+        QuickSort(TMMNodeList, 0, TMMNodeList.GetUpperBound(0), True, CompareOptions.LongThenString)
 
         ' The node pass only builds the sorted TMMNodeList. The collection is emptied here, so
         ' nodes are loaded again in the conductor pass, and only when ReadNodes is set.
