@@ -46,11 +46,11 @@ Partial Module Common
                     For X = LoopCounter To LoopUpper
                         If CompareValues(SortArray(X), Smallstring, "<", CompareOptions.LongThenString) Then
                             Smallstring = SortArray(X)
-                            Smallloc = CByte(X)
+                            Smallloc = X
                         End If
                         If CompareValues(SortArray(X), largestring, ">", CompareOptions.LongThenString) Then
                             largestring = SortArray(X)
-                            largeloc = CByte(X)
+                            largeloc = X
                         End If
                     Next X
                     Tmps = SortArray(LoopCounter)

@@ -278,7 +278,7 @@ Partial Public Class ThermalModel
                 Brad.Write(CShort(BinarySearch(tmmNodes(I).Submodel, SubmodelNamesArray)))
             End If
             Brad.Write(tmmNodes(I).NodeNo)
-            Brad.Write(CSng(tmmNodes(I).CapValue))
+            Brad.Write(tmmNodes(I).CapValue)
         Next I
 
         'write all conductors
@@ -315,7 +315,7 @@ Partial Public Class ThermalModel
             End If
             Brad.Write(tmmConductors(I).NodeJ)
 
-            Brad.Write(CSng(tmmConductors(I).CondValue))
+            Brad.Write(tmmConductors(I).CondValue)
 
             Brad.Write(tmmConductors(I).IndexForNodeJ)
 

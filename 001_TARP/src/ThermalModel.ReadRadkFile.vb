@@ -537,7 +537,7 @@ Label1:
         For Indx4 = 0 To RadkNodeCount
             tmmNodes.Add(RadkNodeList(Indx4))
             ' The summed conductance is stored as CapValue.
-            tmmNodes(Indx4).CapValue = CSng(Temp(Indx4))
+            tmmNodes(Indx4).CapValue = Temp(Indx4)
             ' Submodel keeps the trailing "." ("WALL.12" gives "WALL." and 12). The text after the
             ' "." must be an integer.
             tmmNodes(Indx4).Submodel = RadkNodeList(Indx4).Substring(0, RadkNodeList(Indx4).IndexOf(".") + 1)

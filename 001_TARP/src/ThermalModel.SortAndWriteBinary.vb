@@ -431,7 +431,7 @@ Partial Public Class ThermalModel
                 ' search key matches the stored name.
                 bw.Write(CShort(BinarySearch(tmmNodes.Item(entry).Submodel & IIf(tmmNodes.Item(entry).Submodel Like "*[.]", "", "."), Smdl))) 'write the submodel index to the binary file
                 bw.Write(tmmNodes.Item(entry).NodeNo)
-                bw.Write(CSng(tmmNodes.Item(entry).CapValue))
+                bw.Write(tmmNodes.Item(entry).CapValue)
             Next entry 'node
         End If
         'write the conductor definitions to the binary file

@@ -627,8 +627,8 @@ Quit1:
                     'find variables SortedNodeListIndex, VaryingNodeListIndex, that correspond to the nth NodeList Index in all the lists
                     tempNodeStr = CStr(IIf(.NodeList(ii).Substring(0, 1) = "-", _
                      .NodeList(ii).Substring(1), .NodeList(ii)))
-                    j = CType(BinarySearch(tempNodeStr, .ConstantNodeList), Integer)
-                    If j = -1 Then j = CType(BinarySearch(.NodeList(ii), .ConstantNodeList), Integer)
+                    j = BinarySearch(tempNodeStr, .ConstantNodeList)
+                    If j = -1 Then j = BinarySearch(.NodeList(ii), .ConstantNodeList)
 
                     If j <> -1 Then
                         'BinarySearch returns -1 if did not find match
@@ -656,8 +656,8 @@ Quit1:
                     Else
                         tempNodeStr = CStr(IIf(.NodeList(ii).Substring(0, 1) = "-", _
                          .NodeList(ii).Substring(1), .NodeList(ii)))
-                        k = CType(BinarySearch(tempNodeStr, .VaryingNodeList), Integer)
-                        If k = -1 Then k = CType(BinarySearch(.NodeList(ii), .VaryingNodeList), Integer)
+                        k = BinarySearch(tempNodeStr, .VaryingNodeList)
+                        If k = -1 Then k = BinarySearch(.NodeList(ii), .VaryingNodeList)
 
                         If k = -1 Then
                             'always try converting the negative to positive

@@ -283,14 +283,14 @@ Partial Public Class tarpDataSet
         ' An empty varying list is replaced by one "" entry so later reads of VaryingNodeList(0)
         ' do not fail. A count of 0 is written for it, the same as for a list holding only "".
         If VaryingNodeList.GetUpperBound(0) = -1 Then
-            bw.Write(CType(0, Integer)) '5th record: Integer. Varying NodeCount (0 if there are no varying nodes).
+            bw.Write(0) '5th record: Integer. Varying NodeCount (0 if there are no varying nodes).
             ReDim VaryingNodeList(0)
             VaryingNodeList(0) = ""
         Else 'Varying NodeList has entries
             If VaryingNodeList(0) = "" And VaryingNodeList.GetUpperBound(0) = 0 Then
                 bw.Write(0)
             Else
-                bw.Write(CType(VaryingNodeList.GetUpperBound(0) + 1, Integer)) '5th record: Integer. Varying NodeCount.
+                bw.Write(VaryingNodeList.GetUpperBound(0) + 1) '5th record: Integer. Varying NodeCount.
             End If
         End If
         ' More than 32767 selected timesteps fail the Short conversion and end in the error
@@ -313,7 +313,7 @@ Partial Public Class tarpDataSet
             End If
             ' BinaryWriter.Write(String) writes a 7-bit encoded length prefix before the UTF-8
             ' bytes, so a 256-character ASCII name takes 2 + 256 = 258 bytes.
-            bw.Write(CType(k2, String)) ' Write submodel name as a string
+            bw.Write(k2) ' Write submodel name as a string
         Next j
 
         FileHeader &= vbCrLf & "After SubmodelList:" & s.Position
