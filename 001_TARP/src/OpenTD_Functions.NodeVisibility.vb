@@ -282,7 +282,7 @@ Partial Module OpenTD_Functions
             Next
             ' This start date is earlier than any file's creation time, so the first DLL found
             ' always replaces it.
-            Dim latestVersionPath As Date = CDate("1/1/1999")
+            Dim latestVersionTime As Date = CDate("1/1/1999")
             ' The search happens only for 64-bit builds and only when this GAC folder exists.
             ' Otherwise BaseFolder stays Nothing.
             If CompileAs64Bit = True And My.Computer.FileSystem.DirectoryExists("C:\Windows\Microsoft.NET\assembly\GAC_MSIL\OpenTDv232") Then
@@ -294,9 +294,9 @@ Partial Module OpenTD_Functions
             If BaseFolder IsNot Nothing AndAlso BaseFolder.Count > 0 Then
                 For i = 0 To BaseFolder.Count - 1
                     ' Of several copies of the DLL, the one with the newest creation time wins.
-                    If My.Computer.FileSystem.GetFileInfo(BaseFolder.Item(i)).CreationTime > latestVersionPath Then
+                    If My.Computer.FileSystem.GetFileInfo(BaseFolder.Item(i)).CreationTime > latestVersionTime Then
                         OpenTDPath = BaseFolder.Item(i)
-                        latestVersionPath = My.Computer.FileSystem.GetFileInfo(BaseFolder.Item(i)).CreationTime
+                        latestVersionTime = My.Computer.FileSystem.GetFileInfo(BaseFolder.Item(i)).CreationTime
                     End If
                 Next
             End If
@@ -366,7 +366,7 @@ Partial Module OpenTD_Functions
             If SurfList(i) <> SortedSurfList.Last Then SortedSurfList.Add(SurfList(i)) 'eliminate duplicates
         Next
         ' This repeats the library search for the full lookup path, with the same rules as above.
-        Dim latestVersionPath2 As Date = CDate("1/1/1999")
+        Dim latestVersionTime2 As Date = CDate("1/1/1999")
         If CompileAs64Bit = True And My.Computer.FileSystem.DirectoryExists("C:\Windows\Microsoft.NET\assembly\GAC_MSIL\OpenTDv232") Then
             BaseFolder2 = My.Computer.FileSystem.GetFiles("C:\Windows\Microsoft.NET\assembly\GAC_MSIL\OpenTDv232", FileIO.SearchOption.SearchAllSubDirectories, "OpenTDv232.dll")
         End If
@@ -375,9 +375,9 @@ Partial Module OpenTD_Functions
         '~~> Check if folders exist
         If BaseFolder2 IsNot Nothing AndAlso BaseFolder2.Count > 0 Then
             For i = 0 To BaseFolder2.Count - 1
-                If My.Computer.FileSystem.GetFileInfo(BaseFolder2.Item(i)).CreationTime > latestVersionPath2 Then
+                If My.Computer.FileSystem.GetFileInfo(BaseFolder2.Item(i)).CreationTime > latestVersionTime2 Then
                     OpenTDPath = BaseFolder2.Item(i)
-                    latestVersionPath2 = My.Computer.FileSystem.GetFileInfo(BaseFolder2.Item(i)).CreationTime
+                    latestVersionTime2 = My.Computer.FileSystem.GetFileInfo(BaseFolder2.Item(i)).CreationTime
                 End If
             Next
         End If

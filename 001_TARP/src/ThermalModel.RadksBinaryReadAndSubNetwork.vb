@@ -29,7 +29,7 @@ Partial Public Class ThermalModel
     Dim SubModels() As String
     Dim i As Integer
     Dim NodeI, NodeJ, CondI, CondJ As Integer
-    Dim temTime As Long
+    Dim RadkRecordsStart As Long
     Dim PrevPercent, Increment As Byte
     Dim tarp_file As IO.FileStream
     Dim binary_reader As IO.BinaryReader
@@ -60,26 +60,26 @@ Partial Public Class ThermalModel
     tarp_file = New IO.FileStream(FileName, IO.FileMode.Open)
 
     binary_reader = New IO.BinaryReader(tarp_file)
-    Dim models_used As Short
+    Dim SubmodelNameLength As Short
     Dim SubModelNumInFile As Short
     Dim NumNodesInFile As Integer
     Dim NumRadksInFile As Integer
-    Dim NumBytesinSub As Integer
+    Dim NumSubmodelsInFile As Integer
     Dim ModelNodeCapVal As Single
     Dim ModelRadkVal As Single
 
-    models_used = 8
-    models_used = 256
+    SubmodelNameLength = 8
+    SubmodelNameLength = 256
 
     tarp_file.Position = Location
 
     FileVer = binary_reader.ReadByte
-    NumBytesinSub = binary_reader.ReadByte
+    NumSubmodelsInFile = binary_reader.ReadByte
 
     ' A zero count byte is an escape. The real submodel count follows as an Int16, and every
     ' submodel index in the node and radk records is then read as 2 bytes instead of 1.
-    If NumBytesinSub = 0 Then
-      NumBytesinSub = binary_reader.ReadInt16
+    If NumSubmodelsInFile = 0 Then
+      NumSubmodelsInFile = binary_reader.ReadInt16
       ShortSubForm = True
     End If
 
@@ -89,27 +89,27 @@ Partial Public Class ThermalModel
     ' The sign of the radk count flags the submodel name width: negative means 256 characters,
     ' otherwise 8. The count itself is the absolute value.
     If NumRadksInFile < 0 Then
-      models_used = 256
+      SubmodelNameLength = 256
       NumRadksInFile = -NumRadksInFile
     Else
-      models_used = 8
+      SubmodelNameLength = 8
     End If
 
     If Not IsRunning Then GoTo bye
 
-    ' SubModels is zero-based, so every submodel index in the records must be below NumBytesinSub
+    ' SubModels is zero-based, so every submodel index in the records must be below NumSubmodelsInFile
     ' or the lookup raises an error into the handler.
-    ReDim SubModels(NumBytesinSub - 1)
+    ReDim SubModels(NumSubmodelsInFile - 1)
 
-    For i = 1 To NumBytesinSub
+    For i = 1 To NumSubmodelsInFile
       ModelName = binary_reader.ReadString
 
       ' Names are cut to the width and then trimmed, so the padding never survives. A 10-character
       ' name in 8-character mode keeps its first 8.
-      If ModelName.Length > models_used Then
-        ModelName = ModelName.Substring(0, models_used)
+      If ModelName.Length > SubmodelNameLength Then
+        ModelName = ModelName.Substring(0, SubmodelNameLength)
       Else
-        ModelName &= Space(models_used - ModelName.Length)
+        ModelName &= Space(SubmodelNameLength - ModelName.Length)
       End If
       SubModels(i - 1) = ModelName.Trim
     Next
@@ -144,7 +144,7 @@ Partial Public Class ThermalModel
 
     ' This is the start of the radk records. The second pass rewinds here and reads the same
     ' records again.
-    temTime = tarp_file.Position
+    RadkRecordsStart = tarp_file.Position
 
     ' The first pass collects each distinct node key found at either end of a radk into
     ' tarpGlobals.tmmRadkNodeList. The second pass can then store conductor ends as positions in
@@ -284,7 +284,7 @@ Partial Public Class ThermalModel
 
     ' In the second pass each radk record becomes one conductor, named by its 1-based record
     ' number.
-    tarp_file.Position = temTime
+    tarp_file.Position = RadkRecordsStart
     For i = 1 To NumRadksInFile
       tmmConductors.Add(i.ToString)
       If ShortSubForm = True Then

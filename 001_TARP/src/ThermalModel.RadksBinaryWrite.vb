@@ -371,7 +371,7 @@ ErrorHandler:
         'Location - optional argument giving the starting byte to read from in the binary file.
 
         Dim RecordType As Byte
-        Dim MaxRadkNameLength8bytes As Integer
+        Dim NumSubmodelNames As Integer
         Dim NumRadks, NumNodes, NumConductors As Integer
 
         ' FileMode.Open throws if the file does not exist, and there is no handler here, so the
@@ -389,9 +389,9 @@ ErrorHandler:
 
         ' A nonzero byte is itself the name count, which is the older layout with a 10-byte
         ' header. Zero means the real count follows as an Int16.
-        MaxRadkNameLength8bytes = Brad.ReadByte
-        If MaxRadkNameLength8bytes = 0 Then
-            MaxRadkNameLength8bytes = Brad.ReadInt16
+        NumSubmodelNames = Brad.ReadByte
+        If NumSubmodelNames = 0 Then
+            NumSubmodelNames = Brad.ReadInt16
             NewFormat = True
         End If
 
@@ -411,11 +411,11 @@ ErrorHandler:
         If RecordType = 17 Then
             ' Older layout: the header is 10 bytes, each name takes 9 bytes, each node 9 and each
             ' conductor 22.
-            ReadRadksHeaderFromBinaryFile = (10 + (NumChars + CInt(IIf(NumChars = 256, 2, 1))) * MaxRadkNameLength8bytes + NumNodes * 9 + NumConductors * 22)
+            ReadRadksHeaderFromBinaryFile = (10 + (NumChars + CInt(IIf(NumChars = 256, 2, 1))) * NumSubmodelNames + NumNodes * 9 + NumConductors * 22)
             ' Newer layout: a 12-byte header, 258 bytes per name, 10 per node and 26 per
             ' conductor. For example, 3 names, 100 nodes and 50 conductors give 12 + 774 + 1000 +
             ' 1300 = 3086 bytes.
-            If NewFormat Then ReadRadksHeaderFromBinaryFile = (12 + (NumChars + CInt(IIf(NumChars = 256, 2, 1))) * MaxRadkNameLength8bytes + NumNodes * 10 + NumConductors * 26)
+            If NewFormat Then ReadRadksHeaderFromBinaryFile = (12 + (NumChars + CInt(IIf(NumChars = 256, 2, 1))) * NumSubmodelNames + NumNodes * 10 + NumConductors * 26)
         End If
         Finally
         Brad.Close()

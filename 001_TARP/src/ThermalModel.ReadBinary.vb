@@ -50,7 +50,7 @@ Partial Public Class ThermalModel
         Dim recordType As Byte
         Dim capacitorValue As Single
         Dim NumberOfConductors As Integer
-        Dim MajorVersion As Integer
+        Dim SubmodelCount As Integer
 
         Dim pos As Long
         Dim Submodel As Integer
@@ -59,9 +59,9 @@ Partial Public Class ThermalModel
 
         fs.Position = Location
         recordType = btr.ReadByte
-        MajorVersion = btr.ReadByte
-        If MajorVersion = 0 Then
-            MajorVersion = btr.ReadInt16
+        SubmodelCount = btr.ReadByte
+        If SubmodelCount = 0 Then
+            SubmodelCount = btr.ReadInt16
             small = True
         End If
 
@@ -77,10 +77,10 @@ Partial Public Class ThermalModel
 
         If Not IsRunning Then Exit Function
 
-        ReDim SubmodelList(MajorVersion - 1)
+        ReDim SubmodelList(SubmodelCount - 1)
 
-        ReDim tmmSubmodels(MajorVersion - 1)
-        For subi = 0 To MajorVersion - 1
+        ReDim tmmSubmodels(SubmodelCount - 1)
+        For subi = 0 To SubmodelCount - 1
 
             sm = btr.ReadString
             If sm.Length > recordLen Then
