@@ -285,7 +285,6 @@ ErrHandler:
                         If BestMatch - TestForLargeMatch > BestLast - BestFirst Then
                             BestFirst = TestForLargeMatch
                             BestLast = BestMatch
-                            BestMatchString = BestMatchString
                         End If
                         BestMatchString = SortArray(i).Split("."c)(0)
                         TestForLargeMatch = i
@@ -295,7 +294,6 @@ ErrHandler:
                 If BestMatch - TestForLargeMatch > BestLast - BestFirst Then
                     BestFirst = TestForLargeMatch
                     BestLast = BestMatch
-                    BestMatchString = BestMatchString
                 End If
 
                 ' A run covering the whole range skips the shortcut and falls through to the

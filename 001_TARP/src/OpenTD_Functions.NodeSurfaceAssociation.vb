@@ -429,8 +429,6 @@ ReopenAllEntities:
                                 CurrentEntityList.Add(TD.GetEllipticCone(TDObject.Connection.Handle))
                             Case "RCELLIPTICCYLINDER"
                                 CurrentEntityList.Add(TD.GetEllipticCylinder(TDObject.Connection.Handle))
-                            Case "RCELLIPTICCONE"
-                                CurrentEntityList.Add(TD.GetEllipticCone(TDObject.Connection.Handle))
                             Case "RCOFFSETPARABOLOID"
                                 CurrentEntityList.Add(TD.GetOffsetParaboloid(TDObject.Connection.Handle))
                             Case "RCPARABOLICTROUGH"
