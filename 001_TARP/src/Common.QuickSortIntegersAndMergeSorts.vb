@@ -258,7 +258,7 @@ ErrHandler:
         If GlobalTestForLarge And TestForLargeSortedBlock Then
             ' Requires CompareMethod 0, an ascending sort, a range that ends at the array's upper bound and starts at
             ' 0 or 1, and a "." in both end elements.
-            If CompareMethod = 0 AndAlso SortAscending AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso SortArray(First).IndexOf(".") <> -1 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
+            If CompareMethod = CompareOptions.LongThenString AndAlso SortAscending AndAlso Last = SortArray.GetUpperBound(0) AndAlso First < 2 AndAlso Not IsNothing(SortArray(First)) AndAlso Not IsNothing(SortArray(Last)) AndAlso SortArray(First).IndexOf(".") <> -1 AndAlso SortArray(Last).IndexOf(".") <> -1 Then
                 Dim i As Long
                 Dim BestFirst As Integer
                 Dim BestLast As Integer
@@ -285,7 +285,6 @@ ErrHandler:
                         If BestMatch - TestForLargeMatch > BestLast - BestFirst Then
                             BestFirst = TestForLargeMatch
                             BestLast = BestMatch
-                            BestMatchString = BestMatchString
                         End If
                         BestMatchString = SortArray(i).Split("."c)(0)
                         TestForLargeMatch = i
@@ -295,7 +294,6 @@ ErrHandler:
                 If BestMatch - TestForLargeMatch > BestLast - BestFirst Then
                     BestFirst = TestForLargeMatch
                     BestLast = BestMatch
-                    BestMatchString = BestMatchString
                 End If
 
                 ' A run covering the whole range skips the shortcut and falls through to the

@@ -49,7 +49,7 @@ Partial Module Common
         ' The block fast path runs only when both the module switch and this call's flag are True,
         ' the CompareOptions value is 0 and the sort is ascending.
         If GlobalTestForLarge And TestForLargeSortedBlock Then
-            If CompareMethod = 0 And SortAscending Then
+            If CompareMethod = CompareOptions.LongThenString And SortAscending Then
                 ' The reassembly below writes from index 0 up to GetUpperBound(0). That is why the
                 ' range must end at the array's last element and start at 0.
                 If Last = SortArray.GetUpperBound(0) Then
@@ -92,7 +92,6 @@ Partial Module Common
                                         Dim Middle As String = SortArray(First).Substring(0, SortArray(First).IndexOf("."))
                                         Dim Middle2 As String
                                         Dim CheckAllValues As Boolean
-                                        Dim tempj As Integer
 
                                         ' Finds the longest stretch of consecutive keys that share
                                         ' the text before their first ".". Only a strictly longer
@@ -142,8 +141,7 @@ Partial Module Common
                                                 ' non-descending under LongThenString. One
                                                 ' descending pair sends the whole range to the
                                                 ' ordinary quicksort below.
-                                                tempj = tempBiggestFirst + 1
-                                                For i = tempj To tempBiggestLast
+                                                For i = tempBiggestFirst + 1 To tempBiggestLast
                                                     If CompareValues(SortArray(i - 1), SortArray(i), ">", CompareOptions.LongThenString) Then
                                                         CheckAllValues = False
                                                         Exit For

@@ -283,14 +283,14 @@ Partial Public Class tarpDataSet
         ' An empty varying list is replaced by one "" entry so later reads of VaryingNodeList(0)
         ' do not fail. A count of 0 is written for it, the same as for a list holding only "".
         If VaryingNodeList.GetUpperBound(0) = -1 Then
-            bw.Write(CType(0, Integer)) '5th record: Integer. Varying NodeCount (0 if there are no varying nodes).
+            bw.Write(0) '5th record: Integer. Varying NodeCount (0 if there are no varying nodes).
             ReDim VaryingNodeList(0)
             VaryingNodeList(0) = ""
         Else 'Varying NodeList has entries
             If VaryingNodeList(0) = "" And VaryingNodeList.GetUpperBound(0) = 0 Then
                 bw.Write(0)
             Else
-                bw.Write(CType(VaryingNodeList.GetUpperBound(0) + 1, Integer)) '5th record: Integer. Varying NodeCount.
+                bw.Write(VaryingNodeList.GetUpperBound(0) + 1) '5th record: Integer. Varying NodeCount.
             End If
         End If
         ' More than 32767 selected timesteps fail the Short conversion and end in the error
@@ -313,7 +313,7 @@ Partial Public Class tarpDataSet
             End If
             ' BinaryWriter.Write(String) writes a 7-bit encoded length prefix before the UTF-8
             ' bytes, so a 256-character ASCII name takes 2 + 256 = 258 bytes.
-            bw.Write(CType(k2, String)) ' Write submodel name as a string
+            bw.Write(k2) ' Write submodel name as a string
         Next j
 
         FileHeader &= vbCrLf & "After SubmodelList:" & s.Position
@@ -332,7 +332,7 @@ Partial Public Class tarpDataSet
                 ' The lookup runs on the sorted copy, and TempSubmodelListX then turns the hit
                 ' back into the name's position in SubmodelList. The names were written from
                 ' SubmodelList(1), so one less is its position in the name list written above.
-                SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, 0, -1, 0)
+                SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, CompareOptions.LongThenString, -1, 0)
                 If SubmodelIndex = -1 Then
                     Stop
                 End If
@@ -347,7 +347,7 @@ Partial Public Class tarpDataSet
                 ' Entry 0 is checked so the single "" placeholder produces no node record.
                 If VaryingNodeList(0) <> "" Then
                     CurrentNode = VaryingNodeList(j).Substring(0, VaryingNodeList(j).IndexOf(".")).Replace("-", "")
-                    SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, 0, -1, 0)
+                    SubmodelIndex = BinarySearch(CurrentNode, TempSubmodelList, CompareOptions.LongThenString, -1, 0)
                     If SubmodelIndex = -1 Then
                         Stop
                     End If
@@ -359,14 +359,14 @@ Partial Public Class tarpDataSet
             Next
         Else
             For j = 0 To ConstantNodeList.GetUpperBound(0)
-                If BinarySearch(ConstantNodeList(j), VaryingNodeList, 0, -1, 0) = -1 Then
+                If BinarySearch(ConstantNodeList(j), VaryingNodeList, CompareOptions.LongThenString, -1, 0) = -1 Then
                     bw.Write(CType(NodeSubmodelsI(j), Byte))
                     bw.Write(CType(NodeNosI(j), Integer))
                 End If
             Next
 
             For j = 0 To ConstantNodeList.GetUpperBound(0)
-                If BinarySearch(ConstantNodeList(j), VaryingNodeList, 0, -1, 0) <> -1 Then
+                If BinarySearch(ConstantNodeList(j), VaryingNodeList, CompareOptions.LongThenString, -1, 0) <> -1 Then
                     bw.Write(CType(NodeSubmodelsI(j), Byte))
                     bw.Write(CType(NodeNosI(j), Integer))
                 End If
