@@ -361,7 +361,7 @@ Partial Public Class tarpSession
                         LogStream.WriteLine("Added Delta Data")
                     End If
 
-                    If AdditionalOffset <> 0 And Not RowOffset = 1 Then
+                    If AdditionalOffset <> 0 Then
                         If Not RowOffset = 1 Then
                             ' Formulas are written only on the first node row and then filled down
                             ' to the last node row on this sheet. Example: ColumnOffset 2 and

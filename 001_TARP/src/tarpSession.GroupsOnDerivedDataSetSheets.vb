@@ -332,7 +332,7 @@ Partial Public Class tarpSession
                     ' Fills the row-1 formulas down through the last node row of this sheet. For
                     ' example, HeaderRow 2 and 100 rows fill rows 3 to 102. With a single row the
                     ' formula is already in place and no fill is done.
-                    If (IncludeCount <> 0) And (SheetRowCount <> 1) Then If SheetRowCount <> 1 Then Sheet.range(Sheet.cells(HeaderRow + 1, LastColumn + 1).address & ":" & Sheet.cells(SheetRowCount + HeaderRow, LastColumn + IncludeCount).address).filldown()
+                    If (IncludeCount <> 0) And (SheetRowCount <> 1) Then Sheet.range(Sheet.cells(HeaderRow + 1, LastColumn + 1).address & ":" & Sheet.cells(SheetRowCount + HeaderRow, LastColumn + IncludeCount).address).filldown()
                 End If
 
                 Temp = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Headers"

@@ -384,7 +384,7 @@ Partial Public Class tarpSession
                         ' Example: 100 nodes with AdditionalOffset 1 fill rows 2 to 101. A single
                         ' node row already holds its formulas.
                         If m <> 0 And GroupPos <> 1 Then
-                            If GroupPos <> 1 Then Sheet.range(Sheet.cells(AdditionalOffset + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + AdditionalOffset, DataCol + m).address).filldown()
+                            Sheet.range(Sheet.cells(AdditionalOffset + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + AdditionalOffset, DataCol + m).address).filldown()
                         End If
 
                     End If

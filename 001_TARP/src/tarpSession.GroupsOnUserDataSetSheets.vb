@@ -235,7 +235,7 @@ Partial Public Class tarpSession
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
                     ' Assign Total Max/Min Formulas Here
-                    If OffsetRow <> 0 And MaxAddOn <> 1 Then
+                    If OffsetRow <> 0 Then
                         If MaxAddOn <> 1 Then
                             ' Copies the formulas written in row DataColIndex + 1 down across all
                             ' statistic columns through row MaxAddOn + DataColIndex. It is skipped
