@@ -319,7 +319,6 @@ Partial Public Class tarpSession
                             Next cnt
 
                             SeriesNo = 0
-                            tplot = tplot
                             SeriesFound = False
 
 
