@@ -100,7 +100,7 @@ Partial Public Class tarpSession
             End If
             With MinDSheet     'Current DataSet Being Processed
                 ' An empty LocalGroupList is replaced by one entry holding Nothing, so the bound
-                ' checks and indexing below work. The check at 358 treats that single Nothing
+                ' checks and indexing below work. The check below treats that single Nothing
                 ' entry as empty. LocalGroupList must already be an array; a Nothing reference
                 ' raises an error here.
                 If .LocalGroupList.GetUpperBound(0) < 0 Then
@@ -108,7 +108,7 @@ Partial Public Class tarpSession
                     .LocalGroupList = New String(0) {}
                     .LocalGroupList(0) = Nothing
                 End If
-                ' Resets OutputNodeIndexes to 0, 1, 2 and so on, so the QuickSort at 514 can carry
+                ' Resets OutputNodeIndexes to 0, 1, 2 and so on, so the QuickSort below can carry
                 ' each node's original position along while it reorders OutputNodeList.
                 ReDim .OutputNodeIndexes(.OutputNodeList.GetUpperBound(0))
 
@@ -817,7 +817,7 @@ Nextgrp:
                         End If
 
                         ' Needs at least one entry and a non-Nothing first entry. The sentinel
-                        ' set at 1146 and 1220, a single Nothing entry, skips the parameter
+                        ' set below, a single Nothing entry, skips the parameter
                         ' import.
                         If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) >= 0 AndAlso
                             Not IsNothing(.LocalParameterList(0)) Then
@@ -1357,7 +1357,7 @@ Nextgrp:
                         TextStream = New StreamWriterPlus(strFileName)
 
                         ' Lookup rows are built only when parameters exist and SourceFormat is not
-                        ' "TARP"; otherwise the list is reset at 1220 and the empty scratch file
+                        ' "TARP"; otherwise the list is reset below and the empty scratch file
                         ' is deleted.
                         If tarpParameters.Count > 0 And .SourceFormat <> "TARP" Then
                             ReDim Preserve .LocalParameterList(tarpParameters.Count - 1)
@@ -1369,7 +1369,7 @@ Nextgrp:
 
                                 End If
                                 ' Only names are kept in LocalParameterList, because
-                                ' tarpParameters is looked up by name at 703.
+                                ' tarpParameters is looked up by name above.
                                 .LocalParameterList(i) = tarpParameters(i).ParameterName
                                 Dim strNL As String = ""
 
@@ -1403,7 +1403,7 @@ Nextgrp:
 
                                 End If
                                 ' One row per parameter, so RowEnd ends one past the last lookup
-                                ' row and the fill-down at 1269 covers them.
+                                ' row and the fill-down below covers them.
                                 RowEnd += 1
 
                                 If FormOutput Then
