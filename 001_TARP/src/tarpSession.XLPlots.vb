@@ -135,13 +135,13 @@ Partial Public Class tarpSession
                     If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart) < ch Then
                         ch = CType(FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart), Single)
                         If FilteredDataSheet.ConvertTimeFrom <> FilteredDataSheet.ConvertTimeTo Then
-                            ch = CType(ch * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0), Single)
+                            ch = ch * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0)
                         End If
                     End If
                     If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd) > Ci Then
                         Ci = CType(FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd), Single)
                         If FilteredDataSheet.ConvertTimeFrom <> FilteredDataSheet.ConvertTimeTo Then
-                            Ci = CType(Ci * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0), Single)
+                            Ci = Ci * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0)
                         End If
                     End If
 
@@ -248,13 +248,13 @@ Partial Public Class tarpSession
                     If DataSheet.TimeSteps(DataSheet.LastCycleStart) < ch Then
                         ch = CType(DataSheet.TimeSteps(DataSheet.LastCycleStart), Single)
                         If DataSheet.ConvertTimeFrom <> DataSheet.ConvertTimeTo Then
-                            ch = CType(ch * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0), Single)
+                            ch = ch * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0)
                         End If
                     End If
                     If DataSheet.TimeSteps(DataSheet.LastCycleEnd) > Ci Then
                         Ci = CType(DataSheet.TimeSteps(DataSheet.LastCycleEnd), Single)
                         If DataSheet.ConvertTimeFrom <> DataSheet.ConvertTimeTo Then
-                            Ci = CType(Ci * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0), Single)
+                            Ci = Ci * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0)
                         End If
                     End If
 

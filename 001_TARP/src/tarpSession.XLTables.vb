@@ -753,13 +753,13 @@ Partial Public Class tarpSession
                             Case "T", "DT"
                                 strUnits = oTempDataSet.ConversionUnits(1, oTempDataSet.ConvertParam1To)
                                 If tarpDataSets(SheetArray(0)).SourceParameter = "T" Then HaveHeater = True
-                            Case "DT/DT" : strUnits = CStr(oTempDataSet.ConversionUnits(1, oTempDataSet.ConvertParam1To)) & "/" & CStr(oTempDataSet.ConversionUnits(0, oTempDataSet.ConvertTimeTo))
+                            Case "DT/DT" : strUnits = oTempDataSet.ConversionUnits(1, oTempDataSet.ConvertParam1To) & "/" & oTempDataSet.ConversionUnits(0, oTempDataSet.ConvertTimeTo)
                             Case "Q", "QS", "QA", "QE", "QI", "QR", "DQ"
                                 strUnits = oTempDataSet.ConversionUnits(2, oTempDataSet.ConvertParam1To)
                             Case "DQ/DT"
-                                strUnits = CStr(oTempDataSet.ConversionUnits(2, oTempDataSet.ConvertParam1To)) & "/" & CStr(oTempDataSet.ConversionUnits(0, oTempDataSet.ConvertTimeTo))
-                            Case "Q""" : strUnits = CStr(oTempDataSet.ConversionUnits(2, oTempDataSet.ConvertParam1To)) & "/" & CStr(oTempDataSet.ConversionUnits(3, oTempDataSet.ConvertParam2To))
-                            Case "G" : strUnits = CStr(oTempDataSet.ConversionUnits(4, oTempDataSet.ConvertParam1To)) & " or " & CStr(oTempDataSet.ConversionUnits(3, oTempDataSet.ConvertParam2To)) 'Show both units on fluid nodes
+                                strUnits = oTempDataSet.ConversionUnits(2, oTempDataSet.ConvertParam1To) & "/" & oTempDataSet.ConversionUnits(0, oTempDataSet.ConvertTimeTo)
+                            Case "Q""" : strUnits = oTempDataSet.ConversionUnits(2, oTempDataSet.ConvertParam1To) & "/" & oTempDataSet.ConversionUnits(3, oTempDataSet.ConvertParam2To)
+                            Case "G" : strUnits = oTempDataSet.ConversionUnits(4, oTempDataSet.ConvertParam1To) & " or " & oTempDataSet.ConversionUnits(3, oTempDataSet.ConvertParam2To) 'Show both units on fluid nodes
                             Case "C" : strUnits = oTempDataSet.ConversionUnits(5, oTempDataSet.ConvertParam1To)
                         End Select
                         oTempDataSet = Nothing
