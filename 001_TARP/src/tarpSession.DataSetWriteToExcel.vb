@@ -175,7 +175,7 @@ Partial Public Class tarpSession
                         .AdjustColumnWidth = False
                         .RefreshPeriod = 0
                         .TextFilePromptOnRefresh = False
-                        .TextFilePlatform = 2
+                        .TextFilePlatform = Excel.XlPlatform.xlWindows
                         .TextFileStartRow = 1
                         .TextFileParseType = Excel.XlTextParsingType.xlDelimited
                         .TextFileTextQualifier = Excel.XlTextQualifier.xlTextQualifierDoubleQuote

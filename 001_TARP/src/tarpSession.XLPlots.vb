@@ -1290,7 +1290,7 @@ Partial Public Class tarpSession
                                     If tarpPreference.DebugPlot Then MsgBox(LogText)
                                     If tarpPlots.Item(X).SeriesData(A).PrimaryAxis = False Then
                                         ' Axis group 2 is the secondary value axis.
-                                        .SeriesCollection(SeriesNumber).AxisGroup = 2
+                                        .SeriesCollection(SeriesNumber).AxisGroup = Excel.XlAxisGroup.xlSecondary
                                     End If
                                 End If
                             Next
@@ -1353,7 +1353,7 @@ Partial Public Class tarpSession
                                     LogText = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Defining Series " & A & " axis (Pri/Sec)" : LogStream.WriteLine(LogText)
                                     If tarpPreference.DebugPlot Then MsgBox(LogText)
                                     If tarpPlots.Item(X).SeriesData(A).PrimaryAxis = False Then
-                                        .SeriesCollection(SeriesNumber).AxisGroup = 2
+                                        .SeriesCollection(SeriesNumber).AxisGroup = Excel.XlAxisGroup.xlSecondary
                                     End If
                                 End If
                             Next
