@@ -36,7 +36,6 @@ Partial Public Class tarpSession
         Dim GroupPos As Integer
 
         Dim intGroups As Integer
-        Dim intCGrp As Integer
 
         Dim strFNKey As String
         Dim strLineOut As String
@@ -1076,9 +1075,7 @@ Nextgrp:
                                         ReDim Preserve .LocalGroupList(.LocalGroupList.GetUpperBound(0) + 100)
                                     End If
 
-                                    intCGrp = tarpGroups(i - 1).GroupLevel
-
-                                    Select Case (intCGrp)
+                                    Select Case tarpGroups(i - 1).GroupLevel
                                         Case 1
                                             TextStream.WriteLine("Major|" & tarpGroups(i - 1).GroupName.Trim.ToUpper)
                                             If intGroups + 10 > .LocalGroupList.GetUpperBound(0) Then
