@@ -15,7 +15,7 @@ Partial Public Class tarpSession
         Dim q As Integer
         Dim i As Integer, j As Integer, k As Integer, l As Integer, AdditionalOffset As Integer, m As Integer, r As Integer
         Dim m1 As Integer, m2 As Integer
-        Dim Asc65 As Byte
+        Dim FallbackColumn As Byte
         Dim strHierarchy As String
         Dim ColumnCount As Integer
         Dim RowEnd As Integer
@@ -32,7 +32,7 @@ Partial Public Class tarpSession
         Dim ColStart As Integer
         Dim DataCol As Integer
 
-        Dim CurrentCol As Integer
+        Dim ParameterStartRow As Integer
         Dim GroupPos As Integer
 
         Dim intGroups As Integer
@@ -254,15 +254,15 @@ Partial Public Class tarpSession
 
                     If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
 
-                    ' With ColumnCount at 5, Asc65 becomes 8. It is the column part of the
+                    ' With ColumnCount at 5, FallbackColumn becomes 8. It is the column part of the
                     ' fallback reference that the summary formulas use when the first range cell
                     ' is blank. ColumnCount + 2 must fit in a Byte.
-                    Asc65 = CByte(ColumnCount + 2)
+                    FallbackColumn = CByte(ColumnCount + 2)
 
-                    Asc65 += 1
+                    FallbackColumn += 1
 
                     If ColumnCount = 0 Then
-                        Asc65 += 1
+                        FallbackColumn += 1
                     End If
 
                     If ColStart <> -1 And ColEnd <> -1 Then
@@ -290,7 +290,7 @@ Partial Public Class tarpSession
                             ' The row part has no number, so the formula stays on its own row when
                             ' filled down. A blank first cell returns the fallback reference
                             ' instead of the MIN.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Min Data")
                         End If
 
@@ -305,7 +305,7 @@ Partial Public Class tarpSession
 
                             If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Avg"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Avg Data")
                         End If
 
@@ -320,7 +320,7 @@ Partial Public Class tarpSession
 
                             If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Max"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Max Data")
                         End If
 
@@ -339,7 +339,7 @@ Partial Public Class tarpSession
                             ' each column. MATCH with 0 returns the first exact match, so a tied
                             ' minimum reports the earliest column. Its blank fallback carries a
                             ' row part of 2, unlike the Min, Avg and Max fallbacks.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & Asc65.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMin Data")
                         End If
 
@@ -356,7 +356,7 @@ Partial Public Class tarpSession
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMax"
                             ' Same layout as TimeMin; a tied maximum also reports the earliest
                             ' column.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & Asc65.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMax Data")
                         End If
 
@@ -375,7 +375,7 @@ Partial Public Class tarpSession
                             ' Max minus Min over the same range. When the first range cell is
                             ' blank, both sides take the same fallback reference, so a numeric
                             ' fallback yields 0.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Delta Data")
                         End If
 
@@ -1339,10 +1339,10 @@ Nextgrp:
 
                         If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
 
-                        ' Despite its name, CurrentCol holds a row number: the first row after the
-                        ' group hierarchy rows, where the parameter lookup rows start. It is fixed
-                        ' here because RowEnd advances per parameter.
-                        CurrentCol = RowEnd + AdditionalOffset
+                        ' ParameterStartRow is the first row after the group hierarchy rows, where
+                        ' the parameter lookup rows start. It is fixed here because RowEnd advances
+                        ' per parameter.
+                        ParameterStartRow = RowEnd + AdditionalOffset
 
                         strFileName = tarpGlobals.TARPScratchDirectory & "\GroupInfo" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                         sbyFN = 0
@@ -1423,7 +1423,7 @@ Nextgrp:
                         TextStream.Close()
 
                         If FileLen(TextStream.Filename) > 0 Then
-                            qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(CurrentCol, LeftColumnCount))
+                            qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(ParameterStartRow, LeftColumnCount))
 
                             With qt
                                 .Name = "Data1"
