@@ -102,7 +102,7 @@ Partial Public Class tarpSession
         Dim WeightIndex As Integer
         Dim LineText As String
         Dim RowIndex As Integer
-        Dim NoParentGroups As Integer
+        Dim HierarchyStartRow As Integer
         Dim ParamHierarchyString As String
 
         Dim AdditionalOffset As Byte = 0
@@ -942,7 +942,7 @@ Partial Public Class tarpSession
 
                         ' Start row of the hierarchy import, taken before LastRow advances for
                         ' each row written.
-                        NoParentGroups = LastRow
+                        HierarchyStartRow = LastRow
                         For m = 1 To tarpGroups.Count
                             ' Only level-1 groups that have nodes start a tree; lower levels are
                             ' reached through their parents.
@@ -1161,7 +1161,7 @@ Partial Public Class tarpSession
                         If FileLen(t2.Filename) > 0 Then
                             ' The hierarchy rows are imported from the saved start row, with level
                             ' labels in column LeftColumnCount.
-                            With Sheet.querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(NoParentGroups + HeaderRow, LeftColumnCount))
+                            With Sheet.querytables.Add(Connection:="TEXT;" & t2.Filename, Destination:=Sheet.cells(HierarchyStartRow + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
