@@ -160,12 +160,12 @@ Partial Public Class tarpSession
                 Msg = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Min, Max, Avg Formulas"
                 tarpGlobals.LogStream.WriteLine(Msg)
                 If tarpPreference.DebugDataset Then MsgBox(Msg)
-                Dim WSType As Byte
-                ' With NumColsToAdd at 5, WSType is 8. It is the column the fallback reference
+                Dim FallbackColumn As Byte
+                ' With NumColsToAdd at 5, FallbackColumn is 8. It is the column the fallback reference
                 ' reads when the first last-cycle cell is blank.
-                WSType = CByte(NumColsToAdd + 2)
-                WSType = CByte(WSType + 1)
-                If NumColsToAdd = 0 Then WSType = CByte(WSType + 1)
+                FallbackColumn = CByte(NumColsToAdd + 2)
+                FallbackColumn = CByte(FallbackColumn + 1)
+                If NumColsToAdd = 0 Then FallbackColumn = CByte(FallbackColumn + 1)
                 If Not (LastCol = -1 Or MaxCol = -1) Then
                     ' OffsetRow counts the statistic columns written so far. Each enabled
                     ' statistic takes the next column after MaxRow, in the fixed order Min, Avg,
@@ -181,7 +181,7 @@ Partial Public Class tarpSession
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Min"
                         ' The row part of each reference has no number, so after FillDown every
                         ' formula reads its own node row.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Min Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeAvg Then
@@ -190,7 +190,7 @@ Partial Public Class tarpSession
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Avg"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Avg"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeMax Then
@@ -199,7 +199,7 @@ Partial Public Class tarpSession
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Max"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Max"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMin Then
@@ -211,7 +211,7 @@ Partial Public Class tarpSession
                         ' INDEX looks up the label row over the last cycle. MATCH with 0 is an
                         ' exact match, so ties report the first column that reaches the minimum.
                         ' The fallback reads a fixed row 2.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & WSType.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMin Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMax Then
@@ -220,7 +220,7 @@ Partial Public Class tarpSession
                         If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMax"
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMax"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & WSType.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeDelta Then
@@ -231,7 +231,7 @@ Partial Public Class tarpSession
                         .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Delta"
                         ' Delta is the last-cycle maximum minus the minimum, each with the same
                         ' blank-cell fallback.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & WSType.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
                     ' Assign Total Max/Min Formulas Here
