@@ -48,7 +48,7 @@ Partial Public Class tarpSession
         Dim MappingArray() As String
         Dim tempString As String
         Dim templateColCount As Integer
-        Dim LogLowerBound As Integer
+        Dim ColumnLimit As Integer
         Dim AdditionalOffset As Integer
         Dim xlsheet As Object
         Dim bufferedGroupCount As Integer
@@ -225,9 +225,9 @@ Partial Public Class tarpSession
                 'Begin Formula calculation
 
                 If CSng(xlbook.Application.Version.ToString().Trim()) >= 12 Then
-                    LogLowerBound = 16384
+                    ColumnLimit = 16384
                 Else
-                    LogLowerBound = 256
+                    ColumnLimit = 256
                 End If
 
                 ' The summary block may not run past the column limit: 16384 columns for version
@@ -236,8 +236,8 @@ Partial Public Class tarpSession
                 ' timestep columns beyond TimeRow. Example: six summaries enabled with the 16384
                 ' limit give TimeRow 16378 and summaries in 16379 to 16384. V is clamped to the
                 ' new TimeRow.
-                If ((TimeRow + IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0)) > LogLowerBound) Then
-                    TimeRow = LogLowerBound - (IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0))
+                If ((TimeRow + IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0)) > ColumnLimit) Then
+                    TimeRow = ColumnLimit - (IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0))
                     If V > TimeRow Then V = TimeRow
                 End If
 
@@ -282,7 +282,7 @@ Partial Public Class tarpSession
                         ' These checks only write to the log. The summary cells are still written
                         ' when a limit is exceeded.
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
+                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
 
                         ' The label row above the header carries the sheet column number. Example:
                         ' Min at column 41 is labelled "(41) Min".
@@ -299,7 +299,7 @@ Partial Public Class tarpSession
                     If .IncludeAvg Then
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
+                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Avg"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Avg"
@@ -310,7 +310,7 @@ Partial Public Class tarpSession
                     If .IncludeMax Then
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
+                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Max"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Max"
@@ -321,7 +321,7 @@ Partial Public Class tarpSession
                     If .IncludeTimeMin Then
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
+                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMin"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "TimeMin"
@@ -336,7 +336,7 @@ Partial Public Class tarpSession
                     If .IncludeTimeMax Then
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
+                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMax"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "TimeMax"
@@ -349,7 +349,7 @@ Partial Public Class tarpSession
                     If .IncludeDelta Then
                         AdditionalOffset = AdditionalOffset + 1
                         If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > LogLowerBound Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(LogLowerBound) + " For Non-Transposed Data")
+                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Delta"
                         With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
                             .value2 = "Delta"
