@@ -39,7 +39,7 @@ Partial Public Class tarpSession
         Dim AddSeries, SecondaryAxis As Boolean
         Dim Inc As Byte
         Dim SeriesFound As Boolean
-        Dim ExtraHeight As Single
+        Dim ChartWidth As Single
         Dim ChartHeight As Single
         Dim TempString1 As String
         Dim QuantityChain As String
@@ -958,8 +958,7 @@ Partial Public Class tarpSession
                     ChartSht.Location(Excel.XlChartLocation.xlLocationAsObject, tarpStripCharts(currentLocation).SheetName)
                 End If
 
-                ' ExtraHeight is used as the chart width in points.
-                ExtraHeight = 500
+                ChartWidth = 500
 
                 ' Each chart gets an equal share of ChartHeight, stacked top to bottom and pushed
                 ' 16 points down when there is a title row. With a title and 3 charts, ChartHeight
@@ -968,12 +967,12 @@ Partial Public Class tarpSession
                 ' shapes, added in PlotNo order.
                 If tarpStripCharts(currentLocation).Title <> "" Then
                     XLSht.Shapes.Item(PlotNo).Left = 0
-                    XLSht.Shapes.Item(PlotNo).Width = ExtraHeight
+                    XLSht.Shapes.Item(PlotNo).Width = ChartWidth
                     XLSht.Shapes.Item(PlotNo).Top = (PlotNo - 1) * ((ChartHeight) / tarpStripCharts(currentLocation).NoCharts) + 16.0
                     XLSht.Shapes.Item(PlotNo).Height = (ChartHeight) / tarpStripCharts(currentLocation).NoCharts
                 Else
                     XLSht.Shapes.Item(PlotNo).Left = 0
-                    XLSht.Shapes.Item(PlotNo).Width = ExtraHeight
+                    XLSht.Shapes.Item(PlotNo).Width = ChartWidth
                     XLSht.Shapes.Item(PlotNo).Top = (PlotNo - 1) * ((ChartHeight) / tarpStripCharts(currentLocation).NoCharts)
                     XLSht.Shapes.Item(PlotNo).Height = (ChartHeight) / tarpStripCharts(currentLocation).NoCharts
                 End If
