@@ -91,7 +91,7 @@ Partial Public Class tarpSession
     Public Sub CreateWorkbook()
         Dim AddExcelSheetSuccess As Boolean = True
         Dim SteadyState As New ThermalModel, pXL2 As New ThermalModel
-        Dim FSO As New Common.FSO2, AddBorders As Boolean = True
+        Dim FSO As New Common.FSO2, HasExcelOutput As Boolean = True
         Dim TimeA As Date, TempCol As Integer = 3
         Dim MsgThread As Common.MsgBoxThread
         Dim SReader2 As StreamReaderPlus
@@ -297,34 +297,34 @@ Partial Public Class tarpSession
                 Status.Panels(0).Text = "Opening Excel"
                 Status.Panels(2).Text = ""
             End If
-            ' AddBorders decides whether Excel is started at all. It is False only when nothing
+            ' HasExcelOutput decides whether Excel is started at all. It is False only when nothing
             ' would be written to a workbook. Heat maps, RADK ListToExcel actions, and backloads
             ' that send sinks or backload data to Excel turn it back on.
             If (tarpDataSets.Count + tarpPlots.Count + tarpTables.Count + tarpGraphicalTables.Count + tarpRadkCompares.Count + tarpStaticHeatmaps.Count + tarpDerivedDataSets.Count + tarpMinMaxDataSets.Count + tarpUserDataSets.Count) = 0 Then
-                AddBorders = False
+                HasExcelOutput = False
             End If
             If tarpWorkBookProperties.HeatMap Or tarpWorkBookProperties.CompareHeatMap Or tarpBinaryHeatmaps.Count > 0 Then
-                AddBorders = True
+                HasExcelOutput = True
             End If
-            If Not AddBorders Then
+            If Not HasExcelOutput Then
                 For i = 0 To tarpRadkManipulations.Count - 1
                     For j = 0 To tarpRadkManipulations(i).Action.GetUpperBound(0)
                         If tarpRadkManipulations(i).Action(j) = tarpRadkManipulationCollection.tarpRadkManipulation.RadkManipulationActions.ListToExcel Then
-                            AddBorders = True
+                            HasExcelOutput = True
                             Exit For
                         End If
                     Next j
-                    If AddBorders Then Exit For
+                    If HasExcelOutput Then Exit For
                 Next i
                 For i = 0 To tarpBackloads.Count - 1
                     If tarpBackloads(i).OutputSinksToExcel Or tarpBackloads(i).OutputBackloadToExcel Then
-                        AddBorders = True
+                        HasExcelOutput = True
                         Exit For
                     End If
                 Next i
             End If
 
-            If AddBorders Then
+            If HasExcelOutput Then
                 tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Creating XL Object")
                 tarpGlobals.ColChar = tarpPreference.ColChar
                 tarpGlobals.RowChar = tarpPreference.RowChar
@@ -612,7 +612,7 @@ LASTCOLUMN:
             tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": CLEANING UP GROUPS...Nodes not found in current DataSets have been removed from all groups")
 
             AnsBool = True
-            If AddBorders Then
+            If HasExcelOutput Then
                 ' SteadyState holds the node descriptions used for the NodeInfo sheet. For the
                 ' ESATAN formats, they come from reading the first dataset's file again with
                 ' parameter "L". InputFileA is then pointed at that file.
@@ -1246,7 +1246,7 @@ LASTCOLUMN:
                     If Not tarpGlobals.IsRunning Then
                         GoTo CleanUp
                     End If
-                    If AddBorders Then
+                    If HasExcelOutput Then
                         TimeA = Now
                         If tarpDataSets.Count > 0 Then
                             ' Apply filter criteria if FilterCriteria true
@@ -1343,7 +1343,7 @@ LASTCOLUMN:
                         tarpDerivedDataSets(i).SourceParameter = "DQ/DT"
                     End If
                 End If
-                If AddBorders Then
+                If HasExcelOutput Then
                     TimeA = Now
 
                     If tarpDerivedDataSets.Count > 0 Then
@@ -1390,7 +1390,7 @@ LASTCOLUMN:
                 If Not tarpGlobals.IsRunning Then
                     GoTo CleanUp
                 End If
-                If AddBorders Then
+                If HasExcelOutput Then
                     TimeA = Now
                     tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ":WRITING DATA TO WORKSHEET FOR MinMaxDataSet " & i & "," & tarpMinMaxDataSets(i).MinDataSet.SheetName)
                     tarpMinMaxDataSets(i).MinDataSet.WriteDataToExcel(xlBook, 0, TempCol + 1, True, AnsBool, FormOutput, Status, Progress)
@@ -1460,7 +1460,7 @@ LASTCOLUMN:
                     End With
                     tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Compressing Non-Varying Conductor Data for UserDataSet")
                     tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ":Time to load DataSet " & i & ": " & DateDiff(DateInterval.Second, TimeA, Now).ToString & " seconds")
-                    If AddBorders Then
+                    If HasExcelOutput Then
                         TimeA = Now
                         ' Apply filter criteria if FilterCriteria true
                         If tarpUserDataSets.Count > 0 Then
@@ -1529,7 +1529,7 @@ LASTCOLUMN:
                     Next i
                 End If
             End If
-            If AddBorders And (tarpDataSets.Count + tarpBackloads.Count + tarpDerivedDataSets.Count + tarpMinMaxDataSets.Count + tarpUserDataSets.Count) > 0 Then
+            If HasExcelOutput And (tarpDataSets.Count + tarpBackloads.Count + tarpDerivedDataSets.Count + tarpMinMaxDataSets.Count + tarpUserDataSets.Count) > 0 Then
                 tarpGlobals.LogStream.WriteLine("")
                 tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": OUTPUTTING BACKLOADS TO XL SHEETS")
                 Dim TempBackLoadCount As Integer = tarpDataSets.Count ' Number of datasets before backload datasets are added
@@ -1867,7 +1867,7 @@ LASTTable:
             End If
             ' Runs only when a workbook was made. It leaves after one pass when the save succeeds,
             ' and repeats only when a save fails and the user asks to retry.
-            While AddExcelSheetSuccess And AddBorders
+            While AddExcelSheetSuccess And HasExcelOutput
                 tarpGlobals.LogStream.WriteLine("")
                 tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Saving Excel Workbook")
                 If FormOutput = True Then
