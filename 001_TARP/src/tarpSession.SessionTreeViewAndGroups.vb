@@ -6,13 +6,6 @@ Namespace TARP
 Partial Public Class tarpSession
     Inherits System.Windows.Forms.Control
 
-#Disable Warning IDE0044 ' Add readonly modifier
-#Enable Warning IDE0044 ' Add readonly modifier
-#Disable Warning IDE0044 ' Add readonly modifier
-#Enable Warning IDE0044 ' Add readonly modifier
-#Disable Warning IDE0044 ' Add readonly modifier
-#Enable Warning IDE0044 ' Add readonly modifier
-
     Private Shared TreeViewControl As SessionTreeView
 
     ''' <summary>
