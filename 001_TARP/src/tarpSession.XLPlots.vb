@@ -135,13 +135,13 @@ Partial Public Class tarpSession
                     If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart) < ch Then
                         ch = CType(FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart), Single)
                         If FilteredDataSheet.ConvertTimeFrom <> FilteredDataSheet.ConvertTimeTo Then
-                            ch = CType(ch * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0), Single)
+                            ch = ch * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0)
                         End If
                     End If
                     If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd) > Ci Then
                         Ci = CType(FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd), Single)
                         If FilteredDataSheet.ConvertTimeFrom <> FilteredDataSheet.ConvertTimeTo Then
-                            Ci = CType(Ci * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0), Single)
+                            Ci = Ci * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0)
                         End If
                     End If
 
@@ -248,13 +248,13 @@ Partial Public Class tarpSession
                     If DataSheet.TimeSteps(DataSheet.LastCycleStart) < ch Then
                         ch = CType(DataSheet.TimeSteps(DataSheet.LastCycleStart), Single)
                         If DataSheet.ConvertTimeFrom <> DataSheet.ConvertTimeTo Then
-                            ch = CType(ch * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0), Single)
+                            ch = ch * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0)
                         End If
                     End If
                     If DataSheet.TimeSteps(DataSheet.LastCycleEnd) > Ci Then
                         Ci = CType(DataSheet.TimeSteps(DataSheet.LastCycleEnd), Single)
                         If DataSheet.ConvertTimeFrom <> DataSheet.ConvertTimeTo Then
-                            Ci = CType(Ci * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0), Single)
+                            Ci = Ci * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0)
                         End If
                     End If
 
@@ -1290,7 +1290,7 @@ Partial Public Class tarpSession
                                     If tarpPreference.DebugPlot Then MsgBox(LogText)
                                     If tarpPlots.Item(X).SeriesData(A).PrimaryAxis = False Then
                                         ' Axis group 2 is the secondary value axis.
-                                        .SeriesCollection(SeriesNumber).AxisGroup = 2
+                                        .SeriesCollection(SeriesNumber).AxisGroup = Excel.XlAxisGroup.xlSecondary
                                     End If
                                 End If
                             Next
@@ -1353,7 +1353,7 @@ Partial Public Class tarpSession
                                     LogText = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Defining Series " & A & " axis (Pri/Sec)" : LogStream.WriteLine(LogText)
                                     If tarpPreference.DebugPlot Then MsgBox(LogText)
                                     If tarpPlots.Item(X).SeriesData(A).PrimaryAxis = False Then
-                                        .SeriesCollection(SeriesNumber).AxisGroup = 2
+                                        .SeriesCollection(SeriesNumber).AxisGroup = Excel.XlAxisGroup.xlSecondary
                                     End If
                                 End If
                             Next

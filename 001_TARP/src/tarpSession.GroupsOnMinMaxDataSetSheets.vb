@@ -15,7 +15,7 @@ Partial Public Class tarpSession
         Dim q As Integer
         Dim i As Integer, j As Integer, k As Integer, l As Integer, AdditionalOffset As Integer, m As Integer, r As Integer
         Dim m1 As Integer, m2 As Integer
-        Dim Asc65 As Byte
+        Dim FallbackColumn As Byte
         Dim strHierarchy As String
         Dim ColumnCount As Integer
         Dim RowEnd As Integer
@@ -32,11 +32,10 @@ Partial Public Class tarpSession
         Dim ColStart As Integer
         Dim DataCol As Integer
 
-        Dim CurrentCol As Integer
+        Dim ParameterStartRow As Integer
         Dim GroupPos As Integer
 
         Dim intGroups As Integer
-        Dim intCGrp As Integer
 
         Dim strFNKey As String
         Dim strLineOut As String
@@ -100,7 +99,7 @@ Partial Public Class tarpSession
             End If
             With MinDSheet     'Current DataSet Being Processed
                 ' An empty LocalGroupList is replaced by one entry holding Nothing, so the bound
-                ' checks and indexing below work. The check at 358 treats that single Nothing
+                ' checks and indexing below work. The check below treats that single Nothing
                 ' entry as empty. LocalGroupList must already be an array; a Nothing reference
                 ' raises an error here.
                 If .LocalGroupList.GetUpperBound(0) < 0 Then
@@ -108,7 +107,7 @@ Partial Public Class tarpSession
                     .LocalGroupList = New String(0) {}
                     .LocalGroupList(0) = Nothing
                 End If
-                ' Resets OutputNodeIndexes to 0, 1, 2 and so on, so the QuickSort at 514 can carry
+                ' Resets OutputNodeIndexes to 0, 1, 2 and so on, so the QuickSort below can carry
                 ' each node's original position along while it reorders OutputNodeList.
                 ReDim .OutputNodeIndexes(.OutputNodeList.GetUpperBound(0))
 
@@ -255,15 +254,15 @@ Partial Public Class tarpSession
 
                     If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
 
-                    ' With ColumnCount at 5, Asc65 becomes 8. It is the column part of the
+                    ' With ColumnCount at 5, FallbackColumn becomes 8. It is the column part of the
                     ' fallback reference that the summary formulas use when the first range cell
                     ' is blank. ColumnCount + 2 must fit in a Byte.
-                    Asc65 = CByte(ColumnCount + 2)
+                    FallbackColumn = CByte(ColumnCount + 2)
 
-                    Asc65 += 1
+                    FallbackColumn += 1
 
                     If ColumnCount = 0 Then
-                        Asc65 += 1
+                        FallbackColumn += 1
                     End If
 
                     If ColStart <> -1 And ColEnd <> -1 Then
@@ -291,7 +290,7 @@ Partial Public Class tarpSession
                             ' The row part has no number, so the formula stays on its own row when
                             ' filled down. A blank first cell returns the fallback reference
                             ' instead of the MIN.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Min Data")
                         End If
 
@@ -306,7 +305,7 @@ Partial Public Class tarpSession
 
                             If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Avg"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Avg Data")
                         End If
 
@@ -321,7 +320,7 @@ Partial Public Class tarpSession
 
                             If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Max"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Max Data")
                         End If
 
@@ -340,7 +339,7 @@ Partial Public Class tarpSession
                             ' each column. MATCH with 0 returns the first exact match, so a tied
                             ' minimum reports the earliest column. Its blank fallback carries a
                             ' row part of 2, unlike the Min, Avg and Max fallbacks.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & Asc65.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMin Data")
                         End If
 
@@ -357,7 +356,7 @@ Partial Public Class tarpSession
                             Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMax"
                             ' Same layout as TimeMin; a tied maximum also reports the earliest
                             ' column.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & Asc65.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMax Data")
                         End If
 
@@ -376,7 +375,7 @@ Partial Public Class tarpSession
                             ' Max minus Min over the same range. When the first range cell is
                             ' blank, both sides take the same fallback reference, so a numeric
                             ' fallback yields 0.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & Asc65.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Delta Data")
                         End If
 
@@ -384,7 +383,7 @@ Partial Public Class tarpSession
                         ' Example: 100 nodes with AdditionalOffset 1 fill rows 2 to 101. A single
                         ' node row already holds its formulas.
                         If m <> 0 And GroupPos <> 1 Then
-                            If GroupPos <> 1 Then Sheet.range(Sheet.cells(AdditionalOffset + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + AdditionalOffset, DataCol + m).address).filldown()
+                            Sheet.range(Sheet.cells(AdditionalOffset + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + AdditionalOffset, DataCol + m).address).filldown()
                         End If
 
                     End If
@@ -817,7 +816,7 @@ Nextgrp:
                         End If
 
                         ' Needs at least one entry and a non-Nothing first entry. The sentinel
-                        ' set at 1146 and 1220, a single Nothing entry, skips the parameter
+                        ' set below, a single Nothing entry, skips the parameter
                         ' import.
                         If Not IsNothing(.LocalParameterList) AndAlso .LocalParameterList.GetUpperBound(0) >= 0 AndAlso
                             Not IsNothing(.LocalParameterList(0)) Then
@@ -1076,9 +1075,7 @@ Nextgrp:
                                         ReDim Preserve .LocalGroupList(.LocalGroupList.GetUpperBound(0) + 100)
                                     End If
 
-                                    intCGrp = tarpGroups(i - 1).GroupLevel
-
-                                    Select Case (intCGrp)
+                                    Select Case tarpGroups(i - 1).GroupLevel
                                         Case 1
                                             TextStream.WriteLine("Major|" & tarpGroups(i - 1).GroupName.Trim.ToUpper)
                                             If intGroups + 10 > .LocalGroupList.GetUpperBound(0) Then
@@ -1342,10 +1339,10 @@ Nextgrp:
 
                         If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
 
-                        ' Despite its name, CurrentCol holds a row number: the first row after the
-                        ' group hierarchy rows, where the parameter lookup rows start. It is fixed
-                        ' here because RowEnd advances per parameter.
-                        CurrentCol = RowEnd + AdditionalOffset
+                        ' ParameterStartRow is the first row after the group hierarchy rows, where
+                        ' the parameter lookup rows start. It is fixed here because RowEnd advances
+                        ' per parameter.
+                        ParameterStartRow = RowEnd + AdditionalOffset
 
                         strFileName = tarpGlobals.TARPScratchDirectory & "\GroupInfo" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                         sbyFN = 0
@@ -1357,7 +1354,7 @@ Nextgrp:
                         TextStream = New StreamWriterPlus(strFileName)
 
                         ' Lookup rows are built only when parameters exist and SourceFormat is not
-                        ' "TARP"; otherwise the list is reset at 1220 and the empty scratch file
+                        ' "TARP"; otherwise the list is reset below and the empty scratch file
                         ' is deleted.
                         If tarpParameters.Count > 0 And .SourceFormat <> "TARP" Then
                             ReDim Preserve .LocalParameterList(tarpParameters.Count - 1)
@@ -1369,7 +1366,7 @@ Nextgrp:
 
                                 End If
                                 ' Only names are kept in LocalParameterList, because
-                                ' tarpParameters is looked up by name at 703.
+                                ' tarpParameters is looked up by name above.
                                 .LocalParameterList(i) = tarpParameters(i).ParameterName
                                 Dim strNL As String = ""
 
@@ -1403,7 +1400,7 @@ Nextgrp:
 
                                 End If
                                 ' One row per parameter, so RowEnd ends one past the last lookup
-                                ' row and the fill-down at 1269 covers them.
+                                ' row and the fill-down below covers them.
                                 RowEnd += 1
 
                                 If FormOutput Then
@@ -1426,7 +1423,7 @@ Nextgrp:
                         TextStream.Close()
 
                         If FileLen(TextStream.Filename) > 0 Then
-                            qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(CurrentCol, LeftColumnCount))
+                            qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(ParameterStartRow, LeftColumnCount))
 
                             With qt
                                 .Name = "Data1"
