@@ -318,7 +318,7 @@ Partial Public Class tarpSession
                     BytesWritten = BytesWritten + 4
                 Else
                     If (FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5) Then
-                        TimeStepsDouble(0) = CDbl(BinReader.ReadDouble())
+                        TimeStepsDouble(0) = BinReader.ReadDouble()
                         BytesWritten = BytesWritten + 8
                     End If
                 End If
@@ -364,7 +364,7 @@ Partial Public Class tarpSession
                         TimeStepsSingle(i) = BinReader.ReadSingle()
                         BytesWritten = BytesWritten + 4
                     ElseIf (FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5) Then
-                        TimeStepsDouble(i) = CDbl(BinReader.ReadDouble())
+                        TimeStepsDouble(i) = BinReader.ReadDouble()
                         BytesWritten = BytesWritten + 8
                     End If
 

@@ -54,7 +54,7 @@ Partial Public Class tarpSession
                 End If
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Defining file to write data"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
                 ' This holds at most NoNodes entries and is trimmed to NoOutputNodes after the
                 ' loop.
@@ -74,11 +74,11 @@ Partial Public Class tarpSession
                 End If
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Calling WriteDataToCSVFile"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Storing Data Filtering Criteria"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
                 Dim nr As New NodeRange
                 ' Blank criteria turn FilterOutput off on the data set itself, not just for this
@@ -93,7 +93,7 @@ Partial Public Class tarpSession
                 End If
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Opening TextStream"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
                 ' OpenStreamWriter returns Nothing when the file cannot be opened. That case is
                 ' reported and the method returns before anything is written.
@@ -105,7 +105,7 @@ Partial Public Class tarpSession
                 End If
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": TextStream Opened"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
                 FirstCheck = True
 
@@ -185,14 +185,14 @@ Partial Public Class tarpSession
                 datatranspose = False
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Output is not transposed"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
                 Dim OutputRow As Byte = 1
 
                 ts.WriteLine(FStr)
 
                 logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Data"
-                If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
 
                 Dim outputnode As Boolean
                 NoOutputNodes = 0
@@ -565,7 +565,7 @@ Partial Public Class tarpSession
                         ' last file holds only the header.
                         If NoOutputNodes Mod baserow = 0 Then
                             logmessage = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Splitting data over multiple sheets"
-                            If DebugDataset And Not IsNothing(LogStream) Then CType(LogStream, StreamWriter).Write(logmessage)
+                            If DebugDataset And Not IsNothing(LogStream) Then LogStream.Write(logmessage)
                             ts.Close()
                             ts = Nothing
                             OutputRow += 1

@@ -42,7 +42,7 @@ Namespace TARP
             Dim ListToFiles() As IO.StreamWriter
             Dim ExcelSheet() As Microsoft.Office.Interop.Excel.Worksheet
             Dim ExcelSheetIndex() As Byte
-            Dim ExcelSheetCount As Byte = CType(0, Byte)
+            Dim ExcelSheetCount As Byte = 0
 
             ' Checkpoint is kept so the error message can report the last stage reached.
             Checkpoint = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Creating RadkManipulations"
@@ -206,11 +206,11 @@ On Error GoTo ErrorHandler
                     End If
 
                     EOLPos = 0
-                    TempByte = CType(5, Byte)
+                    TempByte = 5
                     ' The size comes from the file actually opened, which may be the
                     ' session-relative path.
                     FileSize = FSO.GetFile(InputStream.Filename).Size
-                    PercentIncrement = CType(5, Byte)
+                    PercentIncrement = 5
 
                     Dim tempFile2 As String
                     ' Editing in place writes to the name with "bak" appended, so the input can
