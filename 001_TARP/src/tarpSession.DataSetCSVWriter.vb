@@ -569,8 +569,7 @@ Partial Public Class tarpSession
                             ts.Close()
                             ts = Nothing
                             OutputRow += 1
-                            Dim tmpStr As String = FSO.GetParentFolderName(Filename) & "\" & FSO.GetBaseName(Filename) & OutputRow & "." & FSO.GetExtensionName(Filename)
-                            ts = Common.OpenStreamWriter(tmpStr, True, True, True)
+                            ts = Common.OpenStreamWriter(FSO.GetParentFolderName(Filename) & "\" & FSO.GetBaseName(Filename) & OutputRow & "." & FSO.GetExtensionName(Filename), True, True, True)
                             ts.WriteLine(FStr)
                         End If
                     End If

@@ -433,9 +433,8 @@ On Error GoTo ErrorHandler
                                             LineContents &= TempLine.Substring(6).Trim
                                         End If
                                     Loop
-                                    Dim newstring As String = ","
                                     acrossbool = True
-                                    CONNODarray = ParseString(LineContents, newstring, LinesToPassArray, acrossbool)
+                                    CONNODarray = ParseString(LineContents, ",", LinesToPassArray, acrossbool)
                                     NodeI = CONNODarray(1)
                                     NodeJ = CONNODarray(2)
                                     CondVal = CONNODarray(3)
@@ -539,9 +538,8 @@ On Error GoTo ErrorHandler
                             ' Removing all spaces lets node fields compare as bare strings against
                             ' ranges and substitution entries.
                             LineContents = LineContents.Replace(" ", "")
-                            Dim anotherstring As String = ","
                             acrossbool = True
-                            CONNODarray = ParseString(LineContents, anotherstring, LinesToPassArray, acrossbool)
+                            CONNODarray = ParseString(LineContents, ",", LinesToPassArray, acrossbool)
 
                             'Check to see if full line being processed or user Comment only line
                             LineToPrint = ""
