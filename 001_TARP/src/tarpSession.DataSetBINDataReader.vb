@@ -189,7 +189,7 @@ Partial Public Class tarpSession
                 Next i
 
                 ' Sink blocks carry one extra 4-byte weighting per node.
-                If SourceCode = 15 Then
+                If SourceCode = BFDataId.BF_Sinks Then
                     'sink Data p
                     ItemCount = ItemCount + (noVaryings + noConstants) * 4
                 End If
@@ -515,9 +515,9 @@ Partial Public Class tarpSession
                     If ((SourceParameter = "G") And tarpPreference.CheckForLargeSortedBlockForConds) <> 0 Then
                         ' The constant sort carries ConstantData as its companion array. The
                         ' varying sort carries VaryingNodeIndexes.
-                        Common.QuickSort(ConstantNodeList, 0, noConstants - 1, True, 0, ConstantData, Nothing, Nothing, Nothing, -1, False, "WriteDataToBINFile", True)
+                        Common.QuickSort(ConstantNodeList, 0, noConstants - 1, True, Common.CompareOptions.LongThenString, ConstantData, Nothing, Nothing, Nothing, -1, False, "WriteDataToBINFile", True)
                     Else
-                        Common.QuickSort(ConstantNodeList, 0, noConstants - 1, True, 0, ConstantData, Nothing, Nothing, Nothing, -1, False, "WriteDataToBINFile", False)
+                        Common.QuickSort(ConstantNodeList, 0, noConstants - 1, True, Common.CompareOptions.LongThenString, ConstantData, Nothing, Nothing, Nothing, -1, False, "WriteDataToBINFile", False)
                     End If
                 End If
 
@@ -598,7 +598,7 @@ Partial Public Class tarpSession
                 ' the next one is found. Every entry up to and including it gets a "-" prefix. For
                 ' example, if entry 2 is greater than entry 3, entries 0 to 2 are prefixed. The
                 ' prefixed names are what the merge below compares.
-                If SourceCode = 0 Or SourceCode = 1 Or SourceCode = 12 Then
+                If SourceCode = BFDataId.BF_Temper Or SourceCode = BFDataId.BF_Heat Or SourceCode = BFDataId.BF_Caps Then
                     ' With zero or one entry, this loop does not run.
                     For i = 0 To ConstantNodeList.GetUpperBound(0) - 1
                         If Common.CompareValues(ConstantNodeList(i), ConstantNodeList(i + 1), ">", Common.CompareOptions.LongThenString) Then
@@ -612,7 +612,7 @@ Partial Public Class tarpSession
                     Next i
                 End If
 
-                If SourceCode = 0 Or SourceCode = 1 Or SourceCode = 12 Then
+                If SourceCode = BFDataId.BF_Temper Or SourceCode = BFDataId.BF_Heat Or SourceCode = BFDataId.BF_Caps Then
                     For i = 0 To VaryingNodeList.GetUpperBound(0) - 1
                         If Common.CompareValues(VaryingNodeList(i), VaryingNodeList(i + 1), ">", Common.CompareOptions.LongThenString) Then
                             For j = 0 To i

@@ -90,7 +90,7 @@ Partial Public Class tarpSession
                 For m = 1 To NoTimesteps - 1 'The first timeseries has already been calculated (within num nodes)
                     HeaderSize = HeaderSize + (NoNodesB + 1) * (4 * (1 + (InputTypeId Mod 2))) 'channel ID for 1D, ID1, ID2 (32 bit int - 4byte) OR ID1, ID2 (8bit int - 1 byte)
                 Next
-                If SourceParameterTypeId = 15 Then 'Create Sinks Parameter
+                If SourceParameterTypeId = BFDataId.BF_Sinks Then 'Create Sinks Parameter
                     ' Sink files carry one extra Single per node, which the node loops read into
                     ' Discard.
                     HeaderSize += (NoNodesA + NoNodesB) * 4

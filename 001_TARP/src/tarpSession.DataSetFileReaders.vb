@@ -596,7 +596,7 @@ NotANewDataSet:
                             ' the sort runs only for out-of-order IDs. For IDs 1, 2, 5, 4 the loop
                             ' stops at j = 3. CInt makes the comparison numeric, so 10 follows 9.
                             If j <> Submodels(i).IDList.GetUpperBound(0) + 1 Then
-                                Call Common.QuickSort(Submodels(i).IDList, 0, Submodels(i).IDList.GetUpperBound(0), True, 0,
+                                Call Common.QuickSort(Submodels(i).IDList, 0, Submodels(i).IDList.GetUpperBound(0), True, Common.CompareOptions.LongThenString,
                                     Submodels(i).IDIndexList, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
                             End If
                         End If

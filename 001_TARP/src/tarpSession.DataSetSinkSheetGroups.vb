@@ -625,7 +625,7 @@ Partial Public Class tarpSession
                                 ' The lookup below reads SinkR(LocGroupSum) using an index found
                                 ' in SinkL. SinkR must therefore be reordered together with SinkL
                                 ' here, and SinkL must end up ordered for the binary search.
-                                Common.QuickSort(SinkL, 0, SinkL.GetUpperBound(0), True, 0, SinkR, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                                Common.QuickSort(SinkL, 0, SinkL.GetUpperBound(0), True, Common.CompareOptions.LongThenString, SinkR, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
                                 ' The group file written above still exists, so this search moves
                                 ' on to the next free name.
                                 BLSTextName = TARPScratchDirectory & "\GroupParamData" & tAFO.GetBaseName(LogFile) & ".csv_TARP"

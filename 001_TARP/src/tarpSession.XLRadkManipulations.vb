@@ -795,7 +795,7 @@ On Error GoTo ErrorHandler
                                     .AdjustColumnWidth = False
                                     .RefreshPeriod = 0
                                     .TextFilePromptOnRefresh = False
-                                    .TextFilePlatform = 2
+                                    .TextFilePlatform = Microsoft.Office.Interop.Excel.XlPlatform.xlWindows
                                     .TextFileStartRow = 1
                                     .TextFileParseType = Microsoft.Office.Interop.Excel.XlTextParsingType.xlDelimited
                                     .TextFileTextQualifier = Microsoft.Office.Interop.Excel.XlTextQualifier.xlTextQualifierDoubleQuote
