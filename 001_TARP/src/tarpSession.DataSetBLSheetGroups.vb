@@ -270,7 +270,7 @@ Partial Public Class tarpSession
                         ' Only the first node row holds the statistic formulas. This copies them
                         ' down to row TypRange + RNum. With a single node row there is nothing to
                         ' copy.
-                        If MinInc <> 0 And TypRange <> 1 Then
+                        If MinInc <> 0 Then
                             If TypRange <> 1 Then
                                 xlsheet.range(xlsheet.cells(RNum + 1, tu + 1).address & ":" & xlsheet.cells(TypRange + RNum, tu + MinInc).address).filldown()
                             End If

@@ -73,10 +73,8 @@ Namespace TARP
                         End If
                     End If
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & SheetName & "-" & SourceParameter & ": CalculateLocalSubmodelsAndParameters")
-                            coverGlobals.CoverLogStream.Flush()
-                        End If
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & SheetName & "-" & SourceParameter & ": CalculateLocalSubmodelsAndParameters")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
                     Dim node As Integer
                     Dim sum2() As Single
@@ -577,10 +575,8 @@ Namespace TARP
                     End If
 
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & SheetName & ": Completed CalculateLocalSubmodelsAndParameters")
-                            coverGlobals.CoverLogStream.Flush()
-                        End If
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & SheetName & ": Completed CalculateLocalSubmodelsAndParameters")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
 
                     ' This keeps the normal path from falling into the error handler.
@@ -600,10 +596,8 @@ ErrorHandler:
                         coverGlobals.LockSubmodelEnvHeatCalculations = False
                     End If
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & SheetName & ": Error In CalculateLocalSubmodelsAndParameters")
-                            coverGlobals.CoverLogStream.Flush()
-                        End If
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & SheetName & ": Error In CalculateLocalSubmodelsAndParameters")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
                 End Sub
 

@@ -323,7 +323,7 @@ Partial Public Class tarpSession
                         ' example, 200 nodes with AdditionalOffset 2 fill rows 3 to 202. With
                         ' exactly one node the formula row is already the last row, so nothing is
                         ' filled.
-                        If Counter <> 0 And Not MinMaxColumnOffset = 1 Then
+                        If Counter <> 0 Then
                             If Not MinMaxColumnOffset = 1 Then
                                 ws.range(ws.cells(AdditionalOffset + 1, SSColumn + 1).address & ":" & ws.cells(MinMaxColumnOffset + AdditionalOffset, SSColumn + Counter).address).filldown()
                             End If
