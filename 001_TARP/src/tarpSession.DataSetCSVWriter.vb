@@ -536,8 +536,6 @@ Partial Public Class tarpSession
                                                 cmdtext &= "," & GetDataPoint(ColonPos, j)
                                             End If
                                         End If
-                                    Else
-                                        cmdtext = cmdtext
                                     End If
                                 End If
                                 ' Each data row is capped at startcol values, the same number as

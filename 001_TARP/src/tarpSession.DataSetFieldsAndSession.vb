@@ -91,8 +91,6 @@ Partial Public Class tarpSession
                         ' A result of -1 is taken as not found. Such nodes are dropped along with
                         ' their data.
                         If BinarySearch(Node, NodesToOutput, 0, -1, 0, -1) = -1 Then Continue For ''' Skip nodes that are not to be output
-                        ''' Remove preceding"-" to search arrays for node
-                        Node = IIf(NodeList(i).Substring(0, 1) = "-", NodeList(i).Substring(1), NodeList(i))
                         ''' this is a bit tricky.  Once there can be a mixture of - and + nodes in the list, which will mix the order of
                         ''' indexes.  The index for constant nodes might be greater than the index for varying nodes for example.  Because
                         ''' of this, a node first is tested to see if it belongs in the constant node list.  If it is not in this list,
@@ -122,8 +120,6 @@ Partial Public Class tarpSession
                             NodeSubmodelsI(ConstNodeCnt + VaryingNodeCnt) = NodeSubmodelsI(i)
                             ConstNodeCnt += 1
                         Else ''' We have a varying node
-                            ''' Remove preceding"-" to search arrays for node
-                            Node = IIf(NodeList(i).Substring(0, 1) = "-", NodeList(i).Substring(1), NodeList(i))
                             NodeIndex = BinarySearch(Node, VaryingNodeList, 0, -1, 0, -1)
                             ' Same fallback for the varying list: first the name without "-", then
                             ' as stored.

@@ -14,7 +14,6 @@ Partial Public Class tarpSession
     Inherits System.Windows.Forms.Control
 
 #Enable Warning BC42105 ' Function doesn't return a value on all code paths
-#Enable Warning BC42105 ' Function doesn't return a value on all code paths
 
 
     Partial Public Class tarpUserDataSetCollection
