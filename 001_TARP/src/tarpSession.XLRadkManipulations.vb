@@ -26,7 +26,7 @@ Namespace TARP
             Dim Checkpoint As String, LineContents As String, LineToPrint As String, MLine As String, Comment As String
             Dim TempLine As String
             Dim EOLPos As Long, FileSize As Long
-            Dim TempByte As Byte, PercentIncrement As Byte
+            Dim ProgressPercent As Byte, PercentIncrement As Byte
 
             If FormOutput Then Progress.Visible = True
 
@@ -206,7 +206,7 @@ On Error GoTo ErrorHandler
                     End If
 
                     EOLPos = 0
-                    TempByte = 5
+                    ProgressPercent = 5
                     ' The size comes from the file actually opened, which may be the
                     ' session-relative path.
                     FileSize = FSO.GetFile(InputStream.Filename).Size
@@ -272,7 +272,7 @@ On Error GoTo ErrorHandler
 
                     ' Lines before any HEADER are treated as conductor data. Each HEADER switches
                     ' on exactly one section flag.
-                    Dim DirtyFile As Boolean = True
+                    Dim InConductorData As Boolean = True
                     Dim PrintNodeHeader As Boolean, PrintVarHeader As Boolean, PrintArrayHeader As Boolean
                     Dim acrossbool As Boolean
                     Dim SumValue As Single
@@ -289,19 +289,19 @@ On Error GoTo ErrorHandler
                         ElseIf LineContents Like "HEADER**" Then
                             If LineContents.ToUpper Like "*NODE DATA*" Then
                                 PrintNodeHeader = True
-                                DirtyFile = False
+                                InConductorData = False
                                 PrintVarHeader = False
                                 PrintArrayHeader = False
                                 If tarpRadkManipulations.Item(RadkManipulationNo).CommentNodeHeader Then LineToPrint = "C" & LineContents
                             ElseIf LineContents.ToUpper Like "*CONDUCTOR DATA*" Then
                                 PrintNodeHeader = False
-                                DirtyFile = True
+                                InConductorData = True
                                 PrintVarHeader = False
                                 PrintArrayHeader = False
                                 If tarpRadkManipulations.Item(RadkManipulationNo).CommentCondHeader Then LineToPrint = "C" & LineContents
                             ElseIf LineContents.ToUpper Like "*VARIABLES*" Then
                                 PrintNodeHeader = False
-                                DirtyFile = False
+                                InConductorData = False
                                 PrintVarHeader = True
                                 PrintArrayHeader = False
                                 ' With OutputOnlyConductorData, VARIABLES and ARRAY DATA headers
@@ -309,7 +309,7 @@ On Error GoTo ErrorHandler
                                 If tarpRadkManipulations.Item(RadkManipulationNo).OutputOnlyConductorData Then LineToPrint = ""
                             ElseIf LineContents.ToUpper Like "*ARRAY DATA*" Then
                                 PrintNodeHeader = False
-                                DirtyFile = False
+                                InConductorData = False
                                 PrintVarHeader = False
                                 PrintArrayHeader = True
                                 If tarpRadkManipulations.Item(RadkManipulationNo).OutputOnlyConductorData Then LineToPrint = ""
@@ -527,7 +527,7 @@ On Error GoTo ErrorHandler
                                     LineToPrint = "M" & Space(10) & "ENDIF"
                                 End If
                             End If
-                        ElseIf DirtyFile And (LineContents.Trim Like "[-]*") And (SubstringCount(LineContents, ",") >= 3) Then
+                        ElseIf InConductorData And (LineContents.Trim Like "[-]*") And (SubstringCount(LineContents, ",") >= 3) Then
                             'Check all conductor lines to see if conductor data needs to be removed, changed, and so forth
                             Comment = ""
                             If LineContents Like "*$*" Then
@@ -749,12 +749,12 @@ On Error GoTo ErrorHandler
                         ' Overall percentage is manipulations done plus the fraction of the
                         ' current file, over the total. Halfway through the second of two gives
                         ' 100 * 1.5 / 2 = 75. The bar moves in 5 % steps, first past 10 %.
-                        If 100 * (RadkManipulationNo + EOLPos / FileSize) / tarpRadkManipulations.Count > TempByte + PercentIncrement Then
-                            TempByte += PercentIncrement
-                            Progress.Value = CInt(TempByte)
+                        If 100 * (RadkManipulationNo + EOLPos / FileSize) / tarpRadkManipulations.Count > ProgressPercent + PercentIncrement Then
+                            ProgressPercent += PercentIncrement
+                            Progress.Value = CInt(ProgressPercent)
                             Progress.Refresh()
                             Status.Panels(0).Text = "Creating RadkManipulations (" & tarpRadkManipulations(RadkManipulationNo).SheetName & ")"
-                            Status.Panels(2).Text = TempByte.ToString & "%"
+                            Status.Panels(2).Text = ProgressPercent.ToString & "%"
                             Status.Refresh()
                         End If
                     Loop
