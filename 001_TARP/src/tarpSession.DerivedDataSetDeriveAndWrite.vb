@@ -253,8 +253,8 @@ Partial Public Class tarpSession
 
                 Dim MatchingColumns As Boolean
 
-                Dim YearPosition As Integer
-                Dim DayPosition As Integer
+                Dim OutputInterval As Integer
+                Dim SkipInterval As Integer
 
                 ' Each key is written as "  Key = value" under the [DerivedDataSet] header.
                 With SessionTextStream
@@ -300,36 +300,36 @@ Partial Public Class tarpSession
                                 Exit For
                             End If
                         Next i
-                        ' Try to describe the flags as a repeating pattern: YearPosition timesteps
-                        ' output, then DayPosition skipped. Example: TTFFFTTFFF is written as
+                        ' Try to describe the flags as a repeating pattern: OutputInterval timesteps
+                        ' output, then SkipInterval skipped. Example: TTFFFTTFFF is written as
                         ' (2,3).
                         If MatchingColumns = False Then
-                            YearPosition = 0
-                            DayPosition = 0
+                            OutputInterval = 0
+                            SkipInterval = 0
                             MatchingColumns = True
                             For i = 0 To NoTimesteps - 1
                                 ' The pattern must start with an output timestep; if flag 0 is
                                 ' False, the T/F form is used.
-                                If YearPosition = 0 And Not OutputTimeStepsBool(i) Then
+                                If OutputInterval = 0 And Not OutputTimeStepsBool(i) Then
                                     MatchingColumns = False
                                     Exit For
-                                ElseIf OutputTimeStepsBool(i) And YearPosition = 0 And DayPosition = 0 Then
+                                ElseIf OutputTimeStepsBool(i) And OutputInterval = 0 And SkipInterval = 0 Then
                                     If i < NoTimesteps - 1 Then
                                         If Not OutputTimeStepsBool(i + 1) Then
-                                            YearPosition = i + 1
+                                            OutputInterval = i + 1
                                         End If
                                     End If
-                                ElseIf Not OutputTimeStepsBool(i) And YearPosition <> 0 And DayPosition = 0 Then
+                                ElseIf Not OutputTimeStepsBool(i) And OutputInterval <> 0 And SkipInterval = 0 Then
                                     If i < NoTimesteps - 1 Then
                                         If OutputTimeStepsBool(i + 1) Then
-                                            ' DayPosition is the length of the first run of
+                                            ' SkipInterval is the length of the first run of
                                             ' skipped timesteps. If that run reaches the end, it
                                             ' stays 0, and the check below fails at the next
                                             ' skipped step.
-                                            DayPosition = i + 1 - YearPosition
+                                            SkipInterval = i + 1 - OutputInterval
                                         End If
                                     End If
-                                ElseIf YearPosition <> 0 And DayPosition <> 0 Then
+                                ElseIf OutputInterval <> 0 And SkipInterval <> 0 Then
                                     Exit For
                                 End If
                             Next i
@@ -337,8 +337,8 @@ Partial Public Class tarpSession
                             ' This loop ends only through the GoTo: at the first flag that breaks
                             ' the pattern, or at the end of the flags. A partial last period still
                             ' counts as matching.
-                            While YearPosition <> 0
-                                For j = 1 To YearPosition
+                            While OutputInterval <> 0
+                                For j = 1 To OutputInterval
                                     If Not OutputTimeStepsBool(i) Then
                                         MatchingColumns = False
                                         GoTo Finished_Output_TS_Check
@@ -346,7 +346,7 @@ Partial Public Class tarpSession
                                     i = i + 1
                                     If i = NoTimesteps Then GoTo Finished_Output_TS_Check
                                 Next j
-                                For j = 1 To DayPosition
+                                For j = 1 To SkipInterval
                                     If OutputTimeStepsBool(i) Then
                                         MatchingColumns = False
                                         GoTo Finished_Output_TS_Check
@@ -357,7 +357,7 @@ Partial Public Class tarpSession
                             End While
 Finished_Output_TS_Check:
                             If MatchingColumns Then
-                                TextLine = TextLine & "(" & YearPosition & "," & DayPosition & ")"
+                                TextLine = TextLine & "(" & OutputInterval & "," & SkipInterval & ")"
                             Else
                                 ' Fallback: one T or F per timestep, in order.
                                 For i = 0 To NoTimesteps - 1
