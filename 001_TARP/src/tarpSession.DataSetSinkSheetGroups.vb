@@ -24,7 +24,7 @@ Partial Public Class tarpSession
                     LeftColumnOffset, MinMaxColumnOffset, AdditionalOffset, Counter, LineCount, SSColumn, LastCyclestartColumn, LastCycleEndColumn As Int32
                 Dim ParenLoc, NoLines, NodeLineCount, UnattachedGroupLookupOffset, NewLUGroupCount, PureLookupCount, LocGroupSum, BeginOffset, CalcFieldAddr As Int32
                 Dim CalcGroupsAndParams As tarpDataSetCollection.tarpDataSet.GroupAndParamCalculationWithArguments
-                Dim GroupCodeLine, YN, GroupLine, FileLine, SinkFileName, BLSTextName, ParamData As String
+                Dim GroupCodeLine, NodeLookupList, GroupLine, FileLine, SinkFileName, BLSTextName, ParamData As String
                 Dim GroupMajor, GroupMinor, GroupSub, GroupSub2, GroupSub3, NodeIndexList, NodeRange, HeaderArray, GroupCalculation As String
                 Dim DataSetGroups As tarpGroupCollection
                 Dim varandor, LeftColumnRow, FileCounter As Byte
@@ -1349,13 +1349,13 @@ Partial Public Class tarpSession
                                     LogStream.WriteLine(GroupCodeLine)
                                 End If
                                 LocalParameterList(i) = tarpParameters(i).ParameterName
-                                YN = ""
+                                NodeLookupList = ""
                                 ' The node list is joined from index 1, so element 0 is left out.
                                 ' For example, {"", "10", "20"} gives "10,20".
                                 For j = 1 To tarpParameters(i).NodesInParameter.GetUpperBound(0)
-                                    YN = YN & "," & tarpParameters(i).NodesInParameter(j)
+                                    NodeLookupList = NodeLookupList & "," & tarpParameters(i).NodesInParameter(j)
                                 Next
-                                If YN <> "" Then YN = YN.Substring(1)
+                                If NodeLookupList <> "" Then NodeLookupList = NodeLookupList.Substring(1)
 
                                 If i = 0 Then
                                     GroupCodeLine = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Parameter Lookup Formulas (Not Transposed)"
@@ -1364,15 +1364,15 @@ Partial Public Class tarpSession
 
                                 Select Case tarpParameters(i).ParameterType
                                     Case ParameterTypes.Difference
-                                        ParamData = "Difference(" & YN & ")"
+                                        ParamData = "Difference(" & NodeLookupList & ")"
                                     Case ParameterTypes.MaxGroup
-                                        ParamData = "MaxGroup(" & YN & ")"
+                                        ParamData = "MaxGroup(" & NodeLookupList & ")"
                                     Case ParameterTypes.MaxNodes
-                                        ParamData = "MaxNodes(" & YN & ")"
+                                        ParamData = "MaxNodes(" & NodeLookupList & ")"
                                     Case ParameterTypes.MinGroup
-                                        ParamData = "MinGroup(" & YN & ")"
+                                        ParamData = "MinGroup(" & NodeLookupList & ")"
                                     Case ParameterTypes.MinNodes
-                                        ParamData = "MinNodes(" & YN & ")"
+                                        ParamData = "MinNodes(" & NodeLookupList & ")"
                                 End Select
                                 GroupInfoStream.WriteLine(ParamData & "|" & tarpParameters(i).ParameterName)
 
