@@ -26,7 +26,7 @@ Namespace TARP
             Dim Checkpoint As String, LineContents As String, LineToPrint As String, MLine As String, Comment As String
             Dim TempLine As String
             Dim EOLPos As Long, FileSize As Long
-            Dim TempByte As Byte, PercentIncrement As Byte
+            Dim ProgressPercent As Byte, PercentIncrement As Byte
 
             If FormOutput Then Progress.Visible = True
 
@@ -42,7 +42,7 @@ Namespace TARP
             Dim ListToFiles() As IO.StreamWriter
             Dim ExcelSheet() As Microsoft.Office.Interop.Excel.Worksheet
             Dim ExcelSheetIndex() As Byte
-            Dim ExcelSheetCount As Byte = CType(0, Byte)
+            Dim ExcelSheetCount As Byte = 0
 
             ' Checkpoint is kept so the error message can report the last stage reached.
             Checkpoint = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Creating RadkManipulations"
@@ -206,11 +206,11 @@ On Error GoTo ErrorHandler
                     End If
 
                     EOLPos = 0
-                    TempByte = CType(5, Byte)
+                    ProgressPercent = 5
                     ' The size comes from the file actually opened, which may be the
                     ' session-relative path.
                     FileSize = FSO.GetFile(InputStream.Filename).Size
-                    PercentIncrement = CType(5, Byte)
+                    PercentIncrement = 5
 
                     Dim tempFile2 As String
                     ' Editing in place writes to the name with "bak" appended, so the input can
@@ -272,7 +272,7 @@ On Error GoTo ErrorHandler
 
                     ' Lines before any HEADER are treated as conductor data. Each HEADER switches
                     ' on exactly one section flag.
-                    Dim DirtyFile As Boolean = True
+                    Dim InConductorData As Boolean = True
                     Dim PrintNodeHeader As Boolean, PrintVarHeader As Boolean, PrintArrayHeader As Boolean
                     Dim acrossbool As Boolean
                     Dim SumValue As Single
@@ -289,19 +289,19 @@ On Error GoTo ErrorHandler
                         ElseIf LineContents Like "HEADER**" Then
                             If LineContents.ToUpper Like "*NODE DATA*" Then
                                 PrintNodeHeader = True
-                                DirtyFile = False
+                                InConductorData = False
                                 PrintVarHeader = False
                                 PrintArrayHeader = False
                                 If tarpRadkManipulations.Item(RadkManipulationNo).CommentNodeHeader Then LineToPrint = "C" & LineContents
                             ElseIf LineContents.ToUpper Like "*CONDUCTOR DATA*" Then
                                 PrintNodeHeader = False
-                                DirtyFile = True
+                                InConductorData = True
                                 PrintVarHeader = False
                                 PrintArrayHeader = False
                                 If tarpRadkManipulations.Item(RadkManipulationNo).CommentCondHeader Then LineToPrint = "C" & LineContents
                             ElseIf LineContents.ToUpper Like "*VARIABLES*" Then
                                 PrintNodeHeader = False
-                                DirtyFile = False
+                                InConductorData = False
                                 PrintVarHeader = True
                                 PrintArrayHeader = False
                                 ' With OutputOnlyConductorData, VARIABLES and ARRAY DATA headers
@@ -309,7 +309,7 @@ On Error GoTo ErrorHandler
                                 If tarpRadkManipulations.Item(RadkManipulationNo).OutputOnlyConductorData Then LineToPrint = ""
                             ElseIf LineContents.ToUpper Like "*ARRAY DATA*" Then
                                 PrintNodeHeader = False
-                                DirtyFile = False
+                                InConductorData = False
                                 PrintVarHeader = False
                                 PrintArrayHeader = True
                                 If tarpRadkManipulations.Item(RadkManipulationNo).OutputOnlyConductorData Then LineToPrint = ""
@@ -433,9 +433,8 @@ On Error GoTo ErrorHandler
                                             LineContents &= TempLine.Substring(6).Trim
                                         End If
                                     Loop
-                                    Dim newstring As String = ","
                                     acrossbool = True
-                                    CONNODarray = ParseString(LineContents, newstring, LinesToPassArray, acrossbool)
+                                    CONNODarray = ParseString(LineContents, ",", LinesToPassArray, acrossbool)
                                     NodeI = CONNODarray(1)
                                     NodeJ = CONNODarray(2)
                                     CondVal = CONNODarray(3)
@@ -528,7 +527,7 @@ On Error GoTo ErrorHandler
                                     LineToPrint = "M" & Space(10) & "ENDIF"
                                 End If
                             End If
-                        ElseIf DirtyFile And (LineContents.Trim Like "[-]*") And (SubstringCount(LineContents, ",") >= 3) Then
+                        ElseIf InConductorData And (LineContents.Trim Like "[-]*") And (SubstringCount(LineContents, ",") >= 3) Then
                             'Check all conductor lines to see if conductor data needs to be removed, changed, and so forth
                             Comment = ""
                             If LineContents Like "*$*" Then
@@ -539,9 +538,8 @@ On Error GoTo ErrorHandler
                             ' Removing all spaces lets node fields compare as bare strings against
                             ' ranges and substitution entries.
                             LineContents = LineContents.Replace(" ", "")
-                            Dim anotherstring As String = ","
                             acrossbool = True
-                            CONNODarray = ParseString(LineContents, anotherstring, LinesToPassArray, acrossbool)
+                            CONNODarray = ParseString(LineContents, ",", LinesToPassArray, acrossbool)
 
                             'Check to see if full line being processed or user Comment only line
                             LineToPrint = ""
@@ -751,12 +749,12 @@ On Error GoTo ErrorHandler
                         ' Overall percentage is manipulations done plus the fraction of the
                         ' current file, over the total. Halfway through the second of two gives
                         ' 100 * 1.5 / 2 = 75. The bar moves in 5 % steps, first past 10 %.
-                        If 100 * (RadkManipulationNo + EOLPos / FileSize) / tarpRadkManipulations.Count > TempByte + PercentIncrement Then
-                            TempByte += PercentIncrement
-                            Progress.Value = CInt(TempByte)
+                        If 100 * (RadkManipulationNo + EOLPos / FileSize) / tarpRadkManipulations.Count > ProgressPercent + PercentIncrement Then
+                            ProgressPercent += PercentIncrement
+                            Progress.Value = CInt(ProgressPercent)
                             Progress.Refresh()
                             Status.Panels(0).Text = "Creating RadkManipulations (" & tarpRadkManipulations(RadkManipulationNo).SheetName & ")"
-                            Status.Panels(2).Text = TempByte.ToString & "%"
+                            Status.Panels(2).Text = ProgressPercent.ToString & "%"
                             Status.Refresh()
                         End If
                     Loop
@@ -797,7 +795,7 @@ On Error GoTo ErrorHandler
                                     .AdjustColumnWidth = False
                                     .RefreshPeriod = 0
                                     .TextFilePromptOnRefresh = False
-                                    .TextFilePlatform = 2
+                                    .TextFilePlatform = Microsoft.Office.Interop.Excel.XlPlatform.xlWindows
                                     .TextFileStartRow = 1
                                     .TextFileParseType = Microsoft.Office.Interop.Excel.XlTextParsingType.xlDelimited
                                     .TextFileTextQualifier = Microsoft.Office.Interop.Excel.XlTextQualifier.xlTextQualifierDoubleQuote
