@@ -40,7 +40,7 @@ Partial Public Class tarpSession
                     MsgBox("Error creating Output TextStream for Backloads" & vbCrLf & RadkFilename)
                     Exit Sub
                 Else
-                    With CType(ts, StreamWriterPlus)
+                    With ts
 
                         .WriteLine("C" & VB.Space(79).Replace(" ", "-"))
                         .WriteLine("C")
@@ -455,12 +455,12 @@ Partial Public Class tarpSession
 
                     End With
 
-                    CType(ts, StreamWriterPlus).Close()
+                    ts.Close()
                     Exit Sub
                 End If
 
 HandleError:
-                If Not IsNothing(ts) Then CType(ts, StreamWriterPlus).Close()
+                If Not IsNothing(ts) Then ts.Close()
                 MsgBox("Error encountered in Backload.OutputBackload")
                 Exit Sub
             End Sub

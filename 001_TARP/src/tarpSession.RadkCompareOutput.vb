@@ -96,7 +96,7 @@ Partial Public Class tarpSession
                 If IsNothing(FirstStream) Then
                     If Not RadkFilenameA Like "*\*" And SessionFilename <> "" Then
                         If fso.FileExists(fso.GetParentFolderName(SessionFilename) & "\" & RadkFilenameA) Then
-                            FirstStream = OpenStreamReader(CStr(fso.GetParentFolderName(SessionFilename) & "\" & RadkFilenameA), True, True, True)
+                            FirstStream = OpenStreamReader(fso.GetParentFolderName(SessionFilename) & "\" & RadkFilenameA, True, True, True)
                         End If
                     End If
                     If IsNothing(FirstStream) Then
@@ -250,7 +250,7 @@ NextLine:
                 If IsNothing(FirstStream) Then
                     If Not RadkFilenameB Like "*\*" And SessionFilename <> "" Then
                         If fso.FileExists(fso.GetParentFolderName(SessionFilename) & "\" & RadkFilenameB) Then
-                            FirstStream = OpenStreamReader(CStr(fso.GetParentFolderName(SessionFilename) & "\" & RadkFilenameB), True, True, True)
+                            FirstStream = OpenStreamReader(fso.GetParentFolderName(SessionFilename) & "\" & RadkFilenameB, True, True, True)
                         End If
                     End If
                     If IsNothing(FirstStream) Then
@@ -500,7 +500,7 @@ NextLine2:
                 If Not IsNothing(XLBook) Then
                     xlSheet = XLBook.Worksheets.Add
 
-                    xlSheet.Name = CStr(SheetName)
+                    xlSheet.Name = SheetName
                     xlSheet.Columns("A:IV").horizontalalignment = Excel.XlHAlign.xlHAlignCenter
 
                     xlSheet.Cells(1, 1).value2 = "Radk A:"
