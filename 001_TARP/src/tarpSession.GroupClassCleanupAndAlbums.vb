@@ -209,7 +209,7 @@ Partial Public Class tarpSession : Inherits Control
             ReDim Preserve DuplicateNodeID(0 To l - 1)
             ReDim Preserve DuplicateNodeGroup(0 To l - 1)
             '
-            QuickSort(DuplicateNodeID, 0, l - 1, True, 0, DuplicateNodeGroup, Nothing, Nothing, Nothing, -1, False, "CheckForDuplicateNodesInGroups", False)
+            QuickSort(DuplicateNodeID, 0, l - 1, True, Common.CompareOptions.LongThenString, DuplicateNodeGroup, Nothing, Nothing, Nothing, -1, False, "CheckForDuplicateNodesInGroups", False)
             '
             For i = 1 To l - 1
                 ' In a run of equal IDs, every entry after the first removes the node from its own

@@ -579,7 +579,7 @@ NextLine2:
                             .AdjustColumnWidth = False
                             .RefreshPeriod = 0
                             .TextFilePromptOnRefresh = False
-                            .TextFilePlatform = 2
+                            .TextFilePlatform = Excel.XlPlatform.xlWindows
                             .TextFileStartRow = 1
                             .TextFileParseType = Excel.XlTextParsingType.xlDelimited
                             .TextFileTextQualifier = Excel.XlTextQualifier.xlTextQualifierDoubleQuote
@@ -630,7 +630,7 @@ NextLine2:
                         .AdjustColumnWidth = False
                         .RefreshPeriod = 0
                         .TextFilePromptOnRefresh = False
-                        .TextFilePlatform = 2
+                        .TextFilePlatform = Excel.XlPlatform.xlWindows
                         .TextFileStartRow = 1
                         .TextFileParseType = Excel.XlTextParsingType.xlDelimited
                         .TextFileTextQualifier = Excel.XlTextQualifier.xlTextQualifierDoubleQuote
@@ -706,7 +706,7 @@ NextLine2:
                                 .AdjustColumnWidth = False
                                 .RefreshPeriod = 0
                                 .TextFilePromptOnRefresh = False
-                                .TextFilePlatform = 2
+                                .TextFilePlatform = Excel.XlPlatform.xlWindows
                                 .TextFileStartRow = 1
                                 .TextFileParseType = Excel.XlTextParsingType.xlDelimited
                                 .TextFileTextQualifier = Excel.XlTextQualifier.xlTextQualifierDoubleQuote
@@ -750,7 +750,7 @@ NextLine2:
                         .AdjustColumnWidth = False
                         .RefreshPeriod = 0
                         .TextFilePromptOnRefresh = False
-                        .TextFilePlatform = 2
+                        .TextFilePlatform = Excel.XlPlatform.xlWindows
                         .TextFileStartRow = 1
                         .TextFileParseType = Excel.XlTextParsingType.xlDelimited
                         .TextFileTextQualifier = Excel.XlTextQualifier.xlTextQualifierDoubleQuote
