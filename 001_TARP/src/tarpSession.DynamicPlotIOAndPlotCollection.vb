@@ -343,8 +343,7 @@ ERR:
                 MsgBox("Plot " & SheetName & " not found..")
                 ' The returned plot is new and not in the collection, so changes made to it are
                 ' not kept.
-                Dim obj As New tarpPlot
-                Return obj
+                Return New tarpPlot
             End Get
         End Property
 

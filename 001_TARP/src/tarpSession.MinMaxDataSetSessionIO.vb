@@ -33,9 +33,8 @@ Partial Public Class tarpSession
           Exit Sub
         End If
 
-        Dim Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Beginning DataSet output to TextStream"
         If DebugDataset = True Then
-          MsgBox(Msg)
+          MsgBox(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Beginning DataSet output to TextStream")
         End If
 
         With SessionTextStream
@@ -166,9 +165,8 @@ Partial Public Class tarpSession
           .WriteLine("")
         End With
 
-        Dim Msg2 = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": DataSet written output to TextStream"
         If DebugDataset = True Then
-          MsgBox(Msg2)
+          MsgBox(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": DataSet written output to TextStream")
         End If
 
       End Sub
@@ -189,9 +187,8 @@ Partial Public Class tarpSession
           Exit Sub
         End If
 
-        Dim Msg1 = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Beginning DataSet input from TextStream"
         If DebugDataset = True Then
-          MsgBox(Msg1)
+          MsgBox(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Beginning DataSet input from TextStream")
         End If
 
         While 1
@@ -313,9 +310,8 @@ Partial Public Class tarpSession
           End Select
         End While
 
-        Dim Msg2 = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": MinMaxDataSet created from TextStream"
         If DebugDataset = True Then
-          MsgBox(Msg2)
+          MsgBox(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": MinMaxDataSet created from TextStream")
         End If
 
       End Sub

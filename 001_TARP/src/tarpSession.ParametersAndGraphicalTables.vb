@@ -226,15 +226,11 @@ NextLine:
                     End If
 
                 ElseIf field = "Nodes" Then
-                    Dim sep As String
-                    sep = ","
-                    Dim QuotedText As Boolean
-                    QuotedText = True
                     Dim Nodes() As String
                     Dim nos As Integer
                     ' nos receives the number of fields parsed. They are stored from index 1
                     ' upward in upper case, which keeps the 1-based layout used by WriteToSession.
-                    Nodes = Common.ParseString(value, sep, nos, QuotedText)
+                    Nodes = Common.ParseString(value, ",", nos, True)
                     If value <> "" Then
                         ReDim Me.NodesInParameter(nos)
                         Dim i As Integer
