@@ -481,7 +481,6 @@ Partial Public Class tarpSession
                             End With
                         End If
                         CondSums(GroupCount4) += TMM.tmmConductors(GroupCount1).CondValue
-                        RadkLine = Node2 & "," & Node1 & "," & CStr(TMM.tmmConductors(GroupCount1).CondValue)
                         RadkLine = Node2.Replace("-", "") & "," & Node1.Replace("-", "") & "," & CStr(TMM.tmmConductors(GroupCount1).CondValue)
                         OutputCount = 0
                         'Get SinkNode
