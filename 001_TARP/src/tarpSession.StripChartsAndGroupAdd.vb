@@ -369,7 +369,7 @@ ErrHandler:
         ''' </summary>
         Public Sub Add(ByVal SheetName As String)
 
-            Dim PlotName As tarpSession.tarpStripChartCollection.tarpStripChart
+            Dim NewStripChart As tarpSession.tarpStripChartCollection.tarpStripChart
             Dim I As Integer
 
 
@@ -418,11 +418,11 @@ ErrHandler:
             Next I
 
             'Add a new tarpStripChart to the collection
-            PlotName = New tarpSession.tarpStripChartCollection.tarpStripChart
-            PlotName.SheetName = SheetName
+            NewStripChart = New tarpSession.tarpStripChartCollection.tarpStripChart
+            NewStripChart.SheetName = SheetName
             ' The chart is stored before its tree node is added under "StripCharts". The lookup by
             ' SheetName then finds the new node so its parent can be expanded.
-            List.Add(PlotName)
+            List.Add(NewStripChart)
 
             'Add a node to the tree
             GetNodeFromName("StripCharts").Nodes.Add(SheetName)
