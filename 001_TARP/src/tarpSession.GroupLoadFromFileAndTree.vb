@@ -16,16 +16,16 @@ Partial Public Class tarpSession
             Dim a As Integer
             Dim B As Integer
             Dim C As Integer
-            Dim SaveFlag As Boolean
+            Dim AlreadyInGroup As Boolean
             Dim ParseArray1 As String()
             Dim ParseArray2 As String()
             Dim StartOffset As Integer
             Dim TryAgain As Boolean
 
-            ' Resetter is passed unchanged to every Add below. It is True only when the session
-            ' has no tree view.
-            Dim Resetter As Boolean = False
-            If IsNothing(tarpSession.TreeView) Then Resetter = True
+            ' DoNotAddToTree is passed unchanged to every Add below. It is True only when the
+            ' session has no tree view.
+            Dim DoNotAddToTree As Boolean = False
+            If IsNothing(tarpSession.TreeView) Then DoNotAddToTree = True
 
             If Me.Count > 0 Then
                 ' Jumps into the Yes branch of the prompt below, so RemoveWithoutPrompt clears the
@@ -74,14 +74,14 @@ A:
                         For a = 0 To Me.Count - 1
                             If Me(a).GroupName = tarpGroup.GroupName And Me(a).ParentGroup = tarpGroup.ParentGroup Then
                                 For b = 1 To tarpGroup.NodesInGroup.GetUpperBound(0)
-                                    SaveFlag = False
+                                    AlreadyInGroup = False
                                     For c = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                         If Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b) Then
-                                            SaveFlag = True
+                                            AlreadyInGroup = True
                                             Exit For
                                         End If
                                     Next c
-                                    If SaveFlag = False Then
+                                    If AlreadyInGroup = False Then
                                         ' After the inner loop runs out without a match, c is one
                                         ' past the old upper bound, so this grows the array by
                                         ' exactly one slot. With members in slots 1 to 3, c ends
@@ -125,7 +125,7 @@ A:
                         ' was found. An empty collection also gives a = 0 = Count, so the group is
                         ' added.
                         If a = Me.Count Then
-                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, Resetter)
+                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, DoNotAddToTree)
                             ' The new entry takes the array read from the file itself. Clearing
                             ' tarpGroup afterwards does not clear it.
                             Me(tarpGroup.GroupName).NodesInGroup = tarpGroup.NodesInGroup
@@ -161,14 +161,14 @@ A:
                         For a = 0 To Me.Count - 1
                             If Me(a).GroupName = tarpGroup.GroupName And Me(a).ParentGroup = tarpGroup.ParentGroup Then
                                 For b = 1 To tarpGroup.NodesInGroup.GetUpperBound(0)
-                                    SaveFlag = False
+                                    AlreadyInGroup = False
                                     For c = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                         If Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b) Then
-                                            SaveFlag = True
+                                            AlreadyInGroup = True
                                             Exit For
                                         End If
                                     Next c
-                                    If SaveFlag = False Then
+                                    If AlreadyInGroup = False Then
                                         ReDim Preserve Me(a).NodesInGroup(c)
                                         Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b)
                                     End If
@@ -200,7 +200,7 @@ A:
                             End If
                         Next a
                         If a = Me.Count Then
-                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, Resetter)
+                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, DoNotAddToTree)
                             Me(tarpGroup.GroupName).NodesInGroup = tarpGroup.NodesInGroup
                         End If
                         tarpGroup = Nothing
@@ -236,14 +236,14 @@ A:
                                     ' present before this loop.
                                     If Me(Me(a).ParentGroup).GroupLevel = 2 Then
                                         For b = 1 To tarpGroup.NodesInGroup.GetUpperBound(0)
-                                            SaveFlag = False
+                                            AlreadyInGroup = False
                                             For c = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                                 If Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b) Then
-                                                    SaveFlag = True
+                                                    AlreadyInGroup = True
                                                     Exit For
                                                 End If
                                             Next c
-                                            If SaveFlag = False Then
+                                            If AlreadyInGroup = False Then
                                                 ReDim Preserve Me(a).NodesInGroup(c)
                                                 Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b)
                                             End If
@@ -278,7 +278,7 @@ A:
                             End If
                         Next a
                         If a = Me.Count Then
-                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, Resetter)
+                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, DoNotAddToTree)
                             Me(tarpGroup.GroupName).NodesInGroup = tarpGroup.NodesInGroup
                         End If
                         tarpGroup = Nothing
@@ -310,14 +310,14 @@ A:
                                     ' when the parent is at level 3.
                                     If Me(Me(a).ParentGroup).GroupLevel = 3 Then
                                         For b = 1 To tarpGroup.NodesInGroup.GetUpperBound(0)
-                                            SaveFlag = False
+                                            AlreadyInGroup = False
                                             For c = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                                 If Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b) Then
-                                                    SaveFlag = True
+                                                    AlreadyInGroup = True
                                                     Exit For
                                                 End If
                                             Next c
-                                            If SaveFlag = False Then
+                                            If AlreadyInGroup = False Then
                                                 ReDim Preserve Me(a).NodesInGroup(c)
                                                 Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b)
                                             End If
@@ -352,7 +352,7 @@ A:
                             End If
                         Next a
                         If a = Me.Count Then
-                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, Resetter)
+                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, DoNotAddToTree)
                             Me(tarpGroup.GroupName).NodesInGroup = tarpGroup.NodesInGroup
                         End If
                         tarpGroup = Nothing
@@ -384,14 +384,14 @@ A:
                                     ' the parent is at level 4.
                                     If Me(Me(a).ParentGroup).GroupLevel = 4 Then
                                         For b = 1 To tarpGroup.NodesInGroup.GetUpperBound(0)
-                                            SaveFlag = False
+                                            AlreadyInGroup = False
                                             For c = 1 To Me(a).NodesInGroup.GetUpperBound(0)
                                                 If Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b) Then
-                                                    SaveFlag = True
+                                                    AlreadyInGroup = True
                                                     Exit For
                                                 End If
                                             Next c
-                                            If SaveFlag = False Then
+                                            If AlreadyInGroup = False Then
                                                 ReDim Preserve Me(a).NodesInGroup(c)
                                                 Me(a).NodesInGroup(c) = tarpGroup.NodesInGroup(b)
                                             End If
@@ -426,7 +426,7 @@ A:
                             End If
                         Next a
                         If a = Me.Count Then
-                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, Resetter)
+                            Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, DoNotAddToTree)
                             Me(tarpGroup.GroupName).NodesInGroup = tarpGroup.NodesInGroup
                         End If
                         tarpGroup = Nothing
