@@ -15,11 +15,11 @@ Partial Public Class tarpSession
                 Dim aRadkFile As StreamReaderPlus, aOutStream As StreamWriterPlus
                 Dim RadkLine As String
                 Dim IsSource As Boolean, IsTarget As Boolean, IsValid As Boolean
-                Dim SinkSubmodel As String, SinkNode As String
+                Dim TempNodeIndex As String, SinkNode As String
                 Dim GroupCount1 As Integer, GroupCount2 As Integer, GroupCount3 As Integer, GroupCount4 As Integer
                 Dim TotalRecALength As Long, CurrentRecALength As Long, OutputCount As Long
                 Dim ProgressCount As Integer, DeltaProgress As Integer
-                Dim NodeIndex As Integer, NodeStart As Integer, nodeFound As Boolean, aNode As String, aSubmodel As String
+                Dim GroupIndex As Integer, MemberIndex As Integer, nodeFound As Boolean, aNode As String, MemberNode As String
                 Dim DerefNodes As Integer = 1
                 Dim nrRange As New NodeRange, IgnoreList As String = ""
                 Dim aCount As Integer
@@ -53,27 +53,27 @@ Partial Public Class tarpSession
                 For CondTimesteps = 1 To BLNodes.GetUpperBound(0)
                     aNode = BLNodes(CondTimesteps)
                     nodeFound = False
-                    For NodeIndex = 0 To tarpSession.tarpGroups.Count - 1
+                    For GroupIndex = 0 To tarpSession.tarpGroups.Count - 1
                         ' Matches a group by its name, or by aNode being a colon-separated segment
                         ' of the full group name at the start, middle or end.
-                        If aNode = tarpGroups(NodeIndex).GroupName Or tarpGroups(NodeIndex).FullGroupName.IndexOf(":" & aNode & ":") <> -1 Or _
-                        tarpGroups(NodeIndex).FullGroupName Like "*:" & aNode Or _
-                        tarpGroups(NodeIndex).FullGroupName Like aNode & ":*" Then
+                        If aNode = tarpGroups(GroupIndex).GroupName Or tarpGroups(GroupIndex).FullGroupName.IndexOf(":" & aNode & ":") <> -1 Or _
+                        tarpGroups(GroupIndex).FullGroupName Like "*:" & aNode Or _
+                        tarpGroups(GroupIndex).FullGroupName Like aNode & ":*" Then
                             'Deref Group (or single node
                             nodeFound = True
-                            For NodeStart = 1 To tarpGroups(NodeIndex).NodesInGroup.GetUpperBound(0)
-                                aSubmodel = tarpGroups(NodeIndex).NodesInGroup(NodeStart)
+                            For MemberIndex = 1 To tarpGroups(GroupIndex).NodesInGroup.GetUpperBound(0)
+                                MemberNode = tarpGroups(GroupIndex).NodesInGroup(MemberIndex)
                                 ' The search includes the still-empty next slot. A completed For
                                 ' leaves GroupCount3 at DerefNodes + 1, which means no duplicate
                                 ' was found.
                                 For GroupCount3 = 1 To DerefNodes
-                                    If aSubmodel = DereferencedBLNodes(GroupCount3) Then
+                                    If MemberNode = DereferencedBLNodes(GroupCount3) Then
                                         Exit For
                                     End If
                                 Next
                                 If GroupCount3 = DerefNodes + 1 Then
                                     'new Node
-                                    DereferencedBLNodes(DerefNodes) = aSubmodel
+                                    DereferencedBLNodes(DerefNodes) = MemberNode
                                     DerefNodes += 1
                                     If DerefNodes > DereferencedBLNodes.GetUpperBound(0) Then
                                         ReDim Preserve DereferencedBLNodes(DerefNodes + 100)
@@ -231,20 +231,20 @@ Partial Public Class tarpSession
 
                 Dim Node1 As String = ""
                 Dim Node2 As String = ""
-                Dim NodeCount3 As Integer
+                Dim LastSubmodelIndex As Integer
 
-                NodeCount3 = 0
+                LastSubmodelIndex = 0
                 ' Every node name needs a '.', and at most 1001 distinct submodels fit; either
                 ' breach raises an error and leads to sub_exit.
                 ReDim tmmSubmodels(1000)
                 tmmSubmodels(0) = tmmNodeList(0).Substring(0, tmmNodeList(0).IndexOf("."))
                 For CondTimesteps = 1 To tmmNodeList.GetUpperBound(0)
-                    If tmmSubmodels(NodeCount3) <> tmmNodeList(CondTimesteps).Substring(0, tmmNodeList(CondTimesteps).IndexOf(".")) Then
-                        NodeCount3 += 1
-                        tmmSubmodels(NodeCount3) = tmmNodeList(CondTimesteps).Substring(0, tmmNodeList(CondTimesteps).IndexOf("."))
+                    If tmmSubmodels(LastSubmodelIndex) <> tmmNodeList(CondTimesteps).Substring(0, tmmNodeList(CondTimesteps).IndexOf(".")) Then
+                        LastSubmodelIndex += 1
+                        tmmSubmodels(LastSubmodelIndex) = tmmNodeList(CondTimesteps).Substring(0, tmmNodeList(CondTimesteps).IndexOf("."))
                     End If
                 Next CondTimesteps
-                ReDim Preserve tmmSubmodels(NodeCount3)
+                ReDim Preserve tmmSubmodels(LastSubmodelIndex)
 
                 'Second Pass through Radk File...Getting Conductors
                 If Not IsNothing(LogStream) Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & " Pass through Radk File (Conds)")
@@ -445,16 +445,16 @@ Partial Public Class tarpSession
                             RadkLine = Node1.Replace("-", "") & "," & Node2.Replace("-", "") & "," & CStr(.CondValue)
                             'Get SinkNode
                             OutputCount = 0
-                            SinkSubmodel = TempDataSet.GetNodeIndex(Node2)
-                            If SinkSubmodel = -1 Then Stop
+                            TempNodeIndex = TempDataSet.GetNodeIndex(Node2)
+                            If TempNodeIndex = -1 Then Stop
                             ' OutputCount counts only the selected steps, so column k is the k-th
                             ' selected timestep, not timestep k. With SSIndex 0 and cycle 3..5,
                             ' columns 0..3 hold steps 0, 3, 4, 5.
                             For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
                                 If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                    BLValueList(GroupCount3, OutputCount) += StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps) + TempOffset) ^ 4
+                                    BLValueList(GroupCount3, OutputCount) += StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4
                                     If Not IsNothing(aOutStream) Then
-                                        RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps).ToString & "," & FormatPlus(StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps) + TempOffset) ^ 4, "0.0000E+00")
+                                        RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps).ToString & "," & FormatPlus(StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4, "0.0000E+00")
                                     End If
                                     OutputCount += 1
                                 End If
@@ -484,13 +484,13 @@ Partial Public Class tarpSession
                         RadkLine = Node2.Replace("-", "") & "," & Node1.Replace("-", "") & "," & CStr(TMM.tmmConductors(GroupCount1).CondValue)
                         OutputCount = 0
                         'Get SinkNode
-                        SinkSubmodel = TempDataSet.GetNodeIndex(Node1)
-                        If SinkSubmodel = -1 Then Stop
+                        TempNodeIndex = TempDataSet.GetNodeIndex(Node1)
+                        If TempNodeIndex = -1 Then Stop
                         For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
                             If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                BLValueList(GroupCount4, OutputCount) += StefanBoltzman * TMM.tmmConductors(GroupCount1).CondValue * (TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps) + TempOffset) ^ 4
+                                BLValueList(GroupCount4, OutputCount) += StefanBoltzman * TMM.tmmConductors(GroupCount1).CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4
                                 If Not IsNothing(aOutStream) Then
-                                    RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps).ToString & "," & FormatPlus(StefanBoltzman * TMM.tmmConductors(GroupCount1).CondValue * (TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps) + TempOffset) ^ 4, "0.0000E+00")
+                                    RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps).ToString & "," & FormatPlus(StefanBoltzman * TMM.tmmConductors(GroupCount1).CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4, "0.0000E+00")
                                 End If
                                 OutputCount += 1
                             End If
@@ -593,13 +593,13 @@ Partial Public Class tarpSession
                 If DegradedEmissivity < 1 Or LowerTemperatureConstraint > -TempOffset Then
                     For GroupCount1 = 0 To BLNodeList.GetUpperBound(0)
                         OutputCount = 0
-                        SinkSubmodel = TempDataSet.GetNodeIndex(BLNodeList(GroupCount1))
-                        If SinkSubmodel = -1 Then
+                        TempNodeIndex = TempDataSet.GetNodeIndex(BLNodeList(GroupCount1))
+                        If TempNodeIndex = -1 Then
                             NodeNotFound &= vbNewLine & BLNodeList(GroupCount1)
                         Else
                             For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
                                 If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                    temp2 = TempDataSet.GetDataPoint(SinkSubmodel, CondTimesteps)
+                                    temp2 = TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps)
                                     ' Degraded emissivity correction: T^4 = (Tsink^4 + (eps - 1) *
                                     ' Tnode^4) / eps, where Tnode is the backload node's own
                                     ' temperature. With eps 0.8, Tsink 250 and Tnode 300 on the
