@@ -27,7 +27,7 @@ Inherits Control
                 ' Any runtime error ends the method at L0, and sums already added stay in the
                 ' array.
                 On Error GoTo L0
-                If Not IsNothing(CoverLogStream) AndAlso Not IsNothing(CoverLogStream) Then
+                If Not IsNothing(CoverLogStream) Then
                     CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Group HeatFlowsSub3EofJ")
                     CoverLogStream.Flush()
                 End If
@@ -226,7 +226,7 @@ L0:
                 'Description: Makes heat flow objects between groups within each J(ij) numbered submodel.
                 Dim StartTime As Date = Now
                 On Error GoTo L0
-                If Not IsNothing(CoverLogStream) AndAlso Not IsNothing(CoverLogStream) Then
+                If Not IsNothing(CoverLogStream) Then
                     CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Group HeatFlowsSub3FofJ")
                     CoverLogStream.Flush()
                 End If

@@ -16,7 +16,7 @@ Partial Public Class tarpSession
                 Dim NSubIndex() As Integer
                 Dim i3, j4, k5 As Integer
                 PercentCompleteSubmodel = 0
-                If Not IsNothing(CoverLogStream) AndAlso Not IsNothing(CoverLogStream) Then
+                If Not IsNothing(CoverLogStream) Then
                     CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
                     CoverLogStream.Flush()
                 End If
@@ -194,7 +194,7 @@ errhandler:
                 Dim i3, j4, k5 As Integer
                 ' Only the A pass advances PercentCompleteSubmodel; here it stays at 0.
                 PercentCompleteSubmodel = 0
-                If Not IsNothing(CoverLogStream) AndAlso Not IsNothing(CoverLogStream) Then
+                If Not IsNothing(CoverLogStream) Then
                     CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
                     CoverLogStream.Flush()
                 End If
@@ -320,7 +320,7 @@ errhandler:
                 Dim NSubIndex() As Integer
                 Dim i3, j4, k5 As Integer
                 PercentCompleteSubmodel = 0
-                If Not IsNothing(CoverLogStream) AndAlso Not IsNothing(CoverLogStream) Then
+                If Not IsNothing(CoverLogStream) Then
                     CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
                     CoverLogStream.Flush()
                 End If
