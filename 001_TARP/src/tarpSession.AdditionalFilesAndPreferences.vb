@@ -364,7 +364,7 @@ Partial Public Class tarpSession
           .WriteLine("ShowNodesInWorkingNodeList: " & CBool(Me.ShowNodesinWNL))
           .WriteLine("ShowGroupsInWorkingNodeList: " & CBool(Me.ShowGroupsinWNL))
           .WriteLine("ShowParametersInWorkingNodeList: " & CBool(Me.ShowParametersinWNL))
-          .WriteLine("MaxNodesInWorkingNodeList: " & CLng(Me.MaxNodesinWNL))
+          .WriteLine("MaxNodesInWorkingNodeList: " & Me.MaxNodesinWNL)
           ' This Byte is three-state. 2 is written as Prompt, 0 as False and any other value as
           ' True.
           If Me.AddSelectedNodesToNewObject = 2 Then
@@ -508,7 +508,7 @@ Partial Public Class tarpSession
           '================================================
           ' WRITE GRAPHICS PREFERENCES TO PR FILE
           '================================================
-          .WriteLine("GraphicsFontSize: " & CInt(Me.GraphicsFontSize))
+          .WriteLine("GraphicsFontSize: " & Me.GraphicsFontSize)
           .WriteLine("GraphicsFont: " & Me.GraphicsFont)
           .WriteLine("ShowMatrixHeatFlows: " & CByte(Me.ShowMatrixHeatFlows))
           .WriteLine("LinkGroupSelection: " & CBool(Me.LinkGroupSelection))

@@ -180,7 +180,7 @@ Inherits Control
                                             ' the stored temperatures onto the absolute scale it
                                             ' needs. Equal node temperatures give zero heat. The
                                             ' Double result is narrowed to Single on assignment.
-                                            TotalHeat = CDbl(-Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4))
+                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
                                             Sub3GroupHeatFlowsE(2, CondNode, gi, gj) += Ej
                                             Sub3GroupHeatFlowsE(3, CondNode, gi, gj) += TotalHeat
                                             Sub3GroupHeatFlowsE(2, CondNode, gj, gi) += Ej
@@ -191,7 +191,7 @@ Inherits Control
                                             End If
                                             ' Rk conductors use the same radiation formula as R,
                                             ' kept apart in quantities 4 and 5.
-                                            TotalHeat = CDbl(-Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4))
+                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
                                             Sub3GroupHeatFlowsE(4, CondNode, gi, gj) += Ej
                                             Sub3GroupHeatFlowsE(5, CondNode, gi, gj) += TotalHeat
                                             Sub3GroupHeatFlowsE(4, CondNode, gj, gi) += Ej
@@ -339,7 +339,7 @@ L0:
                                             If ignoreNodeI = True Or ignoreNodeJ = True Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            TotalHeat = CDbl(-Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4))
+                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
                                             Sub3GroupHeatFlowsF(2, CondNode, gi, gj) += Ej
                                             Sub3GroupHeatFlowsF(3, CondNode, gi, gj) += TotalHeat
                                             Sub3GroupHeatFlowsF(2, CondNode, gj, gi) += Ej
@@ -348,7 +348,7 @@ L0:
                                             If ignoreNodeI = True Or ignoreNodeJ = True Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            TotalHeat = CDbl(-Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4))
+                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
                                             Sub3GroupHeatFlowsF(4, CondNode, gi, gj) += Ej
                                             Sub3GroupHeatFlowsF(5, CondNode, gi, gj) += TotalHeat
                                             Sub3GroupHeatFlowsF(4, CondNode, gj, gi) += Ej

@@ -189,7 +189,7 @@ Partial Public Class tarpSession
                 End If
 
                 'add a time period so that the number of total periods matches the temperature and heat files
-                ReDim Conds.OutputTimeStepsBool(CType(Temps.OutputTimeStepsBool.GetUpperBound(0), Integer))
+                ReDim Conds.OutputTimeStepsBool(Temps.OutputTimeStepsBool.GetUpperBound(0))
                 For i = 0 To Conds.OutputTimeStepsBool.GetUpperBound(0)
                     Conds.OutputTimeStepsBool(i) = Temps.OutputTimeStepsBool(i)
                 Next
@@ -295,7 +295,7 @@ Partial Public Class tarpSession
                             End If
                             If Not IsNothing(Status) Then
                                 Status.Panels(0).Text = "Storing TMM Conductor definitions in binary file.."
-                                Status.Panels(2).Text = CStr((CurrentProgress * 0.3).ToString) & "%"
+                                Status.Panels(2).Text = (CurrentProgress * 0.3).ToString & "%"
                                 Status.Refresh()
                             End If
                             ' DoEvents lets a cancel click set IsRunning to False, and that is
@@ -336,7 +336,7 @@ Partial Public Class tarpSession
                 ' Byte conversion and ends in ErrorHandler.
                 br.Write(CByte(11)) 'the 11 means these are TMM Conductor definitions
                 br.Write(CType(TempOneNodeList.GetUpperBound(0) + 1, Byte))
-                br.Write(CInt(-NoLinks))
+                br.Write(-NoLinks)
 
                 'write these list of TMM submodels to the beginning of the
                 'BinaryHeatmap file
@@ -364,14 +364,14 @@ Partial Public Class tarpSession
                         ' list must not be reordered between writing the names and writing the
                         ' records.
                         br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).Submodel, TempOneNodeList, 0, -1, 0, -1), Byte))
-                        br.Write(CInt(tmm.tmmConductors(i).CondNo))
+                        br.Write(tmm.tmmConductors(i).CondNo)
                         If tmm.tmmConductors(i).CondNo = 0 Then
                             Stop
                         End If
                         br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelI, TempOneNodeList, 0, -1, 0, -1), Byte))
-                        br.Write(CInt(tmm.tmmConductors(i).NodeI))
+                        br.Write(tmm.tmmConductors(i).NodeI)
                         br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelJ, TempOneNodeList, 0, -1, 0, -1), Byte))
-                        br.Write(CInt(tmm.tmmConductors(i).NodeJ))
+                        br.Write(tmm.tmmConductors(i).NodeJ)
                     End If
 
                     If FormOutput Then

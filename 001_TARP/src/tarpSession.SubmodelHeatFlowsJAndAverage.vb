@@ -31,7 +31,7 @@ Partial Public Class tarpSession
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(CDate(Now).ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
                         coverGlobals.CoverLogStream.Flush()
                     End If
                 End If
