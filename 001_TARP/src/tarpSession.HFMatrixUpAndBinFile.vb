@@ -77,7 +77,7 @@ Partial Public Class tarpSession
 
                         ' The search upper bound stops one short of the last slot, which keeps the
                         ' Misc slot out of the name lookup.
-                        parindex = BinarySearch(pargrp, Sub2GroupNames, CompareMethod.Binary, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                        parindex = BinarySearch(pargrp, Sub2GroupNames, Common.CompareOptions.Binary, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
 
                     End If
 
@@ -105,7 +105,7 @@ Partial Public Class tarpSession
                             parindex2 = Sub2GroupNames.GetUpperBound(0)
                         Else
 
-                            parindex2 = BinarySearch(pargrp2, Sub2GroupNames, CompareMethod.Binary, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                            parindex2 = BinarySearch(pargrp2, Sub2GroupNames, Common.CompareOptions.Binary, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
 
                         End If
 
@@ -149,7 +149,7 @@ Partial Public Class tarpSession
                         parindex = SubGroupNames.GetUpperBound(0)
                     Else
 
-                        parindex = BinarySearch(pargrp, SubGroupNames, CompareMethod.Binary, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                        parindex = BinarySearch(pargrp, SubGroupNames, Common.CompareOptions.Binary, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
 
                     End If
 
@@ -174,7 +174,7 @@ Partial Public Class tarpSession
                             parindex2 = SubGroupNames.GetUpperBound(0)
                         Else
 
-                            parindex2 = BinarySearch(pargrp2, SubGroupNames, CompareMethod.Binary, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                            parindex2 = BinarySearch(pargrp2, SubGroupNames, Common.CompareOptions.Binary, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
 
                         End If
 
@@ -216,7 +216,7 @@ Partial Public Class tarpSession
                         parindex = MinorGroupNames.GetUpperBound(0)
                     Else
 
-                        parindex = BinarySearch(pargrp, MinorGroupNames, CompareMethod.Binary, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                        parindex = BinarySearch(pargrp, MinorGroupNames, Common.CompareOptions.Binary, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
 
                     End If
 
@@ -241,7 +241,7 @@ Partial Public Class tarpSession
                             parindex2 = MinorGroupNames.GetUpperBound(0)
                         Else
 
-                            parindex2 = BinarySearch(pargrp2, MinorGroupNames, CompareMethod.Binary, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                            parindex2 = BinarySearch(pargrp2, MinorGroupNames, Common.CompareOptions.Binary, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
 
                         End If
 
@@ -283,7 +283,7 @@ Partial Public Class tarpSession
                         parindex = MajorGroupNames.GetUpperBound(0)
                     Else
 
-                        parindex = BinarySearch(pargrp, MajorGroupNames, CompareMethod.Binary, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                        parindex = BinarySearch(pargrp, MajorGroupNames, Common.CompareOptions.Binary, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
 
                     End If
 
@@ -308,7 +308,7 @@ Partial Public Class tarpSession
                             parindex2 = MajorGroupNames.GetUpperBound(0)
                         Else
 
-                            parindex2 = BinarySearch(pargrp2, MajorGroupNames, CompareMethod.Binary, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                            parindex2 = BinarySearch(pargrp2, MajorGroupNames, Common.CompareOptions.Binary, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
 
                         End If
 

@@ -97,7 +97,7 @@ Partial Public Class tarpSession
                             If LastFnodestr <> FnodeStr Then
                                 If FinalJnodeSubGroup(F) = -1 Then
                                     'Must find FnodeSubID...
-                                    FnodeSubIndex = Common.BinarySearch(FnodeStr, NodeSubmodelGroupNames, False, -1, 0, -1)
+                                    FnodeSubIndex = Common.BinarySearch(FnodeStr, NodeSubmodelGroupNames, Common.CompareOptions.None, -1, 0, -1)
                                     If FnodeSubIndex <> -1 Then
                                         ' The group id is read from row 4 of the assignment table,
                                         ' reached through the position map
@@ -118,7 +118,7 @@ Partial Public Class tarpSession
                             End If
                             If FinalJnodeSubGroup(JnodeIndex) = -1 Then
                                 'Must find JnodeSubID...
-                                JnodeSubIndex = Common.BinarySearch(JnodeStr, NodeSubmodelGroupNames, False, -1, 0, -1)
+                                JnodeSubIndex = Common.BinarySearch(JnodeStr, NodeSubmodelGroupNames, Common.CompareOptions.None, -1, 0, -1)
                                 If JnodeSubIndex <> -1 Then
                                     JnodeSubID = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(JnodeSubIndex))
                                 Else
