@@ -36,7 +36,7 @@ Partial Public Class tarpSession
                 ' Per-node cache of the resolved group, where -1 means not yet looked up. It is
                 ' dimensioned Temps.NoNodes, which gives NoNodes + 1 slots.
                 Dim NodeIndexMap(Temps.NoNodes), CondAIndex As Integer
-                Dim ITimeStep As Integer, TimeStep As Integer, TimeStepA As Single, TimeStepB As Single
+                Dim ITimeStep As Integer, TimeStep As Integer, TempA As Single, TempB As Single
                 Dim cLNodeI As String = "", cLNodeJ As String = "", NodeIndexA As String = ""
                 Dim i As Integer, curCon As ThermalModel.tmmConductorsCollection.tmmConductor
                 Dim CurCondIDQ As Single, curdiffQ As Single
@@ -148,8 +148,8 @@ Partial Public Class tarpSession
                                 ITimeStep = 0
                                 For TimeStep = 0 To Temps.NoTimesteps - 1
                                     If Temps.OutputTimeStepsBool(TimeStep) Then
-                                        TimeStepA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
-                                        TimeStepB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
+                                        TempA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
+                                        TempB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
                                         ' When TimeStep is at or beyond Conds.NoTimesteps, the
                                         ' conductance at step 0 is used.
                                         If TimeStep >= Conds.NoTimesteps Then
@@ -164,7 +164,7 @@ Partial Public Class tarpSession
                                         ' With G = 2, TA = 300 and TB = 290, Q = -20 is added at
                                         ' (A,B) and +20 at (B,A).
                                         If curCon.CondType = "L" Then
-                                            CurCondIDQ = (-curdiffQ * (TimeStepA - TimeStepB))
+                                            CurCondIDQ = (-curdiffQ * (TempA - TempB))
                                             If Not bINode Then Sub3GroupHeatFlowsG(0, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
                                             If Not bINode Then Sub3GroupHeatFlowsG(1, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
                                             If Not bJNode Then Sub3GroupHeatFlowsG(0, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
@@ -177,7 +177,7 @@ Partial Public Class tarpSession
                                             ' temperatures shifted by Toffset. It is computed in
                                             ' Double and stored as Single. The signs match the
                                             ' linear case.
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TimeStepA + Toffset) ^ 4 - (TimeStepB + Toffset) ^ 4))
+                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
                                             Sub3GroupHeatFlowsG(2, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
                                             Sub3GroupHeatFlowsG(3, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
                                             Sub3GroupHeatFlowsG(2, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
@@ -186,7 +186,7 @@ Partial Public Class tarpSession
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TimeStepA + Toffset) ^ 4 - (TimeStepB + Toffset) ^ 4))
+                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
                                             Sub3GroupHeatFlowsG(4, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
                                             Sub3GroupHeatFlowsG(5, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
                                             Sub3GroupHeatFlowsG(4, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
@@ -227,7 +227,7 @@ eh:
                     End If
                 End If
                 Dim NodeIndexMap(Temps.NoNodes), CondAIndex As Integer
-                Dim ITimeStep As Integer, TimeStep As Integer, TimeStepA As Single, TimeStepB As Single
+                Dim ITimeStep As Integer, TimeStep As Integer, TempA As Single, TempB As Single
                 Dim cLNodeI As String = "", cLNodeJ As String = "", NodeIndexA As String = ""
                 Dim i As Integer, curCon As ThermalModel.tmmConductorsCollection.tmmConductor
                 Dim CurCondIDQ As Single, curdiffQ As Single
@@ -315,8 +315,8 @@ eh:
                                 ITimeStep = 0
                                 For TimeStep = 0 To Temps.NoTimesteps - 1
                                     If Temps.OutputTimeStepsBool(TimeStep) Then
-                                        TimeStepA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
-                                        TimeStepB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
+                                        TempA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
+                                        TempB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
                                         If TimeStep >= Conds.NoTimesteps Then
                                             curdiffQ = Conds.GetDataPoint(CondAIndex, 0)
                                         Else
@@ -327,7 +327,7 @@ eh:
                                         ' "R" and "Rk", and the flow is negated between (A,B) and
                                         ' (B,A).
                                         If curCon.CondType = "L" Then
-                                            CurCondIDQ = (-curdiffQ * (TimeStepA - TimeStepB))
+                                            CurCondIDQ = (-curdiffQ * (TempA - TempB))
                                             If Not bINode Then Sub3GroupHeatFlowsH(0, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
                                             If Not bINode Then Sub3GroupHeatFlowsH(1, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
                                             If Not bJNode Then Sub3GroupHeatFlowsH(0, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
@@ -336,7 +336,7 @@ eh:
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TimeStepA + Toffset) ^ 4 - (TimeStepB + Toffset) ^ 4))
+                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
                                             Sub3GroupHeatFlowsH(2, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
                                             Sub3GroupHeatFlowsH(3, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
                                             Sub3GroupHeatFlowsH(2, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
@@ -345,7 +345,7 @@ eh:
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TimeStepA + Toffset) ^ 4 - (TimeStepB + Toffset) ^ 4))
+                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
                                             Sub3GroupHeatFlowsH(4, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
                                             Sub3GroupHeatFlowsH(5, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
                                             Sub3GroupHeatFlowsH(4, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
