@@ -41,7 +41,7 @@ Partial Public Class tarpSession
                 On Error GoTo Err_Renamed
 
                 Dim i, j, k As Integer
-                Dim Cond, Heat0, Heat1, Step0 As Single
+                Dim Cond, TempI, TempJ, HeatFlow As Single
                 Dim CondTypes() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
                 Dim JnodeSubID, FnodeSubID, JnodeSubIndex, FnodeSubIndex, JnodeIndex, F As Integer
                 Dim R9 As Integer = 0
@@ -151,10 +151,10 @@ Partial Public Class tarpSession
                                 ' for each conductor.
                                 For j = 0 To Temps.NoTimesteps - 1
                                     If Not Temps.OutputTimeStepsBool(j) Then Continue For
-                                    ' Heat0 and Heat1 are used as node temperatures. Each value is
-                                    ' converted to Single through its string form.
-                                    Heat0 = CSng(Temps.GetDataPoint(F, R9).ToString) 'User node being investigated.
-                                    Heat1 = CSng(Temps.GetDataPoint(JnodeIndex, R9).ToString) 'Available node (present in input arrays)...
+                                    ' The node temperatures are converted to Single through their
+                                    ' string form.
+                                    TempI = CSng(Temps.GetDataPoint(F, R9).ToString) 'User node being investigated.
+                                    TempJ = CSng(Temps.GetDataPoint(JnodeIndex, R9).ToString) 'Available node (present in input arrays)...
 
                                     ' The time column R9 is compared with the conductance set's
                                     ' step count. From that count on, column 0 is used as a constant
@@ -166,7 +166,7 @@ Partial Public Class tarpSession
                                     End If
 
                                     If Conductor.CondType = "L" Then
-                                        Step0 = -Cond * (Heat0 - Heat1)
+                                        HeatFlow = -Cond * (TempI - TempJ)
                                         If Not ONE_WAY_FROM Then
                                             ' Totals are accumulated with +=, so the array must be
                                             ' zeroed before the first call, and a second call over
@@ -174,34 +174,34 @@ Partial Public Class tarpSession
                                             Sub3SubmodelGroupHeatFlowsJ(0, R9, FnodeSubID, JnodeSubID) += Cond
                                         End If
                                         If Not ONE_WAY_FROM Then
-                                            Sub3SubmodelGroupHeatFlowsJ(1, R9, FnodeSubID, JnodeSubID) += Step0
+                                            Sub3SubmodelGroupHeatFlowsJ(1, R9, FnodeSubID, JnodeSubID) += HeatFlow
                                         End If
                                         If Not ONE_WAY_TO Then
                                             Sub3SubmodelGroupHeatFlowsJ(0, R9, JnodeSubID, FnodeSubID) += Cond
                                         End If
                                         If Not ONE_WAY_TO Then
-                                            Sub3SubmodelGroupHeatFlowsJ(1, R9, JnodeSubID, FnodeSubID) -= Step0
+                                            Sub3SubmodelGroupHeatFlowsJ(1, R9, JnodeSubID, FnodeSubID) -= HeatFlow
                                         End If
                                     ElseIf Conductor.CondType = "R" Then
                                         ' Radiative one-way conductors are reported but still
                                         ' booked in both directions.
                                         If (ONE_WAY_FROM Or ONE_WAY_TO) And R9 = 0 Then MsgBox("Error Processing one-way conductors")
                                         'Radiant Link
-                                        Step0 = -Cond * coverGlobals.SigmaVal * ((Heat0 + coverGlobals.Toffset) ^ 4 - (Heat1 + coverGlobals.Toffset) ^ 4)
+                                        HeatFlow = -Cond * coverGlobals.SigmaVal * ((TempI + coverGlobals.Toffset) ^ 4 - (TempJ + coverGlobals.Toffset) ^ 4)
                                         ' Layers 2 and 3 hold R conductance and flow. Rk uses
                                         ' layers 4 and 5, and linear links use 0 and 1.
                                         Sub3SubmodelGroupHeatFlowsJ(2, R9, FnodeSubID, JnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(3, R9, FnodeSubID, JnodeSubID) += Step0
+                                        Sub3SubmodelGroupHeatFlowsJ(3, R9, FnodeSubID, JnodeSubID) += HeatFlow
                                         Sub3SubmodelGroupHeatFlowsJ(2, R9, JnodeSubID, FnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(3, R9, JnodeSubID, FnodeSubID) -= Step0
+                                        Sub3SubmodelGroupHeatFlowsJ(3, R9, JnodeSubID, FnodeSubID) -= HeatFlow
                                     ElseIf Conductor.CondType = "Rk" Then
                                         If (ONE_WAY_FROM Or ONE_WAY_TO) And R9 = 0 Then MsgBox("Error Processing one-way conductors")
                                         'Radiant Link
-                                        Step0 = -Cond * coverGlobals.SigmaVal * ((Heat0 + coverGlobals.Toffset) ^ 4 - (Heat1 + coverGlobals.Toffset) ^ 4)
+                                        HeatFlow = -Cond * coverGlobals.SigmaVal * ((TempI + coverGlobals.Toffset) ^ 4 - (TempJ + coverGlobals.Toffset) ^ 4)
                                         Sub3SubmodelGroupHeatFlowsJ(4, R9, FnodeSubID, JnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(5, R9, FnodeSubID, JnodeSubID) += Step0
+                                        Sub3SubmodelGroupHeatFlowsJ(5, R9, FnodeSubID, JnodeSubID) += HeatFlow
                                         Sub3SubmodelGroupHeatFlowsJ(4, R9, JnodeSubID, FnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(5, R9, JnodeSubID, FnodeSubID) -= Step0
+                                        Sub3SubmodelGroupHeatFlowsJ(5, R9, JnodeSubID, FnodeSubID) -= HeatFlow
                                     End If
                                     ' ................................................ finished this element/timestep
                                     R9 = R9 + 1
