@@ -35,8 +35,8 @@ Partial Public Class tarpSession
                 Dim Qi As Single
                 Dim Qj As Single
                 Dim ts As Int32
-                Dim DofJ As String = ""
-                Dim EofJ As String = ""
+                Dim NodeKeyI As String = ""
+                Dim NodeKeyJ As String = ""
                 Dim I As Int32
                 Dim J As Int32
                 Dim CN As Int32
@@ -78,11 +78,11 @@ Partial Public Class tarpSession
                         End If
                         ' The minus sign is dropped so a one-way end finds the same temperature
                         ' entry as the plain node. Submodel WALL with node -12 gives WALL12.
-                        DofJ = tmp.SubmodelI.Trim & tmp.NodeI.ToString.Replace("-", "")
-                        EofJ = tmp.SubmodelJ.Trim & tmp.NodeJ.ToString.Replace("-", "")
+                        NodeKeyI = tmp.SubmodelI.Trim & tmp.NodeI.ToString.Replace("-", "")
+                        NodeKeyJ = tmp.SubmodelJ.Trim & tmp.NodeJ.ToString.Replace("-", "")
                         'If we are changing Submodels, get new index
-                        If Insubmodel <> DofJ Then
-                            I = Temps.GetNodeIndex(DofJ)
+                        If Insubmodel <> NodeKeyI Then
+                            I = Temps.GetNodeIndex(NodeKeyI)
                             Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
@@ -92,20 +92,20 @@ Partial Public Class tarpSession
                             ' a full lookup. J starts at 0, and a failed lookup leaves -1, so the
                             ' next guess tests index 0. The NoNodes check above keeps the guess
                             ' from asking for the name at index NoNodes.
-                            If EofJ = Temps.GetNodeStr(J + 1) Then
+                            If NodeKeyJ = Temps.GetNodeStr(J + 1) Then
                                 J = J + 1
                             Else
-                                J = Temps.GetNodeIndex(EofJ)
+                                J = Temps.GetNodeIndex(NodeKeyJ)
                             End If
                         Else
-                            J = Temps.GetNodeIndex(EofJ)
+                            J = Temps.GetNodeIndex(NodeKeyJ)
                         End If
                         If I <> -1 And J <> -1 Then
-                            'get the group (IGroup) of the individual DofJ submodel/node
+                            'get the group (IGroup) of the individual NodeKeyI submodel/node
                             'Only once, faster
-                            If Insubmodel <> DofJ Then
+                            If Insubmodel <> NodeKeyI Then
                                 If InPlace(I) = -1 Then
-                                    BinaryLocationI = BinarySearch(DofJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                     If BinaryLocationI <> -1 Then
                                         IGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationI))
                                     Else
@@ -118,12 +118,12 @@ Partial Public Class tarpSession
                                 Else
                                     IGroup = InPlace(I)
                                 End If
-                                Insubmodel = DofJ
+                                Insubmodel = NodeKeyI
                             End If
-                            'get the group (JGroup) of the individual EofJ submodel/node
+                            'get the group (JGroup) of the individual NodeKeyJ submodel/node
                             'Only twice, faster
                             If InPlace(J) = -1 Then
-                                BinaryLocationJ = BinarySearch(EofJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                 If BinaryLocationJ <> -1 Then
                                     JGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationJ))
                                 Else
@@ -266,8 +266,8 @@ L0:
                 Dim Qi As Single
                 Dim Qj As Single
                 Dim ts As Int32
-                Dim DofJ As String = ""
-                Dim EofJ As String = ""
+                Dim NodeKeyI As String = ""
+                Dim NodeKeyJ As String = ""
                 Dim I As Int32
                 Dim J As Int32
                 Dim CN As Int32
@@ -298,29 +298,29 @@ L0:
                         ElseIf tmp.NodeJ < 0 Then
                             Jends = True
                         End If
-                        DofJ = tmp.SubmodelI.Trim & tmp.NodeI.ToString.Replace("-", "")
-                        EofJ = tmp.SubmodelJ.Trim & tmp.NodeJ.ToString.Replace("-", "")
+                        NodeKeyI = tmp.SubmodelI.Trim & tmp.NodeI.ToString.Replace("-", "")
+                        NodeKeyJ = tmp.SubmodelJ.Trim & tmp.NodeJ.ToString.Replace("-", "")
                         'If we are changing Submodels, get new index
-                        If Insubmodel <> DofJ Then
-                            I = Temps.GetNodeIndex(DofJ)
+                        If Insubmodel <> NodeKeyI Then
+                            I = Temps.GetNodeIndex(NodeKeyI)
                             Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
-                            If EofJ = Temps.GetNodeStr(J + 1) Then
+                            If NodeKeyJ = Temps.GetNodeStr(J + 1) Then
                                 J = J + 1
                             Else
-                                J = Temps.GetNodeIndex(EofJ)
+                                J = Temps.GetNodeIndex(NodeKeyJ)
                             End If
                         Else
-                            J = Temps.GetNodeIndex(EofJ)
+                            J = Temps.GetNodeIndex(NodeKeyJ)
                         End If
                         If I <> -1 And J <> -1 Then
-                            'get the group (IGroup) of the individual DofJ submodel/node
+                            'get the group (IGroup) of the individual NodeKeyI submodel/node
                             'Only once, faster
-                            If Insubmodel <> DofJ Then
+                            If Insubmodel <> NodeKeyI Then
                                 If InPlace(I) = -1 Then
-                                    BinaryLocationI = BinarySearch(DofJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                     If BinaryLocationI <> -1 Then
                                         IGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationI))
                                     Else
@@ -330,12 +330,12 @@ L0:
                                 Else
                                     IGroup = InPlace(I)
                                 End If
-                                Insubmodel = DofJ
+                                Insubmodel = NodeKeyI
                             End If
-                            'get the group (JGroup) of the individual EofJ submodel/node
+                            'get the group (JGroup) of the individual NodeKeyJ submodel/node
                             'Only twice, faster
                             If InPlace(J) = -1 Then
-                                BinaryLocationJ = BinarySearch(EofJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                 If BinaryLocationJ <> -1 Then
                                     JGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationJ))
                                 Else
@@ -455,8 +455,8 @@ L0:
                 Dim Qi As Single
                 Dim Qj As Single
                 Dim ts As Int32
-                Dim DofJ As String = ""
-                Dim EofJ As String = ""
+                Dim NodeKeyI As String = ""
+                Dim NodeKeyJ As String = ""
                 Dim I As Int32
                 Dim J As Int32
                 Dim CN As Int32
@@ -487,29 +487,29 @@ L0:
                         ElseIf tmp.NodeJ < 0 Then
                             Jends = True
                         End If
-                        DofJ = tmp.SubmodelI.Trim & tmp.NodeI.ToString.Replace("-", "")
-                        EofJ = tmp.SubmodelJ.Trim & tmp.NodeJ.ToString.Replace("-", "")
+                        NodeKeyI = tmp.SubmodelI.Trim & tmp.NodeI.ToString.Replace("-", "")
+                        NodeKeyJ = tmp.SubmodelJ.Trim & tmp.NodeJ.ToString.Replace("-", "")
                         'If we are changing Submodels, get new index
-                        If Insubmodel <> DofJ Then
-                            I = Temps.GetNodeIndex(DofJ)
+                        If Insubmodel <> NodeKeyI Then
+                            I = Temps.GetNodeIndex(NodeKeyI)
                             Insubmodel = ""
                         End If
                         'Find the index of the Known locationJ if possible, right after the I node
                         If J + 1 <> Temps.NoNodes Then
-                            If EofJ = Temps.GetNodeStr(J + 1) Then
+                            If NodeKeyJ = Temps.GetNodeStr(J + 1) Then
                                 J = J + 1
                             Else
-                                J = Temps.GetNodeIndex(EofJ)
+                                J = Temps.GetNodeIndex(NodeKeyJ)
                             End If
                         Else
-                            J = Temps.GetNodeIndex(EofJ)
+                            J = Temps.GetNodeIndex(NodeKeyJ)
                         End If
                         If I <> -1 And J <> -1 Then
-                            'get the group (IGroup) of the individual DofJ submodel/node
+                            'get the group (IGroup) of the individual NodeKeyI submodel/node
                             'Only once, faster
-                            If Insubmodel <> DofJ Then
+                            If Insubmodel <> NodeKeyI Then
                                 If InPlace(I) = -1 Then
-                                    BinaryLocationI = BinarySearch(DofJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                     If BinaryLocationI <> -1 Then
                                         IGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationI))
                                     Else
@@ -519,12 +519,12 @@ L0:
                                 Else
                                     IGroup = InPlace(I)
                                 End If
-                                Insubmodel = DofJ
+                                Insubmodel = NodeKeyI
                             End If
-                            'get the group (JGroup) of the individual EofJ submodel/node
+                            'get the group (JGroup) of the individual NodeKeyJ submodel/node
                             'Only twice, faster
                             If InPlace(J) = -1 Then
-                                BinaryLocationJ = BinarySearch(EofJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
                                 If BinaryLocationJ <> -1 Then
                                     JGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationJ))
                                 Else
