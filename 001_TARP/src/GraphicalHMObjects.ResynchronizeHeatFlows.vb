@@ -350,7 +350,6 @@ Partial Public Class GraphicalHMObjects
                                     .RdkConductance = CSng(.RdkConductance) * RadCondMultiplier
                                     strTemp = "Assigning Tag +L:" & HMConnectors.Item(i).BoxStart.ToUpper & "," & HMConnectors.Item(i).BoxEnd.ToUpper
                                     .Tag = CStr(CoverData.BHF.HeatFlowMatrix(0, j)) & " to " & CStr(CoverData.BHF.HeatFlowMatrix(1, j))
-                                    .Tag = CStr(CoverData.BHF.HeatFlowMatrix(0, j)) & " to " & CStr(CoverData.BHF.HeatFlowMatrix(1, j))
                                     ' The tooltip shows the temperatures of both boxes in the
                                     ' pair, looked up by upper-cased name and formatted with
                                     ' NumericFormat.
