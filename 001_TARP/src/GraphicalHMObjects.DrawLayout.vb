@@ -490,8 +490,8 @@ Partial Public Class GraphicalHMObjects
             End If
 
             XSizes = G.MeasureString(Title, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold))
-            G.FillRectangle(New SolidBrush(Color.White), New Rectangle(MaxX, MaxY, G.MeasureString(CStr(Title), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Width, G.MeasureString(CStr(Title), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Height))
-            G.DrawRectangle(New Pen(Color.Black, 3), New Rectangle(MaxX, MaxY, G.MeasureString(CStr(Title), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Width, G.MeasureString(CStr(Title), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Height))
+            G.FillRectangle(New SolidBrush(Color.White), New Rectangle(MaxX, MaxY, G.MeasureString(Title, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Width, G.MeasureString(Title, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Height))
+            G.DrawRectangle(New Pen(Color.Black, 3), New Rectangle(MaxX, MaxY, G.MeasureString(Title, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Width, G.MeasureString(Title, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold)).Height))
             G.DrawString(Title, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2, FontStyle.Bold), br, MaxX, MaxY)
 
         End If

@@ -46,10 +46,10 @@ Partial Public Class GraphicalHMObjects
                 'Consistent format for all box reading and writing
 
                 w.Write(Name)
-                w.Write(CSng(Top))
-                w.Write(CSng(Left))
-                w.Write(CSng(Bottom))
-                w.Write(CSng(Right))
+                w.Write(Top)
+                w.Write(Left)
+                w.Write(Bottom)
+                w.Write(Right)
                 w.Write(TextTop)
                 w.Write(TextBot)
                 w.Write(TextFont.Name)
@@ -153,7 +153,7 @@ Partial Public Class GraphicalHMObjects
                 Else
                     ' ReDim takes upper bounds, so the copy keeps the source shape; a source with
                     ' bounds 2 and 4 gives a 3 by 5 copy.
-                    ReDim G.HeatFlows(CInt(HeatFlows.GetUpperBound(0)), CInt(HeatFlows.GetUpperBound(1)))
+                    ReDim G.HeatFlows(HeatFlows.GetUpperBound(0), HeatFlows.GetUpperBound(1))
                     For i = 0 To HeatFlows.GetUpperBound(0)
                         For j = 0 To HeatFlows.GetUpperBound(1)
                             G.HeatFlows(i, j) = HeatFlows(i, j)
@@ -308,7 +308,7 @@ Partial Public Class GraphicalHMObjects
                     If IsNothing(Value.PointLocations) Then
                         Me.Item(index).PointLocations = Nothing
                     Else
-                        ReDim Me.Item(index).PointLocations(CInt(Value.PointLocations.GetUpperBound(0)), CInt(Value.PointLocations.GetUpperBound(1)))
+                        ReDim Me.Item(index).PointLocations(Value.PointLocations.GetUpperBound(0), Value.PointLocations.GetUpperBound(1))
                         For i = 0 To Me.Item(index).PointLocations.GetUpperBound(0)
                             For j = 0 To Me.Item(index).PointLocations.GetUpperBound(1)
                                 Me.Item(index).PointLocations(i, j) = Value.PointLocations(i, j)
@@ -467,7 +467,7 @@ Partial Public Class GraphicalHMObjects
                             ' counter below.
                             Me.Item(m).PointLocations = Nothing
                         Else
-                            ReDim Me.Item(m).PointLocations(CInt(Value.PointLocations.GetUpperBound(0)), CInt(Value.PointLocations.GetUpperBound(1)))
+                            ReDim Me.Item(m).PointLocations(Value.PointLocations.GetUpperBound(0), Value.PointLocations.GetUpperBound(1))
                             For i = 0 To Me.Item(m).PointLocations.GetUpperBound(0)
                                 For j = 0 To Me.Item(m).PointLocations.GetUpperBound(1)
                                     Me.Item(m).PointLocations(i, j) = Value.PointLocations(i, j)

@@ -544,7 +544,7 @@ Err_Handler:
 			w.Write(NumericFormat)
 			For i = 0 To 13
 				'This is version 1.0!!
-				w.Write(CSng(Levels(i)))
+				w.Write(Levels(i))
 			Next
 
 		End Sub

@@ -43,7 +43,7 @@ Partial Public Class GraphicalHMObjects
                                 & "  .TextTop = " & .TextTop
                                 ' TextTop is compared with the upper-cased group name, so a box
                                 ' caption only matches when it is in upper case.
-                                If .TextTop = CStr(CoverData.Temps.LocalGroupList(i)).ToUpper Then
+                                If .TextTop = CoverData.Temps.LocalGroupList(i).ToUpper Then
                                     .TextBot = "Q=" & Format(CoverData.Heats.LocalGroupData(i, TimestepIndex) * HeatMultiplier, "0.0")
                                     .HeatApplied = CoverData.Heats.LocalGroupData(i, TimestepIndex)
                                     .Temperature = CoverData.Temps.LocalGroupData(i, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
@@ -103,13 +103,13 @@ Partial Public Class GraphicalHMObjects
                                     ' keeps its previous Tmin or Tmax.
                                     For j = 0 To CoverData.Temps.LocalParameterList.GetUpperBound(0)
                                         If CoverData.Temps.LocalParameterList(j) = "Min" & _
-                                        CStr(CoverData.Temps.LocalGroupList(i)) Then
+                                        CoverData.Temps.LocalGroupList(i) Then
                                             .Tmin = CoverData.Temps.LocalParameterData(j, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
                                         End If
                                     Next
                                     For j = 0 To CoverData.Temps.LocalParameterList.GetUpperBound(0)
                                         If CoverData.Temps.LocalParameterList(j) = "Max" & _
-                                        CStr(CoverData.Temps.LocalGroupList(i)) Then
+                                        CoverData.Temps.LocalGroupList(i) Then
                                             .Tmax = CoverData.Temps.LocalParameterData(j, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
                                         End If
                                     Next
@@ -130,7 +130,7 @@ Partial Public Class GraphicalHMObjects
                                     ' This is the same update as in the ordered path above, except
                                     ' that the index is not moved on here because the outer loop
                                     ' walks every box.
-                                    If .TextTop = CStr(CoverData.Temps.LocalGroupList(i)).ToUpper Then
+                                    If .TextTop = CoverData.Temps.LocalGroupList(i).ToUpper Then
                                         .TextBot = "Q=" & Format(CoverData.Heats.LocalGroupData(i, TimestepIndex) * HeatMultiplier, "0.0")
                                         .HeatApplied = CoverData.Heats.LocalGroupData(i, TimestepIndex)
                                         .Temperature = CoverData.Temps.LocalGroupData(i, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
@@ -168,13 +168,13 @@ Partial Public Class GraphicalHMObjects
                                         .SetMinHeightAndWidth()
                                         For j = 0 To CoverData.Temps.LocalParameterList.GetUpperBound(0)
                                             If CoverData.Temps.LocalParameterList(j) = "Min" & _
-                                            CStr(CoverData.Temps.LocalGroupList(i)) Then
+                                            CoverData.Temps.LocalGroupList(i) Then
                                                 .Tmin = CoverData.Temps.LocalParameterData(j, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
                                             End If
                                         Next
                                         For j = 0 To CoverData.Temps.LocalParameterList.GetUpperBound(0)
                                             If CoverData.Temps.LocalParameterList(j) = "Max" & _
-                                            CStr(CoverData.Temps.LocalGroupList(i)) Then
+                                            CoverData.Temps.LocalGroupList(i) Then
                                                 .Tmax = CoverData.Temps.LocalParameterData(j, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
                                             End If
                                         Next
@@ -341,20 +341,20 @@ Partial Public Class GraphicalHMObjects
                                     ' hold the plain number written above. The Radk conductance
                                     ' shares RadCondMultiplier with the radiative one.
                                     .TextStr = CSng(.TextStr) * HeatMultiplier
-                                    .TotHeatFlow = CSng(.TotHeatFlow) * HeatMultiplier
-                                    .LinHeatFlow = CSng(.LinHeatFlow) * HeatMultiplier
-                                    .RadHeatFlow = CSng(.RadHeatFlow) * HeatMultiplier
-                                    .RdkHeatFlow = CSng(.RdkHeatFlow) * HeatMultiplier
-                                    .LinConductance = CSng(.LinConductance) * LinCondMultiplier
-                                    .RadConductance = CSng(.RadConductance) * RadCondMultiplier
-                                    .RdkConductance = CSng(.RdkConductance) * RadCondMultiplier
+                                    .TotHeatFlow = .TotHeatFlow * HeatMultiplier
+                                    .LinHeatFlow = .LinHeatFlow * HeatMultiplier
+                                    .RadHeatFlow = .RadHeatFlow * HeatMultiplier
+                                    .RdkHeatFlow = .RdkHeatFlow * HeatMultiplier
+                                    .LinConductance = .LinConductance * LinCondMultiplier
+                                    .RadConductance = .RadConductance * RadCondMultiplier
+                                    .RdkConductance = .RdkConductance * RadCondMultiplier
                                     strTemp = "Assigning Tag +L:" & HMConnectors.Item(i).BoxStart.ToUpper & "," & HMConnectors.Item(i).BoxEnd.ToUpper
-                                    .Tag = CStr(CoverData.BHF.HeatFlowMatrix(0, j)) & " to " & CStr(CoverData.BHF.HeatFlowMatrix(1, j))
+                                    .Tag = CoverData.BHF.HeatFlowMatrix(0, j) & " to " & CoverData.BHF.HeatFlowMatrix(1, j)
                                     ' The tooltip shows the temperatures of both boxes in the
                                     ' pair, looked up by upper-cased name and formatted with
                                     ' NumericFormat.
-                                    .Tag = .Tag & vbNewLine & "(" & Format(HMBoxes.Item(CStr(CoverData.BHF.HeatFlowMatrix(0, j)).ToUpper, False).Temperature, NumericFormat) & ")" _
-                                        & " --- (" & Format(HMBoxes.Item(CStr(CoverData.BHF.HeatFlowMatrix(1, j)).ToUpper, False).Temperature, NumericFormat) & ")"
+                                    .Tag = .Tag & vbNewLine & "(" & Format(HMBoxes.Item(CoverData.BHF.HeatFlowMatrix(0, j).ToUpper, False).Temperature, NumericFormat) & ")" _
+                                        & " --- (" & Format(HMBoxes.Item(CoverData.BHF.HeatFlowMatrix(1, j).ToUpper, False).Temperature, NumericFormat) & ")"
                                     'the following two if statements are for no longer showing the heat balance of the
                                     'connectors but the heat gained or lost by the boxes due to the connectors.
                                     'It is convetional heat gain comparable to the heat summaries of the plots
@@ -548,7 +548,7 @@ Partial Public Class GraphicalHMObjects
                     ' LocalSubmodelList order.
                     If CoverData.Temps.LocalSubmodelLevel(i) = 1 Then
                         With HMBoxes.Item(heatmatrixindex)
-                            If .TextTop = CStr(CoverData.Temps.LocalSubmodelList(i)).ToUpper Then
+                            If .TextTop = CoverData.Temps.LocalSubmodelList(i).ToUpper Then
                                 .TextBot = "Q=" & Format(CoverData.Heats.LocalSubmodelData(i, TimestepIndex), "0.0")
                                 .HeatApplied = CoverData.Heats.LocalSubmodelData(i, TimestepIndex)
                                 .Temperature = CoverData.Temps.LocalSubmodelData(i, TimestepIndex)
@@ -587,13 +587,13 @@ Partial Public Class GraphicalHMObjects
                                 heatmatrixindex += 1
                                 For j = 0 To CoverData.Temps.LocalSubmodelParameterList.GetUpperBound(0)
                                     If CoverData.Temps.LocalSubmodelParameterList(j) = "Min" & _
-                                    CStr(CoverData.Temps.LocalSubmodelList(i)) Then
+                                    CoverData.Temps.LocalSubmodelList(i) Then
                                         .Tmin = CoverData.Temps.LocalSubmodelParameterData(j, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
                                     End If
                                 Next
                                 For j = 0 To CoverData.Temps.LocalSubmodelParameterList.GetUpperBound(0)
                                     If CoverData.Temps.LocalSubmodelParameterList(j) = "Max" & _
-                                    CStr(CoverData.Temps.LocalSubmodelList(i)) Then
+                                    CoverData.Temps.LocalSubmodelList(i) Then
                                         .Tmax = CoverData.Temps.LocalSubmodelParameterData(j, TimestepIndex) * TemperatureMultiplier + TemperatureOffset
                                     End If
                                 Next
@@ -687,14 +687,14 @@ Partial Public Class GraphicalHMObjects
                                     .RdkConductance = CSng(CoverData.BHF.HeatFlowMatrix(7, j))
                                 End If
                                 .TextStr = CSng(.TextStr) * HeatMultiplier
-                                .TotHeatFlow = CSng(.TotHeatFlow) * HeatMultiplier
-                                .LinHeatFlow = CSng(.LinHeatFlow) * HeatMultiplier
-                                .RadHeatFlow = CSng(.RadHeatFlow) * HeatMultiplier
-                                .RdkHeatFlow = CSng(.RdkHeatFlow) * HeatMultiplier
-                                .LinConductance = CSng(.LinConductance) * LinCondMultiplier
-                                .RadConductance = CSng(.RadConductance) * RadCondMultiplier
-                                .RdkConductance = CSng(.RdkConductance) * RadCondMultiplier
-                                .Tag = CStr(CoverData.BHF.HeatFlowMatrix(0, j)) & " to " & CStr(CoverData.BHF.HeatFlowMatrix(1, j))
+                                .TotHeatFlow = .TotHeatFlow * HeatMultiplier
+                                .LinHeatFlow = .LinHeatFlow * HeatMultiplier
+                                .RadHeatFlow = .RadHeatFlow * HeatMultiplier
+                                .RdkHeatFlow = .RdkHeatFlow * HeatMultiplier
+                                .LinConductance = .LinConductance * LinCondMultiplier
+                                .RadConductance = .RadConductance * RadCondMultiplier
+                                .RdkConductance = .RdkConductance * RadCondMultiplier
+                                .Tag = CoverData.BHF.HeatFlowMatrix(0, j) & " to " & CoverData.BHF.HeatFlowMatrix(1, j)
                                 'not and worry that this is the same a submodel hmcollection
                                 If CSng(CoverData.BHF.HeatFlowMatrix(2, j)) > 0 Then
                                     ' Submodel connector tooltips list only the heat, without the

@@ -515,7 +515,7 @@ Partial Public Class SpreadObjects
                         ' The voltages have no units field.
                         .MinimumVoltage.Add(myHeaterCircuitForm.Min_Voltage.Text)
                         .MaximumVoltage.Add(myHeaterCircuitForm.Max_Voltage.Text)
-                        .AlwaysEnabled.Add(CBool(myHeaterCircuitForm.AlwaysEnabled.Checked))
+                        .AlwaysEnabled.Add(myHeaterCircuitForm.AlwaysEnabled.Checked)
                     End With
                     If ObjectName = "" Then
                         SpreadTree.Nodes(1).Nodes(5).Nodes.Add(myHeaterCircuitForm.ComponentName.Text.Trim())

@@ -145,7 +145,7 @@ Partial Public Class coverDataObject
                     Next
 
                     ' increment y to next row
-                    y = CInt(y + TextHeight)
+                    y = y + TextHeight
                 Next
                 ' Each printed row advances PlotStartRow so the next page resumes at the following
                 ' row. EndPageCol records the last column that fit.
@@ -181,7 +181,7 @@ Partial Public Class coverDataObject
                     Next
 
                     ' increment y to next row
-                    y = CInt(y + TextHeight)
+                    y = y + TextHeight
 
                     PlotStartRow += 1
 
@@ -313,7 +313,7 @@ Partial Public Class coverDataObject
                     Next
 
                     ' increment y to next row
-                    y = CInt(y + TextHeight)
+                    y = y + TextHeight
                 Next
                 ' Each data row draws the header columns first, then the data columns from
                 ' HeatFlowStartCol. Either loop may set EndPageCol.
@@ -377,7 +377,7 @@ Partial Public Class coverDataObject
                     Next
 
                     ' increment y to next row
-                    y = CInt(y + TextHeight)
+                    y = y + TextHeight
 
                     HeatFlowStartRow += 1
 
