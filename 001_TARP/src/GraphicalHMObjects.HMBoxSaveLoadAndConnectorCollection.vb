@@ -25,13 +25,13 @@ Partial Public Class GraphicalHMObjects
                 ElseIf x <= Left - 10 AndAlso x >= Right + 10 AndAlso y <= Top - 10 AndAlso y >= Bottom + 10 Then
                     HitTest = 0
                 ElseIf Math.Sqrt((x - Left) ^ 2 + (y - Top) ^ 2) < 10 Then '   'check corners if the point is in any
-                    HitTest = 11   'top left hand corner
+                    HitTest = SizingVarsEnum.NorthWest   'top left hand corner
                 ElseIf Math.Sqrt((x - Right) ^ 2 + (y - Top) ^ 2) < 10 Then
-                    HitTest = 12  'top right hand corner
+                    HitTest = SizingVarsEnum.NorthEast  'top right hand corner
                 ElseIf Math.Sqrt((x - Right) ^ 2 + (y - Bottom) ^ 2) < 10 Then
-                    HitTest = 13   'bottom right hand corner
+                    HitTest = SizingVarsEnum.SouthEast   'bottom right hand corner
                 ElseIf Math.Sqrt((x - Left) ^ 2 + (y - Bottom) ^ 2) < 10 Then
-                    HitTest = 14   'bottom left hand corner
+                    HitTest = SizingVarsEnum.SouthWest   'bottom left hand corner
                 ElseIf x >= Left And x <= Right And y >= Top And y <= Bottom Then
                     HitTest = 1  ' point is inside box or bang on edge
                 Else
@@ -374,12 +374,12 @@ Partial Public Class GraphicalHMObjects
                 End If
                 ' The connector's own name is tried before the box-pair key. If a name matches one
                 ' connector's name and another's box pair, the first is returned.
-                LOC = BinarySearch(Name.ToUpper, SortedNameList, 0, -1, 0, -1)
+                LOC = BinarySearch(Name.ToUpper, SortedNameList, CompareOptions.LongThenString, -1, 0, -1)
                 If LOC <> -1 Then
                     ' The collection order is left untouched; only the sorted copies are searched.
                     Connector = List(SortedIndexList(LOC))
                 Else
-                    LOC = BinarySearch(Name.ToUpper, SortedName2List, 0, -1, 0, -1)
+                    LOC = BinarySearch(Name.ToUpper, SortedName2List, CompareOptions.LongThenString, -1, 0, -1)
                     If LOC <> -1 Then
                         Connector = List(SortedIndex2List(LOC))
                     Else
@@ -422,7 +422,7 @@ Partial Public Class GraphicalHMObjects
 
                 ' This search ignores case and looks only at connector names, never at
                 ' the box-pair keys.
-                m = BinarySearch(Name.ToUpper, SortedNameList, 0, -1, 0, -1)
+                m = BinarySearch(Name.ToUpper, SortedNameList, CompareOptions.LongThenString, -1, 0, -1)
 
                 ' An unmatched name leaves the collection unchanged and shows no message.
                 If m <> -1 Then

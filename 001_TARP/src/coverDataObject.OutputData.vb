@@ -231,7 +231,7 @@ EndPrint:
             .AdjustColumnWidth = False
             .RefreshPeriod = 0
             .TextFilePromptOnRefresh = False
-            .TextFilePlatform = 2
+            .TextFilePlatform = XlPlatform.xlWindows
             .TextFileStartRow = 1
             .TextFileParseType = XlTextParsingType.xlDelimited
             .TextFileTextQualifier = XlTextQualifier.xlTextQualifierDoubleQuote
@@ -289,7 +289,7 @@ EndPrint:
             .AdjustColumnWidth = False
             .RefreshPeriod = 0
             .TextFilePromptOnRefresh = False
-            .TextFilePlatform = 2
+            .TextFilePlatform = XlPlatform.xlWindows
             .TextFileStartRow = 1
             .TextFileParseType = XlTextParsingType.xlDelimited
             .TextFileTextQualifier = XlTextQualifier.xlTextQualifierDoubleQuote
