@@ -557,8 +557,8 @@ Err_Handler:
 			Name = w.ReadString
 			Location = w.ReadByte
 			AutoScale = w.ReadBoolean
-			Dim Font1 As String = w.ReadString
-			Dim Font2 As Integer = w.ReadInt32
+			Dim FontName As String = w.ReadString
+			Dim FontSize As Integer = w.ReadInt32
 			Visible = w.ReadBoolean
 			NumericFormat = w.ReadString
 			' Levels keeps 14 entries, 0 to 13, to match the saved count.
@@ -567,7 +567,7 @@ Err_Handler:
 				'This is version 1.0!!
 				Levels(i) = w.ReadSingle
 			Next
-			TextFont = New Font(Font1, Font2)
+			TextFont = New Font(FontName, FontSize)
 
 		End Sub
 		Public Function Clone() As HMLegend

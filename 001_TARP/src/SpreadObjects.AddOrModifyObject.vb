@@ -133,9 +133,9 @@ Partial Public Class SpreadObjects
                 If ObjectName <> "" Then
                     ' Coating and radiator lookups match the selected node's own text, as
                     ' requirements do, not its parent.
-                    For Each temprequirement As SpreadDesigns In SpreadGlobals.SpreadData.Designs
-                        If temprequirement.DesignElementName.ToUpper = SpreadTree.SelectedNode.Text.ToUpper Then
-                            Coating = temprequirement.ToCoating
+                    For Each TempCoating As SpreadDesigns In SpreadGlobals.SpreadData.Designs
+                        If TempCoating.DesignElementName.ToUpper = SpreadTree.SelectedNode.Text.ToUpper Then
+                            Coating = TempCoating.ToCoating
                             Exit For
                         End If
                     Next
@@ -303,13 +303,13 @@ Partial Public Class SpreadObjects
                 Dim heatPipeForm As New spreadHeatpipeForm
                 Dim Heatpipe As SpreadDesigns.SpreadHeatPipe = Nothing
                 If ObjectName <> "" Then
-                    For Each tempHeater As SpreadDesigns In SpreadGlobals.SpreadData.Designs
+                    For Each TempHeatpipe As SpreadDesigns In SpreadGlobals.SpreadData.Designs
                         ' From here on, the lookup matches the parent of the selected node, so the
                         ' selection is expected to sit one level below the design's own node. A
                         ' selected root node has no parent, so Parent.Text throws
                         ' NullReferenceException.
-                        If tempHeater.DesignElementName.ToUpper = SpreadTree.SelectedNode.Parent.Text.ToUpper Then
-                            Heatpipe = tempHeater.ToHeatpipe
+                        If TempHeatpipe.DesignElementName.ToUpper = SpreadTree.SelectedNode.Parent.Text.ToUpper Then
+                            Heatpipe = TempHeatpipe.ToHeatpipe
                             Exit For
                         End If
                     Next
@@ -526,9 +526,9 @@ Partial Public Class SpreadObjects
                 Dim MySpreadHeater As New spreadHeaterForm
                 Dim Heater As SpreadDesigns.SpreadHeater = Nothing
                 If ObjectName <> "" Then
-                    For Each TempRad As SpreadDesigns In SpreadGlobals.SpreadData.Designs
-                        If TempRad.DesignElementName.ToUpper = SpreadTree.SelectedNode.Parent.Text.ToUpper Then
-                            Heater = TempRad.ToHeater
+                    For Each TempHeater As SpreadDesigns In SpreadGlobals.SpreadData.Designs
+                        If TempHeater.DesignElementName.ToUpper = SpreadTree.SelectedNode.Parent.Text.ToUpper Then
+                            Heater = TempHeater.ToHeater
                             Exit For
                         End If
                     Next
