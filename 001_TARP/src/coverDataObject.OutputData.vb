@@ -460,10 +460,7 @@ EndPrint:
     ''' Returns 1 for 0. Any other value, including a negative one, is returned unchanged.
     ''' </summary>
     Public Function RemoveZeros(ByVal value As Integer) As Integer
-      Dim valueInt As Integer
-
-      valueInt = value
-      Select Case valueInt
+      Select Case value
         Case 0
           Return (1)
         Case Else
