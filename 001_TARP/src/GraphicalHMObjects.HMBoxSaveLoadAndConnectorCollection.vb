@@ -25,13 +25,13 @@ Partial Public Class GraphicalHMObjects
                 ElseIf x <= Left - 10 AndAlso x >= Right + 10 AndAlso y <= Top - 10 AndAlso y >= Bottom + 10 Then
                     HitTest = 0
                 ElseIf Math.Sqrt((x - Left) ^ 2 + (y - Top) ^ 2) < 10 Then '   'check corners if the point is in any
-                    HitTest = 11   'top left hand corner
+                    HitTest = SizingVarsEnum.NorthWest   'top left hand corner
                 ElseIf Math.Sqrt((x - Right) ^ 2 + (y - Top) ^ 2) < 10 Then
-                    HitTest = 12  'top right hand corner
+                    HitTest = SizingVarsEnum.NorthEast  'top right hand corner
                 ElseIf Math.Sqrt((x - Right) ^ 2 + (y - Bottom) ^ 2) < 10 Then
-                    HitTest = 13   'bottom right hand corner
+                    HitTest = SizingVarsEnum.SouthEast   'bottom right hand corner
                 ElseIf Math.Sqrt((x - Left) ^ 2 + (y - Bottom) ^ 2) < 10 Then
-                    HitTest = 14   'bottom left hand corner
+                    HitTest = SizingVarsEnum.SouthWest   'bottom left hand corner
                 ElseIf x >= Left And x <= Right And y >= Top And y <= Bottom Then
                     HitTest = 1  ' point is inside box or bang on edge
                 Else
@@ -46,10 +46,10 @@ Partial Public Class GraphicalHMObjects
                 'Consistent format for all box reading and writing
 
                 w.Write(Name)
-                w.Write(CSng(Top))
-                w.Write(CSng(Left))
-                w.Write(CSng(Bottom))
-                w.Write(CSng(Right))
+                w.Write(Top)
+                w.Write(Left)
+                w.Write(Bottom)
+                w.Write(Right)
                 w.Write(TextTop)
                 w.Write(TextBot)
                 w.Write(TextFont.Name)
@@ -153,7 +153,7 @@ Partial Public Class GraphicalHMObjects
                 Else
                     ' ReDim takes upper bounds, so the copy keeps the source shape; a source with
                     ' bounds 2 and 4 gives a 3 by 5 copy.
-                    ReDim G.HeatFlows(CInt(HeatFlows.GetUpperBound(0)), CInt(HeatFlows.GetUpperBound(1)))
+                    ReDim G.HeatFlows(HeatFlows.GetUpperBound(0), HeatFlows.GetUpperBound(1))
                     For i = 0 To HeatFlows.GetUpperBound(0)
                         For j = 0 To HeatFlows.GetUpperBound(1)
                             G.HeatFlows(i, j) = HeatFlows(i, j)
@@ -308,7 +308,7 @@ Partial Public Class GraphicalHMObjects
                     If IsNothing(Value.PointLocations) Then
                         Me.Item(index).PointLocations = Nothing
                     Else
-                        ReDim Me.Item(index).PointLocations(CInt(Value.PointLocations.GetUpperBound(0)), CInt(Value.PointLocations.GetUpperBound(1)))
+                        ReDim Me.Item(index).PointLocations(Value.PointLocations.GetUpperBound(0), Value.PointLocations.GetUpperBound(1))
                         For i = 0 To Me.Item(index).PointLocations.GetUpperBound(0)
                             For j = 0 To Me.Item(index).PointLocations.GetUpperBound(1)
                                 Me.Item(index).PointLocations(i, j) = Value.PointLocations(i, j)
@@ -374,12 +374,12 @@ Partial Public Class GraphicalHMObjects
                 End If
                 ' The connector's own name is tried before the box-pair key. If a name matches one
                 ' connector's name and another's box pair, the first is returned.
-                LOC = BinarySearch(Name.ToUpper, SortedNameList, 0, -1, 0, -1)
+                LOC = BinarySearch(Name.ToUpper, SortedNameList, CompareOptions.LongThenString, -1, 0, -1)
                 If LOC <> -1 Then
                     ' The collection order is left untouched; only the sorted copies are searched.
                     Connector = List(SortedIndexList(LOC))
                 Else
-                    LOC = BinarySearch(Name.ToUpper, SortedName2List, 0, -1, 0, -1)
+                    LOC = BinarySearch(Name.ToUpper, SortedName2List, CompareOptions.LongThenString, -1, 0, -1)
                     If LOC <> -1 Then
                         Connector = List(SortedIndex2List(LOC))
                     Else
@@ -422,7 +422,7 @@ Partial Public Class GraphicalHMObjects
 
                 ' This search ignores case and looks only at connector names, never at
                 ' the box-pair keys.
-                m = BinarySearch(Name.ToUpper, SortedNameList, 0, -1, 0, -1)
+                m = BinarySearch(Name.ToUpper, SortedNameList, CompareOptions.LongThenString, -1, 0, -1)
 
                 ' An unmatched name leaves the collection unchanged and shows no message.
                 If m <> -1 Then
@@ -467,7 +467,7 @@ Partial Public Class GraphicalHMObjects
                             ' counter below.
                             Me.Item(m).PointLocations = Nothing
                         Else
-                            ReDim Me.Item(m).PointLocations(CInt(Value.PointLocations.GetUpperBound(0)), CInt(Value.PointLocations.GetUpperBound(1)))
+                            ReDim Me.Item(m).PointLocations(Value.PointLocations.GetUpperBound(0), Value.PointLocations.GetUpperBound(1))
                             For i = 0 To Me.Item(m).PointLocations.GetUpperBound(0)
                                 For j = 0 To Me.Item(m).PointLocations.GetUpperBound(1)
                                     Me.Item(m).PointLocations(i, j) = Value.PointLocations(i, j)
