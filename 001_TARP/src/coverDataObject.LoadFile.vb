@@ -50,8 +50,8 @@ Partial Public Class coverDataObject
         BHF.Conds = Nothing
 
         If Not IsNothing(coverGlobals.CoverLogStream) Then
-                coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Loading BHF Data in function")
-                CoverLogStream.Flush()
+            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Loading BHF Data in function")
+            CoverLogStream.Flush()
         End If
 
         ' now check if building BHF and load TMM data in BHF data
@@ -150,8 +150,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Temps")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Temps")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_Heat
                     With BHF.Heats
@@ -167,8 +167,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Heats")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Heats")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_Conducts
                     With BHF.Conds
@@ -184,8 +184,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Conds")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Conds")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_Caps
                     With BHF.Caps
@@ -201,8 +201,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Caps")
-                            coverGlobals.CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Caps")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
                 ' Network, macro and radk-network blocks all load into the same BHF.TMMNetwork.
                 ' IsRunning is True only while that read is in progress.
@@ -219,8 +219,8 @@ Partial Public Class coverDataObject
                     End If
                     IsRunning = False
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Network")
-                            coverGlobals.CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Network")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_EnvHeats
                     With EnvHeats
@@ -239,8 +239,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded EnvHeats")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded EnvHeats")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_Backload
                     With Backloads
@@ -256,8 +256,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Backloads")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Backloads")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_Sinks
                     With EqSinks
@@ -273,8 +273,8 @@ Partial Public Class coverDataObject
                         End If
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Eqsinks")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Eqsinks")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_Radks
                     ' Radks is the separate ThermalModel created at the top of the method, not
@@ -292,13 +292,13 @@ Partial Public Class coverDataObject
                         IsRunning = False
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loaded Radks")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loaded Radks")
+                        CoverLogStream.Flush()
                     End If
                 Case BFDataId.BF_FileRecord
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loading Source File Info")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loading Source File Info")
+                        CoverLogStream.Flush()
                     End If
                     ' The file record holds four entries in a fixed order: output, input, env-heat
                     ' and radk file. Each entry is a string name, an Int64 length and a string
@@ -336,8 +336,8 @@ Partial Public Class coverDataObject
                     Else
                         If Dir(fileName) = "" Then
                             If Not IsNothing(coverGlobals.CoverLogStream) Then
-                                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Checking Dir()")
-                                    CoverLogStream.Flush()
+                                coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Checking Dir()")
+                                CoverLogStream.Flush()
                             End If
                             MsgBox("NOTE: File for OutputFile no longer exists." & vbCrLf & _
                                    "This may indicate that the data in the cvr file is out of date.")
@@ -346,8 +346,8 @@ Partial Public Class coverDataObject
                             ' reported for each file.
                             If FileLength <> My.Computer.FileSystem.GetFileInfo(fileName).Length Then
                                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Checking Length")
-                                        CoverLogStream.Flush()
+                                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Checking Length")
+                                    CoverLogStream.Flush()
                                 End If
                                 MsgBox("NOTE: File size for OutputFile does not match current file parameters." & vbCrLf & _
                                    "This may indicate that the data in the cvr file is out of date.")
@@ -356,8 +356,8 @@ Partial Public Class coverDataObject
                                 ' written with this exact "MM/dd/yyyy hh:mm:ss" format to match.
                                 If FileDate <> My.Computer.FileSystem.GetFileInfo(fileName).LastWriteTime.ToString("MM/dd/yyyy hh:mm:ss") Then
                                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Checking Date")
-                                            CoverLogStream.Flush()
+                                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Checking Date")
+                                        CoverLogStream.Flush()
                                     End If
                                     MsgBox("NOTE: File date for OutputFile does not match current file parameters." & vbCrLf &
                                        "This may indicate that the data in the cvr file is out of date.")
@@ -483,8 +483,8 @@ Partial Public Class coverDataObject
 
                     On Error GoTo Handler
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loaded Radkfile Info")
-                            CoverLogStream.Flush()
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loaded Radkfile Info")
+                        CoverLogStream.Flush()
                     End If
                     ' The record is stepped over by this fixed count, whatever the lengths of the
                     ' strings read above.
@@ -604,8 +604,8 @@ Partial Public Class coverDataObject
             End If
         End With
         If (Not IsNothing(coverGlobals.CoverLogStream)) Then
-                coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Calling PostLaunchCalculations")
-                coverGlobals.CoverLogStream.Flush()
+            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Calling PostLaunchCalculations")
+            coverGlobals.CoverLogStream.Flush()
         End If
         If LaunchPostLoadCalculationsFlag Then
             LaunchPostLoadCalculations()

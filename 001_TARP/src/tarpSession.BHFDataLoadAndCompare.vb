@@ -36,10 +36,8 @@ Partial Public Class tarpSession
                 ' Progress lines are written only when a log stream is open, and each is flushed
                 ' at once so it reaches the log before the next, possibly long, read.
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Loading BHF Data in function")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Loading BHF Data in function")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
             ' A new set is made on each call. If the tag does not match, it stays empty and only
@@ -79,10 +77,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Temps")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Temps")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 Heats = New tarpDataSetCollection.tarpDataSet
@@ -105,10 +101,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Heats")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Heats")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 Conds = New tarpDataSetCollection.tarpDataSet
@@ -132,10 +126,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Conds")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Conds")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
                 Caps = New tarpDataSetCollection.tarpDataSet
                 Caps.SheetName = "Cap"
@@ -157,10 +149,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Caps")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Caps")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 ' The network block has no header step of its own. It is read at whatever offset
@@ -187,10 +177,8 @@ Partial Public Class tarpSession
                     FS.Close()
                 End If
             If Not IsNothing(coverGlobals.CoverLogStream) Then
-                If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Network")
-                    coverGlobals.CoverLogStream.Flush()
-                End If
+                coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Network")
+                coverGlobals.CoverLogStream.Flush()
             End If
             End Sub
             ''' <summary>
@@ -225,10 +213,8 @@ Partial Public Class tarpSession
                 Dim TMMNetwork2 As New ThermalModel
 
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Loading BHF Data in function")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Loading BHF Data in function")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Temps1) Then
@@ -259,10 +245,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Temps")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Temps")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Temps2) Then
@@ -284,10 +268,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Temps")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Temps")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Heats1) Then
@@ -308,10 +290,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Heats")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Heats")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Heats2) Then
@@ -332,10 +312,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Heats")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Heats")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Conds1) Then
@@ -356,10 +334,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Conds")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Conds")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Conds2) Then
@@ -380,10 +356,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Conds")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Conds")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Caps1) Then
@@ -405,10 +379,8 @@ Partial Public Class tarpSession
                     End If
                 End With
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Caps")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Caps")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 If IsNothing(Caps2) Then
@@ -434,10 +406,8 @@ Partial Public Class tarpSession
                 Conds2 = Nothing
                 GC.Collect()
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Caps")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Caps")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
 
@@ -457,10 +427,8 @@ Partial Public Class tarpSession
                     FS.Close()
                 End If
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Network")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Network")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
             ' File 2's network is read independently at the offset its own four sets reached.
@@ -477,10 +445,8 @@ Partial Public Class tarpSession
                     FS.Close()
                 End If
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Network")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadBHFData: Loaded Network")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
             End Sub
 

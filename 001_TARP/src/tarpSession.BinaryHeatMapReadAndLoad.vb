@@ -316,10 +316,8 @@ MsgOnError:
                 End If
 
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Loading BHF Data in function")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Loading BHF Data in function")
+                    CoverLogStream.Flush()
                 End If
                 If IsNothing(Temps) Then Temps = New tarpSession.tarpDataSetCollection.tarpDataSet
                 Temps.SheetName = "Temp"
@@ -347,10 +345,8 @@ MsgOnError:
                 TMMNetwork.SubmodelsNotBuilt = SubmodelsNotBuilt
                 Temps.GetCSVData(tarpDataSetCollection.tarpDataSet.ValidData.AllData, FormOutput, Status, Progress, True, "", Nothing)
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Temps")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Temps")
+                    CoverLogStream.Flush()
                 End If
                 Heats.GetCSVData(tarpDataSetCollection.tarpDataSet.ValidData.AllData, FormOutput, Status, Progress, True, "", Nothing)
                 ' Heats and Conds take their timestep selection from Temps, so Temps must be
@@ -363,10 +359,8 @@ MsgOnError:
                 Next
 
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Heats")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Heats")
+                    CoverLogStream.Flush()
                 End If
                 Conds.GetCSVData(tarpDataSetCollection.tarpDataSet.ValidData.AllData, FormOutput, Status, Progress, True, "", Nothing)
                 ReDim Conds.OutputTimeStepsBool(Temps.OutputTimeStepsBool.GetUpperBound(0))
@@ -374,18 +368,14 @@ MsgOnError:
                     Conds.OutputTimeStepsBool(i) = Temps.OutputTimeStepsBool(i)
                 Next
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Conds")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Conds")
+                    CoverLogStream.Flush()
                 End If
                 ' The network is read last, after all three data sets have loaded.
                 TMMNetwork.ReadModel(True, True, False, FormOutput, Status, Progress, False, Nothing)
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Network")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "LoadData: Loaded Network")
+                    CoverLogStream.Flush()
                 End If
             End Sub
 

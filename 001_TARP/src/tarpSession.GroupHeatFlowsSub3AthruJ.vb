@@ -77,10 +77,8 @@ Partial Public Class tarpSession
                 PercentCompleteGroup = 0
 
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Group HeatFlows")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Group HeatFlows")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 Sub3GroupCount = 0
@@ -415,10 +413,8 @@ Partial Public Class tarpSession
                 ClockTime = Now
                 MakeAverageGroupHeatFlows()
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Completed Making BHF Group HeatFlows")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Completed Making BHF Group HeatFlows")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
 
                 Clock2.Stop()

@@ -36,10 +36,8 @@ L0:
                 PercentCompleteGroup = 0
 
                 If IsNothing(CoverLogStream) = False Then
-                    If IsNothing(CoverLogStream) = False Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Group HeatFlowsSub3AofJ")
-                        CoverLogStream.flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Group HeatFlowsSub3AofJ")
+                    CoverLogStream.flush()
                 End If
 
                 Dim k, j As Integer
@@ -264,10 +262,8 @@ L0:
 
 
                 If IsNothing(CoverLogStream) = False Then
-                    If IsNothing(CoverLogStream) = False Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Group HeatFlowsSub3BofJ")
-                        CoverLogStream.flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Group HeatFlowsSub3BofJ")
+                    CoverLogStream.flush()
                 End If
 
                 Dim k, j As Integer

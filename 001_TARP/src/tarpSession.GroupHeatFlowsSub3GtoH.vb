@@ -28,10 +28,8 @@ Partial Public Class tarpSession
                 ' stay in the array.
                 On Error GoTo eh
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" + "Making BHF Group HeatFlowsSub3GofJ")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" + "Making BHF Group HeatFlowsSub3GofJ")
+                    CoverLogStream.Flush()
                 End If
                 ' Per-node cache of the resolved group, where -1 means not yet looked up. It is
                 ' dimensioned Temps.NoNodes, which gives NoNodes + 1 slots.
@@ -221,10 +219,8 @@ eh:
                 ' Sub3GroupHeatFlowsH.
                 On Error GoTo eh
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" + "Making BHF Group HeatFlowsSub3HofJ")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" + "Making BHF Group HeatFlowsSub3HofJ")
+                    CoverLogStream.Flush()
                 End If
                 Dim NodeIndexMap(Temps.NoNodes), CondAIndex As Integer
                 Dim ITimeStep As Integer, TimeStep As Integer, TempA As Single, TempB As Single

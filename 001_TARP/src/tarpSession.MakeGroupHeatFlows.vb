@@ -38,10 +38,8 @@ Namespace TARP
 
                     PercentCompleteGroup = 0
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Group HeatFlows")
-                            coverGlobals.CoverLogStream.Flush()
-                        End If
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Group HeatFlows")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
 
                     icount = 0
@@ -483,10 +481,8 @@ Namespace TARP
 
 
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        If Not IsNothing(coverGlobals.CoverLogStream) Then
-                            coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Completed Making BHF Group HeatFlows")
-                            coverGlobals.CoverLogStream.Flush()
-                        End If
+                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Completed Making BHF Group HeatFlows")
+                        coverGlobals.CoverLogStream.Flush()
                     End If
                     Exit Sub
 ErrorHandler:

@@ -112,10 +112,8 @@ Namespace TARP
                     If SubmodelStr <> "" Then
                         Dim SubmodelGroupCollect As New tarpGroupCollection
                         If Not IsNothing(CoverLogStream) Then
-                            If Not IsNothing(CoverLogStream) Then
-                                CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
-                                CoverLogStream.Flush()
-                            End If
+                            CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
+                            CoverLogStream.Flush()
                         End If
                         On Error GoTo ErrorHandler
 
@@ -528,10 +526,8 @@ Namespace TARP
                         If GroupStr <> "" Then
                             Dim GroupCollect As New tarpGroupCollection
                             If Not IsNothing(CoverLogStream) Then
-                                If Not IsNothing(CoverLogStream) Then
-                                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Group HeatFlows")
-                                    CoverLogStream.Flush()
-                                End If
+                                CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Group HeatFlows")
+                                CoverLogStream.Flush()
                             End If
                             On Error GoTo ErrorHandler
 

@@ -48,10 +48,8 @@ Partial Public Class tarpSession
                 PercentCompleteSubmodel = 0
 
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
 
                 thisSubmodelGroups = Temps.LocalSubmodelGroups
@@ -383,10 +381,8 @@ Partial Public Class tarpSession
                 MakeAverageSubmodelHeatFlows()
 
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Completed Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Completed Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 DurStopWatch.Stop()
 

@@ -20,10 +20,8 @@ Partial Public Class tarpSession
                 Dim TableDefinitions() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 ' Any runtime error below jumps to L0, and the remaining conductors in this slice
                 ' are not processed.
@@ -253,10 +251,8 @@ L0:
                 Dim TableDefinitions() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 On Error GoTo L0
                 Dim Index As Int32
@@ -442,10 +438,8 @@ L0:
                 Dim TableDefinitions() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 On Error GoTo L0
                 Dim Index As Int32

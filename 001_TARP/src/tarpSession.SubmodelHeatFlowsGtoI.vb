@@ -28,10 +28,8 @@ Partial Public Class tarpSession
                 ' Reset so a caller reading progress does not see the value from a previous run.
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 ' /////////////////////////////////////////////////
                 ' /////////////////////////////////////////////////
@@ -215,10 +213,8 @@ HandleError:
                 Dim CurSGroup As Integer
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 ' /////////////////////////////////////////////////
                 ' /////////////////////////////////////////////////
@@ -374,10 +370,8 @@ HandleError:
                 Dim CurSGroup As Integer
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(CoverLogStream) Then
-                    If Not IsNothing(CoverLogStream) Then
-                        CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
-                        CoverLogStream.Flush()
-                    End If
+                    CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":Making BHF Submodel HeatFlows")
+                    CoverLogStream.Flush()
                 End If
                 ' /////////////////////////////////////////////////
                 ' /////////////////////////////////////////////////

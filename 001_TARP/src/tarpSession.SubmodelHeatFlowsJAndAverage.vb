@@ -30,10 +30,8 @@ Partial Public Class tarpSession
                 'Creates J of J Heat Flows by Combining Submodel Heat Flows...
                 PercentCompleteSubmodel = 0
                 If Not IsNothing(coverGlobals.CoverLogStream) Then
-                    If Not IsNothing(coverGlobals.CoverLogStream) Then
-                        coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
-                        coverGlobals.CoverLogStream.Flush()
-                    End If
+                    coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":" & "Making BHF Submodel HeatFlows")
+                    coverGlobals.CoverLogStream.Flush()
                 End If
                 ' Any runtime error ends the whole pass and keeps the totals already added.
                 ' SubmodelJofJDone is set on both the normal and the error path, so it signals
