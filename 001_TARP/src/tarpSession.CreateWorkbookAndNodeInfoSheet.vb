@@ -566,7 +566,7 @@ LASTCOLUMN:
                         ' of slots actually filled.
                         ReDim Preserve AllDataSetNodes2(AllDataSetNodes2.GetUpperBound(0) + tarpDataSets(i).NodeList.GetUpperBound(0) + 1)
                         For j = 0 To tarpDataSets(i).NodeList.GetUpperBound(0)
-                            If Common.BinarySearch(tarpDataSets(i).NodeList(j), AllDataSetNodes, 0, -1, 0, -1) = -1 Then
+                            If Common.BinarySearch(tarpDataSets(i).NodeList(j), AllDataSetNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                 AllDataSetNodes2(NodeCount) = tarpDataSets(i).NodeList(j)
                                 If tarpDataSets(i).NodeList(j).Substring(0, 1) = "-" Then AllDataSetNodes2(NodeCount) = tarpDataSets(i).NodeList(j).Substring(1)
                                 NodeCount += 1
@@ -1094,7 +1094,7 @@ LASTCOLUMN:
                 End If
                 NewSReader2.Close()
                 ' WeightingValues is passed to the sort so each weight stays paired with its node.
-                Common.QuickSort(AdditionalFiles.WeightingNodes, 0, AdditionalFiles.WeightingNodes.GetUpperBound(0), True, 0, AdditionalFiles.WeightingValues, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                Common.QuickSort(AdditionalFiles.WeightingNodes, 0, AdditionalFiles.WeightingNodes.GetUpperBound(0), True, CompareOptions.LongThenString, AdditionalFiles.WeightingValues, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
             Else
                 ReDim Preserve AdditionalFiles.WeightingNodes(0)
                 ReDim Preserve AdditionalFiles.WeightingValues(0)
@@ -1178,7 +1178,7 @@ LASTCOLUMN:
                     End While
                 End If
                 NewSReader.Close()
-                Common.QuickSort(AdditionalFiles.DescriptionNodes, 0, AdditionalFiles.DescriptionNodes.GetUpperBound(0), True, 0, AdditionalFiles.DescriptionValues, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                Common.QuickSort(AdditionalFiles.DescriptionNodes, 0, AdditionalFiles.DescriptionNodes.GetUpperBound(0), True, CompareOptions.LongThenString, AdditionalFiles.DescriptionValues, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
             Else
                 ReDim Preserve AdditionalFiles.DescriptionNodes(0)
                 ReDim Preserve AdditionalFiles.DescriptionValues(0)
@@ -2242,7 +2242,7 @@ CleanUp:
             Row = i + 2
             If Descriptions.ContainsKey(Name) Then Sheet.Cells(Row, 1).Value2 = Descriptions(Name)
             If Not IsNothing(AdditionalFiles.DescriptionNodes) AndAlso AdditionalFiles.DescriptionNodes(0) <> "*" Then
-                Index = Common.BinarySearch(Name, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1)
+                Index = Common.BinarySearch(Name, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1)
                 If Index <> -1 Then Sheet.Cells(Row, 2).Value2 = AdditionalFiles.DescriptionValues(Index)
             End If
             Sheet.Cells(Row, 3).Value2 = Name
@@ -2264,7 +2264,7 @@ CleanUp:
             If IsNothing(AdditionalFiles.WeightingNodes) OrElse AdditionalFiles.WeightingNodes(0) = "*" Then
                 Sheet.Cells(Row, WeightColumn).Value2 = 1
             Else
-                Index = Common.BinarySearch(Name, AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                Index = Common.BinarySearch(Name, AdditionalFiles.WeightingNodes, CompareOptions.LongThenString, -1, 0, -1)
                 Sheet.Cells(Row, WeightColumn).Value2 = IIf(Index = -1, 0, AdditionalFiles.WeightingValues(Math.Max(Index, 0)))
             End If
             If Limits.ContainsKey(Name) Then

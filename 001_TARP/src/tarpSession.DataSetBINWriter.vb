@@ -138,7 +138,7 @@ Namespace TARP
                         s2sr.Close()
                         s2sr = Nothing
                         ' Sort the components, carrying each response along with its component.
-                        Common.QuickSort(Components, 0, Components.GetUpperBound(0), True, 0, Responses, Nothing, Nothing, Nothing, -1, False, "tarpDataSet.WriteDataToBinFile", False)
+                        Common.QuickSort(Components, 0, Components.GetUpperBound(0), True, CompareOptions.LongThenString, Responses, Nothing, Nothing, Nothing, -1, False, "tarpDataSet.WriteDataToBinFile", False)
                     End If
                     ' Without flags every time step is output. Flag y refers to TimeSteps(y - 1),
                     ' so flags are one-based and index 0 is ignored.
@@ -533,7 +533,7 @@ Namespace TARP
                             ' from the prefix, so the matching submodel name must be stored
                             ' without them.
                             Dim SubmodelName As String = ConstantNodeList(x).Substring(0, ConstantNodeList(x).IndexOf(".")).Replace("-", "")
-                            Dim i As Integer = Common.BinarySearch(SubmodelName, ConstantSubmodel, 0, -1, 0, -1)
+                            Dim i As Integer = Common.BinarySearch(SubmodelName, ConstantSubmodel, CompareOptions.LongThenString, -1, 0, -1)
                             If i = -1 Then Stop
                             ' Map the position in the sorted copy back to the position in
                             ' SubmodelList, so the index written matches the order in which the
@@ -605,7 +605,7 @@ Namespace TARP
                     For x = 0 To VaryingNodeList.GetUpperBound(0)
                         If VaryingNodeList(0) <> "" Then
                             Dim SubmodelName As String = VaryingNodeList(x).Substring(0, VaryingNodeList(x).IndexOf(".")).Replace("-", "")
-                            Dim i As Integer = Common.BinarySearch(SubmodelName, ConstantSubmodel, 0, -1, 0, -1)
+                            Dim i As Integer = Common.BinarySearch(SubmodelName, ConstantSubmodel, CompareOptions.LongThenString, -1, 0, -1)
                             If i = -1 Then Stop
                             i = ConstantSubmodelIndex(i)
 

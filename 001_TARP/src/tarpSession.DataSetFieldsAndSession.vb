@@ -90,15 +90,15 @@ Partial Public Class tarpSession
                         Node = IIf(NodeList(i).Substring(0, 1) = "-", NodeList(i).Substring(1), NodeList(i))
                         ' A result of -1 is taken as not found. Such nodes are dropped along with
                         ' their data.
-                        If BinarySearch(Node, NodesToOutput, 0, -1, 0, -1) = -1 Then Continue For ''' Skip nodes that are not to be output
+                        If BinarySearch(Node, NodesToOutput, CompareOptions.LongThenString, -1, 0, -1) = -1 Then Continue For ''' Skip nodes that are not to be output
                         ''' this is a bit tricky.  Once there can be a mixture of - and + nodes in the list, which will mix the order of
                         ''' indexes.  The index for constant nodes might be greater than the index for varying nodes for example.  Because
                         ''' of this, a node first is tested to see if it belongs in the constant node list.  If it is not in this list,
                         ''' then it must be in the varying node list.  If not, we have serious error, so break the debugger here.
-                        NodeIndex = BinarySearch(Node, ConstantNodeList, 0, -1, 0, -1)
+                        NodeIndex = BinarySearch(Node, ConstantNodeList, CompareOptions.LongThenString, -1, 0, -1)
                         ' Retry with the name as stored, leading "-" included, since the constant
                         ' list may hold either form.
-                        If NodeIndex = -1 Then NodeIndex = BinarySearch(NodeList(i), ConstantNodeList, 0, -1, 0, -1)
+                        If NodeIndex = -1 Then NodeIndex = BinarySearch(NodeList(i), ConstantNodeList, CompareOptions.LongThenString, -1, 0, -1)
                         If NodeIndex <> -1 Then ''' We have a constant node
                             TmpConstNodeList(ConstNodeCnt) = ConstantNodeList(NodeIndex)
                             ' Maps the list position to the data position. From here NodeIndex
@@ -120,10 +120,10 @@ Partial Public Class tarpSession
                             NodeSubmodelsI(ConstNodeCnt + VaryingNodeCnt) = NodeSubmodelsI(i)
                             ConstNodeCnt += 1
                         Else ''' We have a varying node
-                            NodeIndex = BinarySearch(Node, VaryingNodeList, 0, -1, 0, -1)
+                            NodeIndex = BinarySearch(Node, VaryingNodeList, CompareOptions.LongThenString, -1, 0, -1)
                             ' Same fallback for the varying list: first the name without "-", then
                             ' as stored.
-                            If NodeIndex = -1 Then NodeIndex = BinarySearch(NodeList(i), VaryingNodeList, 0, -1, 0, -1)
+                            If NodeIndex = -1 Then NodeIndex = BinarySearch(NodeList(i), VaryingNodeList, CompareOptions.LongThenString, -1, 0, -1)
                             ' A node in neither list halts here; going on would index
                             ' VaryingNodeIndexes with -1.
                             If NodeIndex = -1 Then Stop

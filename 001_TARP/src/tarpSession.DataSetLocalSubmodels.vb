@@ -327,7 +327,7 @@ Namespace TARP
                                         CurrentNodeWeighting = 1.0
                                     Else
                                         'Otherwise, lookup value from table
-                                        WeightIndex = Common.BinarySearch(lists(m), AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                                        WeightIndex = Common.BinarySearch(lists(m), AdditionalFiles.WeightingNodes, CompareOptions.LongThenString, -1, 0, -1)
                                         ' A node missing from the weighting table gets weight 0.
                                         ' It adds nothing to the weighted temperature sum but is
                                         ' still counted in sum2.

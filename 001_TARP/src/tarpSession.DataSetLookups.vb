@@ -110,13 +110,13 @@ Partial Public Class tarpSession
                     'Enclosed in an if statement just in case there are no varying nodes. 
                     If VaryingNodeList.GetUpperBound(0) >= 0 Then
                         'Assume original sorting of complete node list (ie number before letters)
-                        CurrentNodeIndex = BinarySearch(NodeStr, VaryingNodeList, 0, -1, 0, -1)
+                        CurrentNodeIndex = BinarySearch(NodeStr, VaryingNodeList, CompareOptions.LongThenString, -1, 0, -1)
 
                         'Do the varying nodes first because they are in order as oppposed to constant nodes
                         If CurrentNodeIndex = -1 Then
                             'If node not found then look for the local alternative
                             MinusNodeStr = "-" & NodeStr
-                            CurrentNodeIndex = BinarySearch(MinusNodeStr, VaryingNodeList, 0, -1, 0, -1)
+                            CurrentNodeIndex = BinarySearch(MinusNodeStr, VaryingNodeList, CompareOptions.LongThenString, -1, 0, -1)
                             If CurrentNodeIndex <> -1 Then
                                 'The local node is found. Locate the global node
                                 CurrentNodeIndex = VaryingNodeIndexes(CurrentNodeIndex) + IIf(IsNothing(ConstantNodeList) OrElse ConstantNodeList.GetUpperBound(0) = -1 OrElse IsNothing(ConstantNodeList(0)), 0, ConstantNodeIndexes.GetUpperBound(0) + 1)
@@ -134,7 +134,7 @@ Partial Public Class tarpSession
                     If ConstantNodeList.GetUpperBound(0) >= 0 Then
                         'Enclosed in an if statement just in case there are no constant nodes. 
                         If CurrentNodeIndex = -1 Then
-                            CurrentNodeIndex = BinarySearch(NodeStr, ConstantNodeList, 0, -1, 0, -1)
+                            CurrentNodeIndex = BinarySearch(NodeStr, ConstantNodeList, CompareOptions.LongThenString, -1, 0, -1)
                         Else
                             CurrentNodeIndex = VaryingNodeIndexes(CurrentNodeIndex) + IIf(IsNothing(ConstantNodeList) OrElse ConstantNodeList.GetUpperBound(0) = -1 OrElse IsNothing(ConstantNodeList(0)), 0, ConstantNodeIndexes.GetUpperBound(0) + 1)
                             GoTo ExitFunction
@@ -142,7 +142,7 @@ Partial Public Class tarpSession
 
                         If CurrentNodeIndex = -1 Then
                             MinusNodeStr = "-" & NodeStr
-                            CurrentNodeIndex = BinarySearch(MinusNodeStr, ConstantNodeList, 0, -1, 0, -1)
+                            CurrentNodeIndex = BinarySearch(MinusNodeStr, ConstantNodeList, CompareOptions.LongThenString, -1, 0, -1)
                         End If
 
                     End If

@@ -424,7 +424,7 @@ Partial Public Class tarpSession
                                         ' over SortedNodesInGroup, which needs that list ordered.
                                         ' Every matching group overwrites the row, so the last
                                         ' matching group in DataSetGroups wins.
-                                        If (Common.BinarySearch(OutputNodeList(j).Replace("-", ""), DataSetGroups(n).SortedNodesInGroup, 0, -1, 0, -1) <> -1) OrElse (OutputNodeList(j).Replace("-", "") = DataSetGroups(n).SortedNodesInGroup(0)) Then
+                                        If (Common.BinarySearch(OutputNodeList(j).Replace("-", ""), DataSetGroups(n).SortedNodesInGroup, CompareOptions.LongThenString, -1, 0, -1) <> -1) OrElse (OutputNodeList(j).Replace("-", "") = DataSetGroups(n).SortedNodesInGroup(0)) Then
                                             ' The five columns hold the major ancestor, minor,
                                             ' sub, sub2 and the group itself. Shallower groups
                                             ' repeat their own name in the deeper columns: level-3
@@ -654,8 +654,8 @@ Partial Public Class tarpSession
                                 ' order.
                                 For j = 0 To NodeList.GetUpperBound(0)
 
-                                    If (Common.BinarySearch(NodeList(j), OutputNodeList, 0, -1, 0, -1) <> -1) Or
-                                    (Common.BinarySearch(NodeList(j).Substring(1), OutputNodeList, 0, -1, 0, -1) <> -1) Then
+                                    If (Common.BinarySearch(NodeList(j), OutputNodeList, CompareOptions.LongThenString, -1, 0, -1) <> -1) Or
+                                    (Common.BinarySearch(NodeList(j).Substring(1), OutputNodeList, CompareOptions.LongThenString, -1, 0, -1) <> -1) Then
 
                                         ' A "*" as the first sorted sink node gives every output
                                         ' node weight 1.0. A node with no conductor sum gets 0.0,
@@ -664,7 +664,7 @@ Partial Public Class tarpSession
                                         If SinkL(0) = "*" Then
                                             BLSTextStream.WriteLine("1.0")
                                         Else
-                                            LocGroupSum = Common.BinarySearch(NodeList(j).Replace("-", ""), SinkL, 0, -1, 0, -1)
+                                            LocGroupSum = Common.BinarySearch(NodeList(j).Replace("-", ""), SinkL, CompareOptions.LongThenString, -1, 0, -1)
 
                                             If LocGroupSum <> -1 Then
 

@@ -699,14 +699,14 @@ Partial Public Class tarpSession
                             .border.Color = 255
                         End If
 
-                        index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Linetype, xlLineTypes, 0, 0)
-                        index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Color, xlColors, 0, 0)
+                        index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Linetype, xlLineTypes, CompareOptions.LongThenString, 0)
+                        index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Color, xlColors, CompareOptions.LongThenString, 0)
 
                         ' BinarySearch returns -1 when the name is not in the table, and the
                         ' property then keeps Excel's default.
                         If index <> -1 Then .Border.ColorIndex = CInt(xlColors(index, 1))
 
-                        index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Weight, xlWeights, 0, 0)
+                        index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Weight, xlWeights, CompareOptions.LongThenString, 0)
                         If index <> -1 Then .Border.Weight = CInt(xlWeights(index, 1))
 
                         ' The chart is selected before a series because the Solid and Dashed
@@ -741,19 +741,19 @@ Partial Public Class tarpSession
 
                             ' index is overwritten by the color lookups below, so the marker type
                             ' is searched again before the second MarkerStyle write.
-                            index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerType, xlSymbols, 0, 0)
+                            index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerType, xlSymbols, CompareOptions.LongThenString, 0)
 
                             If index <> -1 Then
 
                                 ' Only available when series is tied to spreadsheet
                                 .MarkerStyle = CInt(xlSymbols(index, 1))
-                                index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerForeColor, xlColors, 0, 0)
+                                index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0)
                                 If index <> -1 Then .MarkerForegroundColorIndex = CInt(xlColors(index, 1))
-                                index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerBackColor, xlColors, 0, 0)
+                                index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0)
                                 If index <> -1 Then .MarkerBackgroundColorIndex = CInt(xlColors(index, 1))
                                 .MarkerSize = tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerSize
                                 .Shadow = tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerShadow
-                                index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerType, xlSymbols, 0, 0)
+                                index = BinarySearch(tarpDynamicPlots.Item(PlotCnt).SeriesData(n).MarkerType, xlSymbols, CompareOptions.LongThenString, 0)
 
                                 ' Only available when series is tied to spreadsheet
                                 .MarkerStyle = CInt(xlSymbols(index, 1))

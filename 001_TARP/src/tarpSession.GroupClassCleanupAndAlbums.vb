@@ -83,7 +83,7 @@ Partial Public Class tarpSession : Inherits Control
                     ' CompleteSortedNodelist must be sorted for the binary search. A node not
                     ' found there (result -1) is marked "DELETE" and removed by the compaction
                     ' below.
-                    If BinarySearch(tarpGroups(i).NodesInGroup(j), CompleteSortedNodelist, 0, -1, 0, -1) = -1 Then
+                    If BinarySearch(tarpGroups(i).NodesInGroup(j), CompleteSortedNodelist, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                         tarpGroups(i).NodesInGroup(j) = "DELETE"
                     End If
                 Next j
@@ -309,7 +309,7 @@ ErrorHandler:
                     ' Each pair of groups is checked once, with k after i, so a node shared by two
                     ' groups is reported once for that pair.
                     For k = i + 1 To Count() - 1
-                        If BinarySearch(Me(i).SortedNodesInGroup(j), Me(k).SortedNodesInGroup, 0, -1, 0, -1) <> -1 Then
+                        If BinarySearch(Me(i).SortedNodesInGroup(j), Me(k).SortedNodesInGroup, CompareOptions.LongThenString, -1, 0, -1) <> -1 Then
                             Output.WriteLine("Node: " & Me(i).SortedNodesInGroup(j) & " appears in both " & Me(i).GroupName & " and " & Me(k).GroupName)
                         End If
                     Next k

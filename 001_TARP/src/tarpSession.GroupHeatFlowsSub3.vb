@@ -139,15 +139,15 @@ L0:
                                         ' The search runs over 0 to groupCount-1, so "Misc" is
                                         ' never matched. A miss returns -1, which sends the
                                         ' group's nodes to "Misc". This relies on the sort above.
-                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, 0, -1, groupCount - 1, -1)
+                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, groupCount - 1, -1)
                                     Case 2
-                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, 0, -1, groupCount - 1, -1)
+                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, groupCount - 1, -1)
                                     Case 3
-                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, 0, -1, groupCount - 1, -1)
+                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, groupCount - 1, -1)
                                     Case 4
-                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, 0, -1, groupCount - 1, -1)
+                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, groupCount - 1, -1)
                                     Case 5
-                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, 0, -1, groupCount - 1, -1)
+                                        GroupIndex = Common.BinarySearch(Groups.Item(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, groupCount - 1, -1)
                                     Case Else
                                 End Select
                             End If
@@ -234,8 +234,8 @@ L0:
                                     ' The binary search needs NodeGroupNames sorted first. It
                                     ' returns a position in the sorted order, not an assignment
                                     ' column.
-                                    GroupI = Common.BinarySearch(Cond.SubmodelI.Trim & Cond.NodeI.ToString.Replace("-", ""), NodeGroupNames, 0, -1, 0, -1)
-                                    GroupJ = Common.BinarySearch(Cond.SubmodelJ.Trim & Cond.NodeJ.ToString.Replace("-", ""), NodeGroupNames, 0, -1, 0, -1)
+                                    GroupI = Common.BinarySearch(Cond.SubmodelI.Trim & Cond.NodeI.ToString.Replace("-", ""), NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
+                                    GroupJ = Common.BinarySearch(Cond.SubmodelJ.Trim & Cond.NodeJ.ToString.Replace("-", ""), NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If GroupI <> -1 Then
                                         myGroupIndexI = NodeGroupAssignments(4, NodeGroupIndexes(GroupI))
                                     Else

@@ -227,19 +227,19 @@ Partial Public Class tarpSession
                                 ' group's nodes to "Misc" below. Every level searches the level-5
                                 ' list, because each group with nodes was also entered at level 5
                                 ' above.
-                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
 
                             Case Is = 2
-                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
 
                             Case Is = 3
-                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
 
                             Case Is = 4
-                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
 
                             Case Is = 5
-                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupIndex = BinarySearch(GroupList(i).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
 
                         End Select
                     End If

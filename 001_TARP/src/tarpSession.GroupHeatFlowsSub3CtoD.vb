@@ -88,7 +88,7 @@ L0:
                                         ' This is a binary search, so NodeGroupNames must be
                                         ' sorted. Row 4 of NodeGroupAssignments holds the group
                                         ' number used for this grouping.
-                                        n1 = BinarySearch(LastNodeI, NodeGroupNames, 0, -1, 0, -1)
+                                        n1 = BinarySearch(LastNodeI, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                         If n1 <> -1 Then
                                             ICI = NodeGroupAssignments(4, NodeGroupIndexes(n1))
                                         Else
@@ -104,7 +104,7 @@ L0:
                                 End If
 
                                 If GroupIDI(ISJ) = -1 Then
-                                    n2 = BinarySearch(LastNodeJ, NodeGroupNames, 0, -1, 0, -1)
+                                    n2 = BinarySearch(LastNodeJ, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If n2 <> -1 Then
                                         ICJ = NodeGroupAssignments(4, NodeGroupIndexes(n2))
                                     Else
@@ -247,7 +247,7 @@ L0:
                             If ISI <> -1 And ISJ <> -1 Then
                                 If LastSubI <> LastNodeI Then
                                     If GroupIDI(ISI) = -1 Then
-                                        n1 = BinarySearch(LastNodeI, NodeGroupNames, 0, -1, 0, -1)
+                                        n1 = BinarySearch(LastNodeI, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                         If n1 <> -1 Then
                                             ICI = NodeGroupAssignments(4, NodeGroupIndexes(n1))
                                         Else
@@ -261,7 +261,7 @@ L0:
                                 End If
 
                                 If GroupIDI(ISJ) = -1 Then
-                                    n2 = BinarySearch(LastNodeJ, NodeGroupNames, 0, -1, 0, -1)
+                                    n2 = BinarySearch(LastNodeJ, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If n2 <> -1 Then
                                         ICJ = NodeGroupAssignments(4, NodeGroupIndexes(n2))
                                     Else

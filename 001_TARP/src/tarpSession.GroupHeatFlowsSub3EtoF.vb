@@ -96,7 +96,7 @@ Inherits Control
                         If Not SubI = -1 And Not SubJ = -1 Then
                             If LastCondModelI <> CondModelI Then
                                 If GroupII(SubI) = -1 Then
-                                    GroupIndexI = Common.BinarySearch(CondModelI, NodeGroupNames, 0, -1, 0, -1)
+                                    GroupIndexI = Common.BinarySearch(CondModelI, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If Not GroupIndexI = -1 Then
                                         ' Row 4 of NodeGroupAssignments holds the group number
                                         ' used here.
@@ -115,7 +115,7 @@ Inherits Control
                                 LastCondModelI = CondModelI
                             End If
                             If GroupII(SubJ) = -1 Then
-                                GroupIndexJ = Common.BinarySearch(CondModelJ, NodeGroupNames, 0, -1, 0, -1)
+                                GroupIndexJ = Common.BinarySearch(CondModelJ, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If Not GroupIndexJ = -1 Then
                                     gj = NodeGroupAssignments(4, NodeGroupIndexes(GroupIndexJ))
                                 Else
@@ -284,7 +284,7 @@ L0:
                         If Not SubI = -1 And Not SubJ = -1 Then
                             If LastCondModelI <> CondModelI Then
                                 If GroupII(SubI) = -1 Then
-                                    GroupIndexI = Common.BinarySearch(CondModelI, NodeGroupNames, 0, -1, 0, -1)
+                                    GroupIndexI = Common.BinarySearch(CondModelI, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If Not GroupIndexI = -1 Then
                                         gi = NodeGroupAssignments(4, NodeGroupIndexes(GroupIndexI))
                                     Else
@@ -297,7 +297,7 @@ L0:
                                 LastCondModelI = CondModelI
                             End If
                             If GroupII(SubJ) = -1 Then
-                                GroupIndexJ = Common.BinarySearch(CondModelJ, NodeGroupNames, 0, -1, 0, -1)
+                                GroupIndexJ = Common.BinarySearch(CondModelJ, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If Not GroupIndexJ = -1 Then
                                     gj = NodeGroupAssignments(4, NodeGroupIndexes(GroupIndexJ))
                                 Else

@@ -123,7 +123,7 @@ Partial Public Class tarpSession
                                     ' GGIndex caches each node's group so the binary search runs
                                     ' once per node. -1 means not looked up yet.
                                     If GGIndex(GIndexI) = -1 Then
-                                        SearchIndexI = BinarySearch(curNodeI, Me.NodeGroupNames, 0, -1, 0, -1)
+                                        SearchIndexI = BinarySearch(curNodeI, Me.NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                         ' Row 4 of NodeGroupAssignments is the Sub3 grouping. A
                                         ' node found in no group falls into the last Sub3 group.
                                         GroupIndexI = If(SearchIndexI <> -1, Me.NodeGroupAssignments(4, Me.NodeGroupIndexes(SearchIndexI)), Me.Sub3GroupNames.GetUpperBound(0))
@@ -137,7 +137,7 @@ Partial Public Class tarpSession
                                 ' Node J is resolved through the cache on every conductor, not
                                 ' only when it changes.
                                 If GGIndex(GIndexJ) = -1 Then
-                                    SearchIndexJ = BinarySearch(curNodeJ, Me.NodeGroupNames, 0, -1, 0, -1)
+                                    SearchIndexJ = BinarySearch(curNodeJ, Me.NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     GroupIndexJ = If(SearchIndexJ <> -1, Me.NodeGroupAssignments(4, Me.NodeGroupIndexes(SearchIndexJ)), Me.Sub3GroupNames.GetUpperBound(0))
                                     GGIndex(GIndexJ) = GroupIndexJ
                                 Else
@@ -328,7 +328,7 @@ E:
 
                                 If curNodeI <> CurCon Then
                                     If GGIndex(GIndexI) = -1 Then
-                                        SearchIndexI = BinarySearch(curNodeI, Me.NodeGroupNames, 0, -1, 0, -1)
+                                        SearchIndexI = BinarySearch(curNodeI, Me.NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                         GroupIndexI = If(SearchIndexI <> -1, Me.NodeGroupAssignments(4, Me.NodeGroupIndexes(SearchIndexI)), Me.Sub3GroupNames.GetUpperBound(0))
                                         GGIndex(GIndexI) = GroupIndexI
                                     Else
@@ -338,7 +338,7 @@ E:
                                 End If
 
                                 If GGIndex(GIndexJ) = -1 Then
-                                    SearchIndexJ = BinarySearch(curNodeJ, Me.NodeGroupNames, 0, -1, 0, -1)
+                                    SearchIndexJ = BinarySearch(curNodeJ, Me.NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     GroupIndexJ = If(SearchIndexJ <> -1, Me.NodeGroupAssignments(4, Me.NodeGroupIndexes(SearchIndexJ)), Me.Sub3GroupNames.GetUpperBound(0))
                                     GGIndex(GIndexJ) = GroupIndexJ
                                 Else

@@ -491,7 +491,7 @@ Partial Public Class tarpSession
                                 ' The leading "-" is removed again before the search, so ids match
                                 ' the hierarchy list with or without it. HierarchyNodeList must be
                                 ' ordered for binary search.
-                                BinarySearchResult = Common.BinarySearch(.OutputNodeList(k).Replace("-", ""), HierarchyNodeList, 0, -1, 0, -1)
+                                BinarySearchResult = Common.BinarySearch(.OutputNodeList(k).Replace("-", ""), HierarchyNodeList, CompareOptions.LongThenString, -1, 0, -1)
                                 If BinarySearchResult = -1 And .OutputNodeList(k).Replace("-", "") = HierarchyNodeList(0) Then
                                     'special case of the first element of the search list
                                     BinarySearchResult = 0
@@ -660,8 +660,8 @@ Partial Public Class tarpSession
                                     End If
                                 End If
 
-                                If Not Common.BinarySearch(.NodeList(k), .OutputNodeList, 0, -1, 0, -1) = -1 Or _
-                                    Not Common.BinarySearch(.NodeList(k).Substring(1), .OutputNodeList, 0, -1, 0, -1) = -1 Then
+                                If Not Common.BinarySearch(.NodeList(k), .OutputNodeList, CompareOptions.LongThenString, -1, 0, -1) = -1 Or _
+                                    Not Common.BinarySearch(.NodeList(k).Substring(1), .OutputNodeList, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                     ' A "*" as the first weighting node gives every node weight
                                     ' 1.0. Otherwise WeightingNodes must be ordered for binary
                                     ' search, and WeightingValues is read at the matching index. A
@@ -669,7 +669,7 @@ Partial Public Class tarpSession
                                     If AdditionalFiles.WeightingNodes(0) = "*" Then
                                         DatasetGroupListing.WriteLine("1.0")
                                     Else
-                                        BinarySearchResult = Common.BinarySearch(.NodeList(k).Replace("-", ""), AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                                        BinarySearchResult = Common.BinarySearch(.NodeList(k).Replace("-", ""), AdditionalFiles.WeightingNodes, CompareOptions.LongThenString, -1, 0, -1)
                                         If BinarySearchResult = -1 Then
                                             DatasetGroupListing.WriteLine("0.0")
                                         Else

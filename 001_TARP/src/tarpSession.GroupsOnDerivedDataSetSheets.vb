@@ -413,7 +413,7 @@ Partial Public Class tarpSession
                         For m = 0 To .OutputNodeList.GetUpperBound(0)
                             ' BinarySearch requires HierarchyNodeList to be sorted and returns -1
                             ' when the name is absent.
-                            HierarchyIndex = Common.BinarySearch(.OutputNodeList(m).Replace("-", ""), HierarchyNodeList, 0, -1, 0, -1)
+                            HierarchyIndex = Common.BinarySearch(.OutputNodeList(m).Replace("-", ""), HierarchyNodeList, CompareOptions.LongThenString, -1, 0, -1)
                             'Need to handle node is first element
                             If HierarchyIndex = -1 And .OutputNodeList(m).Replace("-", "") = HierarchyNodeList(0) Then HierarchyIndex = 0
                             If HierarchyIndex <> -1 Then
@@ -551,7 +551,7 @@ Partial Public Class tarpSession
                             ' its first character dropped, which covers names stored with a
                             ' leading "-". Weights are written in NodeList order, for output nodes
                             ' only.
-                            If (Common.BinarySearch(.NodeList(m), .OutputNodeList, 0, -1, 0, -1) <> -1) Or (Common.BinarySearch(.NodeList(m).Substring(1), .OutputNodeList, 0, -1, 0, -1) <> -1) Then
+                            If (Common.BinarySearch(.NodeList(m), .OutputNodeList, CompareOptions.LongThenString, -1, 0, -1) <> -1) Or (Common.BinarySearch(.NodeList(m).Substring(1), .OutputNodeList, CompareOptions.LongThenString, -1, 0, -1) <> -1) Then
                                 ' A "*" as the first weighting node gives every output node a
                                 ' weight of 1.0.
                                 If AdditionalFiles.WeightingNodes(0) = "*" Then
@@ -559,7 +559,7 @@ Partial Public Class tarpSession
                                 Else
                                     ' WeightingNodes must be sorted for BinarySearch, and
                                     ' WeightingValues is read at the same index.
-                                    WeightIndex = Common.BinarySearch(.NodeList(m).Replace("-", ""), AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                                    WeightIndex = Common.BinarySearch(.NodeList(m).Replace("-", ""), AdditionalFiles.WeightingNodes, CompareOptions.LongThenString, -1, 0, -1)
                                     If WeightIndex = -1 Then 'if we know that we want to output that node but it has no weighting associated with it...
                                         t1.WriteLine("0.0")
                                     Else

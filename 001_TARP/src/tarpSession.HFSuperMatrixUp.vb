@@ -60,7 +60,7 @@ Inherits System.Windows.Forms.Control
                                     ' Local groups that are already major groups are skipped
                                     ' because the majors were copied into the first slots above.
                                     ' Adding them again would put the same name in the list twice.
-                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, 0, -1, 0, -1) = -1 Then
+                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                         lastIndex = lastIndex + 1
                                         MinorSuperGroupNames(lastIndex) = Temps.LocalGroupList(i)
                                         MinorSuperGroupLevel(lastIndex) = level
@@ -75,7 +75,7 @@ Inherits System.Windows.Forms.Control
                             ' MinorSuperGroupParentNames is passed along so each name keeps its
                             ' parent at the same index after sorting. The binary searches below
                             ' depend on this sorted order.
-                            Common.QuickSort(MinorSuperGroupNames, 0, MinorSuperGroupNames.GetUpperBound(0), True, 0, MinorSuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                            Common.QuickSort(MinorSuperGroupNames, 0, MinorSuperGroupNames.GetUpperBound(0), True, CompareOptions.LongThenString, MinorSuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
 
                         Case 2
                             ReDim SubSuperGroupNames(MajorGroupNames.GetUpperBound(0) + SubGroupNames.GetUpperBound(0) + 1)
@@ -88,7 +88,7 @@ Inherits System.Windows.Forms.Control
                             lastIndex = MajorGroupNames.GetUpperBound(0)
                             For i = 0 To Temps.LocalGroupList.GetUpperBound(0)
                                 If Temps.LocalGroupLevel(i) = level Then
-                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, 0, -1, 0, -1) = -1 Then
+                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                         lastIndex = lastIndex + 1
                                         SubSuperGroupNames(lastIndex) = Temps.LocalGroupList(i)
                                         SubSuperGroupLevel(lastIndex) = level
@@ -107,7 +107,7 @@ Inherits System.Windows.Forms.Control
                             ReDim Preserve SubSuperGroupParentNames(lastIndex)
                             ' The parent names move with the names here, as on level 1, so
                             ' index-based parent lookups stay aligned.
-                            Common.QuickSort(SubSuperGroupNames, 0, SubSuperGroupNames.GetUpperBound(0), True, 0, SubSuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                            Common.QuickSort(SubSuperGroupNames, 0, SubSuperGroupNames.GetUpperBound(0), True, CompareOptions.LongThenString, SubSuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
 
                         Case 3
                             ReDim Sub2SuperGroupNames(MajorGroupNames.GetUpperBound(0) + Sub2GroupNames.GetUpperBound(0) + 1)
@@ -120,7 +120,7 @@ Inherits System.Windows.Forms.Control
                             lastIndex = MajorGroupNames.GetUpperBound(0)
                             For i = 0 To Temps.LocalGroupList.GetUpperBound(0)
                                 If Temps.LocalGroupLevel(i) = level Then
-                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, 0, -1, 0, -1) = -1 Then
+                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                         lastIndex = lastIndex + 1
                                         Sub2SuperGroupNames(lastIndex) = Temps.LocalGroupList(i)
                                         Sub2SuperGroupLevel(lastIndex) = level
@@ -139,7 +139,7 @@ Inherits System.Windows.Forms.Control
                             Next
                             ReDim Preserve Sub2SuperGroupNames(lastIndex)
                             ReDim Preserve Sub2SuperGroupParentNames(lastIndex)
-                            Common.QuickSort(Sub2SuperGroupNames, 0, Sub2SuperGroupNames.GetUpperBound(0), True, 0, Sub2SuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                            Common.QuickSort(Sub2SuperGroupNames, 0, Sub2SuperGroupNames.GetUpperBound(0), True, CompareOptions.LongThenString, Sub2SuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
 
                         Case 4
                             ReDim Sub3SuperGroupNames(MajorGroupNames.GetUpperBound(0) + Sub3GroupNames.GetUpperBound(0) + 1)
@@ -152,7 +152,7 @@ Inherits System.Windows.Forms.Control
                             lastIndex = MajorGroupNames.GetUpperBound(0)
                             For i = 0 To Temps.LocalGroupList.GetUpperBound(0)
                                 If Temps.LocalGroupLevel(i) = level Then
-                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, 0, -1, 0, -1) = -1 Then
+                                    If Common.BinarySearch(Temps.LocalGroupList(i), MajorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                         lastIndex = lastIndex + 1
                                         Sub3SuperGroupNames(lastIndex) = Temps.LocalGroupList(i)
                                         Sub3SuperGroupLevel(lastIndex) = level
@@ -173,7 +173,7 @@ Inherits System.Windows.Forms.Control
                             Next
                             ReDim Preserve Sub3SuperGroupNames(lastIndex)
                             ReDim Preserve Sub3SuperGroupParentNames(lastIndex)
-                            Common.QuickSort(Sub3SuperGroupNames, 0, Sub3SuperGroupNames.GetUpperBound(0), True, 0, Sub3SuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
+                            Common.QuickSort(Sub3SuperGroupNames, 0, Sub3SuperGroupNames.GetUpperBound(0), True, CompareOptions.LongThenString, Sub3SuperGroupParentNames, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
                     End Select
                 Next
 
@@ -186,7 +186,7 @@ Inherits System.Windows.Forms.Control
                     ' i and j index the source matrix in the order of Sub3GroupNames. rowIndex and
                     ' colIndex index the sorted super list, so every source name must be found
                     ' there.
-                    rowIndex = Common.BinarySearch(Sub3GroupNames(i), Sub3SuperGroupNames, 0, -1, 0, -1)
+                    rowIndex = Common.BinarySearch(Sub3GroupNames(i), Sub3SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     rowExpanded = False
                     ' BinarySearch returns -1 when the name is absent. Execution carries on after
                     ' the break, and indexing with -1 then raises an out-of-range error that ends
@@ -201,7 +201,7 @@ Inherits System.Windows.Forms.Control
                     If Sub3SuperGroupParentNames(rowIndex) = ExpandedGroup Then
                         rowExpanded = True
                     ElseIf Not IsNothing(Sub3SuperGroupParentNames(rowIndex)) Then
-                        rowIndex = Common.BinarySearch(Sub3SuperGroupParentNames(rowIndex), Sub3SuperGroupNames, 0, -1, 0, -1)
+                        rowIndex = Common.BinarySearch(Sub3SuperGroupParentNames(rowIndex), Sub3SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     End If
                     If rowIndex = -1 Then
                         Debugger.Break()
@@ -209,7 +209,7 @@ Inherits System.Windows.Forms.Control
                     ' Each column is mapped the same way as its row. A pair's flow therefore goes
                     ' to the folded row and the folded column.
                     For j = 0 To Sub3GroupNames.GetUpperBound(0)
-                        colIndex = Common.BinarySearch(Sub3GroupNames(j), Sub3SuperGroupNames, 0, -1, 0, -1)
+                        colIndex = Common.BinarySearch(Sub3GroupNames(j), Sub3SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         colExpanded = False
                         If colIndex = -1 Then
                             Debugger.Break()
@@ -217,7 +217,7 @@ Inherits System.Windows.Forms.Control
                         If Sub3SuperGroupParentNames(colIndex) = ExpandedGroup Then
                             colExpanded = True
                         ElseIf Not IsNothing(Sub3SuperGroupParentNames(colIndex)) Then
-                            colIndex = Common.BinarySearch(Sub3SuperGroupParentNames(colIndex), Sub3SuperGroupNames, 0, -1, 0, -1)
+                            colIndex = Common.BinarySearch(Sub3SuperGroupParentNames(colIndex), Sub3SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         End If
                         If colIndex = -1 Then
                             Debugger.Break()
@@ -239,7 +239,7 @@ Inherits System.Windows.Forms.Control
 
                 ReDim Sub2SuperGroupHeatFlows(5, Sub2GroupHeatFlows.GetUpperBound(1), Sub2SuperGroupNames.GetUpperBound(0), Sub2SuperGroupNames.GetUpperBound(0))
                 For i = 0 To Sub2GroupNames.GetUpperBound(0)
-                    rowIndex = Common.BinarySearch(Sub2GroupNames(i), Sub2SuperGroupNames, 0, -1, 0, -1)
+                    rowIndex = Common.BinarySearch(Sub2GroupNames(i), Sub2SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     rowExpanded = False
                     If rowIndex = -1 Then
                         Debugger.Break()
@@ -247,13 +247,13 @@ Inherits System.Windows.Forms.Control
                     If Sub2SuperGroupParentNames(rowIndex) = ExpandedGroup Then
                         rowExpanded = True
                     ElseIf Not IsNothing(Sub2SuperGroupParentNames(rowIndex)) Then
-                        rowIndex = Common.BinarySearch(Sub2SuperGroupParentNames(rowIndex), Sub2SuperGroupNames, 0, -1, 0, -1)
+                        rowIndex = Common.BinarySearch(Sub2SuperGroupParentNames(rowIndex), Sub2SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     End If
                     If rowIndex = -1 Then
                         Debugger.Break()
                     End If
                     For j = 0 To Sub2GroupNames.GetUpperBound(0)
-                        colIndex = Common.BinarySearch(Sub2GroupNames(j), Sub2SuperGroupNames, 0, -1, 0, -1)
+                        colIndex = Common.BinarySearch(Sub2GroupNames(j), Sub2SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         colExpanded = False
                         If colIndex = -1 Then
                             Debugger.Break()
@@ -261,7 +261,7 @@ Inherits System.Windows.Forms.Control
                         If Sub2SuperGroupParentNames(colIndex) = ExpandedGroup Then
                             colExpanded = True
                         ElseIf Not IsNothing(Sub2SuperGroupParentNames(colIndex)) Then
-                            colIndex = Common.BinarySearch(Sub2SuperGroupParentNames(colIndex), Sub2SuperGroupNames, 0, -1, 0, -1)
+                            colIndex = Common.BinarySearch(Sub2SuperGroupParentNames(colIndex), Sub2SuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         End If
                         If colIndex = -1 Then
                             Debugger.Break()
@@ -279,7 +279,7 @@ Inherits System.Windows.Forms.Control
 
                 ReDim SubSuperGroupHeatFlows(5, SubGroupHeatFlows.GetUpperBound(1), SubSuperGroupNames.GetUpperBound(0), SubSuperGroupNames.GetUpperBound(0))
                 For i = 0 To SubGroupNames.GetUpperBound(0)
-                    rowIndex = Common.BinarySearch(SubGroupNames(i), SubSuperGroupNames, 0, -1, 0, -1)
+                    rowIndex = Common.BinarySearch(SubGroupNames(i), SubSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     rowExpanded = False
                     If rowIndex = -1 Then
                         Debugger.Break()
@@ -287,13 +287,13 @@ Inherits System.Windows.Forms.Control
                     If SubSuperGroupParentNames(rowIndex) = ExpandedGroup Then
                         rowExpanded = True
                     ElseIf Not IsNothing(SubSuperGroupParentNames(rowIndex)) Then
-                        rowIndex = Common.BinarySearch(SubSuperGroupParentNames(rowIndex), SubSuperGroupNames, 0, -1, 0, -1)
+                        rowIndex = Common.BinarySearch(SubSuperGroupParentNames(rowIndex), SubSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     End If
                     If rowIndex = -1 Then
                         Debugger.Break()
                     End If
                     For j = 0 To SubGroupNames.GetUpperBound(0)
-                        colIndex = Common.BinarySearch(SubGroupNames(j), SubSuperGroupNames, 0, -1, 0, -1)
+                        colIndex = Common.BinarySearch(SubGroupNames(j), SubSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         colExpanded = False
                         If colIndex = -1 Then
                             Debugger.Break()
@@ -301,7 +301,7 @@ Inherits System.Windows.Forms.Control
                         If SubSuperGroupParentNames(colIndex) = ExpandedGroup Then
                             colExpanded = True
                         ElseIf Not IsNothing(SubSuperGroupParentNames(colIndex)) Then
-                            colIndex = Common.BinarySearch(SubSuperGroupParentNames(colIndex), SubSuperGroupNames, 0, -1, 0, -1)
+                            colIndex = Common.BinarySearch(SubSuperGroupParentNames(colIndex), SubSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         End If
                         If colIndex = -1 Then
                             Debugger.Break()
@@ -319,7 +319,7 @@ Inherits System.Windows.Forms.Control
 
                 ReDim MinorSuperGroupHeatFlows(5, MinorGroupHeatFlows.GetUpperBound(1), MinorSuperGroupNames.GetUpperBound(0), MinorSuperGroupNames.GetUpperBound(0))
                 For i = 0 To MinorGroupNames.GetUpperBound(0)
-                    rowIndex = Common.BinarySearch(MinorGroupNames(i), MinorSuperGroupNames, 0, -1, 0, -1)
+                    rowIndex = Common.BinarySearch(MinorGroupNames(i), MinorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                     rowExpanded = False
                     ' At this level, a minor group missing from MinorSuperGroupNames is skipped
                     ' instead of stopping. Its whole row adds nothing to the result.
@@ -330,13 +330,13 @@ Inherits System.Windows.Forms.Control
                         If MinorSuperGroupParentNames(rowIndex) = ExpandedGroup Then
                             rowExpanded = True
                         ElseIf Not IsNothing(MinorSuperGroupParentNames(rowIndex)) Then
-                            rowIndex = Common.BinarySearch(MinorSuperGroupParentNames(rowIndex), MinorSuperGroupNames, 0, -1, 0, -1)
+                            rowIndex = Common.BinarySearch(MinorSuperGroupParentNames(rowIndex), MinorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                         End If
                         If rowIndex = -1 Then
                             Debugger.Break()
                         End If
                         For j = 0 To MinorGroupNames.GetUpperBound(0)
-                            colIndex = Common.BinarySearch(MinorGroupNames(j), MinorSuperGroupNames, 0, -1, 0, -1)
+                            colIndex = Common.BinarySearch(MinorGroupNames(j), MinorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                             colExpanded = False
                             ' Likewise, a missing column is skipped, so flow into it is dropped
                             ' from the totals.
@@ -347,7 +347,7 @@ Inherits System.Windows.Forms.Control
                                 If MinorSuperGroupParentNames(colIndex) = ExpandedGroup Then
                                     colExpanded = True
                                 ElseIf Not IsNothing(MinorSuperGroupParentNames(colIndex)) Then
-                                    colIndex = Common.BinarySearch(MinorSuperGroupParentNames(colIndex), MinorSuperGroupNames, 0, -1, 0, -1)
+                                    colIndex = Common.BinarySearch(MinorSuperGroupParentNames(colIndex), MinorSuperGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 End If
                                 If colIndex = -1 Then
                                     Debugger.Break()

@@ -583,7 +583,7 @@ errhandler:
                             ' a node missing from the table weighs 0.
                             Weight = 1.0
                             If Not IsNothing(AdditionalFiles) AndAlso Not IsNothing(AdditionalFiles.WeightingNodes) AndAlso AdditionalFiles.WeightingNodes(0) <> "*" Then
-                                WeightIndex = Common.BinarySearch(Nodes(m), AdditionalFiles.WeightingNodes, 0, -1, 0, -1)
+                                WeightIndex = Common.BinarySearch(Nodes(m), AdditionalFiles.WeightingNodes, CompareOptions.LongThenString, -1, 0, -1)
                                 Weight = IIf(WeightIndex = -1, 0, AdditionalFiles.WeightingValues(Math.Max(WeightIndex, 0)))
                             End If
                             SumWeight += Weight

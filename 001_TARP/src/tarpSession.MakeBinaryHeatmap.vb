@@ -242,7 +242,7 @@ Partial Public Class tarpSession
                         TempOneNodeList(0) = tmm.tmmConductors(i).Submodel
                     Else
                         SubModel = tmm.tmmConductors(i).Submodel
-                        SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, 0, -1, 0, -1)
+                        SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1)
                         If SubModelIndex = -1 Then
                             ReDim Preserve TempOneNodeList(TempOneNodeList.GetUpperBound(0) + 1)
                             TempOneNodeList(TempOneNodeList.GetUpperBound(0)) = tmm.tmmConductors(i).Submodel
@@ -251,7 +251,7 @@ Partial Public Class tarpSession
                     End If
 
                     SubModel = tmm.tmmConductors(i).SubmodelI
-                    SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, 0, -1, 0, -1)
+                    SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1)
                     If SubModelIndex = -1 Then
                         ReDim Preserve TempOneNodeList(TempOneNodeList.GetUpperBound(0) + 1)
                         TempOneNodeList(TempOneNodeList.GetUpperBound(0)) = tmm.tmmConductors(i).SubmodelI
@@ -269,7 +269,7 @@ Partial Public Class tarpSession
                     End If
 
                     SubModel = tmm.tmmConductors(i).SubmodelJ
-                    SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, 0, -1, 0, -1)
+                    SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1)
                     If SubModelIndex = -1 Then
                         ReDim Preserve TempOneNodeList(TempOneNodeList.GetUpperBound(0) + 1)
                         TempOneNodeList(TempOneNodeList.GetUpperBound(0)) = tmm.tmmConductors(i).SubmodelJ
@@ -363,14 +363,14 @@ Partial Public Class tarpSession
                         ' The indexes refer to the sorted name list written just above, so that
                         ' list must not be reordered between writing the names and writing the
                         ' records.
-                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).Submodel, TempOneNodeList, 0, -1, 0, -1), Byte))
+                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).Submodel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1), Byte))
                         br.Write(tmm.tmmConductors(i).CondNo)
                         If tmm.tmmConductors(i).CondNo = 0 Then
                             Stop
                         End If
-                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelI, TempOneNodeList, 0, -1, 0, -1), Byte))
+                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelI, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1), Byte))
                         br.Write(tmm.tmmConductors(i).NodeI)
-                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelJ, TempOneNodeList, 0, -1, 0, -1), Byte))
+                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelJ, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1), Byte))
                         br.Write(tmm.tmmConductors(i).NodeJ)
                     End If
 

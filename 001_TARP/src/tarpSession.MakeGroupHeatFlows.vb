@@ -167,35 +167,35 @@ Namespace TARP
                                     ' found by walking ParentGroup up the chain. Its own level and
                                     ' deeper levels use its own name, matching the copies added
                                     ' above. A lookup miss gives -1.
-                                    icount = BinarySearch(Groups.Item(p).GroupName, MajorGroupNames, 0, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
-                                    jcount = BinarySearch(Groups.Item(p).GroupName, MinorGroupNames, 0, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
-                                    kcount = BinarySearch(Groups.Item(p).GroupName, SubGroupNames, 0, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
-                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, 0, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
-                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                    icount = BinarySearch(Groups.Item(p).GroupName, MajorGroupNames, CompareOptions.LongThenString, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                                    jcount = BinarySearch(Groups.Item(p).GroupName, MinorGroupNames, CompareOptions.LongThenString, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                                    kcount = BinarySearch(Groups.Item(p).GroupName, SubGroupNames, CompareOptions.LongThenString, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, CompareOptions.LongThenString, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
                                 Case 2
-                                    icount = BinarySearch(Groups.Item(p).ParentGroup, MajorGroupNames, 0, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
-                                    jcount = BinarySearch(Groups.Item(p).GroupName, MinorGroupNames, 0, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
-                                    kcount = BinarySearch(Groups.Item(p).GroupName, SubGroupNames, 0, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
-                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, 0, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
-                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                    icount = BinarySearch(Groups.Item(p).ParentGroup, MajorGroupNames, CompareOptions.LongThenString, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                                    jcount = BinarySearch(Groups.Item(p).GroupName, MinorGroupNames, CompareOptions.LongThenString, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                                    kcount = BinarySearch(Groups.Item(p).GroupName, SubGroupNames, CompareOptions.LongThenString, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, CompareOptions.LongThenString, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
                                 Case 3
-                                    icount = BinarySearch(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup, MajorGroupNames, 0, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
-                                    jcount = BinarySearch(Groups.Item(p).ParentGroup, MinorGroupNames, 0, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
-                                    kcount = BinarySearch(Groups.Item(p).GroupName, SubGroupNames, 0, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
-                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, 0, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
-                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                    icount = BinarySearch(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup, MajorGroupNames, CompareOptions.LongThenString, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                                    jcount = BinarySearch(Groups.Item(p).ParentGroup, MinorGroupNames, CompareOptions.LongThenString, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                                    kcount = BinarySearch(Groups.Item(p).GroupName, SubGroupNames, CompareOptions.LongThenString, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, CompareOptions.LongThenString, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
                                 Case 4
-                                    icount = BinarySearch(Groups.Item(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup).ParentGroup, MajorGroupNames, 0, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
-                                    jcount = BinarySearch(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup, MinorGroupNames, 0, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
-                                    kcount = BinarySearch(Groups.Item(p).ParentGroup, SubGroupNames, 0, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
-                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, 0, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
-                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                    icount = BinarySearch(Groups.Item(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup).ParentGroup, MajorGroupNames, CompareOptions.LongThenString, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                                    jcount = BinarySearch(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup, MinorGroupNames, CompareOptions.LongThenString, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                                    kcount = BinarySearch(Groups.Item(p).ParentGroup, SubGroupNames, CompareOptions.LongThenString, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                                    Lcount = BinarySearch(Groups.Item(p).GroupName, Sub2GroupNames, CompareOptions.LongThenString, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
                                 Case 5
-                                    icount = BinarySearch(Groups.Item(Groups.Item(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup).ParentGroup).ParentGroup, MajorGroupNames, 0, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
-                                    jcount = BinarySearch(Groups.Item(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup).ParentGroup, MinorGroupNames, 0, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
-                                    kcount = BinarySearch(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup, SubGroupNames, 0, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
-                                    Lcount = BinarySearch(Groups.Item(p).ParentGroup, Sub2GroupNames, 0, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
-                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, 0, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
+                                    icount = BinarySearch(Groups.Item(Groups.Item(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup).ParentGroup).ParentGroup, MajorGroupNames, CompareOptions.LongThenString, -1, MajorGroupNames.GetUpperBound(0) - 1, -1)
+                                    jcount = BinarySearch(Groups.Item(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup).ParentGroup, MinorGroupNames, CompareOptions.LongThenString, -1, MinorGroupNames.GetUpperBound(0) - 1, -1)
+                                    kcount = BinarySearch(Groups.Item(Groups.Item(p).ParentGroup).ParentGroup, SubGroupNames, CompareOptions.LongThenString, -1, SubGroupNames.GetUpperBound(0) - 1, -1)
+                                    Lcount = BinarySearch(Groups.Item(p).ParentGroup, Sub2GroupNames, CompareOptions.LongThenString, -1, Sub2GroupNames.GetUpperBound(0) - 1, -1)
+                                    Mcount = BinarySearch(Groups.Item(p).GroupName, Sub3GroupNames, CompareOptions.LongThenString, -1, Sub3GroupNames.GetUpperBound(0) - 1, -1)
                             End Select
                         End If
 
@@ -293,8 +293,8 @@ Namespace TARP
                                 If DSI <> -1 And DSJ <> -1 And CondType <> -1 Then
                                     ' A result of -1 means the node is in no group. It is then
                                     ' booked to Misc at every level.
-                                    icount = BinarySearch(.SubmodelI.Trim & .NodeI.ToString.Replace("-", ""), NodeGroupNames, 0, -1, 0, -1)
-                                    jcount = BinarySearch(.SubmodelJ.Trim & .NodeJ.ToString.Replace("-", ""), NodeGroupNames, 0, -1, 0, -1)
+                                    icount = BinarySearch(.SubmodelI.Trim & .NodeI.ToString.Replace("-", ""), NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
+                                    jcount = BinarySearch(.SubmodelJ.Trim & .NodeJ.ToString.Replace("-", ""), NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
 
 
                                     If icount <> -1 Then

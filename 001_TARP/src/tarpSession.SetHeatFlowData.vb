@@ -237,38 +237,38 @@ Namespace TARP
                                 'Get Submodel High Level Group Indexes
                                 Select Case SubmodelGroupCollect.Item(GroupIndex).GroupLevel
                                     Case 1
-                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkMajorSubmodelGroupNames, 0, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkMinorSubmodelGroupNames, 0, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSubSubmodelGroupNames, 0, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, 0, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkMajorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkMinorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSubSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                     Case 2
-                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMajorSubmodelGroupNames, 0, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkMinorSubmodelGroupNames, 0, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSubSubmodelGroupNames, 0, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, 0, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMajorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkMinorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSubSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                     Case 3
                                         ' A level-3 group's level-1 ancestor is reached by looking
                                         ' its parent up by name and taking that group's
                                         ' ParentGroup. Levels 4 and 5 take one and two more hops.
-                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, 0, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, 0, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSubSubmodelGroupNames, 0, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, 0, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSubSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                     Case 4
-                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, 0, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, 0, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSubSubmodelGroupNames, 0, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, 0, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSubSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub2SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                     Case 5
-                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, 0, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, 0, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSubSubmodelGroupNames, 0, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSub2SubmodelGroupNames, 0, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, 0, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MajorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(SubmodelGroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        MinorSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkMinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        SubSubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSubSubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub2SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).ParentGroup, NetworkSub2SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                        Sub3SubmodelCount = BinarySearch(SubmodelGroupCollect.Item(GroupIndex).GroupName, NetworkSub3SubmodelGroupNames, CompareOptions.LongThenString, -1, NetworkSub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                                 End Select
                             End If
                             'For each node in group/subgroup
@@ -332,7 +332,7 @@ Namespace TARP
                                         ' NodeRegionIndexI is the node's position in the sorted
                                         ' name list, or -1 when the node is in no group. Only the
                                         ' level-1 region is looked up in submodel mode.
-                                        NodeRegionIndexI = BinarySearch(NodeStr, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                        NodeRegionIndexI = BinarySearch(NodeStr, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                         If NodeRegionIndexI <> -1 Then
                                             MajorRegionI = NetworkNodeSubmodelGroupAssignments(0, NodeSubmodelGroupIndexes(NodeRegionIndexI))
                                         Else
@@ -343,7 +343,7 @@ Namespace TARP
                                         ' the same position names its CondLinks entry.
                                         ' BinarySearch may land anywhere inside a run of equal
                                         ' names.
-                                        NodeIndexI = BinarySearch(NodeStr, CondNodeIMaster, 0, -1, 0, -1)
+                                        NodeIndexI = BinarySearch(NodeStr, CondNodeIMaster, CompareOptions.LongThenString, -1, 0, -1)
                                         If NodeIndexI <> -1 Then
                                             ' Walk back over equal names so the scan below starts
                                             ' at this node's first conductor. The loop stops one
@@ -363,7 +363,7 @@ Namespace TARP
                                                 CondIndexI = CondLinks(CondNodeICondIndex(NodeIndexI)).CondIndex
                                                 If (NodeIndexI <> -1) And (CondIndexI <> -1) Then
                                                     NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex)
-                                                    NodeRegionIndexJ = BinarySearch(NodeStrB, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                                    NodeRegionIndexJ = BinarySearch(NodeStrB, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                                     ' This compares positions in the sorted node-name
                                                     ' list, not regions. Two different grouped nodes
                                                     ' always pass this test, even when they share a
@@ -439,7 +439,7 @@ Namespace TARP
                                             End While
                                         End If
                                         'AFTER COMPLETING LOOP, REPEAT BUT FOR CONDNODEJ
-                                        NodeIndexJ = BinarySearch(NodeStr, CondNodeJMaster, 0, -1, 0, -1)
+                                        NodeIndexJ = BinarySearch(NodeStr, CondNodeJMaster, CompareOptions.LongThenString, -1, 0, -1)
                                         If NodeIndexJ <> -1 Then
                                             While (NodeIndexJ >= 0) AndAlso (CondNodeJMaster(NodeIndexJ) = NodeStr)
                                                 If NodeIndexJ = 0 Then Exit While
@@ -452,7 +452,7 @@ Namespace TARP
                                             ' Here the selected node is the J end, so its own
                                             ' region is looked up once before the scan; the far
                                             ' end's region is found per conductor.
-                                            NodeRegionIndexJ = BinarySearch(NodeStr, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                            NodeRegionIndexJ = BinarySearch(NodeStr, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                             If NodeRegionIndexJ <> -1 Then
                                                 MajorRegionJ = NetworkNodeSubmodelGroupAssignments(0, NetworkNodeSubmodelGroupIndexes(NodeRegionIndexJ))
                                             Else
@@ -463,7 +463,7 @@ Namespace TARP
                                                 CondIndexI = CondLinks(CondNodeJCondIndex(NodeIndexJ)).CondIndex
                                                 If (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
                                                     NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex)
-                                                    NodeRegionIndexI = BinarySearch(NodeStrB, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                                    NodeRegionIndexI = BinarySearch(NodeStrB, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                                     If NodeRegionIndexI <> NodeRegionIndexJ Then
                                                         If NodeRegionIndexI <> -1 Then
                                                             MajorRegionI = NetworkNodeSubmodelGroupAssignments(0, NodeSubmodelGroupIndexes(NodeRegionIndexI))
@@ -619,35 +619,35 @@ Namespace TARP
                                     'Get High Level Group Indexes
                                     Select Case GroupCollect.Item(GroupIndex).GroupLevel
                                         Case 1
-                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
-                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
+                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkMajorGroupNames, CompareOptions.LongThenString, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkMinorGroupNames, CompareOptions.LongThenString, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSubGroupNames, CompareOptions.LongThenString, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, CompareOptions.LongThenString, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, CompareOptions.LongThenString, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                         Case 2
-                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
-                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
+                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkMajorGroupNames, CompareOptions.LongThenString, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkMinorGroupNames, CompareOptions.LongThenString, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSubGroupNames, CompareOptions.LongThenString, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, CompareOptions.LongThenString, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, CompareOptions.LongThenString, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                         Case 3
-                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
-                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
+                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMajorGroupNames, CompareOptions.LongThenString, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkMinorGroupNames, CompareOptions.LongThenString, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSubGroupNames, CompareOptions.LongThenString, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, CompareOptions.LongThenString, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, CompareOptions.LongThenString, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                         Case 4
-                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
-                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
+                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, CompareOptions.LongThenString, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkMinorGroupNames, CompareOptions.LongThenString, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSubGroupNames, CompareOptions.LongThenString, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub2GroupNames, CompareOptions.LongThenString, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, CompareOptions.LongThenString, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                         Case 5
-                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, 0, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
-                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMinorGroupNames, 0, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
-                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkSubGroupNames, 0, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSub2GroupNames, 0, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
-                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, 0, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
+                                            MajorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup).ParentGroup, NetworkMajorGroupNames, CompareOptions.LongThenString, -1, NetworkMajorGroupNames.GetUpperBound(0) - 1, -1)
+                                            MinorGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup).ParentGroup, NetworkMinorGroupNames, CompareOptions.LongThenString, -1, NetworkMinorGroupNames.GetUpperBound(0) - 1, -1)
+                                            SubGroupCount = BinarySearch(GroupCollect.Item(GroupCollect.Item(GroupIndex).ParentGroup).ParentGroup, NetworkSubGroupNames, CompareOptions.LongThenString, -1, NetworkSubGroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub2GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).ParentGroup, NetworkSub2GroupNames, CompareOptions.LongThenString, -1, NetworkSub2GroupNames.GetUpperBound(0) - 1, -1)
+                                            Sub3GroupCount = BinarySearch(GroupCollect.Item(GroupIndex).GroupName, NetworkSub3GroupNames, CompareOptions.LongThenString, -1, NetworkSub3GroupNames.GetUpperBound(0) - 1, -1)
                                     End Select
                                 End If
                                 'For each node in group/subgroup
@@ -700,7 +700,7 @@ Namespace TARP
                                             ' One lookup gives the node's index at all five
                                             ' levels. A node missing from every group falls back
                                             ' to "Misc" at each level.
-                                            NodeGroupIndexI = BinarySearch(NodeStr, NodeGroupNames, 0, -1, 0, -1)
+                                            NodeGroupIndexI = BinarySearch(NodeStr, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                             If NodeGroupIndexI <> -1 Then
                                                 MajorRegionI = NetworkNodeGroupAssignments(0, NodeGroupIndexes(NodeGroupIndexI))
                                                 MinorRegionI = NetworkNodeGroupAssignments(1, NodeGroupIndexes(NodeGroupIndexI))
@@ -714,7 +714,7 @@ Namespace TARP
                                                 Sub2RegionI = NetworkSub2GroupNames.GetUpperBound(0)
                                                 Sub3RegionI = NetworkSub3GroupNames.GetUpperBound(0)
                                             End If
-                                            NodeIndexI = BinarySearch(NodeStr, CondNodeIMaster, 0, -1, 0, -1)
+                                            NodeIndexI = BinarySearch(NodeStr, CondNodeIMaster, CompareOptions.LongThenString, -1, 0, -1)
                                             If NodeIndexI <> -1 Then
                                                 While (NodeIndexI >= 0) AndAlso (CondNodeIMaster(NodeIndexI) = NodeStr)
                                                     If NodeIndexI = 0 Then Exit While
@@ -729,7 +729,7 @@ Namespace TARP
                                                     CondIndexI = CondLinks(CondNodeICondIndex(NodeIndexI)).CondIndex
                                                     If (NodeIndexI <> -1) And (CondIndexI <> -1) Then
                                                         NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex)
-                                                        NodeGroupIndexJ = BinarySearch(NodeStrB, NodeGroupNames, 0, -1, 0, -1)
+                                                        NodeGroupIndexJ = BinarySearch(NodeStrB, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                                         If NodeGroupIndexI <> NodeGroupIndexJ Then
                                                             If NodeGroupIndexJ <> -1 Then
                                                                 MajorRegionJ = NetworkNodeGroupAssignments(0, NetworkNodeGroupIndexes(NodeGroupIndexJ))
@@ -836,7 +836,7 @@ Namespace TARP
                                                 End While
                                             End If
                                             'AFTER COMPLETING LOOP, REPEAT BUT FOR CONDNODEJ
-                                            NodeIndexJ = BinarySearch(NodeStr, CondNodeJMaster, 0, -1, 0, -1)
+                                            NodeIndexJ = BinarySearch(NodeStr, CondNodeJMaster, CompareOptions.LongThenString, -1, 0, -1)
                                             If NodeIndexJ <> -1 Then
                                                 While (NodeIndexJ >= 0) AndAlso (CondNodeJMaster(NodeIndexJ) = NodeStr)
                                                     If NodeIndexJ = 0 Then Exit While
@@ -846,7 +846,7 @@ Namespace TARP
                                                 If CondNodeJMaster(NodeIndexJ) <> NodeStr Then
                                                     NodeIndexJ = NodeIndexJ + 1
                                                 End If
-                                                NodeGroupIndexJ = BinarySearch(NodeStr, NodeGroupNames, 0, -1, 0, -1)
+                                                NodeGroupIndexJ = BinarySearch(NodeStr, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                                 If NodeGroupIndexJ <> -1 Then
                                                     MajorRegionJ = NetworkNodeGroupAssignments(0, NetworkNodeGroupIndexes(NodeGroupIndexJ))
                                                     MinorRegionJ = NetworkNodeGroupAssignments(1, NetworkNodeGroupIndexes(NodeGroupIndexJ))
@@ -865,7 +865,7 @@ Namespace TARP
                                                     CondIndexI = CondLinks(CondNodeJCondIndex(NodeIndexJ)).CondIndex
                                                     If (NodeIndexJ <> -1) And (CondIndexI <> -1) Then
                                                         NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex)
-                                                        NodeGroupIndexI = BinarySearch(NodeStrB, NodeGroupNames, 0, -1, 0, -1)
+                                                        NodeGroupIndexI = BinarySearch(NodeStrB, NodeGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                                         If NodeGroupIndexI <> NodeGroupIndexJ Then
                                                             If NodeGroupIndexI <> -1 Then
                                                                 MajorRegionI = NetworkNodeGroupAssignments(0, NodeGroupIndexes(NodeGroupIndexI))
@@ -992,7 +992,7 @@ Namespace TARP
                                         StartTempSingle = Temps.GetDataPoint(NodeIndexI, 0)
                                     End If
 
-                                    NodeIndexI = BinarySearch(NodeStr, CondNodeIMaster, 0, -1, 0, -1)
+                                    NodeIndexI = BinarySearch(NodeStr, CondNodeIMaster, CompareOptions.LongThenString, -1, 0, -1)
                                     If NodeIndexI <> -1 Then
                                         While (NodeIndexI >= 0) AndAlso (CondNodeIMaster(NodeIndexI) = NodeStr)
                                             If NodeIndexI = 0 Then Exit While
@@ -1079,7 +1079,7 @@ Namespace TARP
                                         End While
                                     End If
                                     'AFTER COMPLETING LOOP, REPEAT BUT FOR CONDNODEJ
-                                    NodeIndexJ = BinarySearch(NodeStr, CondNodeJMaster, 0, -1, 0, -1)
+                                    NodeIndexJ = BinarySearch(NodeStr, CondNodeJMaster, CompareOptions.LongThenString, -1, 0, -1)
 
                                     If NodeIndexJ <> -1 Then
                                         While (NodeIndexJ >= 0) AndAlso (CondNodeJMaster(NodeIndexJ) = NodeStr)

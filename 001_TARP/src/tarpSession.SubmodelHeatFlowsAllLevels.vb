@@ -193,41 +193,41 @@ Partial Public Class tarpSession
                             Case 1
                                 ' A level-1 group with nodes was copied into every level under its
                                 ' own name, so that same name is looked up at all five levels.
-                                MajorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, MajorSubmodelGroupNames, 0, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                MinorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, MinorSubmodelGroupNames, 0, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, SubSubmodelGroupNames, 0, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, 0, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, 0, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MajorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, MajorSubmodelGroupNames, CompareOptions.LongThenString, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MinorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, MinorSubmodelGroupNames, CompareOptions.LongThenString, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, SubSubmodelGroupNames, CompareOptions.LongThenString, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                             Case 2
                                 ' A level-2 group's major index comes from its parent's name. Its
                                 ' own name is used at levels 2 to 5 because of the copying done in
                                 ' the first pass.
-                                MajorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, MajorSubmodelGroupNames, 0, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                MinorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, MinorSubmodelGroupNames, 0, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, SubSubmodelGroupNames, 0, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, 0, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, 0, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MajorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, MajorSubmodelGroupNames, CompareOptions.LongThenString, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MinorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, MinorSubmodelGroupNames, CompareOptions.LongThenString, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, SubSubmodelGroupNames, CompareOptions.LongThenString, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                             Case 3
                                 ' ParentGroup is searched among group names, so it holds a name,
                                 ' and passing it back to Item reaches the grandparent. Each deeper
                                 ' level adds one more hop.
-                                MajorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup, MajorSubmodelGroupNames, 0, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                MinorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, MinorSubmodelGroupNames, 0, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, SubSubmodelGroupNames, 0, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, 0, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, 0, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MajorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup, MajorSubmodelGroupNames, CompareOptions.LongThenString, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MinorGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, MinorSubmodelGroupNames, CompareOptions.LongThenString, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, SubSubmodelGroupNames, CompareOptions.LongThenString, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                             Case 4
-                                MajorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup).ParentGroup, MajorSubmodelGroupNames, 0, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                MinorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup, MinorSubmodelGroupNames, 0, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, SubSubmodelGroupNames, 0, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, 0, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, 0, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MajorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup).ParentGroup, MajorSubmodelGroupNames, CompareOptions.LongThenString, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MinorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup, MinorSubmodelGroupNames, CompareOptions.LongThenString, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                SubGroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, SubSubmodelGroupNames, CompareOptions.LongThenString, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub2SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                             Case 5
-                                MajorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup).ParentGroup).ParentGroup, MajorSubmodelGroupNames, 0, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                MinorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup).ParentGroup, MinorSubmodelGroupNames, 0, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                SubGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup, SubSubmodelGroupNames, 0, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, Sub2SubmodelGroupNames, 0, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
-                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, 0, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MajorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup).ParentGroup).ParentGroup, MajorSubmodelGroupNames, CompareOptions.LongThenString, -1, MajorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                MinorGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup).ParentGroup, MinorSubmodelGroupNames, CompareOptions.LongThenString, -1, MinorSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                SubGroupCount = BinarySearch(ComponentGroups.Item(ComponentGroups.Item(GroupNo).ParentGroup).ParentGroup, SubSubmodelGroupNames, CompareOptions.LongThenString, -1, SubSubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub2GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).ParentGroup, Sub2SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub2SubmodelGroupNames.GetUpperBound(0) - 1, -1)
+                                Sub3GroupCount = BinarySearch(ComponentGroups.Item(GroupNo).GroupName, Sub3SubmodelGroupNames, CompareOptions.LongThenString, -1, Sub3SubmodelGroupNames.GetUpperBound(0) - 1, -1)
                         End Select 'CASE statement
 
                     End If
@@ -331,9 +331,9 @@ Partial Public Class tarpSession
                         ' has no result data.
                         If ConductorI <> -1 And ConductorJ <> -1 And ConductorK <> -1 Then
                             ComponentSearchName = Conductor.SubmodelI.Trim & Conductor.NodeI.ToString.Replace("-", "")
-                            ICNodeIndex = BinarySearch(ComponentSearchName, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                            ICNodeIndex = BinarySearch(ComponentSearchName, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                             ComponentSearchName = Conductor.SubmodelJ.Trim & Conductor.NodeJ.ToString.Replace("-", "")
-                            JCNodeIndex = BinarySearch(ComponentSearchName, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                            JCNodeIndex = BinarySearch(ComponentSearchName, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
 
                             ' A node that belongs to no group is counted under Misc at every
                             ' level.

@@ -103,7 +103,7 @@ Partial Public Class tarpSession
                             'Only once, faster
                             If Insubmodel <> NodeKeyI Then
                                 If InPlace(I) = -1 Then
-                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If BinaryLocationI <> -1 Then
                                         IGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationI))
                                     Else
@@ -121,7 +121,7 @@ Partial Public Class tarpSession
                             'get the group (JGroup) of the individual NodeKeyJ submodel/node
                             'Only twice, faster
                             If InPlace(J) = -1 Then
-                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If BinaryLocationJ <> -1 Then
                                     JGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationJ))
                                 Else
@@ -316,7 +316,7 @@ L0:
                             'Only once, faster
                             If Insubmodel <> NodeKeyI Then
                                 If InPlace(I) = -1 Then
-                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If BinaryLocationI <> -1 Then
                                         IGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationI))
                                     Else
@@ -331,7 +331,7 @@ L0:
                             'get the group (JGroup) of the individual NodeKeyJ submodel/node
                             'Only twice, faster
                             If InPlace(J) = -1 Then
-                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If BinaryLocationJ <> -1 Then
                                     JGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationJ))
                                 Else
@@ -503,7 +503,7 @@ L0:
                             'Only once, faster
                             If Insubmodel <> NodeKeyI Then
                                 If InPlace(I) = -1 Then
-                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    BinaryLocationI = BinarySearch(NodeKeyI, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If BinaryLocationI <> -1 Then
                                         IGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationI))
                                     Else
@@ -518,7 +518,7 @@ L0:
                             'get the group (JGroup) of the individual NodeKeyJ submodel/node
                             'Only twice, faster
                             If InPlace(J) = -1 Then
-                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                BinaryLocationJ = BinarySearch(NodeKeyJ, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If BinaryLocationJ <> -1 Then
                                     JGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(BinaryLocationJ))
                                 Else

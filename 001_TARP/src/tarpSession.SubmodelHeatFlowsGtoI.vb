@@ -87,7 +87,7 @@ Partial Public Class tarpSession
                         If NI <> -1 And NJ <> -1 Then
                             If CurCondKey <> CurKeyI Then
                                 If NodeSubmodelGroup(NI) = -1 Then
-                                    foundat = BinarySearch(CurKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    foundat = BinarySearch(CurKeyI, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If foundat <> -1 Then
                                         CurSGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(foundat))
                                     Else
@@ -102,7 +102,7 @@ Partial Public Class tarpSession
                                 CurCondKey = CurKeyI
                             End If
                             If NodeSubmodelGroup(NJ) = -1 Then
-                                foundat = BinarySearch(CurKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                foundat = BinarySearch(CurKeyJ, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If foundat <> -1 Then
                                     CT = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(foundat))
                                 Else
@@ -263,7 +263,7 @@ HandleError:
                         If NI <> -1 And NJ <> -1 Then
                             If CurCondKey <> CurKeyI Then
                                 If NodeSubmodelGroup(NI) = -1 Then
-                                    foundat = BinarySearch(CurKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    foundat = BinarySearch(CurKeyI, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If foundat <> -1 Then
                                         CurSGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(foundat))
                                     Else
@@ -276,7 +276,7 @@ HandleError:
                                 CurCondKey = CurKeyI
                             End If
                             If NodeSubmodelGroup(NJ) = -1 Then
-                                foundat = BinarySearch(CurKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                foundat = BinarySearch(CurKeyJ, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If foundat <> -1 Then
                                     CT = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(foundat))
                                 Else
@@ -420,7 +420,7 @@ HandleError:
                         If NI <> -1 And NJ <> -1 Then
                             If CurCondKey <> CurKeyI Then
                                 If NodeSubmodelGroup(NI) = -1 Then
-                                    foundat = BinarySearch(CurKeyI, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                    foundat = BinarySearch(CurKeyI, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                     If foundat <> -1 Then
                                         CurSGroup = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(foundat))
                                     Else
@@ -433,7 +433,7 @@ HandleError:
                                 CurCondKey = CurKeyI
                             End If
                             If NodeSubmodelGroup(NJ) = -1 Then
-                                foundat = BinarySearch(CurKeyJ, NodeSubmodelGroupNames, 0, -1, 0, -1)
+                                foundat = BinarySearch(CurKeyJ, NodeSubmodelGroupNames, CompareOptions.LongThenString, -1, 0, -1)
                                 If foundat <> -1 Then
                                     CT = NodeSubmodelGroupAssignments(4, NodeSubmodelGroupIndexes(foundat))
                                 Else

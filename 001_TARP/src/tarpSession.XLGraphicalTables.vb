@@ -574,14 +574,14 @@ Partial Public Class tarpSession
                     With .Border
                         ' A name not found in xlColors returns -1, and the colour index falls back
                         ' to 57.
-                        Temp = BinarySearch(tarpGraphicalTables.Item(I).ErrorBar.LineColor, xlColors, 0, 0, -1)
+                        Temp = BinarySearch(tarpGraphicalTables.Item(I).ErrorBar.LineColor, xlColors, CompareOptions.LongThenString, 0, -1)
                         If Temp <> -1 Then
                             .ColorIndex = CInt(xlColors(Temp, 1))
                         Else
                             .colorindex = 57
                         End If
                         ' An unknown weight falls back to 4.
-                        Temp = BinarySearch(tarpGraphicalTables.Item(I).ErrorBar.LineWeight, xlWeights, 0, 0, -1)
+                        Temp = BinarySearch(tarpGraphicalTables.Item(I).ErrorBar.LineWeight, xlWeights, CompareOptions.LongThenString, 0, -1)
                         If Temp <> -1 Then
                             .weight = CInt(xlWeights(Temp, 1))
                         Else
@@ -603,7 +603,7 @@ Partial Public Class tarpSession
                             End If
                         End If
                         ' An unknown line style falls back to 1.
-                        Temp = BinarySearch(tarpGraphicalTables.Item(I).ErrorBar.LineStyle, xlLineTypes, 0, 0, -1)
+                        Temp = BinarySearch(tarpGraphicalTables.Item(I).ErrorBar.LineStyle, xlLineTypes, CompareOptions.LongThenString, 0, -1)
                         If Temp <> -1 Then
                             .linestyle = CInt(xlLineTypes(Temp, 1))
                         Else
@@ -656,17 +656,17 @@ Partial Public Class tarpSession
                             .border.linestyle = -4142 'none
                             ' An unknown symbol falls back to the X marker. Unknown foreground or
                             ' background colours are left at Excel's defaults.
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint1.Symbol, xlSymbols, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint1.Symbol, xlSymbols, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerstyle = CInt(xlSymbols(Temp, 1))
                             Else
                                 .markerstyle = -4168 'xlMarkerStyleX
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint1.ForeColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint1.ForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerforegroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint1.BackColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint1.BackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerbackgroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
@@ -683,17 +683,17 @@ Partial Public Class tarpSession
                             .XValues = "=GraphicalTableData!R" + CStr(StartRow) + "C33:R" + CStr(StartRow + TotalNoNodes) + "C33"
                             .border.weight = 1 'xlHairline
                             .border.linestyle = -4142 'none
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint2.Symbol, xlSymbols, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint2.Symbol, xlSymbols, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerstyle = CInt(xlSymbols(Temp, 1))
                             Else
                                 .markerstyle = -4168 'xlMarkerStyleX
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint2.ForeColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint2.ForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerforegroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint2.BackColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint2.BackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerbackgroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
@@ -710,17 +710,17 @@ Partial Public Class tarpSession
                             .XValues = "=GraphicalTableData!R" + CStr(StartRow) + "C34:R" + CStr(StartRow + TotalNoNodes) + "C34"
                             .border.weight = 1 'xlHairline
                             .border.linestyle = -4142 'none
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint3.Symbol, xlSymbols, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint3.Symbol, xlSymbols, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerstyle = CInt(xlSymbols(Temp, 1))
                             Else
                                 .markerstyle = -4168 'xlMarkerStyleX
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint3.ForeColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint3.ForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerforegroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint3.BackColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint3.BackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerbackgroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
@@ -737,17 +737,17 @@ Partial Public Class tarpSession
                             .XValues = "=GraphicalTableData!R" + CStr(StartRow) + "C35:R" + CStr(StartRow + TotalNoNodes) + "C35"
                             .border.weight = 1 'xlHairline
                             .border.linestyle = -4142 'none
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint4.Symbol, xlSymbols, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint4.Symbol, xlSymbols, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerstyle = CInt(xlSymbols(Temp, 1))
                             Else
                                 .markerstyle = -4168 'xlMarkerStyleX
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint4.ForeColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint4.ForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerforegroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint4.BackColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint4.BackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerbackgroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
@@ -764,17 +764,17 @@ Partial Public Class tarpSession
                             .XValues = "=GraphicalTableData!R" + CStr(StartRow) + "C36:R" + CStr(StartRow + TotalNoNodes) + "C36"
                             .border.weight = 1 'xlHairline
                             .border.linestyle = -4142 'none
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint5.Symbol, xlSymbols, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint5.Symbol, xlSymbols, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerstyle = CInt(xlSymbols(Temp, 1))
                             Else
                                 .markerstyle = -4168 'xlMarkerStyleX
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint5.ForeColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint5.ForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerforegroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint5.BackColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint5.BackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerbackgroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
@@ -791,17 +791,17 @@ Partial Public Class tarpSession
                             .XValues = "=GraphicalTableData!R" + CStr(StartRow) + "C37:R" + CStr(StartRow + TotalNoNodes) + "C37"
                             .border.weight = 1 'xlHairline
                             .border.linestyle = -4142 'none
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint6.Symbol, xlSymbols, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint6.Symbol, xlSymbols, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerstyle = CInt(xlSymbols(Temp, 1))
                             Else
                                 .markerstyle = -4168 'xlMarkerStyleX
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint6.ForeColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint6.ForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerforegroundColorIndex = CInt(xlColors(Temp, 1))
                             End If
-                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint6.BackColor, xlColors, 0, 0, -1)
+                            Temp = BinarySearch(tarpGraphicalTables.Item(I).UserPoint6.BackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                             If Temp <> -1 Then
                                 .markerbackgroundColorIndex = CInt(xlColors(Temp, 1))
                             End If

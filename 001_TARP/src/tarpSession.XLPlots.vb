@@ -708,10 +708,10 @@ Partial Public Class tarpSession
                                                 ' BinarySearch returns -1 when the node has no
                                                 ' description, and the label then falls back to
                                                 ' sheet:node.
-                                                If BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1) = -1 Then
+                                                If BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                                     ObjectValue.Name = tarpPlots.Item(X).SeriesData(A).SourceSheetName & ":" & tarpPlots.Item(X).SeriesData(A).NodeNo
                                                 Else
-                                                    ObjectValue.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1))
+                                                    ObjectValue.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1))
                                                 End If
                                             Else
                                                 ObjectValue.Name = tarpPlots.Item(X).SeriesData(A).SourceSheetName & ":" & tarpPlots.Item(X).SeriesData(A).NodeNo
@@ -789,14 +789,14 @@ Partial Public Class tarpSession
                                             End If
                                         End If
 
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Linetype, xlLineTypes, 0, 0, -1)
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Color, xlColors, 0, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Linetype, xlLineTypes, CompareOptions.LongThenString, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Color, xlColors, CompareOptions.LongThenString, 0, -1)
 
                                         If LookupIndex <> -1 Then
                                             ObjectValue.Border.ColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                         End If
 
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Weight, xlWeights, 0, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Weight, xlWeights, CompareOptions.LongThenString, 0, -1)
                                         If LookupIndex <> -1 Then
                                             ObjectValue.Border.Weight = CType(xlWeights(LookupIndex, 1), Integer)
                                         End If
@@ -826,20 +826,20 @@ Partial Public Class tarpSession
                                             ' Marker settings apply only when MarkerType is found
                                             ' in xlSymbols. A colour missing from xlColors leaves
                                             ' the series' own colour in place.
-                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                             If LookupIndex <> -1 Then
                                                 ObjectValue.MarkerStyle = CType(xlSymbols(LookupIndex, 1), Integer)
-                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                 If LookupIndex <> -1 Then
                                                     ObjectValue.MarkerForegroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                                 End If
-                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                 If LookupIndex <> -1 Then
                                                     ObjectValue.MarkerBackgroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                                 End If
                                                 ObjectValue.MarkerSize = tarpPlots.Item(X).SeriesData(A).MarkerSize
                                                 ObjectValue.Shadow = tarpPlots.Item(X).SeriesData(A).MarkerShadow
-                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                 ObjectValue.MarkerStyle = CType(xlSymbols(LookupIndex, 1), Integer)
                                             End If
                                         End If
@@ -978,10 +978,10 @@ Partial Public Class tarpSession
 
                                         If tarpPlots.Item(X).SeriesData(A).LabelText = "" Then
                                             If tarpPlots.Item(X).UseDescriptionsAsLabels Then
-                                                If BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1) = -1 Then
+                                                If BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                                     ObjectValue.Name = tarpPlots.Item(X).SeriesData(A).SourceSheetName & ":" & tarpPlots.Item(X).SeriesData(A).NodeNo
                                                 Else
-                                                    ObjectValue.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1))
+                                                    ObjectValue.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpPlots.Item(X).SeriesData(A).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1))
                                                 End If
                                             Else
                                                 ObjectValue.Name = tarpPlots.Item(X).SeriesData(A).SourceSheetName & ":" & tarpPlots.Item(X).SeriesData(A).NodeNo
@@ -1040,14 +1040,14 @@ Partial Public Class tarpSession
                                             End If
                                         End If
 
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Linetype, xlLineTypes, 0, 0, -1)
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Color, xlColors, 0, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Linetype, xlLineTypes, CompareOptions.LongThenString, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Color, xlColors, CompareOptions.LongThenString, 0, -1)
 
                                         If LookupIndex <> -1 Then
                                             ObjectValue.Border.ColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                         End If
 
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Weight, xlWeights, 0, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).Weight, xlWeights, CompareOptions.LongThenString, 0, -1)
                                         If LookupIndex <> -1 Then
                                             ObjectValue.Border.Weight = CType(xlWeights(LookupIndex, 1), Integer)
                                         End If
@@ -1070,20 +1070,20 @@ Partial Public Class tarpSession
                                         If tarpPlots.Item(X).SeriesData(A).MarkerFrequency = 1 Or True Then
                                             LogText = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Defining Series " & A & " marker properties (1)" : LogStream.WriteLine(LogText)
                                             If tarpPreference.DebugPlot Then MsgBox(LogText)
-                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                             If LookupIndex <> -1 Then
                                                 ObjectValue.MarkerStyle = CType(xlSymbols(LookupIndex, 1), Integer)
-                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                 If LookupIndex <> -1 Then
                                                     ObjectValue.MarkerForegroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                                 End If
-                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                 If LookupIndex <> -1 Then
                                                     ObjectValue.MarkerBackgroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                                 End If
                                                 ObjectValue.MarkerSize = tarpPlots.Item(X).SeriesData(A).MarkerSize
                                                 ObjectValue.Shadow = tarpPlots.Item(X).SeriesData(A).MarkerShadow
-                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                 ObjectValue.MarkerStyle = CType(xlSymbols(LookupIndex, 1), Integer)
                                             End If
                                         End If
@@ -1178,19 +1178,19 @@ Partial Public Class tarpSession
                                     If tarpPlots.Item(X).SeriesData(A).MarkerFrequency <> 1 Then
                                         LogText = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Defining Series " & A & " marker properties (non 1)" : LogStream.WriteLine(LogText)
                                         If tarpPreference.DebugPlot Then MsgBox(LogText)
-                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                        LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                         If LookupIndex <> -1 Then
                                             ' The legend key is styled on its own so the legend
                                             ' shows the marker even though most points carry none.
                                             ' Legend entries are indexed by SeriesNumber.
                                             LegendKey = XLChart.Legend.LegendEntries(SeriesNumber).LegendKey
-                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                             LegendKey.MarkerStyle = CType(xlSymbols(LookupIndex, 1), Integer)
-                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                             If LookupIndex <> -1 Then
                                                 LegendKey.MarkerForegroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                             End If
-                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                             If LookupIndex <> -1 Then
                                                 LegendKey.MarkerBackgroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                             End If
@@ -1205,13 +1205,13 @@ Partial Public Class tarpSession
                                                 ' MarkerStyle set to 0.
                                                 If (W - 1) Mod (tarpPlots.Item(X).SeriesData(A).MarkerFrequency) = 0 Then
                                                     ObjectValue = .SeriesCollection(SeriesNumber).Points(W)
-                                                    LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, 0, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                     ObjectValue.MarkerStyle = CType(xlSymbols(LookupIndex, 1), Integer)
-                                                    LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, 0, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                     If LookupIndex <> -1 Then
                                                         ObjectValue.MarkerForegroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                                     End If
-                                                    LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, 0, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpPlots.Item(X).SeriesData(A).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                     If LookupIndex <> -1 Then
                                                         ObjectValue.MarkerBackgroundColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                                                     End If
@@ -1555,11 +1555,11 @@ Partial Public Class tarpSession
                         .name = tarpPlots.Item(X).EventData(A).LabelText
                         .xvalues = "={" & tarpPlots.Item(X).EventData(A).NodeNo & "," & tarpPlots.Item(X).EventData(A).NodeNo & "}"
                         .values = "={" & Cj & "," & Ck & "}"
-                        LookupIndex = BinarySearch(tarpPlots.Item(X).EventData(A).Color, xlColors, 0, 0, -1)
+                        LookupIndex = BinarySearch(tarpPlots.Item(X).EventData(A).Color, xlColors, CompareOptions.LongThenString, 0, -1)
                         If LookupIndex <> -1 Then
                             .Border.ColorIndex = CType(xlColors(LookupIndex, 1), Integer)
                         End If
-                        LookupIndex = BinarySearch(tarpPlots.Item(X).EventData(A).Weight, xlWeights, 0, 0, -1)
+                        LookupIndex = BinarySearch(tarpPlots.Item(X).EventData(A).Weight, xlWeights, CompareOptions.LongThenString, 0, -1)
                         If LookupIndex <> -1 Then
                             .Border.Weight = CType(xlWeights(LookupIndex, 1), Integer)
                         End If

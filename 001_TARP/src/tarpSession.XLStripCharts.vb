@@ -485,10 +485,10 @@ Partial Public Class tarpSession
                                             If tarpStripCharts(currentLocation).SeriesData(tplot).LabelText = "" Then
                                                 If tarpStripCharts(currentLocation).UseDescriptionsAsLabels Then
 
-                                                    If BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1) = -1 Then
+                                                    If BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
                                                         ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo
                                                     Else
-                                                        ChartGroupSeries.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, 0, -1, 0, -1))
+                                                        ChartGroupSeries.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1))
                                                     End If
                                                 Else
                                                     ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo
@@ -556,19 +556,19 @@ Partial Public Class tarpSession
                                             ' Style tables hold a name in column 0 and the Excel
                                             ' value as text in column 1. A name that is not found
                                             ' (-1) leaves the property unchanged.
-                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Linetype, xlLineTypes, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Linetype, xlLineTypes, CompareOptions.LongThenString, 0, -1)
 
                                             If LookupIndex <> -1 Then
                                                 ChartGroupSeries.Border.LineStyle = CInt(xlLineTypes(LookupIndex, 1))
                                             End If
 
-                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Color, xlColors, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Color, xlColors, CompareOptions.LongThenString, 0, -1)
 
                                             If LookupIndex <> -1 Then
                                                 ChartGroupSeries.Border.ColorIndex = CInt(xlColors(LookupIndex, 1))
                                             End If
 
-                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Weight, xlWeights, 0, 0, -1)
+                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Weight, xlWeights, CompareOptions.LongThenString, 0, -1)
 
                                             If LookupIndex <> -1 Then
                                                 ChartGroupSeries.Border.Weight = CInt(xlWeights(LookupIndex, 1))
@@ -600,23 +600,23 @@ Partial Public Class tarpSession
                                                 If tarpPreference.DebugPlot Then MsgBox(MSG)
 
 
-                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
 
                                                 If LookupIndex <> -1 Then
 
                                                     ChartGroupSeries.MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
-                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, 0, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                     If LookupIndex <> -1 Then ChartGroupSeries.MarkerForegroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, 0, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
 
                                                     If LookupIndex <> -1 Then ChartGroupSeries.MarkerBackgroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
                                                     ChartGroupSeries.MarkerSize = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerSize
                                                     ChartGroupSeries.Shadow = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerShadow
 
-                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, 0, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                     ChartGroupSeries.MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
                                                 End If
@@ -712,7 +712,7 @@ Partial Public Class tarpSession
 
                                                 If tarpPreference.DebugPlot Then MsgBox(MSG)
 
-                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, 0, 0, -1)
+                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
 
                                                 If LookupIndex <> -1 Then
                                                     ' The legend key is styled on its own so the legend
@@ -720,13 +720,13 @@ Partial Public Class tarpSession
                                                     ' one.
                                                     With ChartSht.Legend.LegendEntries(SeriesNo).LegendKey
 
-                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, 0, 0, -1)
+                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                         .MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
-                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, 0, 0, -1)
+                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                         If LookupIndex <> -1 Then .MarkerForegroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, 0, 0, -1)
+                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                         If LookupIndex <> -1 Then .MarkerBackgroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
                                                         .MarkerSize = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerSize
@@ -742,15 +742,15 @@ Partial Public Class tarpSession
                                                         If (point - 1) Mod tarpStripCharts(currentLocation).SeriesData(tplot).MarkerFrequency = 0 Then
                                                             With (.SeriesCollection(SeriesNo).Points(point))
 
-                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, 0, 0, -1)
+                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                                 ' The same MarkerType was found at the check above,
                                                                 ' so this lookup cannot return -1.
                                                                 .MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
-                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, 0, 0, -1)
+                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                                 If LookupIndex <> -1 Then .MarkerForegroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, 0, 0, -1)
+                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                                 If LookupIndex <> -1 Then .MarkerBackgroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
                                                                 .MarkerSize = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerSize

@@ -564,16 +564,16 @@ ErrorHandler:
             ' up by its number alone.
             If Not tmmConductor.SubmodelI.Trim = "" Then
                 CondStr = tmmConductor.SubmodelI & "." & tmmConductor.NodeI.ToString
-                If Not Common.BinarySearch(CondStr, BLNodeList, 0, -1, 0) = -1 Then Inclusive = True
+                If Not Common.BinarySearch(CondStr, BLNodeList, CompareOptions.LongThenString, -1, 0) = -1 Then Inclusive = True
             Else
-                If Not Common.BinarySearch(tmmConductor.NodeI, BLNodeList, 0, -1, 0) = -1 Then Inclusive = True
+                If Not Common.BinarySearch(tmmConductor.NodeI, BLNodeList, CompareOptions.LongThenString, -1, 0) = -1 Then Inclusive = True
             End If
             If Not Inclusive Then
                 If Not tmmConductor.SubmodelJ.Trim = "" Then
                     CondStr = tmmConductor.SubmodelJ & "." & tmmConductor.NodeJ.ToString
-                    If Not Common.BinarySearch(CondStr, BLNodeList, 0, -1, 0) = -1 Then Inclusive = True
+                    If Not Common.BinarySearch(CondStr, BLNodeList, CompareOptions.LongThenString, -1, 0) = -1 Then Inclusive = True
                 Else
-                    If Not Common.BinarySearch(tmmConductor.NodeJ, BLNodeList, 0, -1, 0) = -1 Then Inclusive = True
+                    If Not Common.BinarySearch(tmmConductor.NodeJ, BLNodeList, CompareOptions.LongThenString, -1, 0) = -1 Then Inclusive = True
                 End If
             End If
             tmmConductor = Nothing
@@ -605,7 +605,7 @@ ErrorHandler:
                 TempIndexList(Index) = Index
             Next
             ' TempIndexList is passed so QuickSort reorders it together with the names.
-            Common.QuickSort(TempNodeList, 0, .NoNodes - 1, True, 0, TempIndexList, Nothing, Nothing, Nothing, -1, False)
+            Common.QuickSort(TempNodeList, 0, .NoNodes - 1, True, CompareOptions.LongThenString, TempIndexList, Nothing, Nothing, Nothing, -1, False)
 
             '+=+=+=+=+=+=+=+=+=+=     Get Start, Finish and SS Indices for Temperature Array
             If Not (.SSIndex <> -1 Or .LastCycleStart <> -1 And .LastCycleEnd <> -1) Then
@@ -741,8 +741,8 @@ ErrorHandler:
                 NodeStr = tmmConductor.SubmodelI & "." & tmmConductor.NodeI
                 CondStr = tmmConductor.SubmodelJ & "." & tmmConductor.NodeJ
             End If
-            SearchI = Common.BinarySearch(NodeStr, BLNodeList, 0, -1, 0)
-            SearchJ = Common.BinarySearch(CondStr, BLNodeList, 0, -1, 0)
+            SearchI = Common.BinarySearch(NodeStr, BLNodeList, CompareOptions.LongThenString, -1, 0)
+            SearchJ = Common.BinarySearch(CondStr, BLNodeList, CompareOptions.LongThenString, -1, 0)
             ' Cannot normally happen, because the Radk read kept only conductors with an end in
             ' BLNodeList.
             If SearchI = -1 And SearchJ = -1 Then
@@ -869,7 +869,7 @@ ErrorHandler:
             ' one used for BLValueList.
             For Index = 0 To Heat1DataSet.NoNodes - 1
                 TimeIndex = 0
-                BackloadIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                BackloadIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
                 NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
                 If BackloadIndex <> -1 Then
                     For Index2 = 0 To TempDataSet.NoTimesteps - 1
@@ -895,7 +895,7 @@ ErrorHandler:
         If FSO.FileExists(HeatRateFilename2) Then
             For Index = 0 To Heat2DataSet.NoNodes - 1
                 TimeIndex = 0
-                BackloadIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                BackloadIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
                 NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
                 If BackloadIndex <> -1 Then
                     For Index2 = 0 To TempDataSet.NoTimesteps - 1
@@ -1129,7 +1129,7 @@ ErrorHandler:
                     OutputTimeArrayNo = OutputTimeArrayNo + 1
                     For Index = 0 To Heat1DataSet.NoNodes - 1
                         'If Node is in BLNodeList, construct array and Summation
-                        CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                        CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
 
                         'Process Heat1 Array Output
                         If CheckNodeIndex <> -1 Then
@@ -1177,7 +1177,7 @@ ErrorHandler:
                     OutputTimeArrayNo = OutputTimeArrayNo + 1
                     For Index = 0 To Heat2DataSet.NoNodes - 1
                         'If Node is in BLNodeList, construct array and Summation
-                        CheckNodeIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                        CheckNodeIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
                         'Process Heat2 Array Output
                         If CheckNodeIndex <> -1 Then
                             ReDim OutputList(Heat2DataSet.NoTimesteps - 1)
@@ -1274,7 +1274,7 @@ ErrorHandler:
                         'NodeListIndex gives us the index of this node to the BLNodeList. If this
                         '   node IS in the BLNodeList, we create an output string, 
                         'If the node ISN'T in the List, we don't bother trying to output a string
-                        CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                        CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
                         'Process Heat1 Data Display (if heat1 data exists for this Timestep)
                         If CheckNodeIndex <> -1 Then
                             NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
@@ -1313,7 +1313,7 @@ ErrorHandler:
                         'NodeListIndex gives us the index of this node to the BLNodeList. If this
                         '   node IS in the BLNodeList, we create an output string, 
                         'If the node ISN'T in the List, we don't bother trying to output a string
-                        CheckNodeIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                        CheckNodeIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
                         'Process Heat2 Data Display (if heat2 data exists for this Timestep)
                         If CheckNodeIndex <> -1 Then
                             NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
@@ -1385,7 +1385,7 @@ ErrorHandler:
                     OutputTimeArrayNo = OutputTimeArrayNo + 1
                     For Index = 0 To Heat1DataSet.NoNodes - 1
                         'If Node is in BLNodeList, construct array and Summation
-                        CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                        CheckNodeIndex = Common.BinarySearch(Heat1DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
                         If CheckNodeIndex <> -1 Then 'NodeListIndex gives us the index of this node to the BLNodeList. If this node IS in the BLNodeList, we create an output string, if the node ISN'T in the List, we don't bother trying to output a Backload (Heat1) string
                             NodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(Index))
                             If PeakHeat(Heat1DataSet, NodeIndex) > 0.00000000000000000001 Then
@@ -1412,7 +1412,7 @@ ErrorHandler:
                     OutputTimeArrayNo = OutputTimeArrayNo + 1
                     For Index = 0 To Heat2DataSet.NoNodes - 1
                         'If Node is in BLNodeList, construct array and Summation
-                        CheckNodeIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, 0, -1, 0)
+                        CheckNodeIndex = Common.BinarySearch(Heat2DataSet.NodeList(Index), BLNodeList, CompareOptions.LongThenString, -1, 0)
 
                         If CheckNodeIndex <> -1 Then 'NodeListIndex gives us the index of this node to the BLNodeList. If this node IS in the BLNodeList, we create an output string, if the node ISN'T in the List, we don't bother trying to output a Backload (Heat2) string
                             NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
