@@ -1078,7 +1078,6 @@ ErrHandler:
         CurrentDataSet.SheetName = UserSheetName.Text
         ' An accepted name is also copied to UserSheetName on the main default instance.
         TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
-        TARP.DefInstance.UserSheetName.Text = UserSheetName.Text
 
 ExitSub:
         ' Setting Cancel keeps the focus in the sheet box.

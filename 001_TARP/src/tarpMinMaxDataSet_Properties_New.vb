@@ -998,8 +998,6 @@ Err_Renamed:
         CurrentDataSet.SheetName = Me.UserSheetName.Text
         TARP.DefInstance.UserSheetName.Text = Me.UserSheetName.Text
 
-        TARP.DefInstance.UserSheetName.Text = Me.UserSheetName.Text
-
 Finished:
         eventArgs.Cancel = Cancel
     End Sub
