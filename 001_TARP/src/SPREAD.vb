@@ -464,21 +464,21 @@ Public Class SPREAD
         SpreadGlobals.SpreadData.Designs.Add(New SpreadObjects.SpreadDesigns.SpreadHeaterBus(InputForm.ComponentName.Text.Trim))
 
         'Then create a variable to hold all the properties specific to the current spreadobject type
-        Dim curveater As SpreadObjects.SpreadDesigns.SpreadHeaterBus
-        curveater = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToHeaterBus
-        curveater.DateModified.Add(CDate(InputForm.DateModified.Text))
+        Dim curheaterbus As SpreadObjects.SpreadDesigns.SpreadHeaterBus
+        curheaterbus = SpreadGlobals.SpreadData.Designs(SpreadGlobals.SpreadData.Designs.Count - 1).ToHeaterBus
+        curheaterbus.DateModified.Add(CDate(InputForm.DateModified.Text))
         ' CSng throws InvalidCastException on empty or non-numeric text, and by then the circuit
         ' is already in Designs.
-        curveater.MinimumVoltage.Add(CSng(InputForm.Min_Voltage.Text))
-        curveater.MaximumVoltage.Add(CSng(InputForm.Max_Voltage.Text))
-        curveater.AlwaysEnabled.Add(InputForm.AlwaysEnabled.Checked)
+        curheaterbus.MinimumVoltage.Add(CSng(InputForm.Min_Voltage.Text))
+        curheaterbus.MaximumVoltage.Add(CSng(InputForm.Max_Voltage.Text))
+        curheaterbus.AlwaysEnabled.Add(InputForm.AlwaysEnabled.Checked)
         ' The circuit form has no mass, cost or TRL boxes; the session reader's defaults stand in.
-        curveater.Mass.Add(0)
-        curveater.Cost.Add(0)
-        curveater.TRL.Add(9)
+        curheaterbus.Mass.Add(0)
+        curheaterbus.Cost.Add(0)
+        curheaterbus.TRL.Add(9)
 
         'Dereference property data
-        curveater = Nothing
+        curheaterbus = Nothing
         'Add item to tree
         SPREAD_Tree.Nodes(1).Nodes(3).Nodes.Add(InputForm.ComponentName.Text.Trim)
     End Sub
