@@ -61,7 +61,7 @@ Public Class spreadModel
     ''' One handler serves all four browse buttons and dispatches on the control's Name, so renaming
     ''' a button makes its click do nothing.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenModel.Click, btnOpenBOLOptics.Click, btnOpenEOLOptics.Click, btnOpenMaterials.Click
+    Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenModel.Click, btnOpenBOLOptics.Click, btnOpenEOLOptics.Click, btnOpenMaterials.Click
         Select Case sender.name
             Case Is = "btnOpenModel"
                 ' Reusing the double-click handler keeps the button and the double-click behaving
