@@ -665,8 +665,7 @@ Public Class SPREAD
         'Verify that a selectednode node exists
         If IsNothing(SPREAD_Tree.SelectedNode) Then Exit Sub
 
-        Dim selnodename = SPREAD_Tree.SelectedNode.Text 'if the node is a top level node then exit
-        Select Case selnodename
+        Select Case SPREAD_Tree.SelectedNode.Text 'if the node is a top level node then exit
             Case "Requirements", "Design", "Analysis"
                 Exit Sub
         End Select
