@@ -492,7 +492,7 @@ EventExitSub:
                     Else
                         SeriesData.MarkerSize = 3
                     End If
-                Case 7 : SeriesData.MarkerShadow = CBool(IIf(Shadow.CheckState = 1, True, False))
+                Case 7 : SeriesData.MarkerShadow = CBool(IIf(Shadow.CheckState = CheckState.Checked, True, False))
                 Case 8
                     If IsNumericPlus(Marker_Freq.Text) AndAlso CDbl(Marker_Freq.Text) >= -0.5 AndAlso CDbl(Marker_Freq.Text) < 255.5 Then
                         SeriesData.MarkerFrequency = CByte(Marker_Freq.Text)
@@ -501,12 +501,12 @@ EventExitSub:
                     End If
                 Case 9 : SeriesData.SourceSheetName = Source.Text
                 ' A checked Secondary_Axis box means PrimaryAxis is False.
-                Case 10 : SeriesData.PrimaryAxis = CBool(IIf(Secondary_Axis.CheckState = 1, False, True))
+                Case 10 : SeriesData.PrimaryAxis = CBool(IIf(Secondary_Axis.CheckState = CheckState.Checked, False, True))
                 Case 11 : SeriesData.LabelText = LabelText.Text
                 ' CByte of True is 255, so an unchecked "Show in Legend" stores 255, not 1. A
                 ' checked box stores 0. Readers must test for nonzero, as UpdateFormFromSeries
                 ' does.
-                Case 12 : SeriesData.DontShowInLegend = CByte(CBool(IIf(ShowInLegend.CheckState = 1, 0, 1)))
+                Case 12 : SeriesData.DontShowInLegend = CByte(CBool(IIf(ShowInLegend.CheckState = CheckState.Checked, 0, 1)))
             End Select
         Next I
 

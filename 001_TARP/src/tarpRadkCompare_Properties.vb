@@ -99,9 +99,9 @@ Public Class tarpRadkCompare_Properties
             ' 0 and 1 pick the first two options; any other value shows the third and is saved
             ' back as 2 on close.
             Select Case .SortBy
-                Case 0
+                Case apCol.Delta
                     SortByMaxDelta.Checked = True
-                Case 1
+                Case apCol.PercentDelta
                     SortByMaxPercentDelta.Checked = True
                 Case Else
                     SortByMaxDeltaTimesPercentDelta.Checked = True
@@ -142,11 +142,11 @@ Public Class tarpRadkCompare_Properties
                 .AllowableDeltaTimesPercentDelta = CSng(MaxDeltaTimesPercentDelta.Text)
             End If
             If SortByMaxDelta.Checked Then
-                .SortBy = 0
+                .SortBy = apCol.Delta
             ElseIf SortByMaxPercentDelta.Checked Then
-                .SortBy = 1
+                .SortBy = apCol.PercentDelta
             Else
-                .SortBy = 2
+                .SortBy = apCol.DeltaTimesPercent
             End If
         End With
 
