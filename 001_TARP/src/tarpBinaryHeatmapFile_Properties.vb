@@ -572,8 +572,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 	Private Sub Filter_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Filter.KeyUp
 		Dim tNodeRange As New Common.NodeRange
 
-		' Keys.Enter has the value 13, so both tests accept the same key.
-		If e.KeyCode = 13 Or e.KeyCode = Windows.Forms.Keys.Enter Then
+		If e.KeyCode = Windows.Forms.Keys.Enter Then
 			tNodeRange.StoreRange(Filter.Text.ToUpper, Nothing)
 			' A range that StoreRange cannot parse leaves the available list unchanged.
 			If tNodeRange.TextRange = "Error" Then Exit Sub

@@ -191,7 +191,7 @@ Public Class tarpGroupAlbum_Properties
                 Else
                     ' While nothing has been dropped yet, i equals j and the entry is already in
                     ' place.
-                    If (i = j AndAlso .GroupList(i) <> "DELETE") Then
+                    If i = j Then
                         j = j + 1
                     Else
                         .GroupList(j) = .GroupList(i)
