@@ -314,11 +314,11 @@ Public Class tarpGroupAlbum_Properties
 
     Private Sub btnGetFromACAD_Click(sender As Object, e As EventArgs) Handles btnGetFromACAD.Click
 
-        If IsNothing(Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname) OrElse CType(Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname, String) = "" Then
+        If IsNothing(Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname) OrElse Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname = "" Then
             MsgBox("No DWG file selected")
             Return
         End If
-        If Dir(CType(Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname, String)) = "" Then
+        If Dir(Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname) = "" Then
             MsgBox("DWG file not found:" & Me.CurrentGroupAlbum.NewTD.ConnectConfig.DwgPathname.ToString())
             Return
         End If
