@@ -519,8 +519,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 	''' The button reuses the key handler by passing a synthetic Delete key.
 	''' </summary>
 	Private Sub RemoveFromNodeFilter_Click(sender As System.Object, e As System.EventArgs) Handles RemoveFromNodeFilter.Click
-		Dim Args As New System.Windows.Forms.KeyEventArgs(Keys.Delete)
-		RemoveFromNodeFilter_KeyUp(FilterByNodes, Args)
+		RemoveFromNodeFilter_KeyUp(FilterByNodes, New System.Windows.Forms.KeyEventArgs(Keys.Delete))
 	End Sub
 
 	Private Sub AddToBoundaries_Click(sender As System.Object, e As System.EventArgs) Handles AddToBoundaries.Click
@@ -565,8 +564,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 	End Sub
 
 	Private Sub RemoveFromBoundaries_Click(sender As System.Object, e As System.EventArgs) Handles RemoveFromBoundaries.Click
-		Dim Args As New System.Windows.Forms.KeyEventArgs(Keys.Delete)
-		RemoveFromBoundaries_KeyUp(Boundaries, Args)
+		RemoveFromBoundaries_KeyUp(Boundaries, New System.Windows.Forms.KeyEventArgs(Keys.Delete))
 	End Sub
 
 	Private Sub Filter_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Filter.KeyUp

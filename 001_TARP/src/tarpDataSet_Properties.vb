@@ -554,8 +554,7 @@ Partial Friend Class tarpDataSet_Properties
 
             ' The main form's working node list is rebuilt from the edited dataset.
             MainForm.Working_Node_List.Items.Clear()
-            Dim se As New EventArgs
-            MainForm.PopulateWorkingNodeList(MainForm.Get_Nodes, se)
+            MainForm.PopulateWorkingNodeList(MainForm.Get_Nodes, New EventArgs)
         End With
     End Sub
 

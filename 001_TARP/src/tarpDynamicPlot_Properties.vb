@@ -310,13 +310,12 @@ Friend Class tarpDynamicPlot_Properties
     Public Sub SavePlot()
         Dim I As Integer
         If SeriesPropertyChanged And Not IsNothing(Series_List.Tag) Then
-            Dim P As String = Series_List.Tag.ToString
             Dim M() As String
             Dim C As Integer
             ' The tag starts with a comma, so the loop skips the first field. ",0,2" updates
             ' SeriesData(1) and SeriesData(3), because SeriesData is 1-based and the list is
             ' 0-based.
-            M = ParseString(P, ",", C, True)
+            M = ParseString(Series_List.Tag.ToString, ",", C, True)
             For I = 1 To C - 1
                 UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(M(I)) + 1))
             Next
@@ -613,8 +612,7 @@ EventExitSub:
         If SeriesPropertyChanged Then
             'Save changes to any selected series
             If Not IsNothing(Series_List.Tag) Then
-                Dim P As String = Series_List.Tag.ToString
-                S = ParseString(P, ",", C, True)
+                S = ParseString(Series_List.Tag.ToString, ",", C, True)
                 For I = 1 To C - 1
                     UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(S(I)) + 1))
                 Next

@@ -531,7 +531,6 @@ Friend Class tarpMinMaxDataSet_Properties_New
                 End If
             Next i
             Cycle_End_Found = False
-            Dim e As New System.EventArgs
 
             With CurrentDataSet
                 .SheetName = Me.UserSheetName.Text
@@ -551,7 +550,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
                 ' may have changed. Get_Nodes is passed as the sender, together with a new
                 ' EventArgs.
                 tarpGlobals.MainForm.Working_Node_List.Items.Clear()
-                tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, e)
+                tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, New System.EventArgs)
             End With
 
             'Timestep processing constants

@@ -327,9 +327,7 @@ Friend Class tarpStripChart_Properties
 		' Only the rows recorded in Series_List.Tag are written back. Series that were never
 		' selected keep their stored values.
 		If SeriesPropertyChanged And Not IsNothing(Series_List.Tag) Then
-            Dim argString1 As String = Series_List.Tag.ToString
-            Dim argc As Boolean = True
-            Parts = Common.ParseString(argString1, ",", K, argc)
+            Parts = Common.ParseString(Series_List.Tag.ToString, ",", K, True)
 			' The loop starts at 1 and adds 1 to each index to match the 1-based SeriesData.
 			For I = 1 To K - 1
                 UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(I)) + 1))
@@ -610,10 +608,8 @@ Exit_here:
         ' screen when the edits were made.
         If SeriesPropertyChanged Then 'The previously-selected series properties have changed, so record them in the major structure before moving on to the new stuff. 10/3/2014
             If Not IsNothing(Series_List.Tag) Then
-                Dim argString1 As String = Series_List.Tag.ToString
-                Dim argc As Boolean = True
                 Dim K As Integer
-                Parts = Common.ParseString(argString1, ",", K, argc)
+                Parts = Common.ParseString(Series_List.Tag.ToString, ",", K, True)
                 For I = 1 To K - 1
                     UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(I)) + 1))
                 Next I
@@ -843,10 +839,8 @@ Exit_here:
         Dim K, Start As Integer
         ' Pending edits of the selected series are written while the rows in Tag still match.
         If SeriesPropertyChanged AndAlso Not IsNothing(CurrentPlot) AndAlso Not IsNothing(Series_List.Tag) Then
-            Dim argString1 As String = Series_List.Tag.ToString
-            Dim argc As Boolean = True
             Dim N As Integer
-            Dim Parts() As String = Common.ParseString(argString1, ",", N, argc)
+            Dim Parts() As String = Common.ParseString(Series_List.Tag.ToString, ",", N, True)
             For K = 1 To N - 1
                 UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(K)) + 1))
             Next K
