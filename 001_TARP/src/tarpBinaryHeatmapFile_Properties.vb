@@ -211,10 +211,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 				CurrentBHF.BoundaryNodes(1) = "SPACE.1"
 				CurrentBHF.BoundaryNodes(2) = "SPACE.9999"
 				CurrentBHF.BoundaryNodes(3) = "SPACE.99999"
-			Else
 			End If
-		Else
-
 		End If
 		Initializing = False
 	End Sub

@@ -69,8 +69,6 @@ Public Class tarpGroup_Properties
                                     ExistingGroupList(k) = "    " + ExistingGroupList(k)
                                 ElseIf ExistingGroupList(k).Substring(0, 4) <> "    " Then
                                     ExistingGroupList(k) = "    " + ExistingGroupList(k)
-                                Else
-
                                 End If
                                 GSIndex += 1
 
@@ -81,8 +79,6 @@ Public Class tarpGroup_Properties
                                             ExistingGroupList(l) = "      " + ExistingGroupList(l)
                                         ElseIf ExistingGroupList(l).Substring(0, 6) <> "    " Then
                                             ExistingGroupList(l) = "      " + ExistingGroupList(l)
-                                        Else
-
                                         End If
                                         GSIndex += 1
                                         For m = 0 To Me.CurrentGroupCollection.Count - 1
@@ -92,8 +88,6 @@ Public Class tarpGroup_Properties
                                                     ExistingGroupList(m) = "        " + ExistingGroupList(m)
                                                 ElseIf ExistingGroupList(m).Substring(0, 8) <> "        " Then
                                                     ExistingGroupList(m) = "        " + ExistingGroupList(m)
-                                                Else
-
                                                 End If
                                                 GSIndex += 1
                                             End If

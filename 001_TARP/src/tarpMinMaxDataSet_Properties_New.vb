@@ -797,11 +797,6 @@ Err_Renamed:
         Param2_To.Visible = False
 
         With CurrentDataSet
-            If Not (.SourceFormat = Mid(UserFormat.Text, 1, InStr(1, UserFormat.Text, "-", CompareMethod.Text) - 1) And .SourceParameter = Mid(UserFormat.Text, InStr(1, UserFormat.Text, "-", CompareMethod.Text) + 1)) Then
-            End If
-        End With
-
-        With CurrentDataSet
             ' Mid and InStr split at the first "-". For example, "TSS-Q""" gives "TSS" and Q".
             .SourceFormat = Mid(UserFormat.Text, 1, InStr(1, UserFormat.Text, "-", CompareMethod.Text) - 1)
             .SourceParameter = Mid(UserFormat.Text, InStr(1, UserFormat.Text, "-", CompareMethod.Text) + 1)
