@@ -117,7 +117,6 @@ Public Class tarpBinaryHeatmapFile_Properties
 						FilterByTimesteps.SetSelected(TimeStepIndex, CurrentBHF.Temps.OutputTimeStepsBool(TimeStepIndex))
 					End If
 				Next
-				Initializing = True
 				AvailableNodesAndGroups.Items.Clear()
 				Dim GroupIndex As Integer
 				Dim i1 As Integer
