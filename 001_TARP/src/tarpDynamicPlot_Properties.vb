@@ -606,7 +606,7 @@ EventExitSub:
         Dim I As Integer
         Dim S() As String
         Dim C As Integer
-        Dim HasUnknown As Boolean = False
+        Dim FirstShown As Boolean = False
         ' Pending edits go to the previously selected series before the tag is rebuilt below.
         ' After the rebuild, those indexes are gone.
         If SeriesPropertyChanged Then
@@ -619,12 +619,12 @@ EventExitSub:
             End If
         End If
         Series_List.Tag = ""
-        HasUnknown = False
+        FirstShown = False
         For I = 0 To Series_List.Items.Count - 1
             If Series_List.GetSelected(I) = True Then
-                If HasUnknown = False Then
+                If FirstShown = False Then
                     'Update the form based on the first selected series
-                    HasUnknown = True
+                    FirstShown = True
                     ' The controls show only the first selected series. On the next save, every
                     ' selected series receives the form's values.
                     UpdateFormFromSeries(CurrentPlot.SeriesData(I + 1))
@@ -659,13 +659,13 @@ EventExitSub:
         SeriesPropertyChanged = True
         PlotChanged = True
         Dim I As Integer
-        Dim HasPrimary As Boolean = CBool(IIf(Secondary_Axis.CheckState = System.Windows.Forms.CheckState.Unchecked, False, True))
+        Dim SecondaryAxisIsSelected As Boolean = CBool(IIf(Secondary_Axis.CheckState = System.Windows.Forms.CheckState.Unchecked, False, True))
         InSeriesListSelection = True
         For I = 0 To Series_List.Items.Count - 1
             If Series_List.GetSelected(I) = True Then
                 Series_List.Items(I) = CurrentPlot.SeriesData(I + 1).SourceSheetName & ":" & CurrentPlot.SeriesData(I + 1).NodeNo & IIf(Secondary_Axis.CheckState = System.Windows.Forms.CheckState.Unchecked, " (Pri)", " (Sec)").ToString
             ElseIf CurrentPlot.SeriesData(I + 1).PrimaryAxis = False Then
-                HasPrimary = True
+                SecondaryAxisIsSelected = True
             End If
         Next
         InSeriesListSelection = False

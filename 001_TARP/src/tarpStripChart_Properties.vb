@@ -62,7 +62,7 @@ Friend Class tarpStripChart_Properties
     Private Sub tarpPlot_Properties_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Initializing = True
         Dim I As Integer
-        Dim NodeCount As Boolean
+        Dim HasSecondary As Boolean
         Dim left_pos_plus_width As Long
         Dim top_pos_plus_height As Long
         Dim HasProgressBar As Boolean = False
@@ -247,10 +247,10 @@ Friend Class tarpStripChart_Properties
             Marker_BackColor.Items.Add(ColorNames(I))
         Next I
         Marker_BackColor.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
-        NodeCount = False
+        HasSecondary = False
         Series_List.Items.Clear()
         For I = 1 To CurrentPlot.SeriesData.GetUpperBound(0) 'For each series, add the source variable and the node number to the list
-            If CurrentPlot.SeriesData(I).PrimaryAxis = False Then NodeCount = True
+            If CurrentPlot.SeriesData(I).PrimaryAxis = False Then HasSecondary = True
             Series_List.Items.Add(CurrentPlot.SeriesData(I).SourceSheetName & ":" & CurrentPlot.SeriesData(I).NodeNo & " (" & CurrentPlot.SeriesData(I).ChartLocation.ToString & ")")
         Next I
         ' Selecting the first row runs Series_List_SelectedIndexChanged. That fills the series
@@ -603,7 +603,7 @@ Exit_here:
 
         Dim I As Integer
 		Dim Parts() As String
-		Dim OK As Boolean
+		Dim FirstShown As Boolean
         ' This must run before Tag is reset below, because Tag still holds the rows that were on
         ' screen when the edits were made.
         If SeriesPropertyChanged Then 'The previously-selected series properties have changed, so record them in the major structure before moving on to the new stuff. 10/3/2014
@@ -617,11 +617,11 @@ Exit_here:
         End If
 
         Series_List.Tag = ""
-        OK = False
+        FirstShown = False
 		For I = 0 To Series_List.Items.Count - 1
 			If Series_List.GetSelected(I) Then
-				If Not OK Then
-					OK = True
+				If Not FirstShown Then
+					FirstShown = True
 					' Only the first selected series fills the controls. On save, every selected
 					' row gets the same control values, so a multi-selection edits all of them at
 					' once.
