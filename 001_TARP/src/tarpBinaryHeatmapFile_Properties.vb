@@ -256,12 +256,12 @@ Public Class tarpBinaryHeatmapFile_Properties
 	''' The path from the matching text box is opened with the preferred text editor.
 	''' </summary>
 	Private Sub FileView_Click(sender As System.Object, e As System.EventArgs) Handles OutputFileView.Click, InputFileView.Click
-		Dim VarEXE As String
+		Dim FileName As String
 
-		If sender.Name = "InputFileView" Then VarEXE = InputFile.Text
-		If sender.Name = "OutputFileView" Then VarEXE = OutputFile.Text
+		If sender.Name = "InputFileView" Then FileName = InputFile.Text
+		If sender.Name = "OutputFileView" Then FileName = OutputFile.Text
 
-		OpenInProgram(VarEXE, tarpPreference.TextEditorPath, "")
+		OpenInProgram(FileName, tarpPreference.TextEditorPath, "")
 	End Sub
 
 	''' <summary>

@@ -1200,7 +1200,7 @@ ExitSub:
 
     Private Sub Last_Orbit_Definition_Validating(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Last_Orbit_Definition.Validating
         Dim Cancel As Boolean = eventArgs.Cancel
-        Dim Temp As Integer = -1
+        Dim FirstTrue As Integer = -1
         Dim i As Integer
         Dim LastTrue As Integer = -1
 
@@ -1209,14 +1209,14 @@ ExitSub:
             ' Timestep_List.
             Last_Orbit_Definition.SetSelected(i, Last_Orbit_Definition.GetSelected(i) And Timestep_List.GetSelected(i))
             If Last_Orbit_Definition.GetSelected(i) = True Then
-                If Temp = -1 Then
-                    Temp = i
+                If FirstTrue = -1 Then
+                    FirstTrue = i
                 End If
                 LastTrue = i
             End If
         Next i
 
-        If Not Temp = -1 Then CurrentDataSet.LastCycleStart = Temp
+        If Not FirstTrue = -1 Then CurrentDataSet.LastCycleStart = FirstTrue
         If Not LastTrue = -1 Then CurrentDataSet.LastCycleEnd = LastTrue
         eventArgs.Cancel = Cancel
     End Sub

@@ -214,26 +214,26 @@ Public Class tarpGroupAlbum_Properties
         If (IsNothing(sender.text)) Then Return
         If (sender.text = "") Then Return
 
-        Dim wT As tarpSession.tarpGroupAlbumCollection.tarpGroupAlbum.tarpGroupView
+        Dim SelectedView As tarpSession.tarpGroupAlbumCollection.tarpGroupAlbum.tarpGroupView
 
-        wT = Me.CurrentGroupAlbum.GroupViews(Me.lstViewList.SelectedIndex + 1)
+        SelectedView = Me.CurrentGroupAlbum.GroupViews(Me.lstViewList.SelectedIndex + 1)
         Select Case sender.name
             Case "txtViewName"
                 If Me.lstViewList.SelectedIndex = -1 Then Return
                 Me.BypassGroupViewPopulation = True  'set this to prevent an infinite loop
-                wT.GroupViewName = Me.txtViewName.Text
+                SelectedView.GroupViewName = Me.txtViewName.Text
                 ' Replacing the list item raises SelectedIndexChanged, which would reload every
                 ' edit box from the view.
                 Me.lstViewList.Items(Me.lstViewList.SelectedIndex) = Me.txtViewName.Text
                 Me.BypassGroupViewPopulation = False
-            Case "txtCameraX" : If IsNumeric(Me.txtCameraX.Text) Then wT.CameraX = CSng(Me.txtCameraX.Text)
-            Case "txtCameraY" : If IsNumeric(Me.txtCameraY.Text) Then wT.CameraY = CSng(Me.txtCameraY.Text)
-            Case "txtCameraZ" : If IsNumeric(Me.txtCameraZ.Text) Then wT.CameraZ = CSng(Me.txtCameraZ.Text)
-            Case "txtTargetX" : If IsNumeric(Me.txtTargetX.Text) Then wT.TargetX = CSng(Me.txtTargetX.Text)
-            Case "txtTargetY" : If IsNumeric(Me.txtTargetY.Text) Then wT.TargetY = CSng(Me.txtTargetY.Text)
-            Case "txtTargetZ" : If IsNumeric(Me.txtTargetZ.Text) Then wT.TargetZ = CSng(Me.txtTargetZ.Text)
-            Case "txtViewTwist" : If IsNumeric(Me.txtViewTwist.Text) Then wT.ViewTwist = CSng(Me.txtViewTwist.Text)
-            Case "txtViewSize" : If IsNumeric(Me.txtViewSize.Text) Then wT.ViewSize = CSng(Me.txtViewSize.Text)
+            Case "txtCameraX" : If IsNumeric(Me.txtCameraX.Text) Then SelectedView.CameraX = CSng(Me.txtCameraX.Text)
+            Case "txtCameraY" : If IsNumeric(Me.txtCameraY.Text) Then SelectedView.CameraY = CSng(Me.txtCameraY.Text)
+            Case "txtCameraZ" : If IsNumeric(Me.txtCameraZ.Text) Then SelectedView.CameraZ = CSng(Me.txtCameraZ.Text)
+            Case "txtTargetX" : If IsNumeric(Me.txtTargetX.Text) Then SelectedView.TargetX = CSng(Me.txtTargetX.Text)
+            Case "txtTargetY" : If IsNumeric(Me.txtTargetY.Text) Then SelectedView.TargetY = CSng(Me.txtTargetY.Text)
+            Case "txtTargetZ" : If IsNumeric(Me.txtTargetZ.Text) Then SelectedView.TargetZ = CSng(Me.txtTargetZ.Text)
+            Case "txtViewTwist" : If IsNumeric(Me.txtViewTwist.Text) Then SelectedView.ViewTwist = CSng(Me.txtViewTwist.Text)
+            Case "txtViewSize" : If IsNumeric(Me.txtViewSize.Text) Then SelectedView.ViewSize = CSng(Me.txtViewSize.Text)
 
             Case "txtAlbumName"
                 Me.CurrentGroupAlbum.AlbumName = Me.txtAlbumName.Text

@@ -460,9 +460,9 @@ Friend Class tarpMinMaxDataSet_Properties_New
     ''' dialog opened.
     ''' </summary>
     Private Sub tarpDataSet_Properties_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
-        Dim Cycle_End_Found As Boolean
+        Dim Cycle_Start_Found As Boolean
         Dim i, OutPutTimeStepCounter As Integer
-        Cycle_End_Found = False
+        Cycle_Start_Found = False
 
         With CurrentDataSet
             .SheetName = Me.UserSheetName.Text
@@ -523,14 +523,14 @@ Friend Class tarpMinMaxDataSet_Properties_New
             ' 9. If nothing is selected, the previous LastCycleStart and LastCycleEnd are kept.
             For i = 0 To Me.Last_Orbit_Definition.Items.Count - 1
                 If Me.Last_Orbit_Definition.GetSelected(i) And Me.Timestep_List.GetSelected(i) Then
-                    If Not Cycle_End_Found Then
+                    If Not Cycle_Start_Found Then
                         .LastCycleStart = i
-                        Cycle_End_Found = True
+                        Cycle_Start_Found = True
                     End If
                     .LastCycleEnd = i
                 End If
             Next i
-            Cycle_End_Found = False
+            Cycle_Start_Found = False
 
             With CurrentDataSet
                 .SheetName = Me.UserSheetName.Text
