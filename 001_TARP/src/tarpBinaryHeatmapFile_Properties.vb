@@ -117,7 +117,6 @@ Public Class tarpBinaryHeatmapFile_Properties
 						FilterByTimesteps.SetSelected(TimeStepIndex, CurrentBHF.Temps.OutputTimeStepsBool(TimeStepIndex))
 					End If
 				Next
-				Initializing = True
 				AvailableNodesAndGroups.Items.Clear()
 				Dim GroupIndex As Integer
 				Dim i1 As Integer
@@ -211,10 +210,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 				CurrentBHF.BoundaryNodes(1) = "SPACE.1"
 				CurrentBHF.BoundaryNodes(2) = "SPACE.9999"
 				CurrentBHF.BoundaryNodes(3) = "SPACE.99999"
-			Else
 			End If
-		Else
-
 		End If
 		Initializing = False
 	End Sub
@@ -260,12 +256,12 @@ Public Class tarpBinaryHeatmapFile_Properties
 	''' The path from the matching text box is opened with the preferred text editor.
 	''' </summary>
 	Private Sub FileView_Click(sender As System.Object, e As System.EventArgs) Handles OutputFileView.Click, InputFileView.Click
-		Dim VarEXE As String
+		Dim FileName As String
 
-		If sender.Name = "InputFileView" Then VarEXE = InputFile.Text
-		If sender.Name = "OutputFileView" Then VarEXE = OutputFile.Text
+		If sender.Name = "InputFileView" Then FileName = InputFile.Text
+		If sender.Name = "OutputFileView" Then FileName = OutputFile.Text
 
-		OpenInProgram(VarEXE, tarpPreference.TextEditorPath, "")
+		OpenInProgram(FileName, tarpPreference.TextEditorPath, "")
 	End Sub
 
 	''' <summary>
@@ -519,8 +515,7 @@ Public Class tarpBinaryHeatmapFile_Properties
 	''' The button reuses the key handler by passing a synthetic Delete key.
 	''' </summary>
 	Private Sub RemoveFromNodeFilter_Click(sender As System.Object, e As System.EventArgs) Handles RemoveFromNodeFilter.Click
-		Dim Args As New System.Windows.Forms.KeyEventArgs(Keys.Delete)
-		RemoveFromNodeFilter_KeyUp(FilterByNodes, Args)
+		RemoveFromNodeFilter_KeyUp(FilterByNodes, New System.Windows.Forms.KeyEventArgs(Keys.Delete))
 	End Sub
 
 	Private Sub AddToBoundaries_Click(sender As System.Object, e As System.EventArgs) Handles AddToBoundaries.Click
@@ -565,15 +560,13 @@ Public Class tarpBinaryHeatmapFile_Properties
 	End Sub
 
 	Private Sub RemoveFromBoundaries_Click(sender As System.Object, e As System.EventArgs) Handles RemoveFromBoundaries.Click
-		Dim Args As New System.Windows.Forms.KeyEventArgs(Keys.Delete)
-		RemoveFromBoundaries_KeyUp(Boundaries, Args)
+		RemoveFromBoundaries_KeyUp(Boundaries, New System.Windows.Forms.KeyEventArgs(Keys.Delete))
 	End Sub
 
 	Private Sub Filter_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Filter.KeyUp
 		Dim tNodeRange As New Common.NodeRange
 
-		' Keys.Enter has the value 13, so both tests accept the same key.
-		If e.KeyCode = 13 Or e.KeyCode = Windows.Forms.Keys.Enter Then
+		If e.KeyCode = Windows.Forms.Keys.Enter Then
 			tNodeRange.StoreRange(Filter.Text.ToUpper, Nothing)
 			' A range that StoreRange cannot parse leaves the available list unchanged.
 			If tNodeRange.TextRange = "Error" Then Exit Sub

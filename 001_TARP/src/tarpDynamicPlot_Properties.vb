@@ -310,13 +310,12 @@ Friend Class tarpDynamicPlot_Properties
     Public Sub SavePlot()
         Dim I As Integer
         If SeriesPropertyChanged And Not IsNothing(Series_List.Tag) Then
-            Dim P As String = Series_List.Tag.ToString
             Dim M() As String
             Dim C As Integer
             ' The tag starts with a comma, so the loop skips the first field. ",0,2" updates
             ' SeriesData(1) and SeriesData(3), because SeriesData is 1-based and the list is
             ' 0-based.
-            M = ParseString(P, ",", C, True)
+            M = ParseString(Series_List.Tag.ToString, ",", C, True)
             For I = 1 To C - 1
                 UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(M(I)) + 1))
             Next
@@ -492,7 +491,7 @@ EventExitSub:
                     Else
                         SeriesData.MarkerSize = 3
                     End If
-                Case 7 : SeriesData.MarkerShadow = CBool(IIf(Shadow.CheckState = 1, True, False))
+                Case 7 : SeriesData.MarkerShadow = CBool(IIf(Shadow.CheckState = CheckState.Checked, True, False))
                 Case 8
                     If IsNumericPlus(Marker_Freq.Text) AndAlso CDbl(Marker_Freq.Text) >= -0.5 AndAlso CDbl(Marker_Freq.Text) < 255.5 Then
                         SeriesData.MarkerFrequency = CByte(Marker_Freq.Text)
@@ -501,12 +500,12 @@ EventExitSub:
                     End If
                 Case 9 : SeriesData.SourceSheetName = Source.Text
                 ' A checked Secondary_Axis box means PrimaryAxis is False.
-                Case 10 : SeriesData.PrimaryAxis = CBool(IIf(Secondary_Axis.CheckState = 1, False, True))
+                Case 10 : SeriesData.PrimaryAxis = CBool(IIf(Secondary_Axis.CheckState = CheckState.Checked, False, True))
                 Case 11 : SeriesData.LabelText = LabelText.Text
                 ' CByte of True is 255, so an unchecked "Show in Legend" stores 255, not 1. A
                 ' checked box stores 0. Readers must test for nonzero, as UpdateFormFromSeries
                 ' does.
-                Case 12 : SeriesData.DontShowInLegend = CByte(CBool(IIf(ShowInLegend.CheckState = 1, 0, 1)))
+                Case 12 : SeriesData.DontShowInLegend = CByte(CBool(IIf(ShowInLegend.CheckState = CheckState.Checked, 0, 1)))
             End Select
         Next I
 
@@ -607,26 +606,25 @@ EventExitSub:
         Dim I As Integer
         Dim S() As String
         Dim C As Integer
-        Dim HasUnknown As Boolean = False
+        Dim FirstShown As Boolean = False
         ' Pending edits go to the previously selected series before the tag is rebuilt below.
         ' After the rebuild, those indexes are gone.
         If SeriesPropertyChanged Then
             'Save changes to any selected series
             If Not IsNothing(Series_List.Tag) Then
-                Dim P As String = Series_List.Tag.ToString
-                S = ParseString(P, ",", C, True)
+                S = ParseString(Series_List.Tag.ToString, ",", C, True)
                 For I = 1 To C - 1
                     UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(S(I)) + 1))
                 Next
             End If
         End If
         Series_List.Tag = ""
-        HasUnknown = False
+        FirstShown = False
         For I = 0 To Series_List.Items.Count - 1
             If Series_List.GetSelected(I) = True Then
-                If HasUnknown = False Then
+                If FirstShown = False Then
                     'Update the form based on the first selected series
-                    HasUnknown = True
+                    FirstShown = True
                     ' The controls show only the first selected series. On the next save, every
                     ' selected series receives the form's values.
                     UpdateFormFromSeries(CurrentPlot.SeriesData(I + 1))
@@ -661,13 +659,13 @@ EventExitSub:
         SeriesPropertyChanged = True
         PlotChanged = True
         Dim I As Integer
-        Dim HasPrimary As Boolean = CBool(IIf(Secondary_Axis.CheckState = System.Windows.Forms.CheckState.Unchecked, False, True))
+        Dim SecondaryAxisIsSelected As Boolean = CBool(IIf(Secondary_Axis.CheckState = System.Windows.Forms.CheckState.Unchecked, False, True))
         InSeriesListSelection = True
         For I = 0 To Series_List.Items.Count - 1
             If Series_List.GetSelected(I) = True Then
                 Series_List.Items(I) = CurrentPlot.SeriesData(I + 1).SourceSheetName & ":" & CurrentPlot.SeriesData(I + 1).NodeNo & IIf(Secondary_Axis.CheckState = System.Windows.Forms.CheckState.Unchecked, " (Pri)", " (Sec)").ToString
             ElseIf CurrentPlot.SeriesData(I + 1).PrimaryAxis = False Then
-                HasPrimary = True
+                SecondaryAxisIsSelected = True
             End If
         Next
         InSeriesListSelection = False

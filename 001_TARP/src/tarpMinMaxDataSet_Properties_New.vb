@@ -460,9 +460,9 @@ Friend Class tarpMinMaxDataSet_Properties_New
     ''' dialog opened.
     ''' </summary>
     Private Sub tarpDataSet_Properties_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
-        Dim Cycle_End_Found As Boolean
+        Dim Cycle_Start_Found As Boolean
         Dim i, OutPutTimeStepCounter As Integer
-        Cycle_End_Found = False
+        Cycle_Start_Found = False
 
         With CurrentDataSet
             .SheetName = Me.UserSheetName.Text
@@ -523,15 +523,14 @@ Friend Class tarpMinMaxDataSet_Properties_New
             ' 9. If nothing is selected, the previous LastCycleStart and LastCycleEnd are kept.
             For i = 0 To Me.Last_Orbit_Definition.Items.Count - 1
                 If Me.Last_Orbit_Definition.GetSelected(i) And Me.Timestep_List.GetSelected(i) Then
-                    If Not Cycle_End_Found Then
+                    If Not Cycle_Start_Found Then
                         .LastCycleStart = i
-                        Cycle_End_Found = True
+                        Cycle_Start_Found = True
                     End If
                     .LastCycleEnd = i
                 End If
             Next i
-            Cycle_End_Found = False
-            Dim e As New System.EventArgs
+            Cycle_Start_Found = False
 
             With CurrentDataSet
                 .SheetName = Me.UserSheetName.Text
@@ -551,7 +550,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
                 ' may have changed. Get_Nodes is passed as the sender, together with a new
                 ' EventArgs.
                 tarpGlobals.MainForm.Working_Node_List.Items.Clear()
-                tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, e)
+                tarpGlobals.MainForm.PopulateWorkingNodeList(tarpGlobals.MainForm.Get_Nodes, New System.EventArgs)
             End With
 
             'Timestep processing constants
@@ -796,11 +795,6 @@ Err_Renamed:
         Val_Conversion2.Visible = False
         Param2_From.Visible = False
         Param2_To.Visible = False
-
-        With CurrentDataSet
-            If Not (.SourceFormat = Mid(UserFormat.Text, 1, InStr(1, UserFormat.Text, "-", CompareMethod.Text) - 1) And .SourceParameter = Mid(UserFormat.Text, InStr(1, UserFormat.Text, "-", CompareMethod.Text) + 1)) Then
-            End If
-        End With
 
         With CurrentDataSet
             ' Mid and InStr split at the first "-". For example, "TSS-Q""" gives "TSS" and Q".

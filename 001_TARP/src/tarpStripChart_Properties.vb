@@ -62,7 +62,7 @@ Friend Class tarpStripChart_Properties
     Private Sub tarpPlot_Properties_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Initializing = True
         Dim I As Integer
-        Dim NodeCount As Boolean
+        Dim HasSecondary As Boolean
         Dim left_pos_plus_width As Long
         Dim top_pos_plus_height As Long
         Dim HasProgressBar As Boolean = False
@@ -247,10 +247,10 @@ Friend Class tarpStripChart_Properties
             Marker_BackColor.Items.Add(ColorNames(I))
         Next I
         Marker_BackColor.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
-        NodeCount = False
+        HasSecondary = False
         Series_List.Items.Clear()
         For I = 1 To CurrentPlot.SeriesData.GetUpperBound(0) 'For each series, add the source variable and the node number to the list
-            If CurrentPlot.SeriesData(I).PrimaryAxis = False Then NodeCount = True
+            If CurrentPlot.SeriesData(I).PrimaryAxis = False Then HasSecondary = True
             Series_List.Items.Add(CurrentPlot.SeriesData(I).SourceSheetName & ":" & CurrentPlot.SeriesData(I).NodeNo & " (" & CurrentPlot.SeriesData(I).ChartLocation.ToString & ")")
         Next I
         ' Selecting the first row runs Series_List_SelectedIndexChanged. That fills the series
@@ -327,9 +327,7 @@ Friend Class tarpStripChart_Properties
 		' Only the rows recorded in Series_List.Tag are written back. Series that were never
 		' selected keep their stored values.
 		If SeriesPropertyChanged And Not IsNothing(Series_List.Tag) Then
-            Dim argString1 As String = Series_List.Tag.ToString
-            Dim argc As Boolean = True
-            Parts = Common.ParseString(argString1, ",", K, argc)
+            Parts = Common.ParseString(Series_List.Tag.ToString, ",", K, True)
 			' The loop starts at 1 and adds 1 to each index to match the 1-based SeriesData.
 			For I = 1 To K - 1
                 UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(I)) + 1))
@@ -605,15 +603,13 @@ Exit_here:
 
         Dim I As Integer
 		Dim Parts() As String
-		Dim OK As Boolean
+		Dim FirstShown As Boolean
         ' This must run before Tag is reset below, because Tag still holds the rows that were on
         ' screen when the edits were made.
         If SeriesPropertyChanged Then 'The previously-selected series properties have changed, so record them in the major structure before moving on to the new stuff. 10/3/2014
             If Not IsNothing(Series_List.Tag) Then
-                Dim argString1 As String = Series_List.Tag.ToString
-                Dim argc As Boolean = True
                 Dim K As Integer
-                Parts = Common.ParseString(argString1, ",", K, argc)
+                Parts = Common.ParseString(Series_List.Tag.ToString, ",", K, True)
                 For I = 1 To K - 1
                     UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(I)) + 1))
                 Next I
@@ -621,11 +617,11 @@ Exit_here:
         End If
 
         Series_List.Tag = ""
-        OK = False
+        FirstShown = False
 		For I = 0 To Series_List.Items.Count - 1
 			If Series_List.GetSelected(I) Then
-				If Not OK Then
-					OK = True
+				If Not FirstShown Then
+					FirstShown = True
 					' Only the first selected series fills the controls. On save, every selected
 					' row gets the same control values, so a multi-selection edits all of them at
 					' once.
@@ -843,10 +839,8 @@ Exit_here:
         Dim K, Start As Integer
         ' Pending edits of the selected series are written while the rows in Tag still match.
         If SeriesPropertyChanged AndAlso Not IsNothing(CurrentPlot) AndAlso Not IsNothing(Series_List.Tag) Then
-            Dim argString1 As String = Series_List.Tag.ToString
-            Dim argc As Boolean = True
             Dim N As Integer
-            Dim Parts() As String = Common.ParseString(argString1, ",", N, argc)
+            Dim Parts() As String = Common.ParseString(Series_List.Tag.ToString, ",", N, True)
             For K = 1 To N - 1
                 UpdateSeriesFromForm(CurrentPlot.SeriesData(CInt(Parts(K)) + 1))
             Next K
