@@ -110,7 +110,7 @@ Line1:
                     For i = 0 To CoverData.Groups.Count - 1
                         If TempTree.SelectedNode.Text = CoverData.Groups.Item(i).GroupName Then
                             GroupSelected = TempTree.SelectedNode.Text
-                            GroupLevel = SubstringCount(TempTree.SelectedNode.FullPath, CStr("\"))
+                            GroupLevel = SubstringCount(TempTree.SelectedNode.FullPath, "\")
                             Exit For
                         End If
                     Next
@@ -125,7 +125,7 @@ Line1:
                     For i = 0 To CoverData.Groups.Count - 1
                         If TempTree.SelectedNode.Text = CoverData.Groups.Item(i).GroupName Then
                             SuperGroupSelected = TempTree.SelectedNode.Text
-                            SuperGroupLevel = SubstringCount(TempTree.SelectedNode.FullPath, CStr("\"))
+                            SuperGroupLevel = SubstringCount(TempTree.SelectedNode.FullPath, "\")
                             Exit For
                         End If
                     Next

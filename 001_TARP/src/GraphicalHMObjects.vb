@@ -108,7 +108,7 @@ ErrorExit:
             Next
             ' If no Exit For was hit, j equals Count, so no box has the BoxStart name. A BoxStart
             ' of Nothing also ends here, because its loop never exits early.
-            If j = CInt(HMBoxes.Count) Then
+            If j = HMBoxes.Count Then
                 OK = False
             Else
                 ' BoxEnd
@@ -120,7 +120,7 @@ ErrorExit:
                         If HMConnectors(i).BoxEnd = HMBoxes(j).Name Then Exit For
                     End If
                 Next
-                If j = CInt(HMBoxes.Count) Then OK = False
+                If j = HMBoxes.Count Then OK = False
             End If
             If Not OK Then
                 HMConnectors.RemoveAt(i)

@@ -236,7 +236,7 @@ Public Class coverPlot_Properties
             Me.Height = Me.Height + StatBar.Height
         End If
         Me.Width = CInt(MaxX + 20 + 10)
-        If Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedSingle Then Me.Width = CInt(Me.Width - 10)
+        If Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedSingle Then Me.Width = Me.Width - 10
 
 #Region "Axis Definition"
         XMin.Text = LocalX.StartValue
