@@ -160,7 +160,7 @@ Line1:
             ' and 11 to 15 for supergroup levels 1 to 5.
             If SubmodelSelected <> "" Then
                 CurNodeOrGroup = SubmodelSelected
-                CurSelectionType = 1
+                CurSelectionType = tarpSelectionType.TARPSub
             ElseIf GroupSelected <> "" Then
                 CurNodeOrGroup = GroupSelected
                 CurSelectionType = 1 + GroupLevel
@@ -169,7 +169,7 @@ Line1:
                 CurSelectionType = 10 + SuperGroupLevel
             Else
                 CurNodeOrGroup = NodeSelected
-                CurSelectionType = 0
+                CurSelectionType = tarpSelectionType.TARPNode
             End If
 
             ' Picking the same item as last time returns without redrawing. Each kind of selection

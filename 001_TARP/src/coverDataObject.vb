@@ -1194,7 +1194,7 @@ Partial Public Class coverDataObject
         ' Trailer layout: byte 19, then four records in fixed order: output, input, environment
         ' heat, radk. Each record is a 2048-character path string, an 8-byte Long size and a
         ' date-time string.
-        cvrWriter.Write(CByte(19))
+        cvrWriter.Write(CByte(BFDataId.BF_FileRecord))
 
         ' Unlike the other three sources, OutputFile has no placeholder branch; its size and write
         ' time are read directly.
