@@ -45,7 +45,6 @@ Public Class coverPlotBuilder
             cmbGroupI.Visible = False
             cmbGroupJ.Visible = False
 
-            cmbDataType.Items.Clear()
             With cmbDataType
                 .Items.Clear()
                 If IncludeTemps Then .Items.Add("Temperature")

@@ -450,7 +450,6 @@ Public Class coverPlot_Properties
             cmbSubmodelJ.Visible = False
             cmbGroupI.Visible = False
             cmbGroupJ.Visible = False
-            cmbDataType.Items.Clear()
             With cmbDataType
                 .Items.Clear()
                 If IncludeTemps Then .Items.Add("Temperature")
