@@ -129,7 +129,7 @@ ErrorExit:
 
 
         ' Probably caused by clicking on the wrong group and the objects were not drawn
-        If -(Me.HMBoxes.Count = 0) Or -(Me.HMConnectors.Count = 0) Then
+        If Me.HMBoxes.Count = 0 Or Me.HMConnectors.Count = 0 Then
             MsgBox("Please ensure that intended Graphical HeatMap is selected..." & vbCrLf & _
                     "No objects were found in current Graphical HeatMap" & vbCrLf & _
                     "This often occurs when the selected group exists at a higher level")
