@@ -36,7 +36,7 @@ Public Class coverPlotBuilder
     ''' Each kind shows its own I/J boxes and data types. Node leaves out Min and Max Temperature,
     ''' and Submodel leaves out Backload and Eq Sink.
     ''' </summary>
-    Private Sub chkSubmodel_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoNode.Click, rdoSubmodel.Click, rdoGroup.Click
+    Private Sub rdoNodeSubmodelGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoNode.Click, rdoSubmodel.Click, rdoGroup.Click
         If sender.name = "rdoNode" Then
             cmbNodeI.Visible = True
             cmbNodeJ.Visible = True
@@ -248,7 +248,7 @@ Public Class coverPlotBuilder
         Select Case Pieces(0)
             Case "Nod"
                 ' Setting Checked in code does not raise the Click event that
-                ' chkSubmodel_CheckedChanged handles, so visibility is set here by hand and the
+                ' rdoNodeSubmodelGroup_Click handles, so visibility is set here by hand and the
                 ' data type list is not rebuilt.
                 rdoNode.Checked = True
                 cmbNodeI.Visible = True

@@ -150,7 +150,7 @@ Public Class coverPlot_Properties
         End If
 
         ' Group is the starting mode, so this list matches the Group branch of
-        ' chkSubmodel_CheckedChanged.
+        ' rdoNodeSubmodelGroup_Click.
         rdoGroup.Checked = True
         With cmbDataType
             .Items.Clear()
@@ -441,7 +441,7 @@ Public Class coverPlot_Properties
     ''' Wired to Click on the three radio buttons, not to CheckedChanged. The data types differ per
     ''' mode: Node omits Min and Max Temperature, and Submodel omits Backload and Eq Sink.
     ''' </summary>
-    Private Sub chkSubmodel_CheckedChanged(sender As Object, e As EventArgs) Handles rdoNode.Click, rdoSubmodel.Click, rdoGroup.Click
+    Private Sub rdoNodeSubmodelGroup_Click(sender As Object, e As EventArgs) Handles rdoNode.Click, rdoSubmodel.Click, rdoGroup.Click
 
         If sender.name = "rdoNode" Then
             cmbNodeI.Visible = True
