@@ -259,7 +259,7 @@ Public Class coverPlot_Properties
         ' The secondary division is derived so its ticks line up with the primary ones. For
         ' example, Y 0..100 by 20 gives 5 divisions, so SecY 0..500 gets a division of 500/5 =
         ' 100. SecYMajor is disabled in the designer, so it is only ever set here and in
-        ' SecYMax_Validated.
+        ' YMajor_Validated.
         If Radio5 <> 0 And Radio2 <> Radio1 Then SecYMajor.Text = Format((Radio4 - Radio3) / ((Radio2 - Radio1) / Radio5), "0.0####")
 
         ' Load the plot series list box
@@ -381,11 +381,11 @@ Public Class coverPlot_Properties
     End Sub
 
     ''' <summary>
-    ''' Runs when YMajor is validated, despite its name, and recomputes the secondary division with
+    ''' Runs when YMajor is validated and recomputes the secondary division with
     ''' the same formula as Load. Non-numeric fields take ±99999, and the recompute is skipped when
     ''' any bound is at its fallback.
     ''' </summary>
-    Private Sub SecYMax_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles YMajor.Validated
+    Private Sub YMajor_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles YMajor.Validated
         Dim Radio1, Radio2, Radio3, Radio4, Radio5 As Single
         If IsNumeric(YMin.Text) Then
             Radio1 = CSng(YMin.Text)
