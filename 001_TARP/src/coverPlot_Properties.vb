@@ -249,18 +249,18 @@ Public Class coverPlot_Properties
         SecYMax.Text = LocalY2.EndValue
         SecYMajor.Text = LocalY2.MajorDivision
         PlotTitle.Text = OldPlot.PlotTitle
-        Dim Radio1, Radio2, Radio3, Radio4, Radio5 As Single
+        Dim YMinValue, YMaxValue, SecYMinValue, SecYMaxValue, YMajorValue As Single
         Dim plabel As String
-        Radio1 = CSng(YMin.Text)
-        Radio2 = CSng(YMax.Text)
-        Radio3 = CSng(SecYMin.Text)
-        Radio4 = CSng(SecYMax.Text)
-        Radio5 = CSng(YMajor.Text)
+        YMinValue = CSng(YMin.Text)
+        YMaxValue = CSng(YMax.Text)
+        SecYMinValue = CSng(SecYMin.Text)
+        SecYMaxValue = CSng(SecYMax.Text)
+        YMajorValue = CSng(YMajor.Text)
         ' The secondary division is derived so its ticks line up with the primary ones. For
         ' example, Y 0..100 by 20 gives 5 divisions, so SecY 0..500 gets a division of 500/5 =
         ' 100. SecYMajor is disabled in the designer, so it is only ever set here and in
         ' YMajor_Validated.
-        If Radio5 <> 0 And Radio2 <> Radio1 Then SecYMajor.Text = Format((Radio4 - Radio3) / ((Radio2 - Radio1) / Radio5), "0.0####")
+        If YMajorValue <> 0 And YMaxValue <> YMinValue Then SecYMajor.Text = Format((SecYMaxValue - SecYMinValue) / ((YMaxValue - YMinValue) / YMajorValue), "0.0####")
 
         ' Load the plot series list box
         lstSeries.Items.Clear()
@@ -386,31 +386,31 @@ Public Class coverPlot_Properties
     ''' any bound is at its fallback.
     ''' </summary>
     Private Sub YMajor_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles YMajor.Validated
-        Dim Radio1, Radio2, Radio3, Radio4, Radio5 As Single
+        Dim YMinValue, YMaxValue, SecYMinValue, SecYMaxValue, YMajorValue As Single
         If IsNumeric(YMin.Text) Then
-            Radio1 = CSng(YMin.Text)
+            YMinValue = CSng(YMin.Text)
         Else
-            Radio1 = CSng(-99999)
+            YMinValue = CSng(-99999)
         End If
         If IsNumeric(YMax.Text) Then
-            Radio2 = CSng(YMax.Text)
+            YMaxValue = CSng(YMax.Text)
         Else
-            Radio2 = 99999
+            YMaxValue = 99999
         End If
         If IsNumeric(SecYMin.Text) Then
-            Radio3 = CSng(SecYMin.Text)
+            SecYMinValue = CSng(SecYMin.Text)
         Else
-            Radio3 = CSng(-99999)
+            SecYMinValue = CSng(-99999)
         End If
         If IsNumeric(SecYMax.Text) Then
-            Radio4 = CSng(SecYMax.Text)
+            SecYMaxValue = CSng(SecYMax.Text)
         Else
-            Radio4 = 99999
+            SecYMaxValue = 99999
         End If
-        If Radio2 <> 99999 And Radio1 <> -99999 And Radio4 <> 99999 And Radio3 <> -99999 And IsNumeric(YMajor.Text) Then
+        If YMaxValue <> 99999 And YMinValue <> -99999 And SecYMaxValue <> 99999 And SecYMinValue <> -99999 And IsNumeric(YMajor.Text) Then
 
-            Radio5 = CSng(YMajor.Text)
-            SecYMajor.Text = Format((Radio4 - Radio3) / ((Radio2 - Radio1) / Radio5), "0.0####")
+            YMajorValue = CSng(YMajor.Text)
+            SecYMajor.Text = Format((SecYMaxValue - SecYMinValue) / ((YMaxValue - YMinValue) / YMajorValue), "0.0####")
 
         End If
 
