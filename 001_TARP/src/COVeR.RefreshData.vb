@@ -576,9 +576,9 @@ line4:
             Progress = "Adding data to [HeatFlowGrid] - Done Calculating"
             Dim ApplyMatrixHeaders As Boolean = False
             Dim NewRow() As String
-            Dim HeatFlowGrid2() As DataGridViewTextBoxColumn
-            Dim HeatFlowEndIndex As Integer
-            Dim HeatFlowRowsIndex As Integer
+            Dim HeatFlowColumns() As DataGridViewTextBoxColumn
+            Dim StartCol As Integer
+            Dim EndCol As Integer
             Dim EnvData(,) As String
             Dim GrpIndex As Integer
             Dim k As Integer
@@ -588,51 +588,51 @@ line5:
                     ReDim NewRow(CoverData.BHF.HeatFlowData.GetUpperBound(1))
                 ElseIf i = 0 And DataView = 1 And PlotDataGrid.CurrentCell.RowIndex - 6 > -1 Then
 
-                    HeatFlowEndIndex = 5
-                    HeatFlowRowsIndex = 0
+                    StartCol = 5
+                    EndCol = 0
 
                     If ShowT.Checked = True Then
                         ' The selected timestep's columns start at 5 plus the timestep index once
                         ' for each quantity shown. For timestep 3 with T and Q checked,
-                        ' HeatFlowEndIndex = 5+3+3 = 11 and two columns are copied.
-                        HeatFlowEndIndex = HeatFlowEndIndex + PlotDataGrid.CurrentCell.RowIndex - 6
-                        HeatFlowRowsIndex = HeatFlowRowsIndex + 1
+                        ' StartCol = 5+3+3 = 11 and two columns are copied.
+                        StartCol = StartCol + PlotDataGrid.CurrentCell.RowIndex - 6
+                        EndCol = EndCol + 1
                     End If
                     If ShowG.Checked = True Then
-                        HeatFlowEndIndex = HeatFlowEndIndex + PlotDataGrid.CurrentCell.RowIndex - 6
-                        HeatFlowRowsIndex = HeatFlowRowsIndex + 1
+                        StartCol = StartCol + PlotDataGrid.CurrentCell.RowIndex - 6
+                        EndCol = EndCol + 1
                     End If
                     If ShowQ.Checked = True Then
-                        HeatFlowEndIndex = HeatFlowEndIndex + PlotDataGrid.CurrentCell.RowIndex - 6
-                        HeatFlowRowsIndex = HeatFlowRowsIndex + 1
+                        StartCol = StartCol + PlotDataGrid.CurrentCell.RowIndex - 6
+                        EndCol = EndCol + 1
                     End If
                     ' A "Bij" label at (6,5) means an extra leading column, so the output row and
                     ' the grid both get one more column.
                     If CoverData.BHF.HeatFlowData(6, 5) = "Bij" Then
-                        ReDim NewRow(5 + HeatFlowRowsIndex)
+                        ReDim NewRow(5 + EndCol)
                         ApplyMatrixHeaders = True
-                        ReDim Preserve HeatFlowGrid2(5 + HeatFlowRowsIndex)
+                        ReDim Preserve HeatFlowColumns(5 + EndCol)
                     Else
-                        ReDim NewRow(4 + HeatFlowRowsIndex)
+                        ReDim NewRow(4 + EndCol)
                         ApplyMatrixHeaders = False
-                        ReDim Preserve HeatFlowGrid2(4 + HeatFlowRowsIndex)
+                        ReDim Preserve HeatFlowColumns(4 + EndCol)
                     End If
                     'add cols to grid
-                    For j = 0 To HeatFlowGrid2.GetUpperBound(0)
-                        HeatFlowGrid2(j) = New DataGridViewTextBoxColumn
-                        HeatFlowGrid2(j).FillWeight = 1
-                        HeatFlowGrid2(j).HeaderText = ""
-                        HeatFlowGrid2(j).Name = ""
+                    For j = 0 To HeatFlowColumns.GetUpperBound(0)
+                        HeatFlowColumns(j) = New DataGridViewTextBoxColumn
+                        HeatFlowColumns(j).FillWeight = 1
+                        HeatFlowColumns(j).HeaderText = ""
+                        HeatFlowColumns(j).Name = ""
                     Next
                     ' In the single-timestep view the grid columns are rebuilt on the first data
                     ' row, before any row is added.
                     HeatFlowGrid.Columns.Clear()
-                    HeatFlowGrid.Columns.AddRange(HeatFlowGrid2)
+                    HeatFlowGrid.Columns.AddRange(HeatFlowColumns)
 
-                    If ApplyMatrixHeaders = True Then HeatFlowEndIndex += 1
-                    ' After this, HeatFlowRowsIndex is the last source column, not a count. In the
+                    If ApplyMatrixHeaders = True Then StartCol += 1
+                    ' After this, EndCol is the last source column, not a count. In the
                     ' example above it becomes 11+2-1 = 12.
-                    HeatFlowRowsIndex = HeatFlowEndIndex + HeatFlowRowsIndex - 1
+                    EndCol = StartCol + EndCol - 1
 
                 Else
                     Dim FirstTimestepIndex As Byte = 1
@@ -1065,7 +1065,7 @@ line5:
                                 NewRow(j) = TempRowData
                             End If
                         Else 'only one time step
-                            If j >= HeatFlowEndIndex And j <= HeatFlowRowsIndex Then
+                            If j >= StartCol And j <= EndCol Then
                                 'we have reached the selected timestep # column - add values as is
                                 TempRowData = CoverData.BHF.HeatFlowData(i, j)
                                 If IsNumeric(CoverData.BHF.HeatFlowData(i, j)) = True Then
@@ -1099,22 +1099,22 @@ line5:
                                     End If
                                 End If
                                 If IsNothing(CoverData.BHF.HeatFlowData(i, j)) Then
-                                    ' The source columns HeatFlowEndIndex..HeatFlowRowsIndex go
+                                    ' The source columns StartCol..EndCol go
                                     ' into the last slots of NewRow. With timestep 3 and T and Q
                                     ' shown, source columns 11 and 12 land in slots 6-1=5 and 6.
-                                    NewRow(NewRow.GetUpperBound(0) - (HeatFlowRowsIndex - j)) = ""
+                                    NewRow(NewRow.GetUpperBound(0) - (EndCol - j)) = ""
                                 ElseIf CoverData.BHF.HeatFlowData(1, 3) = "Temp/Source:" And (j = 0 Or i = 0) Then
-                                    NewRow(NewRow.GetUpperBound(0) - (HeatFlowRowsIndex - j)) = TempRowData
+                                    NewRow(NewRow.GetUpperBound(0) - (EndCol - j)) = TempRowData
                                 ElseIf IsNumeric(CoverData.BHF.HeatFlowData(i, j)) Then
                                     If CDbl(CoverData.BHF.HeatFlowData(i, j)) = 0 Then
-                                        NewRow(NewRow.GetUpperBound(0) - (HeatFlowRowsIndex - j)) = Format(CDbl(TempRowData), NewPref.DecimalFormat)
+                                        NewRow(NewRow.GetUpperBound(0) - (EndCol - j)) = Format(CDbl(TempRowData), NewPref.DecimalFormat)
                                     ElseIf Math.Abs(CDbl(Format(CDbl(TempRowData), NewPref.DecimalFormat))) > 0.00000001 Then
-                                        NewRow(NewRow.GetUpperBound(0) - (HeatFlowRowsIndex - j)) = Format(CDbl(TempRowData), NewPref.DecimalFormat)
+                                        NewRow(NewRow.GetUpperBound(0) - (EndCol - j)) = Format(CDbl(TempRowData), NewPref.DecimalFormat)
                                     Else
-                                        NewRow(NewRow.GetUpperBound(0) - (HeatFlowRowsIndex - j)) = Format(CDbl(TempRowData), NewPref.DecimalFormat & "E+00")
+                                        NewRow(NewRow.GetUpperBound(0) - (EndCol - j)) = Format(CDbl(TempRowData), NewPref.DecimalFormat & "E+00")
                                     End If
                                 Else
-                                    NewRow(NewRow.GetUpperBound(0) - (HeatFlowRowsIndex - j)) = TempRowData
+                                    NewRow(NewRow.GetUpperBound(0) - (EndCol - j)) = TempRowData
                                 End If
                             End If
                         End If
@@ -1249,7 +1249,7 @@ line6:
                 End If
             Next
             ' This selects the column for the chosen timestep in row 7, the first flow row, using
-            ' the same sum as HeatFlowEndIndex. For timestep 3 with T and G, the column is 5+3+3 =
+            ' the same sum as StartCol. For timestep 3 with T and G, the column is 5+3+3 =
             ' 11.
             RowIndex = PlotDataGrid.CurrentCell.RowIndex - 6
             If RowIndex > -1 And NewPref.ShowMatrixHeatFlows = 0 Then
