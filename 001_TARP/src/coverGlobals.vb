@@ -15,7 +15,7 @@ Public Module coverGlobals
     Public CoverFilename As String
 
     ''' <summary>
-    ''' Display unit factors, set from the unit combos (CoverMain.vb). Temperature also takes
+    ''' Display unit factors, set from the unit combos (TimeUnits_TextChanged). Temperature also takes
     ''' TemperatureOffset. SigmaMultiplier is the chosen Stefan-Boltzmann constant over SigmaVal.
     ''' Toffset is the absolute temperature offset LoadFile picks for radiation.
     ''' </summary>
