@@ -87,7 +87,6 @@ Public Class coverPlot_Properties
         Me.LocalXOrig = New Plotting.PlotAxis
         Me.LocalYOrig = New Plotting.PlotAxis
         Me.LocalY2Orig = New Plotting.PlotAxis
-        Me.OldPlot = New Plotting
         Me.OldPlot = Plot
         Me.NewPlot = Plot.Clone
         Me.LocalXOrig = Plot.XAxis.Clone
