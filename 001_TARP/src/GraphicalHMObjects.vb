@@ -108,7 +108,7 @@ ErrorExit:
             Next
             ' If no Exit For was hit, j equals Count, so no box has the BoxStart name. A BoxStart
             ' of Nothing also ends here, because its loop never exits early.
-            If j = CInt(HMBoxes.Count) Then
+            If j = HMBoxes.Count Then
                 OK = False
             Else
                 ' BoxEnd
@@ -120,7 +120,7 @@ ErrorExit:
                         If HMConnectors(i).BoxEnd = HMBoxes(j).Name Then Exit For
                     End If
                 Next
-                If j = CInt(HMBoxes.Count) Then OK = False
+                If j = HMBoxes.Count Then OK = False
             End If
             If Not OK Then
                 HMConnectors.RemoveAt(i)
@@ -129,7 +129,7 @@ ErrorExit:
 
 
         ' Probably caused by clicking on the wrong group and the objects were not drawn
-        If -(Me.HMBoxes.Count = 0) Or -(Me.HMConnectors.Count = 0) Then
+        If Me.HMBoxes.Count = 0 Or Me.HMConnectors.Count = 0 Then
             MsgBox("Please ensure that intended Graphical HeatMap is selected..." & vbCrLf & _
                     "No objects were found in current Graphical HeatMap" & vbCrLf & _
                     "This often occurs when the selected group exists at a higher level")
