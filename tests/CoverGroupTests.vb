@@ -349,7 +349,7 @@ Public Class CoverGroupTests
             Assert.Equal({"STRUCTURE", "SPACE"}, Names(Groups.Nodes))
             Assert.Equal({"PANELS", "BOXES"}, Names(Groups.Nodes(0).Nodes))
             Assert.Empty(Parameters.Nodes)
-            CType(tarpGlobals.MainForm, tarpMain).NewSession()
+            tarpGlobals.MainForm.NewSession()
             Assert.Empty(Groups.Nodes)
         Finally
             CloseCover(Cover)

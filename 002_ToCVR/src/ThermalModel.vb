@@ -609,7 +609,7 @@ ErrHandler:
             ' Counter is the number of conductors that passed the filter above. It equals the
             ' number of records written below as long as no selected conductor already had CondNo
             ' 0.
-            CVRWrite.Write(CInt(-Counter))
+            CVRWrite.Write(-Counter)
 
             CompareStr = ""
             ' Jumping to CleanUp closes the writer and stream and keeps whatever part of the block
@@ -660,14 +660,14 @@ ErrHandler:
                     ' loop, so these lookups find an entry. The byte written is the position in
                     ' the sorted list.
                     CVRWrite.Write(CType(BinarySearch(.tmmConductors(Index).Submodel, Submodels), Byte))
-                    CVRWrite.Write(CInt(.tmmConductors(Index).CondNo))
+                    CVRWrite.Write(.tmmConductors(Index).CondNo)
                     If .tmmConductors(Index).CondNo = 0 Then
                         Stop
                     End If
                     CVRWrite.Write(CType(BinarySearch(.tmmConductors(Index).SubmodelI, Submodels), Byte))
-                    CVRWrite.Write(CInt(.tmmConductors(Index).NodeI))
+                    CVRWrite.Write(.tmmConductors(Index).NodeI)
                     CVRWrite.Write(CType(BinarySearch(.tmmConductors(Index).SubmodelJ, Submodels), Byte))
-                    CVRWrite.Write(CInt(.tmmConductors(Index).NodeJ))
+                    CVRWrite.Write(.tmmConductors(Index).NodeJ)
                 End If
             Next
         End With

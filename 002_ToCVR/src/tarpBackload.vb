@@ -1083,7 +1083,7 @@ ErrorHandler:
                         ' the transient array. The final resize removes the unused last slot.
                         For Index2 = 1 To BLValueList.GetUpperBound(1)
                             OutputList(Index2 - 1) = BLValueList(Index, Index2)
-                            If CType(BLValueList(Index, Index2), Single) > NodeValue Then
+                            If BLValueList(Index, Index2) > NodeValue Then
                                 NodeValue = BLValueList(Index, Index2)
                             End If
                         Next
@@ -1091,7 +1091,7 @@ ErrorHandler:
                     Else
                         For Index2 = 0 To BLValueList.GetUpperBound(1)
                             OutputList(Index2) = BLValueList(Index, Index2)
-                            If CType(BLValueList(Index, Index2), Single) > NodeValue Then
+                            If BLValueList(Index, Index2) > NodeValue Then
                                 NodeValue = BLValueList(Index, Index2)
                             End If
                         Next
@@ -1144,7 +1144,7 @@ ErrorHandler:
                                 OutputList(TimeIndex - IIf(Heat1DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
 
                                 'Generate max value for this Node. We only add to output if != to 0
-                                If CType(Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex), Single) > NodeValue Then
+                                If Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then
                                     NodeValue = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 End If
                             Next
@@ -1187,7 +1187,7 @@ ErrorHandler:
                                 NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
                                 OutputList(TimeIndex - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 'Generate max value for this Node. We only add to output if != to 0
-                                If CType(Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex), Single) > NodeValue Then
+                                If Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then
                                     NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 End If
                             Next
@@ -1255,7 +1255,7 @@ ErrorHandler:
                     If Not (TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1) Then
                         NodeValue = 0
                         For TimeIndex = 0 To BLValueList.GetUpperBound(1)
-                            If CType(BLValueList(Index, TimeIndex), Single) > NodeValue Then NodeValue = BLValueList(Index, TimeIndex)
+                            If BLValueList(Index, TimeIndex) > NodeValue Then NodeValue = BLValueList(Index, TimeIndex)
                         Next
                         If NodeValue > 0.00000000000000000001 Then OutputTimeArrayNo = OutputTimeArrayNo + 1
                     End If
@@ -1352,8 +1352,8 @@ ErrorHandler:
                     ' The search stops at the first value above 1E-20, because one such value is
                     ' enough to include the node.
                     For TimeIndex = 0 To BLValueList.GetUpperBound(1)
-                        If CType(BLValueList(Index2, TimeIndex), Single) > NodeValue Then
-                            NodeValue = CType(BLValueList(Index2, TimeIndex), Single)
+                        If BLValueList(Index2, TimeIndex) > NodeValue Then
+                            NodeValue = BLValueList(Index2, TimeIndex)
                         End If
                         If NodeValue > 0.00000000000000000001 Then
                             Exit For
