@@ -795,9 +795,7 @@ ErrHandler:
                     End If
                 Loop
             End If
-            If IsNothing(InputStr) Then
-                InputStr = InputStr
-            Else
+            If Not IsNothing(InputStr) Then
                 ' Include keywords are matched case-insensitively after trimming: INCLUDE, INSERT,
                 ' $ADD and $INCLUDE. The include line itself is not copied to the output.
                 If (InputStr.ToUpper.Trim Like "INCLUDE*" Or _
@@ -1163,7 +1161,6 @@ ErrHandler:
                     tmmConductors.Add(CurrentSubmodel & NodeNum)
                     With tmmConductors(tmmConductors.Count - 1)
                         .CondNo = NodeNum
-                        .Submodel = CurrentSubmodel
                         .Submodel = CurrentSubmodel
                         If IsNumericPlus(BasicStr(1)) Then
                             .SubmodelI = CurrentSubmodel

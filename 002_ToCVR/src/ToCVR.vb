@@ -513,7 +513,6 @@ Module ToCVR
                 mytmm.ReadModel(True, True, True)
                 IsRunning = True
                 Console.WriteLine("Processing: " & TMMinfile & " for Network")
-                IsRunning = True
                 mytmm.WriteToBinaryFile(CoverFilename, FileBase.GetFile(CoverFilename).Size, Nothing, Nothing, True)
                 IsRunning = False
 
