@@ -880,7 +880,7 @@ ErrorHandler:
                             ' of interpolating.
                             If TempDataSet.TimeSteps(Index2) = "SS" Then
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + Heat1DataSet.GetDataPoint(NodeIndex, Heat1DataSet.SSIndex)
-                            ElseIf TempDataSet.TimeSteps(Index2) <> "SS" Then
+                            Else
                                 ' Transient columns interpolate the heat rate at the temperature
                                 ' file's time, so the two files need not share time steps.
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + InterpolateInHeatArray(NodeIndex, CSng(TempDataSet.TimeSteps(Index2)))
@@ -904,7 +904,7 @@ ErrorHandler:
                         If Index2 = TempDataSet.SSIndex Or Index2 >= TempDataSet.LastCycleStart And Index2 <= TempDataSet.LastCycleEnd Then
                             If TempDataSet.TimeSteps(Index2) = "SS" Then
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + Heat2DataSet.GetDataPoint(NodeIndex, Heat2DataSet.SSIndex)
-                            ElseIf TempDataSet.TimeSteps(Index2) <> "SS" Then
+                            Else
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + InterpolateInHeatArray(NodeIndex, CSng(TempDataSet.TimeSteps(Index2)), False)
                             End If
                             TimeIndex += 1
