@@ -455,7 +455,7 @@ ErrorHandler:
         Dim BackloadIndex As Integer
         Dim SinkValue As Single
         Dim BackloadValue As Single
-        Dim CheckHeatNodeIndex As Integer
+        Dim TempNodeIndexI As Integer
         Dim CheckSumIndex As Integer
         Dim TotalAverageT4 As Single
 
@@ -826,14 +826,14 @@ ErrorHandler:
                 ValidationStr = CondStr & "," & NodeStr & "," & tmmConductor.CondValue
                 TimeIndex = 0
                 For Index2 = 0 To TempDataSet.NoTimesteps - 1
-                    CheckHeatNodeIndex = TempDataSet.GetNodeIndex(NodeStr)
-                    If CheckHeatNodeIndex = -1 Then
+                    TempNodeIndexI = TempDataSet.GetNodeIndex(NodeStr)
+                    If TempNodeIndexI = -1 Then
                         Stop
                     End If
                     If Index2 = TempDataSet.SSIndex Or Index2 >= TempDataSet.LastCycleStart And Index2 <= TempDataSet.LastCycleEnd Then
-                        BLValueList(SearchJ, TimeIndex) = BLValueList(SearchJ, TimeIndex) + (StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(CheckHeatNodeIndex, Index2) + TempOffset) ^ 4)
+                        BLValueList(SearchJ, TimeIndex) = BLValueList(SearchJ, TimeIndex) + (StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(TempNodeIndexI, Index2) + TempOffset) ^ 4)
 
-                        ValidationStr = ValidationStr & "," & TempDataSet.GetDataPoint(CheckHeatNodeIndex, Index2).ToString & "," & Format((StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(CheckHeatNodeIndex, Index2) + TempOffset) ^ 4), "0.0000E+00")
+                        ValidationStr = ValidationStr & "," & TempDataSet.GetDataPoint(TempNodeIndexI, Index2).ToString & "," & Format((StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(TempNodeIndexI, Index2) + TempOffset) ^ 4), "0.0000E+00")
                         TimeIndex += 1
                     End If
                 Next
