@@ -609,7 +609,7 @@ ErrHandler:
             ' Counter is the number of conductors that passed the filter above. It equals the
             ' number of records written below as long as no selected conductor already had CondNo
             ' 0.
-            CVRWrite.Write(CInt(-Counter))
+            CVRWrite.Write(-Counter)
 
             CompareStr = ""
             ' Jumping to CleanUp closes the writer and stream and keeps whatever part of the block
@@ -660,14 +660,14 @@ ErrHandler:
                     ' loop, so these lookups find an entry. The byte written is the position in
                     ' the sorted list.
                     CVRWrite.Write(CType(BinarySearch(.tmmConductors(Index).Submodel, Submodels), Byte))
-                    CVRWrite.Write(CInt(.tmmConductors(Index).CondNo))
+                    CVRWrite.Write(.tmmConductors(Index).CondNo)
                     If .tmmConductors(Index).CondNo = 0 Then
                         Stop
                     End If
                     CVRWrite.Write(CType(BinarySearch(.tmmConductors(Index).SubmodelI, Submodels), Byte))
-                    CVRWrite.Write(CInt(.tmmConductors(Index).NodeI))
+                    CVRWrite.Write(.tmmConductors(Index).NodeI)
                     CVRWrite.Write(CType(BinarySearch(.tmmConductors(Index).SubmodelJ, Submodels), Byte))
-                    CVRWrite.Write(CInt(.tmmConductors(Index).NodeJ))
+                    CVRWrite.Write(.tmmConductors(Index).NodeJ)
                 End If
             Next
         End With
@@ -795,9 +795,7 @@ ErrHandler:
                     End If
                 Loop
             End If
-            If IsNothing(InputStr) Then
-                InputStr = InputStr
-            Else
+            If Not IsNothing(InputStr) Then
                 ' Include keywords are matched case-insensitively after trimming: INCLUDE, INSERT,
                 ' $ADD and $INCLUDE. The include line itself is not copied to the output.
                 If (InputStr.ToUpper.Trim Like "INCLUDE*" Or _
@@ -1163,7 +1161,6 @@ ErrHandler:
                     tmmConductors.Add(CurrentSubmodel & NodeNum)
                     With tmmConductors(tmmConductors.Count - 1)
                         .CondNo = NodeNum
-                        .Submodel = CurrentSubmodel
                         .Submodel = CurrentSubmodel
                         If IsNumericPlus(BasicStr(1)) Then
                             .SubmodelI = CurrentSubmodel

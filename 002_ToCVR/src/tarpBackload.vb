@@ -455,7 +455,7 @@ ErrorHandler:
         Dim BackloadIndex As Integer
         Dim SinkValue As Single
         Dim BackloadValue As Single
-        Dim CheckHeatNodeIndex As Integer
+        Dim TempNodeIndexI As Integer
         Dim CheckSumIndex As Integer
         Dim TotalAverageT4 As Single
 
@@ -826,14 +826,14 @@ ErrorHandler:
                 ValidationStr = CondStr & "," & NodeStr & "," & tmmConductor.CondValue
                 TimeIndex = 0
                 For Index2 = 0 To TempDataSet.NoTimesteps - 1
-                    CheckHeatNodeIndex = TempDataSet.GetNodeIndex(NodeStr)
-                    If CheckHeatNodeIndex = -1 Then
+                    TempNodeIndexI = TempDataSet.GetNodeIndex(NodeStr)
+                    If TempNodeIndexI = -1 Then
                         Stop
                     End If
                     If Index2 = TempDataSet.SSIndex Or Index2 >= TempDataSet.LastCycleStart And Index2 <= TempDataSet.LastCycleEnd Then
-                        BLValueList(SearchJ, TimeIndex) = BLValueList(SearchJ, TimeIndex) + (StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(CheckHeatNodeIndex, Index2) + TempOffset) ^ 4)
+                        BLValueList(SearchJ, TimeIndex) = BLValueList(SearchJ, TimeIndex) + (StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(TempNodeIndexI, Index2) + TempOffset) ^ 4)
 
-                        ValidationStr = ValidationStr & "," & TempDataSet.GetDataPoint(CheckHeatNodeIndex, Index2).ToString & "," & Format((StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(CheckHeatNodeIndex, Index2) + TempOffset) ^ 4), "0.0000E+00")
+                        ValidationStr = ValidationStr & "," & TempDataSet.GetDataPoint(TempNodeIndexI, Index2).ToString & "," & Format((StefanBoltzman * tmmConductor.CondValue * (TempDataSet.GetDataPoint(TempNodeIndexI, Index2) + TempOffset) ^ 4), "0.0000E+00")
                         TimeIndex += 1
                     End If
                 Next
@@ -880,7 +880,7 @@ ErrorHandler:
                             ' of interpolating.
                             If TempDataSet.TimeSteps(Index2) = "SS" Then
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + Heat1DataSet.GetDataPoint(NodeIndex, Heat1DataSet.SSIndex)
-                            ElseIf TempDataSet.TimeSteps(Index2) <> "SS" Then
+                            Else
                                 ' Transient columns interpolate the heat rate at the temperature
                                 ' file's time, so the two files need not share time steps.
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + InterpolateInHeatArray(NodeIndex, CSng(TempDataSet.TimeSteps(Index2)))
@@ -904,7 +904,7 @@ ErrorHandler:
                         If Index2 = TempDataSet.SSIndex Or Index2 >= TempDataSet.LastCycleStart And Index2 <= TempDataSet.LastCycleEnd Then
                             If TempDataSet.TimeSteps(Index2) = "SS" Then
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + Heat2DataSet.GetDataPoint(NodeIndex, Heat2DataSet.SSIndex)
-                            ElseIf TempDataSet.TimeSteps(Index2) <> "SS" Then
+                            Else
                                 SinkValueList(BackloadIndex, TimeIndex) = SinkValueList(BackloadIndex, TimeIndex) + InterpolateInHeatArray(NodeIndex, CSng(TempDataSet.TimeSteps(Index2)), False)
                             End If
                             TimeIndex += 1
@@ -1083,7 +1083,7 @@ ErrorHandler:
                         ' the transient array. The final resize removes the unused last slot.
                         For Index2 = 1 To BLValueList.GetUpperBound(1)
                             OutputList(Index2 - 1) = BLValueList(Index, Index2)
-                            If CType(BLValueList(Index, Index2), Single) > NodeValue Then
+                            If BLValueList(Index, Index2) > NodeValue Then
                                 NodeValue = BLValueList(Index, Index2)
                             End If
                         Next
@@ -1091,7 +1091,7 @@ ErrorHandler:
                     Else
                         For Index2 = 0 To BLValueList.GetUpperBound(1)
                             OutputList(Index2) = BLValueList(Index, Index2)
-                            If CType(BLValueList(Index, Index2), Single) > NodeValue Then
+                            If BLValueList(Index, Index2) > NodeValue Then
                                 NodeValue = BLValueList(Index, Index2)
                             End If
                         Next
@@ -1144,7 +1144,7 @@ ErrorHandler:
                                 OutputList(TimeIndex - IIf(Heat1DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
 
                                 'Generate max value for this Node. We only add to output if != to 0
-                                If CType(Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex), Single) > NodeValue Then
+                                If Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then
                                     NodeValue = Heat1DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 End If
                             Next
@@ -1187,7 +1187,7 @@ ErrorHandler:
                                 NodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(Index))
                                 OutputList(TimeIndex - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 'Generate max value for this Node. We only add to output if != to 0
-                                If CType(Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex), Single) > NodeValue Then
+                                If Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex) > NodeValue Then
                                     NodeValue = Heat2DataSet.GetDataPoint(NodeIndex, TimeIndex)
                                 End If
                             Next
@@ -1255,7 +1255,7 @@ ErrorHandler:
                     If Not (TempDataSet.LastCycleStart = -1 And TempDataSet.LastCycleEnd = -1) Then
                         NodeValue = 0
                         For TimeIndex = 0 To BLValueList.GetUpperBound(1)
-                            If CType(BLValueList(Index, TimeIndex), Single) > NodeValue Then NodeValue = BLValueList(Index, TimeIndex)
+                            If BLValueList(Index, TimeIndex) > NodeValue Then NodeValue = BLValueList(Index, TimeIndex)
                         Next
                         If NodeValue > 0.00000000000000000001 Then OutputTimeArrayNo = OutputTimeArrayNo + 1
                     End If
@@ -1352,8 +1352,8 @@ ErrorHandler:
                     ' The search stops at the first value above 1E-20, because one such value is
                     ' enough to include the node.
                     For TimeIndex = 0 To BLValueList.GetUpperBound(1)
-                        If CType(BLValueList(Index2, TimeIndex), Single) > NodeValue Then
-                            NodeValue = CType(BLValueList(Index2, TimeIndex), Single)
+                        If BLValueList(Index2, TimeIndex) > NodeValue Then
+                            NodeValue = BLValueList(Index2, TimeIndex)
                         End If
                         If NodeValue > 0.00000000000000000001 Then
                             Exit For
