@@ -409,7 +409,7 @@ Public Class DialogsTests
         Assert.Equal("model.rdk", Manipulation.OutputRadkFile)
         Assert.Equal("a.rdk", Compare.RadkFilenameA)
         Assert.Equal(0.5F, Compare.AllowableDelta)
-        Assert.Equal(CInt(tarpSession.apCol.PercentDelta), CInt(Compare.SortBy))
+        Assert.Equal(CInt(tarpSession.RadkCompareSortColumn.PercentDelta), CInt(Compare.SortBy))
         Main.Dispose()
     End Sub
 

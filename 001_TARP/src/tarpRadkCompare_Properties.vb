@@ -99,9 +99,9 @@ Public Class tarpRadkCompare_Properties
             ' 0 and 1 pick the first two options; any other value shows the third and is saved
             ' back as 2 on close.
             Select Case .SortBy
-                Case apCol.Delta
+                Case RadkCompareSortColumn.Delta
                     SortByMaxDelta.Checked = True
-                Case apCol.PercentDelta
+                Case RadkCompareSortColumn.PercentDelta
                     SortByMaxPercentDelta.Checked = True
                 Case Else
                     SortByMaxDeltaTimesPercentDelta.Checked = True
@@ -142,11 +142,11 @@ Public Class tarpRadkCompare_Properties
                 .AllowableDeltaTimesPercentDelta = CSng(MaxDeltaTimesPercentDelta.Text)
             End If
             If SortByMaxDelta.Checked Then
-                .SortBy = apCol.Delta
+                .SortBy = RadkCompareSortColumn.Delta
             ElseIf SortByMaxPercentDelta.Checked Then
-                .SortBy = apCol.PercentDelta
+                .SortBy = RadkCompareSortColumn.PercentDelta
             Else
-                .SortBy = apCol.DeltaTimesPercent
+                .SortBy = RadkCompareSortColumn.DeltaTimesPercent
             End If
         End With
 

@@ -28,7 +28,7 @@ Partial Public Class tarpSession
     ''' <summary>
     ''' Column a radk compare sorts its differing conductors by (tarpRadkCompare.SortBy).
     ''' </summary>
-    Public Enum apCol
+    Public Enum RadkCompareSortColumn
         Delta = 0
         PercentDelta = 1
         DeltaTimesPercent = 2

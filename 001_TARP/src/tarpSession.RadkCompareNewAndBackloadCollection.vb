@@ -17,7 +17,7 @@ Partial Public Class tarpSession
       Public AllowablePercentDelta As Single = 0.01
       Public AllowableDeltaTimesPercentDelta As Single = 0.01
       Public MinimumRadk As Single = 0.00001
-      Public SortBy As Byte = apCol.DeltaTimesPercent
+      Public SortBy As Byte = RadkCompareSortColumn.DeltaTimesPercent
       Public Sub New()
         RadkFilenameA = ""
         RadkFilenameB = ""
@@ -25,7 +25,7 @@ Partial Public Class tarpSession
         AllowablePercentDelta = 0.01
         AllowableDeltaTimesPercentDelta = 0.01
         MinimumRadk = 0.00001
-        SortBy = apCol.DeltaTimesPercent
+        SortBy = RadkCompareSortColumn.DeltaTimesPercent
       End Sub
 
     End Class

@@ -428,11 +428,11 @@ NextLine2:
                                         RadkB2(i) & ";" & _
                                         RadkA2(j)
                                     Select Case SortBy
-                                        Case Is = apCol.Delta
+                                        Case Is = RadkCompareSortColumn.Delta
                                             LineOutArray2(IPDelta) = Abs(Delta).ToString
-                                        Case Is = apCol.PercentDelta
+                                        Case Is = RadkCompareSortColumn.PercentDelta
                                             LineOutArray2(IPDelta) = Abs(PercentDelta).ToString
-                                        Case Is = apCol.DeltaTimesPercent
+                                        Case Is = RadkCompareSortColumn.DeltaTimesPercent
                                             LineOutArray2(IPDelta) = Abs(PercentCriteria).ToString
                                     End Select
                                     IPDelta = IPDelta + 1

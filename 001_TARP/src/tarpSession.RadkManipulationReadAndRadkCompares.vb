@@ -377,12 +377,12 @@ Err_Renamed:
                             ' Only "0" and "1" are kept. Any other value, numeric or not, becomes
                             ' 2.
                             If Not IsNumericPlus(sValue) Then
-                                SortBy = apCol.DeltaTimesPercent
+                                SortBy = RadkCompareSortColumn.DeltaTimesPercent
                             Else
                                 If sValue.Trim = "1" Or sValue.Trim = "0" Then
                                     SortBy = CByte(sValue)
                                 Else
-                                    SortBy = apCol.DeltaTimesPercent
+                                    SortBy = RadkCompareSortColumn.DeltaTimesPercent
                                 End If
                             End If
                         Case Else
