@@ -1380,7 +1380,7 @@ ErrorHandler:
         Dim tB As Single
         Dim tC As Single
         Dim tD As Single
-        Dim PlotAreaWidth As Integer
+        Dim PlotAreaHeight As Integer
         Dim PlotWidth As Integer
         Dim PlotArea As System.Drawing.Rectangle
         Dim LegendBoxSize As SizeF
@@ -1434,9 +1434,9 @@ ErrorHandler:
             fTMP2Max = 100
         End If
 
-        ' PlotAreaWidth starts from the canvas height and ends as the plot area's height. The
+        ' PlotAreaHeight starts from the canvas height and ends as the plot area's height. The
         ' title, legend and both axis-label rows are taken off, each with 20% padding.
-        PlotAreaWidth = CType(e.VisibleClipBounds.Height, Integer)
+        PlotAreaHeight = CType(e.VisibleClipBounds.Height, Integer)
         If IsNothing(PlotTitle) Then PlotTitle = " "
         If PlotTitle = "" Then PlotTitle = " "
         PlotTitleSize = e.MeasureString(PlotTitle, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 6))
@@ -1456,10 +1456,10 @@ ErrorHandler:
             TMP2DivSize = e.MeasureString(Format(fTMP1Min, tarpSession.tarpPreference.DecimalFormat), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize + 2))
         End If
 
-        PlotAreaWidth = CType(PlotAreaWidth - (PlotTitleSize.Height * 1.2), Integer)
-        PlotAreaWidth = CType(PlotAreaWidth - (LegendBoxSize.Height * 1.2), Integer)
-        PlotAreaWidth = CType(PlotAreaWidth - (YLabelSize.Height * 1.2), Integer)
-        PlotAreaWidth = CType(PlotAreaWidth - (XLabelSize.Height * 1.2), Integer)
+        PlotAreaHeight = CType(PlotAreaHeight - (PlotTitleSize.Height * 1.2), Integer)
+        PlotAreaHeight = CType(PlotAreaHeight - (LegendBoxSize.Height * 1.2), Integer)
+        PlotAreaHeight = CType(PlotAreaHeight - (YLabelSize.Height * 1.2), Integer)
+        PlotAreaHeight = CType(PlotAreaHeight - (XLabelSize.Height * 1.2), Integer)
 
         PlotWidth = CType(e.VisibleClipBounds.Width, Integer)
         PlotWidth = CType(PlotWidth - (TMPDivSize.Width * 1.2), Integer)      '1.2 is extra padding of area
@@ -1472,7 +1472,7 @@ ErrorHandler:
 
         ' The left edge follows the Y title and tick label widths. The top edge follows the title
         ' and legend heights plus 10 pixels.
-        PlotArea = New Rectangle(System.Math.Round(TMPDivSize.Width + TMP2DivSize.Width), System.Math.Round(PlotTitleSize.Height + LegendBoxSize.Height + 10), PlotWidth, PlotAreaWidth)
+        PlotArea = New Rectangle(System.Math.Round(TMPDivSize.Width + TMP2DivSize.Width), System.Math.Round(PlotTitleSize.Height + LegendBoxSize.Height + 10), PlotWidth, PlotAreaHeight)
 
         'draw plot area
         Dim alttpen As Pen = New Pen(System.Drawing.Color.Black, 1.0)
