@@ -207,12 +207,12 @@ End_Of_Sub:
         If UBound(ReplaceWith) <> UBound(Find) Then
             MsgBox("The Find array and the ReplaceWith array must have the same dimensions")
         Else
-            Dim CurChagne As Integer
+            Dim CurPair As Integer
             ReplaceString = InputStr
             ' Pairs are applied in order, so a later Find can match text inserted by an earlier
             ' ReplaceWith. Unequal bounds return Nothing.
-            For CurChagne = 0 To UBound(Find)
-                ReplaceString = Replace(ReplaceString, Find(CurChagne), ReplaceWith(CurChagne))
+            For CurPair = 0 To UBound(Find)
+                ReplaceString = Replace(ReplaceString, Find(CurPair), ReplaceWith(CurPair))
             Next
         End If
     End Function
@@ -231,7 +231,7 @@ End_Of_Sub:
     '* Returns Inputstr after alteration
     '*************************************************************************************************
     Public Function ReplaceRegister(ByVal Inputstr As String, ByVal RegisterStr As String, ByVal RegisterValue As String) As String
-        Dim Increment As Integer, RegIndex As Integer
+        Dim FrontIndex As Integer, EndIndex As Integer
         Dim RegFound As Integer
         Dim FrontChar(9) As String, EndChar(9) As String
         Dim NewExpression As String
@@ -256,12 +256,12 @@ ReSearch:
         RegFound = -1
         ' Every FrontChar is tried with every EndChar, 81 patterns in all, so mixed pairs such as
         ' "(T+" also match. A register is matched only when a delimiter precedes it.
-        For Increment = 0 To 8
-            For RegIndex = 0 To 8
-                RegFound = NewExpression.ToUpper.IndexOf(FrontChar(Increment) & RegisterStr.ToUpper & EndChar(RegIndex))
+        For FrontIndex = 0 To 8
+            For EndIndex = 0 To 8
+                RegFound = NewExpression.ToUpper.IndexOf(FrontChar(FrontIndex) & RegisterStr.ToUpper & EndChar(EndIndex))
                 'case for end of string may not produce literal search string
                 'see case for =T - EndChar is vacuous (blank) and is at the end of the string
-                If RegIndex = 8 Then
+                If EndIndex = 8 Then
                     If (RegFound + 1 + RegisterStr.Length) = NewExpression.Length Then
                         'Register at the end of the string - vacuous array entry compromised
                         'The stored pattern was not matched by the function containing the ""
@@ -272,8 +272,8 @@ ReSearch:
                         SavePosn = RegFound
                         While SavePosn <> -1
                             RegFound = SavePosn
-                            SavePosn = NewExpression.ToUpper.IndexOf(FrontChar(Increment) & RegisterStr.ToUpper & _
-                                EndChar(RegIndex), SavePosn + 1)
+                            SavePosn = NewExpression.ToUpper.IndexOf(FrontChar(FrontIndex) & RegisterStr.ToUpper & _
+                                EndChar(EndIndex), SavePosn + 1)
                         End While
                         If RegFound + 1 + RegisterStr.Length = NewExpression.Length Then
                             Exit For
@@ -312,7 +312,7 @@ ReSearch:
             GoTo ReSearch
         Else
             'if no replacements are made, test to see if this has been a pass thru, then exit function
-            If Increment = 9 And RegIndex = 9 Then
+            If FrontIndex = 9 And EndIndex = 9 Then
                 ReplaceRegister = NewExpression
                 Exit Function
             End If
@@ -327,15 +327,15 @@ ReSearch:
     '* SubString - Searching string to find in InputStr
     '***************************************************************************************
     Public Function SubstringCount(ByVal InputStr As String, ByVal SubString As String) As Integer
-        Dim lngCount As Integer = 1
+        Dim SearchStart As Integer = 1
         SubstringCount = 0
 SearchAgain:
-        ' InStr returns 0 when nothing is found, which makes lngCount 1 and ends the loop.
+        ' InStr returns 0 when nothing is found, which makes SearchStart 1 and ends the loop.
         ' Otherwise the next search starts one past the match, so overlaps count: "aaa" holds "aa"
         ' twice.
-        lngCount = InStr(lngCount, InputStr, SubString)
-        lngCount = lngCount + 1
-        If lngCount <> 1 Then
+        SearchStart = InStr(SearchStart, InputStr, SubString)
+        SearchStart = SearchStart + 1
+        If SearchStart <> 1 Then
             SubstringCount = SubstringCount + 1
             GoTo SearchAgain
         Else
