@@ -234,7 +234,7 @@ Partial Public Class tarpSession
 
                 On Error GoTo ErrHandler
 
-                Dim TextLine As String, LCaseTextLine As String, NodeList() As String, SlaveGroups As Boolean, NoItems As Integer
+                Dim TextLine As String, ParameterID As String, NodeList() As String, SlaveGroups As Boolean, NoItems As Integer
                 Dim Temp4File As StreamReaderPlus
 
 
@@ -249,7 +249,7 @@ Partial Public Class tarpSession
                     If TextLine.IndexOf("=") = -1 Then Exit While
 
                     ' Trim removes the two-space indent that WriteToSession puts before each key.
-                    LCaseTextLine = Trim(TextLine.Substring(0, TextLine.IndexOf("=")))
+                    ParameterID = Trim(TextLine.Substring(0, TextLine.IndexOf("=")))
 
                     Dim Value As String
 
@@ -263,9 +263,9 @@ Partial Public Class tarpSession
 
                     ' This replacement runs on every value but the file names, so a sheet name
                     ' containing that text is changed as well.
-                    If Not LCaseTextLine Like "*FileName" Then Value = Value.Replace("SINDA85", "C&R_OUT") ' Update from SindaX to TMM.
+                    If Not ParameterID Like "*FileName" Then Value = Value.Replace("SINDA85", "C&R_OUT") ' Update from SindaX to TMM.
 
-                    Select Case LCaseTextLine
+                    Select Case ParameterID
                         Case "SheetName" : SheetName = Value
                         Case "NodeSubNetwork"
                             'Parse the Nodelist.
@@ -314,7 +314,7 @@ Partial Public Class tarpSession
                         Case "Toffset" : HeatMapData.LocalToffset = CSng(Value)
                         Case "OnlyReduceTMMNetwork" : HeatMapData.ReduceNetwork = CBool(Value)
                         Case Else
-                            VB.MsgBox("Unknown parameter " & LCaseTextLine & " found.")
+                            VB.MsgBox("Unknown parameter " & ParameterID & " found.")
                     End Select
 
                 End While
