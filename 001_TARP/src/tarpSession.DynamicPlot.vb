@@ -40,12 +40,6 @@ Partial Public Class tarpSession
             MsgBox(sDebugMsg)
         End If
 
-        If ColumnNumberHeadersIncluded = True Then
-            Stode = 1
-        Else
-            Stode = 0
-        End If
-
         '************ Only when called from Main Form ***************
         If FormOutput = True Then
             Progress.Visible = True
