@@ -28,7 +28,7 @@ Partial Public Class tarpSession
         Dim PlotCnt As Integer
         Dim charttitle As Boolean
         Dim index As Integer
-        Dim Stode As Byte
+        Dim OldUpperBound As Byte
         Dim xstart, xstop, ystart, ystop, t1start, t1stop As Single
         Dim scolumn, ecolumn As String
         Dim qint As Integer
@@ -106,12 +106,12 @@ Partial Public Class tarpSession
 
             'Ensure 10 series currently if less than 10 are active
             If tarpDynamicPlots.Item(PlotCnt).SeriesData.GetUpperBound(0) < 9 Then
-                ' Slots 1 to 9 are the series, and slot 0 is not read in this method. Stode holds
-                ' the previous upper bound, so only newly added slots get defaults and existing
-                ' slots keep their settings.
-                Stode = tarpDynamicPlots.Item(PlotCnt).SeriesData.GetUpperBound(0)
+                ' Slots 1 to 9 are the series, and slot 0 is not read in this method. Only slots
+                ' above OldUpperBound, the previous upper bound, get defaults, and existing slots
+                ' keep their settings.
+                OldUpperBound = tarpDynamicPlots.Item(PlotCnt).SeriesData.GetUpperBound(0)
                 ReDim Preserve tarpDynamicPlots.Item(PlotCnt).SeriesData(9)
-                For n = Stode + 1 To 9
+                For n = OldUpperBound + 1 To 9
                     tarpDynamicPlots.Item(PlotCnt).SeriesData(n) = New tarpPlotCollection.tarpPlotSeries
                     Select Case n
                         ' Colors are looked up later by name in xlColors. A name missing there
