@@ -1444,7 +1444,7 @@ ErrorTrap:
             ' Every "+" is removed, not only a leading one, so "1+2" tests as "12". MyNfi is
             ' Nothing, so parsing uses the current culture. NumberStyles.Any also accepts
             ' thousands separators, currency symbols and parentheses.
-            Return Double.TryParse(TestStr, System.Globalization.NumberStyles.Any, CType(MyNfi, IFormatProvider), TempVal)
+            Return Double.TryParse(TestStr, System.Globalization.NumberStyles.Any, MyNfi, TempVal)
         Catch ex As Exception
 
             MsgBox(System.Globalization.NumberFormatInfo.CurrentInfo.PositiveSign)

@@ -416,9 +416,9 @@ Public Class Plotting
         ' included: -37 with division 20 gives -40. The X end moves up to the next multiple unless
         ' it is within 0.0001 divisions of one: 3650 with 400 gives 4000, and 3600 stays 3600.
         ' Snapping also applies to limits passed in by the caller.
-        fXMin = CType(Int(fXMin / fXRange) * fXRange, Single)
+        fXMin = Int(fXMin / fXRange) * fXRange
         fXMax = CType((Int(fXMax / fXRange) + (IIf(Abs(fXMax / fXRange - Int(fXMax / fXRange)) < 0.0001, 0, 1))) * fXRange, Single)
-        fTMP1Min = CType(Int(fTMP1Min / fYRange) * fYRange, Single)
+        fTMP1Min = Int(fTMP1Min / fYRange) * fYRange
         ' The Y end uses the same tolerance as the X end.
         fTMP1Max = CType((Int(fTMP1Max / fYRange) + (IIf(Abs(fTMP1Max / fYRange - Int(fTMP1Max / fYRange)) < 0.0001, 0, 1))) * fYRange, Single)
 
@@ -1510,9 +1510,9 @@ ErrorHandler:
             sFormatter = "0.0"
         End If
         mSizeF = e.MeasureString(Format(fTMP1Max, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize))
-        e.DrawString(Format(fTMP1Max, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, CType(PlotArea.Left - mSizeF.Width, Single), CType(PlotArea.Top - (TMP2DivSize.Height / 2), Single))
+        e.DrawString(Format(fTMP1Max, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, PlotArea.Left - mSizeF.Width, PlotArea.Top - (TMP2DivSize.Height / 2))
         mSizeF = e.MeasureString(Format(fTMP1Min, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize))
-        e.DrawString(Format(fTMP1Min, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, CType(PlotArea.Left - mSizeF.Width, Single), CType(PlotArea.Top + PlotArea.Height - (TMP2DivSize.Height / 2), Single))
+        e.DrawString(Format(fTMP1Min, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, PlotArea.Left - mSizeF.Width, PlotArea.Top + PlotArea.Height - (TMP2DivSize.Height / 2))
 
         'draw intermediate y-axis grid lines and major divisions
         If IsNothing(YAxis) = False Then
@@ -1558,9 +1558,9 @@ ErrorHandler:
                         sFormatter = "0.0"
                     End If
                     mSizeF = e.MeasureString(Format(fTMP2Max, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic))
-                    e.DrawString(Format(fTMP2Max, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic), alttbrush, CType(PlotArea.Right + 2, Single), CType(PlotArea.Top - (TMP2DivSize.Height / 2), Single))
+                    e.DrawString(Format(fTMP2Max, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic), alttbrush, CType(PlotArea.Right + 2, Single), PlotArea.Top - (TMP2DivSize.Height / 2))
                     mSizeF = e.MeasureString(Format(fTMP2Min, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic))
-                    e.DrawString(Format(fTMP2Min, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic), alttbrush, CType(PlotArea.Right + 2, Single), CType(PlotArea.Top + PlotArea.Height - (TMP2DivSize.Height / 2), Single))
+                    e.DrawString(Format(fTMP2Min, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic), alttbrush, CType(PlotArea.Right + 2, Single), PlotArea.Top + PlotArea.Height - (TMP2DivSize.Height / 2))
 
                     'draw intermediate second y-axis gridlint and major divisions
                     fY2 = PlotArea.Top - (TMP2DivSize.Height / 2)
@@ -1599,8 +1599,8 @@ ErrorHandler:
 
         ' End labels are centred under the frame's left and right edges, a twelfth of a label
         ' height below it.
-        e.DrawString(Format(fXMin, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, CType(PlotArea.Left - (e.MeasureString(Format(fXMin, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)).Width / 2), Single), CType(PlotArea.Top + PlotArea.Height + (0.08333333333333334 * YLabelSize.Height), Single))
-        e.DrawString(Format(fXMax, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, CType(PlotArea.Left + PlotArea.Width - (e.MeasureString(Format(fXMax, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)).Width / 2), Single), CType(PlotArea.Top + PlotArea.Height + (0.08333333333333334 * YLabelSize.Height), Single))
+        e.DrawString(Format(fXMin, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, PlotArea.Left - (e.MeasureString(Format(fXMin, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)).Width / 2), CType(PlotArea.Top + PlotArea.Height + (0.08333333333333334 * YLabelSize.Height), Single))
+        e.DrawString(Format(fXMax, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, PlotArea.Left + PlotArea.Width - (e.MeasureString(Format(fXMax, sFormatter), New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)).Width / 2), CType(PlotArea.Top + PlotArea.Height + (0.08333333333333334 * YLabelSize.Height), Single))
 
         'draw intermediate x-axis gridlint and major divisions
         If IsNothing(XAxis) = False Then
@@ -1826,13 +1826,13 @@ ErrorHandler:
                 alttbrush = New SolidBrush(System.Drawing.Color.White)
                 'place legend centred above the plot area
 
-                e.FillRectangle(alttbrush, CType(PlotArea.Left + (PlotArea.Width / 2) - (LegendBoxSize.Width / 2), Single), CType(PlotArea.Top - (LegendBoxSize.Height) - 5, Single), LegendBoxSize.Width, LegendBoxSize.Height)
-                e.DrawRectangle(alttpen, CType(PlotArea.Left + (PlotArea.Width / 2) - (LegendBoxSize.Width / 2), Single), CType(PlotArea.Top - (LegendBoxSize.Height) - 5, Single), LegendBoxSize.Width, LegendBoxSize.Height)
+                e.FillRectangle(alttbrush, CType(PlotArea.Left + (PlotArea.Width / 2) - (LegendBoxSize.Width / 2), Single), PlotArea.Top - (LegendBoxSize.Height) - 5, LegendBoxSize.Width, LegendBoxSize.Height)
+                e.DrawRectangle(alttpen, CType(PlotArea.Left + (PlotArea.Width / 2) - (LegendBoxSize.Width / 2), Single), PlotArea.Top - (LegendBoxSize.Height) - 5, LegendBoxSize.Width, LegendBoxSize.Height)
 
                 ' tA is the left inset of the next entry, tB the vertical middle for the sample
                 ' line, and tD the top of the text, 2.5 pixels inside the box.
                 tA = CType(PlotArea.Left + (PlotArea.Width / 2) - (LegendBoxSize.Width / 2) + 5, Single)
-                tB = CType((PlotArea.Top - (LegendBoxSize.Height) - 5) + (LegendBoxSize.Height / 2), Single)
+                tB = (PlotArea.Top - (LegendBoxSize.Height) - 5) + (LegendBoxSize.Height / 2)
                 tD = CType(PlotArea.Top - (LegendBoxSize.Height) - 2.5, Single)
 
                 For iSet = 0 To Series.GetUpperBound(0)
@@ -1923,16 +1923,16 @@ ErrorHandler:
                     End Select
                     If Series(iSet).Visible = True Then
                         alttbrush = New SolidBrush(System.Drawing.Color.Black)
-                        e.DrawLine(alttpen, CType(tA + 4, Single), CType(tB, Single), CType(tA + 4 + 40, Single), CType(tB, Single))
+                        e.DrawLine(alttpen, tA + 4, tB, tA + 4 + 40, tB)
                         If Series(iSet).PlotOnSecAxis = True Then
                             ' Secondary-axis series are labelled in italics to match the secondary
                             ' axis labels and title.
-                            e.DrawString(Series(iSet).Label, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic), alttbrush, CType(tA + 4 + 40 + 4, Single), CType(tD, Single))
+                            e.DrawString(Series(iSet).Label, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize, FontStyle.Italic), alttbrush, tA + 4 + 40 + 4, tD)
                         Else
-                            e.DrawString(Series(iSet).Label, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, CType(tA + 4 + 40 + 4, Single), CType(tD, Single))
+                            e.DrawString(Series(iSet).Label, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), alttbrush, tA + 4 + 40 + 4, tD)
                         End If
 
-                        tA = CType(tA + (48 + e.MeasureString(Series(iSet).Label, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)).Width), Single)
+                        tA = tA + (48 + e.MeasureString(Series(iSet).Label, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize)).Width)
                     End If
                 Next iSet
             End If
