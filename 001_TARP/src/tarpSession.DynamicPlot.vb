@@ -32,7 +32,6 @@ Partial Public Class tarpSession
         Dim xstart, xstop, ystart, ystop, t1start, t1stop As Single
         Dim scolumn, ecolumn As String
         Dim qint As Integer
-        Dim tempstring As String
 
         sDebugMsg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Creating DynamicPlots"
         LogStream.WriteLine(sDebugMsg)
@@ -707,9 +706,8 @@ Partial Public Class tarpSession
                         ' branches act on xlApp.Selection. The other line types set the style
                         ' directly on the series.
                         tPlot.Select()
-                        tempstring = tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Linetype
 
-                        Select Case tempstring
+                        Select Case tarpDynamicPlots.Item(PlotCnt).SeriesData(n).Linetype
                             Case Is = "Solid"
                                 tPlot.FullSeriesCollection(n).select()
                                 xlApp.Selection.format.line.dashstyle = 1 ' SOLID LINE

@@ -234,7 +234,7 @@ Partial Public Class tarpSession
 
                 On Error GoTo ErrHandler
 
-                Dim TextLine As String, ParameterID As String, NodeList() As String, SlaveGroups As Boolean, NoItems As Integer
+                Dim TextLine As String, ParameterID As String, NodeList() As String, NoItems As Integer
                 Dim Temp4File As StreamReaderPlus
 
 
@@ -269,9 +269,7 @@ Partial Public Class tarpSession
                         Case "SheetName" : SheetName = Value
                         Case "NodeSubNetwork"
                             'Parse the Nodelist.
-                            Dim Delimiter As String = ","
-                            SlaveGroups = True ' True means consecutive value Delimiters are taken as one.
-                            NodeList = ParseString(Value, Delimiter, NoItems, SlaveGroups)
+                            NodeList = ParseString(Value, ",", NoItems, True)
                             If Value <> "" Then
                                 ' Nodes are stored from index 1 to match the 1-based layout
                                 ' written out, so slot 0 stays empty.

@@ -5,9 +5,7 @@ Partial Public Class ThermalModel
 #Region "Collection Routines"
         Public Sub Add(ByVal CondID As String)
 
-            Dim TempConductor As New tmmConductor
-
-            List.Add(TempConductor)
+            List.Add(New tmmConductor)
 
         End Sub
         ''' <summary>
