@@ -1125,7 +1125,6 @@ ErrorHandler:
         sCellSelected = PlotDataGrid.CurrentCell.ColumnIndex
 
         With PlotDataGrid
-            If IsNothing(Series(0).XData) = True Then Exit Sub
             ' One cell per column: column 0 numbers the steps, column 1 holds labels and times,
             ' and series i sits in column i + 2.
             ReDim sCellEntry(Series.GetUpperBound(0) + 2)
@@ -1308,7 +1307,6 @@ ErrorHandler:
 
         ' Remove any columns without data
         ' Note the first column (index = 0) has no data, do not try to remove it
-        LastCol = 1
         LastCol = PlotDataGrid.Columns.Count - 1
         ' Runs down to column 1 but never column 0. Column 1's first cell holds the first time
         ' from GeneratePlotData, a number or "SS", so that column always stays.
