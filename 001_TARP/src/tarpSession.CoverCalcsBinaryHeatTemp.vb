@@ -268,12 +268,12 @@ Partial Public Class tarpSession
                     End If
 
                     If tarpPreference.ProcessHeatFlowsWithThreads Then
-                        Dim FirstHalfThread As New System.Threading.Thread(AddressOf MakeCondLinksPt2)
+                        Dim SecondHalfThread As New System.Threading.Thread(AddressOf MakeCondLinksPt2)
                         ' A background thread does not keep the process alive. It starts before
                         ' the main loop so both halves run at the same time.
-                        FirstHalfThread.IsBackground = True
-                        FirstHalfThread.Priority = Threading.ThreadPriority.Highest
-                        FirstHalfThread.Start()
+                        SecondHalfThread.IsBackground = True
+                        SecondHalfThread.Priority = Threading.ThreadPriority.Highest
+                        SecondHalfThread.Start()
                         ' The main thread takes conductors 0 to Int((Count-1)/2) and
                         ' MakeCondLinksPt2 takes the rest. "/" is floating division and Int floors
                         ' it, so 10 conductors split as 0 to 4 here and 5 to 9 on the worker, and
@@ -379,8 +379,8 @@ Partial Public Class tarpSession
                         ' The worker must finish before the J keys are sorted, before
                         ' RiskSubmodelsPt2 is read, and before CondLinks is used. This loop spins
                         ' on the calling thread until then.
-                        Do While FirstHalfThread.IsAlive
-                            'await until FirstHalfThread.IsAlive = False
+                        Do While SecondHalfThread.IsAlive
+                            'await until SecondHalfThread.IsAlive = False
                         Loop
                         ' MakeCondLinksPt2 trims RiskSubmodelsPt2 to its count when it ends.
                         ' Length is therefore 0 only when the worker found no missing node.
