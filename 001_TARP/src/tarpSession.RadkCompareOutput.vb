@@ -40,14 +40,14 @@ Partial Public Class tarpSession
                 Dim LineIn As String
                 Dim LineArray() As String
                 Dim numDelimited As Integer
-                Dim RadkACounter As Long
+                Dim RadkBCounter As Long
+                Dim LPRadkB() As String
+                Dim RadkB1() As String
+                Dim RadkB2() As String
                 Dim LPRadkA() As String
                 Dim RadkA1() As String
                 Dim RadkA2() As String
-                Dim LPRadk() As String
-                Dim RadkB1() As String
-                Dim RadkB2() As String
-                Dim RadkBCounter As Long
+                Dim RadkACounter As Long
                 Dim i As Long
                 Dim j As Long
                 Dim OutputSubset As Long
@@ -62,7 +62,7 @@ Partial Public Class tarpSession
                 Dim PercentCriteria As Single
                 Dim FileSize As Long
                 Dim xlQueryTable As Excel.QueryTable
-                Dim StartRow As Byte
+                Dim StartColumn As Byte
 
                 On Error GoTo ErrHandler
 
@@ -118,13 +118,10 @@ Partial Public Class tarpSession
                 PercentIncrement = 5
                 ' Conductor lines before any HEADER line are read as conductor data.
                 bConductorDataSection = True
-                RadkBCounter = 0
-                ReDim LPRadk(50000)
-                ReDim RadkB1(50000)
-                ' Despite the names, the first file (RadkFilenameA) fills LPRadk, RadkB1 and
-                ' RadkB2, and the second file fills the RadkA arrays. The sheet labels the first
-                ' file as A.
-                ReDim RadkB2(50000)
+                RadkACounter = 0
+                ReDim LPRadkA(50000)
+                ReDim RadkA1(50000)
+                ReDim RadkA2(50000)
 
                 Do
                     LineIn = FirstStream.ReadLine()
@@ -189,24 +186,24 @@ Partial Public Class tarpSession
                         ' Zero and negative conductances are dropped here, so they never appear in
                         ' any of the three lists.
                         If CSng(LineArray(3)) > 0 Then
-                            LPRadk(RadkBCounter) = LineArray(0)
+                            LPRadkA(RadkACounter) = LineArray(0)
                             ' The key puts the node that does not compare greater first. A
                             ' conductor written as 20,3 and one written as 3,20 then get the same
                             ' key and are matched.
                             If CompareValues(LineArray(1), LineArray(2), ">", CompareOptions.LongThenString) Then
-                                RadkB1(RadkBCounter) = LineArray(2) & ";" & LineArray(1)
+                                RadkA1(RadkACounter) = LineArray(2) & ";" & LineArray(1)
                             Else
-                                RadkB1(RadkBCounter) = LineArray(1) & ";" & LineArray(2)
+                                RadkA1(RadkACounter) = LineArray(1) & ";" & LineArray(2)
                             End If
-                            RadkB2(RadkBCounter) = LineArray(3)
-                            RadkBCounter = RadkBCounter + 1
+                            RadkA2(RadkACounter) = LineArray(3)
+                            RadkACounter = RadkACounter + 1
                             ' Arrays start with 50001 slots and grow by 10000 when the counter
                             ' reaches the upper bound, so the next write always has a slot. The
                             ' three arrays are parallel by index and must grow together.
-                            If LPRadk.GetUpperBound(0) <= RadkBCounter Then
-                                ReDim Preserve LPRadk(RadkBCounter + 10000)
-                                ReDim Preserve RadkB1(RadkBCounter + 10000)
-                                ReDim Preserve RadkB2(RadkBCounter + 10000)
+                            If LPRadkA.GetUpperBound(0) <= RadkACounter Then
+                                ReDim Preserve LPRadkA(RadkACounter + 10000)
+                                ReDim Preserve RadkA1(RadkACounter + 10000)
+                                ReDim Preserve RadkA2(RadkACounter + 10000)
                             End If
                         End If
                     End If
@@ -230,15 +227,15 @@ NextLine:
                 ' This shrinks the arrays to exactly the entries read. With no conductors the
                 ' counter becomes -1 and the arrays end with upper bound -1, which the merge
                 ' treats as a used-up list.
-                RadkBCounter = RadkBCounter - 1
-                ReDim Preserve LPRadk(RadkBCounter)
-                ReDim Preserve RadkB1(RadkBCounter)
-                ReDim Preserve RadkB2(RadkBCounter)
+                RadkACounter = RadkACounter - 1
+                ReDim Preserve LPRadkA(RadkACounter)
+                ReDim Preserve RadkA1(RadkACounter)
+                ReDim Preserve RadkA2(RadkACounter)
 
                 ' The key array is sorted with the ID and value arrays passed alongside. The merge
                 ' below needs both key lists ascending in the order CompareValues uses with
                 ' NodePair, with IDs and values still aligned to their keys.
-                Call QuickSort(RadkB1, 0, RadkBCounter, True, CompareOptions.LongThenString, LPRadk, RadkB2, Nothing, Nothing, -1, False, "Unknown", False)
+                Call QuickSort(RadkA1, 0, RadkACounter, True, CompareOptions.LongThenString, LPRadkA, RadkA2, Nothing, Nothing, -1, False, "Unknown", False)
 
                 '2nd file
                 FirstStream = Nothing
@@ -268,10 +265,10 @@ NextLine:
                 FileSize = fso.GetFile(RadkBFilename).Size
                 PercentIncrement = 5
                 bConductorDataSection = True
-                RadkACounter = 0
-                ReDim LPRadkA(50000)
-                ReDim RadkA1(50000)
-                ReDim RadkA2(50000)
+                RadkBCounter = 0
+                ReDim LPRadkB(50000)
+                ReDim RadkB1(50000)
+                ReDim RadkB2(50000)
 
                 Do
                     LineIn = FirstStream.ReadLine()
@@ -324,18 +321,18 @@ NextLine:
                             GoTo NextLine2
                         End If
                         If CSng(LineArray(3)) > 0 Then
-                            LPRadkA(RadkACounter) = LineArray(0)
+                            LPRadkB(RadkBCounter) = LineArray(0)
                             If CompareValues(LineArray(1), LineArray(2), ">", CompareOptions.LongThenString) Then
-                                RadkA1(RadkACounter) = LineArray(2) & ";" & LineArray(1)
+                                RadkB1(RadkBCounter) = LineArray(2) & ";" & LineArray(1)
                             Else
-                                RadkA1(RadkACounter) = LineArray(1) & ";" & LineArray(2)
+                                RadkB1(RadkBCounter) = LineArray(1) & ";" & LineArray(2)
                             End If
-                            RadkA2(RadkACounter) = LineArray(3)
-                            RadkACounter = RadkACounter + 1
-                            If LPRadkA.GetUpperBound(0) <= RadkACounter Then
-                                ReDim Preserve LPRadkA(RadkACounter + 10000)
-                                ReDim Preserve RadkA1(RadkACounter + 10000)
-                                ReDim Preserve RadkA2(RadkACounter + 10000)
+                            RadkB2(RadkBCounter) = LineArray(3)
+                            RadkBCounter = RadkBCounter + 1
+                            If LPRadkB.GetUpperBound(0) <= RadkBCounter Then
+                                ReDim Preserve LPRadkB(RadkBCounter + 10000)
+                                ReDim Preserve RadkB1(RadkBCounter + 10000)
+                                ReDim Preserve RadkB2(RadkBCounter + 10000)
                             End If
                         End If
                     End If
@@ -351,12 +348,12 @@ NextLine2:
                 Loop
                 FirstStream.Close()
 
-                RadkACounter = RadkACounter - 1
-                ReDim Preserve LPRadkA(RadkACounter)
-                ReDim Preserve RadkA1(RadkACounter)
-                ReDim Preserve RadkA2(RadkACounter)
+                RadkBCounter = RadkBCounter - 1
+                ReDim Preserve LPRadkB(RadkBCounter)
+                ReDim Preserve RadkB1(RadkBCounter)
+                ReDim Preserve RadkB2(RadkBCounter)
 
-                Call QuickSort(RadkA1, 0, RadkACounter, True, CompareOptions.LongThenString, LPRadkA, RadkA2, Nothing, Nothing, -1, False, "Unknown", False)
+                Call QuickSort(RadkB1, 0, RadkBCounter, True, CompareOptions.LongThenString, LPRadkB, RadkB2, Nothing, Nothing, -1, False, "Unknown", False)
 
                 i = 0
                 j = 0
@@ -373,41 +370,41 @@ NextLine2:
                 ' one means only in the second. Once one list is used up, the rest of the other
                 ' goes to its only-list. Entries below MinimumRadk are left out of the only-lists.
                 While True
-                    If i > RadkB1.GetUpperBound(0) And j > RadkA1.GetUpperBound(0) Then
+                    If i > RadkA1.GetUpperBound(0) And j > RadkB1.GetUpperBound(0) Then
                         Exit While
-                    ElseIf i > RadkB1.GetUpperBound(0) And j <= RadkA1.GetUpperBound(0) Then
-                        If CSng(RadkA2(j)) >= MinimumRadk Then
+                    ElseIf i > RadkA1.GetUpperBound(0) And j <= RadkB1.GetUpperBound(0) Then
+                        If CSng(RadkB2(j)) >= MinimumRadk Then
                             If LineOutArray3.GetUpperBound(0) < OutputSubset Then
                                 ReDim Preserve LineOutArray3(OutputSubset + 1000)
                             End If
                             ' The four fields ID;I;J;value fill columns F to I.
-                            LineOutArray3(OutputSubset) = LPRadkA(j) & ";" & RadkA1(j) & ";" & RadkA2(j)
+                            LineOutArray3(OutputSubset) = LPRadkB(j) & ";" & RadkB1(j) & ";" & RadkB2(j)
                             OutputSubset = OutputSubset + 1
                         End If
                         j = j + 1
-                    ElseIf j > RadkA1.GetUpperBound(0) And i <= RadkB1.GetUpperBound(0) Then
-                        If CSng(RadkB2(i)) >= MinimumRadk Then
+                    ElseIf j > RadkB1.GetUpperBound(0) And i <= RadkA1.GetUpperBound(0) Then
+                        If CSng(RadkA2(i)) >= MinimumRadk Then
                             If LineOutArray1.GetUpperBound(0) < LineDelta Then
                                 ReDim Preserve LineOutArray1(LineDelta + 1000)
                             End If
                             ' The four fields ID;I;J;value fill columns A to D.
-                            LineOutArray1(LineDelta) = LPRadk(i) & ";" & RadkB1(i) & ";" & RadkB2(i)
+                            LineOutArray1(LineDelta) = LPRadkA(i) & ";" & RadkA1(i) & ";" & RadkA2(i)
                             LineDelta = LineDelta + 1
                         End If
                         i = i + 1
-                    ElseIf RadkB1(i) = RadkA1(j) Then
-                        If Not IsNumericPlus(RadkB2(i)) Or Not IsNumericPlus(RadkA2(j)) Then
+                    ElseIf RadkA1(i) = RadkB1(j) Then
+                        If Not IsNumericPlus(RadkA2(i)) Or Not IsNumericPlus(RadkB2(j)) Then
                             MsgBox("Illegal value detected in Conductance Value")
                         Else
                             ' A pair is compared when either of its values reaches MinimumRadk.
-                            If CSng(RadkB2(i)) >= MinimumRadk Or CSng(RadkA2(j)) >= MinimumRadk Then
+                            If CSng(RadkA2(i)) >= MinimumRadk Or CSng(RadkB2(j)) >= MinimumRadk Then
                                 ' Delta is the first file's value minus the second's. PercentDelta
                                 ' is a fraction of the first file's value, not a percentage, and
                                 ' PercentCriteria is their product. Example: 2.0 and 1.5 give 0.5,
                                 ' 0.25 and 0.125. The division cannot hit zero because only values
                                 ' above 0 are kept while reading.
-                                Delta = CSng(RadkB2(i)) - CSng(RadkA2(j))
-                                PercentDelta = Delta / CSng(RadkB2(i))
+                                Delta = CSng(RadkA2(i)) - CSng(RadkB2(j))
+                                PercentDelta = Delta / CSng(RadkA2(i))
                                 PercentCriteria = Delta * PercentDelta
                                 ' Reaching any one of the three limits is enough to list the pair.
                                 If Abs(Delta) >= AllowableDelta Or _
@@ -422,11 +419,11 @@ NextLine2:
                                     End If
                                     ' The key already holds "I;J", so this row has six semicolon
                                     ' fields, matching columns K to P.
-                                    OutputIPDelta(IPDelta) = LPRadk(i) & ";" & _
-                                        LPRadkA(j) & ";" & _
-                                        RadkB1(i) & ";" & _
-                                        RadkB2(i) & ";" & _
-                                        RadkA2(j)
+                                    OutputIPDelta(IPDelta) = LPRadkA(i) & ";" & _
+                                        LPRadkB(j) & ";" & _
+                                        RadkA1(i) & ";" & _
+                                        RadkA2(i) & ";" & _
+                                        RadkB2(j)
                                     Select Case SortBy
                                         Case Is = RadkCompareSortColumn.Delta
                                             LineOutArray2(IPDelta) = Abs(Delta).ToString
@@ -441,30 +438,30 @@ NextLine2:
                         End If
                         i = i + 1
                         j = j + 1
-                    ElseIf CompareValues(RadkB1(i), RadkA1(j), "<", CompareOptions.NodePair) Then
-                        If Not IsNumericPlus(RadkB2(i)) Then
+                    ElseIf CompareValues(RadkA1(i), RadkB1(j), "<", CompareOptions.NodePair) Then
+                        If Not IsNumericPlus(RadkA2(i)) Then
                             MsgBox("Illegal value detected in Conductance Value")
                         Else
-                            If CSng(RadkB2(i)) >= MinimumRadk Then
+                            If CSng(RadkA2(i)) >= MinimumRadk Then
                                 If LineOutArray1.GetUpperBound(0) < LineDelta Then
                                     ReDim Preserve LineOutArray1(LineDelta + 1000)
                                 End If
-                                LineOutArray1(LineDelta) = LPRadk(i) & ";" & RadkB1(i) & ";" & RadkB2(i)
+                                LineOutArray1(LineDelta) = LPRadkA(i) & ";" & RadkA1(i) & ";" & RadkA2(i)
                                 LineDelta = LineDelta + 1
                                 i = i + 1
                             Else
                                 i = i + 1
                             End If
                         End If
-                    ElseIf CompareValues(RadkB1(i), RadkA1(j), ">", CompareOptions.NodePair) Then
-                        If Not IsNumericPlus(RadkA2(j)) Then
+                    ElseIf CompareValues(RadkA1(i), RadkB1(j), ">", CompareOptions.NodePair) Then
+                        If Not IsNumericPlus(RadkB2(j)) Then
                             MsgBox("Illegal value detected in Conductance Value")
                         Else
-                            If CSng(RadkA2(j)) >= MinimumRadk Then
+                            If CSng(RadkB2(j)) >= MinimumRadk Then
                                 If LineOutArray3.GetUpperBound(0) < OutputSubset Then
                                     ReDim Preserve LineOutArray3(OutputSubset + 1000)
                                 End If
-                                LineOutArray3(OutputSubset) = LPRadkA(j) & ";" & RadkA1(j) & ";" & RadkA2(j)
+                                LineOutArray3(OutputSubset) = LPRadkB(j) & ";" & RadkB1(j) & ";" & RadkB2(j)
                                 OutputSubset = OutputSubset + 1
                                 j = j + 1
                             Else
@@ -649,10 +646,10 @@ NextLine2:
 
                 End If
 
-                ' StartRow is a column number, not a row: 11 is column K, where the "both" block
-                ' begins. It is a Byte and grows by 10 per full block (11, 21, 31, ...). A shift
+                ' StartColumn is the column where the "both" block begins: 11 is column K. It
+                ' is a Byte and grows by 10 per full block (11, 21, 31, ...). A shift
                 ' past 255 raises an overflow that lands in ErrHandler.
-                StartRow = 11
+                StartColumn = 11
 
                 If IPDelta > 0 Then
                     TextFile = fso.GetParentFolderName(AdditionalFiles.ExcelOutputFile.ToString) & "\" & SheetName & "_Both.txt"
@@ -668,30 +665,30 @@ NextLine2:
                             XLTextFile.Close()
 
                             ' Headings for the next block, 10 columns to the right, are written
-                            ' before StartRow shifts.
-                            xlSheet.Cells(5, StartRow + 10).value2 = "CondNoA"
-                            xlSheet.Cells(5, StartRow + 11).value2 = "CondNoB"
-                            xlSheet.Cells(5, StartRow + 12).value2 = "Node I"
-                            xlSheet.Cells(5, StartRow + 13).value2 = "Node J"
-                            xlSheet.Cells(5, StartRow + 14).value2 = "CondValA"
-                            xlSheet.Cells(5, StartRow + 15).value2 = "CondValB"
-                            xlSheet.Cells(5, StartRow + 16).value2 = "Delta"
-                            xlSheet.Cells(5, StartRow + 17).value2 = "% Delta"
-                            xlSheet.Cells(5, StartRow + 18).value2 = "Delta * %"
+                            ' before StartColumn shifts.
+                            xlSheet.Cells(5, StartColumn + 10).value2 = "CondNoA"
+                            xlSheet.Cells(5, StartColumn + 11).value2 = "CondNoB"
+                            xlSheet.Cells(5, StartColumn + 12).value2 = "Node I"
+                            xlSheet.Cells(5, StartColumn + 13).value2 = "Node J"
+                            xlSheet.Cells(5, StartColumn + 14).value2 = "CondValA"
+                            xlSheet.Cells(5, StartColumn + 15).value2 = "CondValB"
+                            xlSheet.Cells(5, StartColumn + 16).value2 = "Delta"
+                            xlSheet.Cells(5, StartColumn + 17).value2 = "% Delta"
+                            xlSheet.Cells(5, StartColumn + 18).value2 = "Delta * %"
 
                             xlSheet.Range("A5:IV5").Font.Underline = True
 
                             ' R1C1 offsets count from the formula's own column. Data sits in
-                            ' StartRow to StartRow+5 (CondNoA, CondNoB, Node I, Node J, CondValA,
-                            ' CondValB). So at StartRow+6, RC[-2] is CondValA and RC[-1] is
+                            ' StartColumn to StartColumn+5 (CondNoA, CondNoB, Node I, Node J, CondValA,
+                            ' CondValB). So at StartColumn+6, RC[-2] is CondValA and RC[-1] is
                             ' CondValB, and the next two formulas reach the same cells with
                             ' offsets one larger. They are written before the import, which fills
                             ' only the six data columns.
-                            xlSheet.Cells(6, StartRow + 6).formular1c1 = "=ABS(RC[-2]-RC[-1])"
-                            xlSheet.Cells(6, StartRow + 7).formular1c1 = "=100*ABS((RC[-3]-RC[-2])/RC[-3])"
-                            xlSheet.Cells(6, StartRow + 8).formular1c1 = "=100*ABS((RC[-4]-RC[-3])^2/RC[-4])"
+                            xlSheet.Cells(6, StartColumn + 6).formular1c1 = "=ABS(RC[-2]-RC[-1])"
+                            xlSheet.Cells(6, StartColumn + 7).formular1c1 = "=100*ABS((RC[-3]-RC[-2])/RC[-3])"
+                            xlSheet.Cells(6, StartColumn + 8).formular1c1 = "=100*ABS((RC[-4]-RC[-3])^2/RC[-4])"
 
-                            xlQueryTable = xlSheet.QueryTables.Add("TEXT;" & TextFile, xlSheet.Cells(6, StartRow))
+                            xlQueryTable = xlSheet.QueryTables.Add("TEXT;" & TextFile, xlSheet.Cells(6, StartColumn))
 
                             With xlQueryTable
                                 .Name = "Data1"
@@ -720,13 +717,13 @@ NextLine2:
                             xlQueryTable = Nothing
 
                             ' The formulas are filled down over the whole block, rows 6 to 65536.
-                            xlSheet.Range(xlSheet.Cells(6, StartRow + 6).address & ":" & xlSheet.Cells(65536, StartRow + 8).address).FillDown()
+                            xlSheet.Range(xlSheet.Cells(6, StartColumn + 6).address & ":" & xlSheet.Cells(65536, StartColumn + 8).address).FillDown()
 
                             xlSheet.QueryTables(1).Delete()
 
                             Kill(TextFile)
 
-                            StartRow = StartRow + 10
+                            StartColumn = StartColumn + 10
 
                             ' The same file name is reused after Kill for the next block.
                             TextFile = fso.GetParentFolderName(AdditionalFiles.ExcelOutputFile.ToString) & "\" & SheetName & "_Both.txt"
@@ -735,7 +732,7 @@ NextLine2:
                     Next i
                     XLTextFile.Close()
 
-                    xlQueryTable = xlSheet.QueryTables.Add("TEXT;" & TextFile, xlSheet.Cells(6, StartRow))
+                    xlQueryTable = xlSheet.QueryTables.Add("TEXT;" & TextFile, xlSheet.Cells(6, StartColumn))
 
                     With xlQueryTable
                         .Name = "Data1"
@@ -780,16 +777,16 @@ NextLine2:
                             xlSheet.Range(xlSheet.Cells(6, 17).address & ":" & xlSheet.Cells(6 + IPDelta - 1, 19).address).FillDown()
                         End If
                     Else
-                        xlSheet.Cells(6, StartRow + 6).formular1c1 = "=ABS(RC[-2]-RC[-1])"
-                        xlSheet.Cells(6, StartRow + 7).formular1c1 = "=100*ABS((RC[-3]-RC[-2])/RC[-3])"
-                        xlSheet.Cells(6, StartRow + 8).formular1c1 = "=100*ABS((RC[-4]-RC[-3])^2/RC[-4])"
+                        xlSheet.Cells(6, StartColumn + 6).formular1c1 = "=ABS(RC[-2]-RC[-1])"
+                        xlSheet.Cells(6, StartColumn + 7).formular1c1 = "=100*ABS((RC[-3]-RC[-2])/RC[-3])"
+                        xlSheet.Cells(6, StartColumn + 8).formular1c1 = "=100*ABS((RC[-4]-RC[-3])^2/RC[-4])"
                         If (IPDelta + 1) Mod 65531 > 2 Then
                             ' The last row of the final block is 4 + (IPDelta + 1) Mod 65531,
                             ' which is 5 plus the rows left over. Example: IPDelta = 65535 leaves
                             ' 4 rows, 65536 Mod 65531 = 5, so the fill runs from row 6 to row 9.
                             ' With one leftover row the result is 2, and the formula in row 6
                             ' stands alone.
-                            xlSheet.Range(xlSheet.Cells(6, StartRow + 6).address & ":" & xlSheet.Cells(4 + (IPDelta + 1) Mod 65531, StartRow + 8).address).FillDown()
+                            xlSheet.Range(xlSheet.Cells(6, StartColumn + 6).address & ":" & xlSheet.Cells(4 + (IPDelta + 1) Mod 65531, StartColumn + 8).address).FillDown()
                         End If
                     End If
 
