@@ -16,7 +16,7 @@ Partial Public Class tarpSession
                 Dim RadkLine As String
                 Dim IsSource As Boolean, IsTarget As Boolean, IsValid As Boolean
                 Dim TempNodeIndex As String, SinkNode As String
-                Dim GroupCount1 As Integer, GroupCount2 As Integer, GroupCount3 As Integer, GroupCount4 As Integer
+                Dim CondOrNodeIndex As Integer, GroupCount2 As Integer, BLIndex1 As Integer, BLIndex2 As Integer
                 Dim TotalRecALength As Long, CurrentRecALength As Long, OutputCount As Long
                 Dim ProgressCount As Integer, DeltaProgress As Integer
                 Dim GroupIndex As Integer, MemberIndex As Integer, nodeFound As Boolean, aNode As String, MemberNode As String
@@ -24,7 +24,7 @@ Partial Public Class tarpSession
                 Dim nrRange As New NodeRange, IgnoreList As String = ""
                 Dim aCount As Integer
                 Dim thisElapsed As Single, AllElapsed As Single, aCondExpression As String
-                Dim CondTimesteps As Integer
+                Dim LoopIndex As Integer
                 ' IgnoreList grows cumulatively, and each pass stores the whole comma list so far.
                 ' An empty entry or an empty array stores a placeholder range instead, so nrRange
                 ' always holds an entry.
@@ -50,8 +50,8 @@ Partial Public Class tarpSession
                 ' the next free slot. Capacity grows in steps of 100.
                 ReDim DereferencedBLNodes(BLNodes.GetUpperBound(0) + 100)
                 DerefNodes = 1
-                For CondTimesteps = 1 To BLNodes.GetUpperBound(0)
-                    aNode = BLNodes(CondTimesteps)
+                For LoopIndex = 1 To BLNodes.GetUpperBound(0)
+                    aNode = BLNodes(LoopIndex)
                     nodeFound = False
                     For GroupIndex = 0 To tarpSession.tarpGroups.Count - 1
                         ' Matches a group by its name, or by aNode being a colon-separated segment
@@ -64,14 +64,14 @@ Partial Public Class tarpSession
                             For MemberIndex = 1 To tarpGroups(GroupIndex).NodesInGroup.GetUpperBound(0)
                                 MemberNode = tarpGroups(GroupIndex).NodesInGroup(MemberIndex)
                                 ' The search includes the still-empty next slot. A completed For
-                                ' leaves GroupCount3 at DerefNodes + 1, which means no duplicate
+                                ' leaves BLIndex1 at DerefNodes + 1, which means no duplicate
                                 ' was found.
-                                For GroupCount3 = 1 To DerefNodes
-                                    If MemberNode = DereferencedBLNodes(GroupCount3) Then
+                                For BLIndex1 = 1 To DerefNodes
+                                    If MemberNode = DereferencedBLNodes(BLIndex1) Then
                                         Exit For
                                     End If
                                 Next
-                                If GroupCount3 = DerefNodes + 1 Then
+                                If BLIndex1 = DerefNodes + 1 Then
                                     'new Node
                                     DereferencedBLNodes(DerefNodes) = MemberNode
                                     DerefNodes += 1
@@ -84,12 +84,12 @@ Partial Public Class tarpSession
                     Next
                     ' A name matching no group is taken as a single node name.
                     If Not nodeFound Then
-                        For GroupCount3 = 1 To DerefNodes
-                            If aNode = DereferencedBLNodes(GroupCount3) Then
+                        For BLIndex1 = 1 To DerefNodes
+                            If aNode = DereferencedBLNodes(BLIndex1) Then
                                 Exit For
                             End If
                         Next
-                        If GroupCount3 = DerefNodes + 1 Then
+                        If BLIndex1 = DerefNodes + 1 Then
                             'new Node
                             DereferencedBLNodes(DerefNodes) = aNode
                             DerefNodes += 1
@@ -98,7 +98,7 @@ Partial Public Class tarpSession
                             End If
                         End If
                     End If
-                Next CondTimesteps
+                Next LoopIndex
                 ' Trims so the upper bound equals the node count; for three nodes, DerefNodes is 4
                 ' and the upper bound is 3.
                 ReDim Preserve DereferencedBLNodes(DerefNodes - 1)
@@ -133,9 +133,9 @@ Partial Public Class tarpSession
                 ' shifts every index down by one.
                 ReDim BLNodeList(DereferencedBLNodes.GetUpperBound(0) - 1), CondSums(DereferencedBLNodes.GetUpperBound(0) - 1), BLHeats(DereferencedBLNodes.GetUpperBound(0) - 1)
 
-                For CondTimesteps = 1 To DereferencedBLNodes.GetUpperBound(0)
-                    BLNodeList(CondTimesteps - 1) = DereferencedBLNodes(CondTimesteps)
-                Next CondTimesteps
+                For LoopIndex = 1 To DereferencedBLNodes.GetUpperBound(0)
+                    BLNodeList(LoopIndex - 1) = DereferencedBLNodes(LoopIndex)
+                Next LoopIndex
                 ' All later BinarySearch calls on BLNodeList rely on this sorted order. Index
                 ' positions in CondSums, BLValueList and SinkValueList follow it.
                 Common.QuickSort(BLNodeList, 0, BLNodeList.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Backload.Calculate", False)
@@ -149,10 +149,10 @@ Partial Public Class tarpSession
                     .GetCSVData(tarpDataSetCollection.tarpDataSet.ValidData.AllData, FormOutput, Status, Progress, True, "", Nothing)
 
                     ReDim TempIndexList(.NoNodes - 1), TempNodeList(.NoNodes - 1)
-                    For CondTimesteps = 0 To .NoNodes - 1
-                        TempNodeList(CondTimesteps) = .NodeList(CondTimesteps)
-                        TempIndexList(CondTimesteps) = CondTimesteps
-                    Next CondTimesteps
+                    For LoopIndex = 0 To .NoNodes - 1
+                        TempNodeList(LoopIndex) = .NodeList(LoopIndex)
+                        TempIndexList(LoopIndex) = LoopIndex
+                    Next LoopIndex
                     ' TempIndexList starts as the identity and is sorted along with the names, so
                     ' it maps each sorted position back to the data set's node position.
                     QuickSort(TempNodeList, 0, .NoNodes - 1, True, CompareOptions.LongThenString, TempIndexList, Nothing, Nothing, Nothing, True, False, "tarpBackload.Calculate", False)
@@ -167,36 +167,36 @@ Partial Public Class tarpSession
                         ' non-numeric last step is taken as steady state with no cycle. Going
                         ' back, the first step whose time is lower than the step before it is the
                         ' wraparound. For times 0,30,60,0,30,60 this gives start 3, end 5.
-                        For CondTimesteps = .NoTimesteps - 1 To 0 Step -1
+                        For LoopIndex = .NoTimesteps - 1 To 0 Step -1
                             If LastCycleEnd = -1 Then
                                 'look for endpoint
-                                If IsNumericPlus(.TimeSteps(CondTimesteps)) Then
-                                    LastCycleEnd = CondTimesteps
+                                If IsNumericPlus(.TimeSteps(LoopIndex)) Then
+                                    LastCycleEnd = LoopIndex
                                 Else
-                                    LastCycleEnd = -1 : LastCycleStart = -1 : SSIndex = CondTimesteps : Exit For
+                                    LastCycleEnd = -1 : LastCycleStart = -1 : SSIndex = LoopIndex : Exit For
                                 End If
-                            ElseIf LastCycleStart = -1 AndAlso IsNumericPlus(.TimeSteps(CondTimesteps)) Then
+                            ElseIf LastCycleStart = -1 AndAlso IsNumericPlus(.TimeSteps(LoopIndex)) Then
                                 'look forward for wraparound
-                                If CondTimesteps > 0 AndAlso IsNumericPlus(.TimeSteps(CondTimesteps - 1)) Then
-                                    If CType(.TimeSteps(CondTimesteps), Single) < CType(.TimeSteps(CondTimesteps - 1), Single) Then
-                                        LastCycleStart = CondTimesteps
+                                If LoopIndex > 0 AndAlso IsNumericPlus(.TimeSteps(LoopIndex - 1)) Then
+                                    If CType(.TimeSteps(LoopIndex), Single) < CType(.TimeSteps(LoopIndex - 1), Single) Then
+                                        LastCycleStart = LoopIndex
                                     End If
                                 Else
                                     'this is a special case all of the units of time are numbers
-                                    If CondTimesteps = 0 And IsNumericPlus(.TimeSteps(CondTimesteps)) Then LastCycleStart = CondTimesteps : SSIndex = -1
+                                    If LoopIndex = 0 And IsNumericPlus(.TimeSteps(LoopIndex)) Then LastCycleStart = LoopIndex : SSIndex = -1
                                 End If
-                            ElseIf .TimeSteps(CondTimesteps).ToUpper = "SS" Then
+                            ElseIf .TimeSteps(LoopIndex).ToUpper = "SS" Then
                                 ' A steady state row found before any wraparound means the cycle
                                 ' begins on the row after it. An INITIAL row instead starts the
                                 ' cycle on itself.
-                                If LastCycleStart = -1 And LastCycleEnd <> -1 Then LastCycleStart = CondTimesteps + 1
-                                SSIndex = CondTimesteps
+                                If LastCycleStart = -1 And LastCycleEnd <> -1 Then LastCycleStart = LoopIndex + 1
+                                SSIndex = LoopIndex
                                 Exit For
-                            ElseIf .TimeSteps(CondTimesteps).ToUpper = "INITIAL" Then
-                                If LastCycleStart = -1 And LastCycleEnd <> -1 Then LastCycleStart = CondTimesteps
+                            ElseIf .TimeSteps(LoopIndex).ToUpper = "INITIAL" Then
+                                If LastCycleStart = -1 And LastCycleEnd <> -1 Then LastCycleStart = LoopIndex
                                 Exit For
                             End If
-                        Next CondTimesteps
+                        Next LoopIndex
                         .SSIndex = SSIndex : .LastCycleStart = LastCycleStart : .LastCycleEnd = LastCycleEnd
                     End If
                 End With
@@ -204,17 +204,17 @@ Partial Public Class tarpSession
                 With TempDataSet
                     ReDim .OutputTimeSteps(.NoTimesteps - 1)
                     .NoOutputTimeSteps = 0
-                    For CondTimesteps = 0 To .NoTimesteps - 1
-                        .OutputTimeSteps(CondTimesteps) = False
-                        If CondTimesteps = .SSIndex Then
-                            .OutputTimeSteps(CondTimesteps) = True
+                    For LoopIndex = 0 To .NoTimesteps - 1
+                        .OutputTimeSteps(LoopIndex) = False
+                        If LoopIndex = .SSIndex Then
+                            .OutputTimeSteps(LoopIndex) = True
                             .NoOutputTimeSteps += 1
                         End If
-                        If CondTimesteps >= .LastCycleStart And CondTimesteps <= .LastCycleEnd Then
-                            .OutputTimeSteps(CondTimesteps) = True
+                        If LoopIndex >= .LastCycleStart And LoopIndex <= .LastCycleEnd Then
+                            .OutputTimeSteps(LoopIndex) = True
                             .NoOutputTimeSteps += 1
                         End If
-                    Next CondTimesteps
+                    Next LoopIndex
                 End With
 
                 'First Pass through Radk File...Getting Nodes
@@ -222,9 +222,9 @@ Partial Public Class tarpSession
                 TotalRecALength = New FileInfo(RadkFilename).Length
                 IsValid = True
                 ReDim tmmNodeList(TempDataSet.NoNodes - 1)
-                For CondTimesteps = 0 To TempDataSet.NoNodes - 1
-                    tmmNodeList(CondTimesteps) = TempDataSet.NodeList(CondTimesteps)
-                Next CondTimesteps
+                For LoopIndex = 0 To TempDataSet.NoNodes - 1
+                    tmmNodeList(LoopIndex) = TempDataSet.NodeList(LoopIndex)
+                Next LoopIndex
                 ' Sorting groups nodes by submodel, so the loop below only compares each prefix
                 ' with the last one stored. "A.1, A.2, B.7" gives submodels A and B.
                 Common.QuickSort(tmmNodeList, 0, tmmNodeList.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
@@ -238,12 +238,12 @@ Partial Public Class tarpSession
                 ' breach raises an error and leads to sub_exit.
                 ReDim tmmSubmodels(1000)
                 tmmSubmodels(0) = tmmNodeList(0).Substring(0, tmmNodeList(0).IndexOf("."))
-                For CondTimesteps = 1 To tmmNodeList.GetUpperBound(0)
-                    If tmmSubmodels(LastSubmodelIndex) <> tmmNodeList(CondTimesteps).Substring(0, tmmNodeList(CondTimesteps).IndexOf(".")) Then
+                For LoopIndex = 1 To tmmNodeList.GetUpperBound(0)
+                    If tmmSubmodels(LastSubmodelIndex) <> tmmNodeList(LoopIndex).Substring(0, tmmNodeList(LoopIndex).IndexOf(".")) Then
                         LastSubmodelIndex += 1
-                        tmmSubmodels(LastSubmodelIndex) = tmmNodeList(CondTimesteps).Substring(0, tmmNodeList(CondTimesteps).IndexOf("."))
+                        tmmSubmodels(LastSubmodelIndex) = tmmNodeList(LoopIndex).Substring(0, tmmNodeList(LoopIndex).IndexOf("."))
                     End If
-                Next CondTimesteps
+                Next LoopIndex
                 ReDim Preserve tmmSubmodels(LastSubmodelIndex)
 
                 'Second Pass through Radk File...Getting Conductors
@@ -324,8 +324,8 @@ Partial Public Class tarpSession
                         ' This depends on TempFormat, not on the heat file formats. "SUB.10"
                         ' becomes "10".
                         If TempFormat = "SINDA/G" Then
-                            For CondTimesteps = 0 To Heat1DataSet.NoNodes - 1
-                                Heat1DataSet.NodeList(CondTimesteps) = Heat1DataSet.NodeList(CondTimesteps).Substring(Heat1DataSet.NodeList(CondTimesteps).IndexOf(".") + 1)
+                            For LoopIndex = 0 To Heat1DataSet.NoNodes - 1
+                                Heat1DataSet.NodeList(LoopIndex) = Heat1DataSet.NodeList(LoopIndex).Substring(Heat1DataSet.NodeList(LoopIndex).IndexOf(".") + 1)
                             Next
                         End If
                     End With
@@ -340,8 +340,8 @@ Partial Public Class tarpSession
                         .GetCSVData(tarpDataSetCollection.tarpDataSet.ValidData.AllData, FormOutput, Status, Progress, True, "", Nothing)
 
                         If TempFormat = "SINDA/G" Then
-                            For CondTimesteps = 0 To Heat2DataSet.NoNodes - 1
-                                Heat2DataSet.NodeList(CondTimesteps) = Heat2DataSet.NodeList(CondTimesteps).Substring(Heat2DataSet.NodeList(CondTimesteps).IndexOf(".") + 1)
+                            For LoopIndex = 0 To Heat2DataSet.NoNodes - 1
+                                Heat2DataSet.NodeList(LoopIndex) = Heat2DataSet.NodeList(LoopIndex).Substring(Heat2DataSet.NodeList(LoopIndex).IndexOf(".") + 1)
                             Next
                         End If
                     End With
@@ -365,11 +365,11 @@ Partial Public Class tarpSession
                     ' Header row: each selected timestep gets a T(n) and a BL(n) column, with n
                     ' 1-based.
                     RadkLine = "Node i,Node j,Cond"
-                    For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
-                        If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                            RadkLine &= ",T(" & (CondTimesteps + 1).ToString & "),BL(" & (CondTimesteps + 1).ToString & ")"
+                    For LoopIndex = 0 To TempDataSet.NoTimesteps - 1
+                        If LoopIndex = TempDataSet.SSIndex Or (LoopIndex >= TempDataSet.LastCycleStart And LoopIndex <= TempDataSet.LastCycleEnd) Then
+                            RadkLine &= ",T(" & (LoopIndex + 1).ToString & "),BL(" & (LoopIndex + 1).ToString & ")"
                         End If
-                    Next CondTimesteps
+                    Next LoopIndex
                     aOutStream.WriteLine(RadkLine)
                 End If
                 If FormOutput Then
@@ -381,8 +381,8 @@ Partial Public Class tarpSession
                     End If
                 End If
                 If Not IsNothing(LogStream) Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & " Computing BL Values")
-                For GroupCount1 = 0 To TMM.tmmConductors.Count - 1
-                    With TMM.tmmConductors(GroupCount1)
+                For CondOrNodeIndex = 0 To TMM.tmmConductors.Count - 1
+                    With TMM.tmmConductors(CondOrNodeIndex)
                         ' Node keys are formed by plain concatenation and must match BLNodeList
                         ' spelling for the searches to hit.
                         If .SubmodelI = "" Then
@@ -393,20 +393,20 @@ Partial Public Class tarpSession
                             Node2 = .SubmodelJ & .NodeJ
                         End If
                     End With
-                    GroupCount3 = BinarySearch(Node1, BLNodeList, , True, 0, True)
-                    GroupCount4 = BinarySearch(Node2, BLNodeList, , True, 0, True)
+                    BLIndex1 = BinarySearch(Node1, BLNodeList, , True, 0, True)
+                    BLIndex2 = BinarySearch(Node2, BLNodeList, , True, 0, True)
                     IsSource = False : IsTarget = False
                     ' With IgnoreSelfView, a conductor joining two backload nodes adds nothing.
                     ' Without it, such a conductor counts for both ends.
-                    If IgnoreSelfView And GroupCount3 <> -1 And GroupCount4 <> -1 Then
+                    If IgnoreSelfView And BLIndex1 <> -1 And BLIndex2 <> -1 Then
                         'Do nothing
-                    ElseIf IgnoreSelfView And GroupCount3 <> -1 And GroupCount4 = -1 Then
+                    ElseIf IgnoreSelfView And BLIndex1 <> -1 And BLIndex2 = -1 Then
                         IsSource = True
-                    ElseIf IgnoreSelfView And GroupCount3 = -1 And GroupCount4 <> -1 Then
+                    ElseIf IgnoreSelfView And BLIndex1 = -1 And BLIndex2 <> -1 Then
                         IsTarget = True
-                    ElseIf Not IgnoreSelfView And (GroupCount3 <> -1 Or GroupCount4 <> -1) Then
-                        If GroupCount3 <> -1 Then IsSource = True
-                        If GroupCount4 <> -1 Then IsTarget = True
+                    ElseIf Not IgnoreSelfView And (BLIndex1 <> -1 Or BLIndex2 <> -1) Then
+                        If BLIndex1 <> -1 Then IsSource = True
+                        If BLIndex2 <> -1 Then IsTarget = True
                     End If
 
                     ' The ignore list is tested against the far end, so a conductor reaching an
@@ -423,7 +423,7 @@ Partial Public Class tarpSession
                     End If
 
                     If IsSource Then
-                        With TMM.tmmConductors(GroupCount1)
+                        With TMM.tmmConductors(CondOrNodeIndex)
                             If IsNumericPlus(.CondExpression) Then
                                 .CondValue = CType(.CondExpression, Single)
                             Else
@@ -439,7 +439,7 @@ Partial Public Class tarpSession
                             End If
                             ' CondSums is the total conductance per backload node and becomes the
                             ' divisor for the sink temperature.
-                            CondSums(GroupCount3) += .CondValue
+                            CondSums(BLIndex1) += .CondValue
                             ' Dashes are removed only in the validation output, not in the
                             ' lookups.
                             RadkLine = Node1.Replace("-", "") & "," & Node2.Replace("-", "") & "," & CStr(.CondValue)
@@ -450,15 +450,15 @@ Partial Public Class tarpSession
                             ' OutputCount counts only the selected steps, so column k is the k-th
                             ' selected timestep, not timestep k. With SSIndex 0 and cycle 3..5,
                             ' columns 0..3 hold steps 0, 3, 4, 5.
-                            For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
-                                If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                    BLValueList(GroupCount3, OutputCount) += StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4
+                            For LoopIndex = 0 To TempDataSet.NoTimesteps - 1
+                                If LoopIndex = TempDataSet.SSIndex Or (LoopIndex >= TempDataSet.LastCycleStart And LoopIndex <= TempDataSet.LastCycleEnd) Then
+                                    BLValueList(BLIndex1, OutputCount) += StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex) + TempOffset) ^ 4
                                     If Not IsNothing(aOutStream) Then
-                                        RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps).ToString & "," & FormatPlus(StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4, "0.0000E+00")
+                                        RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex).ToString & "," & FormatPlus(StefanBoltzman * .CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex) + TempOffset) ^ 4, "0.0000E+00")
                                     End If
                                     OutputCount += 1
                                 End If
-                            Next CondTimesteps
+                            Next LoopIndex
                             If Not IsNothing(aOutStream) Then aOutStream.WriteLine(RadkLine)
                         End With
                     End If
@@ -466,7 +466,7 @@ Partial Public Class tarpSession
                         ' When a conductor is both source and target, CondValue was already set in
                         ' the source block.
                         If Not IsSource Then 'Code Safety Net (Present, but cond value should be set)
-                            With TMM.tmmConductors(GroupCount1)
+                            With TMM.tmmConductors(CondOrNodeIndex)
                                 If IsNumericPlus(.CondExpression) Then
                                     .CondValue = CType(.CondExpression, Single)
                                 Else
@@ -480,26 +480,26 @@ Partial Public Class tarpSession
                                 End If
                             End With
                         End If
-                        CondSums(GroupCount4) += TMM.tmmConductors(GroupCount1).CondValue
-                        RadkLine = Node2.Replace("-", "") & "," & Node1.Replace("-", "") & "," & CStr(TMM.tmmConductors(GroupCount1).CondValue)
+                        CondSums(BLIndex2) += TMM.tmmConductors(CondOrNodeIndex).CondValue
+                        RadkLine = Node2.Replace("-", "") & "," & Node1.Replace("-", "") & "," & CStr(TMM.tmmConductors(CondOrNodeIndex).CondValue)
                         OutputCount = 0
                         'Get SinkNode
                         TempNodeIndex = TempDataSet.GetNodeIndex(Node1)
                         If TempNodeIndex = -1 Then Stop
-                        For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
-                            If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                BLValueList(GroupCount4, OutputCount) += StefanBoltzman * TMM.tmmConductors(GroupCount1).CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4
+                        For LoopIndex = 0 To TempDataSet.NoTimesteps - 1
+                            If LoopIndex = TempDataSet.SSIndex Or (LoopIndex >= TempDataSet.LastCycleStart And LoopIndex <= TempDataSet.LastCycleEnd) Then
+                                BLValueList(BLIndex2, OutputCount) += StefanBoltzman * TMM.tmmConductors(CondOrNodeIndex).CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex) + TempOffset) ^ 4
                                 If Not IsNothing(aOutStream) Then
-                                    RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps).ToString & "," & FormatPlus(StefanBoltzman * TMM.tmmConductors(GroupCount1).CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps) + TempOffset) ^ 4, "0.0000E+00")
+                                    RadkLine = RadkLine & "," & TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex).ToString & "," & FormatPlus(StefanBoltzman * TMM.tmmConductors(CondOrNodeIndex).CondValue * (TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex) + TempOffset) ^ 4, "0.0000E+00")
                                 End If
                                 OutputCount += 1
                             End If
-                        Next CondTimesteps
+                        Next LoopIndex
                         If Not IsNothing(aOutStream) Then aOutStream.WriteLine(RadkLine)
                     End If
 
                     If FormOutput Then
-                        If GroupCount1 * 100 / (TMM.tmmConductors.Count - 1) > (ProgressCount + DeltaProgress) Then
+                        If CondOrNodeIndex * 100 / (TMM.tmmConductors.Count - 1) > (ProgressCount + DeltaProgress) Then
                             ProgressCount += DeltaProgress
                             If Not IsNothing(Progress) Then
                                 Progress.Value = ProgressCount
@@ -514,7 +514,7 @@ Partial Public Class tarpSession
                             End If
                         End If
                     End If
-                Next GroupCount1
+                Next CondOrNodeIndex
                 'Sink Temperatures/Loads                To get heat rates -> Need decision on how to adjust
                 'Q = Coeff * StefannBoltsmanConstant * (Sum[K*Area*T^4] + Extra[K*Area]Tsink^4)
                 'Where K = Heat Rate / StefannBoltsmanConstant / Sigma(Area*K)
@@ -532,90 +532,90 @@ Partial Public Class tarpSession
                 If Not IsNumericPlus(BLScale) Then BLScale = "1.0"
                 If Not IsNumericPlus(HeatRateScale1) Then HeatRateScale1 = "1.0"
                 If Not IsNumericPlus(HeatRateScale2) Then HeatRateScale2 = "1.0"
-                For GroupCount1 = 0 To BLNodeList.GetUpperBound(0)
-                    For CondTimesteps = 0 To OutputCount - 1
-                        SinkValueList(GroupCount1, CondTimesteps) = BLValueList(GroupCount1, CondTimesteps) * CDbl(BLScale)
+                For CondOrNodeIndex = 0 To BLNodeList.GetUpperBound(0)
+                    For LoopIndex = 0 To OutputCount - 1
+                        SinkValueList(CondOrNodeIndex, LoopIndex) = BLValueList(CondOrNodeIndex, LoopIndex) * CDbl(BLScale)
                     Next
                 Next
                 If oFSO.FileExists(HeatRateFilename1) Then
-                    For GroupCount1 = 0 To Heat1DataSet.NoNodes - 1
+                    For CondOrNodeIndex = 0 To Heat1DataSet.NoNodes - 1
                         OutputCount = 0
                         ' Heat file nodes that are not backload nodes are skipped.
-                        GroupCount3 = BinarySearch(Heat1DataSet.NodeList(GroupCount1), BLNodeList, , True, 0, True)
-                        SinkNode = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(GroupCount1))
-                        If GroupCount3 <> -1 Then
-                            For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
-                                If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
+                        BLIndex1 = BinarySearch(Heat1DataSet.NodeList(CondOrNodeIndex), BLNodeList, , True, 0, True)
+                        SinkNode = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(CondOrNodeIndex))
+                        If BLIndex1 <> -1 Then
+                            For LoopIndex = 0 To TempDataSet.NoTimesteps - 1
+                                If LoopIndex = TempDataSet.SSIndex Or (LoopIndex >= TempDataSet.LastCycleStart And LoopIndex <= TempDataSet.LastCycleEnd) Then
                                     ' The steady state row takes the heat set's own steady state
                                     ' value; other rows interpolate heat at the temperature file's
                                     ' time.
-                                    If TempDataSet.TimeSteps(CondTimesteps) = "SS" Then
-                                        SinkValueList(GroupCount3, OutputCount) += Heat1DataSet.GetDataPoint(SinkNode, Heat1DataSet.SSIndex) * CDbl(HeatRateScale1)
-                                    ElseIf TempDataSet.TimeSteps(CondTimesteps) <> "SS" Then
-                                        SinkValueList(GroupCount3, OutputCount) += InterpolateInHeatArray(SinkNode, CType(TempDataSet.TimeSteps(CondTimesteps), Single), True) * CDbl(HeatRateScale1)
+                                    If TempDataSet.TimeSteps(LoopIndex) = "SS" Then
+                                        SinkValueList(BLIndex1, OutputCount) += Heat1DataSet.GetDataPoint(SinkNode, Heat1DataSet.SSIndex) * CDbl(HeatRateScale1)
+                                    ElseIf TempDataSet.TimeSteps(LoopIndex) <> "SS" Then
+                                        SinkValueList(BLIndex1, OutputCount) += InterpolateInHeatArray(SinkNode, CType(TempDataSet.TimeSteps(LoopIndex), Single), True) * CDbl(HeatRateScale1)
                                     End If
                                     OutputCount += 1
                                 End If
-                            Next CondTimesteps
+                            Next LoopIndex
                         End If
-                    Next GroupCount1
+                    Next CondOrNodeIndex
                 End If
                 If oFSO.FileExists(HeatRateFilename2) Then
-                    For GroupCount1 = 0 To Heat2DataSet.NoNodes - 1
+                    For CondOrNodeIndex = 0 To Heat2DataSet.NoNodes - 1
                         OutputCount = 0
-                        GroupCount3 = BinarySearch(Heat2DataSet.NodeList(GroupCount1), BLNodeList, , True, 0, True)
-                        SinkNode = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(GroupCount1))
-                        If GroupCount3 <> -1 Then
-                            For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
-                                If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                    If TempDataSet.TimeSteps(CondTimesteps) = "SS" Then
-                                        SinkValueList(GroupCount3, OutputCount) += Heat2DataSet.GetDataPoint(SinkNode, Heat2DataSet.SSIndex) * CDbl(HeatRateScale2)
-                                    ElseIf TempDataSet.TimeSteps(CondTimesteps) <> "SS" Then
-                                        SinkValueList(GroupCount3, OutputCount) += InterpolateInHeatArray(SinkNode, CType(TempDataSet.TimeSteps(CondTimesteps), Single), False) * CDbl(HeatRateScale2)
+                        BLIndex1 = BinarySearch(Heat2DataSet.NodeList(CondOrNodeIndex), BLNodeList, , True, 0, True)
+                        SinkNode = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(CondOrNodeIndex))
+                        If BLIndex1 <> -1 Then
+                            For LoopIndex = 0 To TempDataSet.NoTimesteps - 1
+                                If LoopIndex = TempDataSet.SSIndex Or (LoopIndex >= TempDataSet.LastCycleStart And LoopIndex <= TempDataSet.LastCycleEnd) Then
+                                    If TempDataSet.TimeSteps(LoopIndex) = "SS" Then
+                                        SinkValueList(BLIndex1, OutputCount) += Heat2DataSet.GetDataPoint(SinkNode, Heat2DataSet.SSIndex) * CDbl(HeatRateScale2)
+                                    ElseIf TempDataSet.TimeSteps(LoopIndex) <> "SS" Then
+                                        SinkValueList(BLIndex1, OutputCount) += InterpolateInHeatArray(SinkNode, CType(TempDataSet.TimeSteps(LoopIndex), Single), False) * CDbl(HeatRateScale2)
                                     End If
                                     OutputCount += 1
                                 End If
-                            Next CondTimesteps
+                            Next LoopIndex
                         End If
-                    Next GroupCount1
+                    Next CondOrNodeIndex
                 End If
-                For GroupCount1 = 0 To BLNodeList.GetUpperBound(0)
-                    For CondTimesteps = 0 To SinkValueList.GetUpperBound(1)
+                For CondOrNodeIndex = 0 To BLNodeList.GetUpperBound(0)
+                    For LoopIndex = 0 To SinkValueList.GetUpperBound(1)
                         ' Sink temperature is (Q / sum of G / sigma)^(1/4) minus TempOffset. With
                         ' one conductor, this returns the far node's own temperature. With two
                         ' equal conductors to nodes at 200 and 300 on the offset scale, ((200^4 +
                         ' 300^4) / 2)^(1/4) is about 264.
-                        SinkValueList(GroupCount1, CondTimesteps) = (SinkValueList(GroupCount1, CondTimesteps) / CondSums(GroupCount1) / StefanBoltzman) ^ 0.25 - TempOffset
-                    Next CondTimesteps
-                Next GroupCount1
+                        SinkValueList(CondOrNodeIndex, LoopIndex) = (SinkValueList(CondOrNodeIndex, LoopIndex) / CondSums(CondOrNodeIndex) / StefanBoltzman) ^ 0.25 - TempOffset
+                    Next LoopIndex
+                Next CondOrNodeIndex
 
                 Dim NodeNotFound As String = "", temp2 As Single, tempEM As Single
                 If DegradedEmissivity < 1 Or LowerTemperatureConstraint > -TempOffset Then
-                    For GroupCount1 = 0 To BLNodeList.GetUpperBound(0)
+                    For CondOrNodeIndex = 0 To BLNodeList.GetUpperBound(0)
                         OutputCount = 0
-                        TempNodeIndex = TempDataSet.GetNodeIndex(BLNodeList(GroupCount1))
+                        TempNodeIndex = TempDataSet.GetNodeIndex(BLNodeList(CondOrNodeIndex))
                         If TempNodeIndex = -1 Then
-                            NodeNotFound &= vbNewLine & BLNodeList(GroupCount1)
+                            NodeNotFound &= vbNewLine & BLNodeList(CondOrNodeIndex)
                         Else
-                            For CondTimesteps = 0 To TempDataSet.NoTimesteps - 1
-                                If CondTimesteps = TempDataSet.SSIndex Or (CondTimesteps >= TempDataSet.LastCycleStart And CondTimesteps <= TempDataSet.LastCycleEnd) Then
-                                    temp2 = TempDataSet.GetDataPoint(TempNodeIndex, CondTimesteps)
+                            For LoopIndex = 0 To TempDataSet.NoTimesteps - 1
+                                If LoopIndex = TempDataSet.SSIndex Or (LoopIndex >= TempDataSet.LastCycleStart And LoopIndex <= TempDataSet.LastCycleEnd) Then
+                                    temp2 = TempDataSet.GetDataPoint(TempNodeIndex, LoopIndex)
                                     ' Degraded emissivity correction: T^4 = (Tsink^4 + (eps - 1) *
                                     ' Tnode^4) / eps, where Tnode is the backload node's own
                                     ' temperature. With eps 0.8, Tsink 250 and Tnode 300 on the
                                     ' offset scale, the result is about 231. A negative fourth
                                     ' power is replaced by LowerTemperatureConstraint.
-                                    tempEM = 1 / DegradedEmissivity * ((SinkValueList(GroupCount1, OutputCount) + TempOffset) ^ 4 + (DegradedEmissivity - 1) * (temp2 + TempOffset) ^ 4)
+                                    tempEM = 1 / DegradedEmissivity * ((SinkValueList(CondOrNodeIndex, OutputCount) + TempOffset) ^ 4 + (DegradedEmissivity - 1) * (temp2 + TempOffset) ^ 4)
                                     If tempEM < 0 Then
-                                        SinkValueList(GroupCount1, OutputCount) = LowerTemperatureConstraint
+                                        SinkValueList(CondOrNodeIndex, OutputCount) = LowerTemperatureConstraint
                                     Else
-                                        SinkValueList(GroupCount1, OutputCount) = tempEM ^ 0.25 - TempOffset
+                                        SinkValueList(CondOrNodeIndex, OutputCount) = tempEM ^ 0.25 - TempOffset
                                     End If
                                     OutputCount += 1
                                 End If
-                            Next CondTimesteps
+                            Next LoopIndex
                         End If
-                    Next GroupCount1
+                    Next CondOrNodeIndex
                 End If
                 If NodeNotFound <> "" Then MsgBox("The following nodes were not found in the output...please verify their existence" & NodeNotFound)
 ' Reached at normal completion and on cancel: closes the validation file and resets the status
