@@ -9,9 +9,9 @@ Partial Public Class tarpSession
 
         Public Sub LoadGroupsFromFile(ByVal Filename As String, Optional ByVal RemoveWithoutPrompt As Boolean = False)
             Dim FSO As New FSO2
-            Dim Strng As String
+            Dim LineIn As String
 
-            Dim Foff As StreamReaderPlus
+            Dim GroupFileReader As StreamReaderPlus
 
             Dim a As Integer
             Dim B As Integer
@@ -20,7 +20,7 @@ Partial Public Class tarpSession
             Dim ParseArray1 As String()
             Dim ParseArray2 As String()
             Dim StartOffset As Integer
-            Dim TryAgain As Boolean
+            Dim ParentFound As Boolean
 
             ' DoNotAddToTree is passed unchanged to every Add below. It is True only when the
             ' session has no tree view.
@@ -57,14 +57,14 @@ A:
             ' If the user chose removal, existing groups are already gone by this point. A missing
             ' file then leaves the collection without them and imports nothing.
             If FSO.FileExists(Filename) = False Then Exit Sub
-            Foff = OpenStreamReader(Filename, True, True, True)
+            GroupFileReader = OpenStreamReader(Filename, True, True, True)
             Do
-                Strng = Foff.ReadLine
-                If IsNothing(Strng) Then Exit Do
-                If Strng.Trim = "[Group]" Then
+                LineIn = GroupFileReader.ReadLine
+                If IsNothing(LineIn) Then Exit Do
+                If LineIn.Trim = "[Group]" Then
                     Dim tarpGroup As New tarpGroup
 
-                    tarpGroup.ReadFromSession(Foff)
+                    tarpGroup.ReadFromSession(GroupFileReader)
 
                     ' The first pass takes only top-level groups. Later passes reopen the file
                     ' from the start and accept a group only once its parent name is in the
@@ -134,20 +134,20 @@ A:
                     End If
                 End If
             Loop
-            Foff.Close()
+            GroupFileReader.Close()
             ' Reopening restarts reading at the first line for the next pass.
-            Foff = OpenStreamReader(Filename, True, True, True)
+            GroupFileReader = OpenStreamReader(Filename, True, True, True)
             Do
-                Strng = Foff.ReadLine
-                If IsNothing(Strng) Then Exit Do
-                If Strng.Trim = "[Group]" Then
+                LineIn = GroupFileReader.ReadLine
+                If IsNothing(LineIn) Then Exit Do
+                If LineIn.Trim = "[Group]" Then
                     Dim tarpGroup As New tarpSession.tarpGroupCollection.tarpGroup
 
-                    tarpGroup.ReadFromSession(Foff)
-                    TryAgain = False
+                    tarpGroup.ReadFromSession(GroupFileReader)
+                    ParentFound = False
                     For a = 0 To Me.Count - 1
                         If Me(a).GroupName = tarpGroup.ParentGroup Then
-                            TryAgain = True
+                            ParentFound = True
                             Exit For
                         End If
                     Next a
@@ -157,7 +157,7 @@ A:
                     ' named Root. A group added by an earlier pass matches its own entry and
                     ' merges into it. Members and filter tokens are only appended when absent, so
                     ' that repeat changes nothing.
-                    If TryAgain = True Then
+                    If ParentFound = True Then
                         For a = 0 To Me.Count - 1
                             If Me(a).GroupName = tarpGroup.GroupName And Me(a).ParentGroup = tarpGroup.ParentGroup Then
                                 For b = 1 To tarpGroup.NodesInGroup.GetUpperBound(0)
@@ -207,24 +207,24 @@ A:
                     End If
                 End If
             Loop
-            Foff.Close()
-            Foff = OpenStreamReader(Filename, True, True, True)
+            GroupFileReader.Close()
+            GroupFileReader = OpenStreamReader(Filename, True, True, True)
             Do
-                Strng = Foff.ReadLine
-                If IsNothing(Strng) Then Exit Do
-                If Strng.Trim = "[Group]" Then
+                LineIn = GroupFileReader.ReadLine
+                If IsNothing(LineIn) Then Exit Do
+                If LineIn.Trim = "[Group]" Then
                     Dim tarpGroup As New tarpGroup
 
-                    tarpGroup.ReadFromSession(Foff)
-                    TryAgain = False
+                    tarpGroup.ReadFromSession(GroupFileReader)
+                    ParentFound = False
                     For a = 0 To Me.Count - 1
                         If Me(a).GroupName = tarpGroup.ParentGroup Then
-                            TryAgain = True
+                            ParentFound = True
                             Exit For
                         End If
                     Next a
 
-                    If TryAgain = True Then
+                    If ParentFound = True Then
                         For a = 0 To Me.Count - 1
                             If Me(a).GroupName = tarpGroup.GroupName AndAlso Me(a).ParentGroup = tarpGroup.ParentGroup Then
                                 If Me(a).ParentGroup <> "Root" Then
@@ -285,24 +285,24 @@ A:
                     End If
                 End If
             Loop
-            Foff.Close()
-            Foff = OpenStreamReader(Filename, True, True, True)
+            GroupFileReader.Close()
+            GroupFileReader = OpenStreamReader(Filename, True, True, True)
             Do
-                Strng = Foff.ReadLine
-                If IsNothing(Strng) Then Exit Do
-                If Strng.Trim = "[Group]" Then
+                LineIn = GroupFileReader.ReadLine
+                If IsNothing(LineIn) Then Exit Do
+                If LineIn.Trim = "[Group]" Then
                     Dim tarpGroup As New tarpGroup
 
-                    tarpGroup.ReadFromSession(Foff)
-                    TryAgain = False
+                    tarpGroup.ReadFromSession(GroupFileReader)
+                    ParentFound = False
                     For a = 0 To Me.Count - 1
                         If Me(a).GroupName = tarpGroup.ParentGroup Then
-                            TryAgain = True
+                            ParentFound = True
                             Exit For
                         End If
                     Next a
 
-                    If TryAgain = True Then
+                    If ParentFound = True Then
                         For a = 0 To Me.Count - 1
                             If Me(a).GroupName = tarpGroup.GroupName AndAlso Me(a).ParentGroup = tarpGroup.ParentGroup Then
                                 If Me(a).ParentGroup <> "Root" Then
@@ -359,24 +359,24 @@ A:
                     End If
                 End If
             Loop
-            Foff.Close()
-            Foff = OpenStreamReader(Filename, True, True, True)
+            GroupFileReader.Close()
+            GroupFileReader = OpenStreamReader(Filename, True, True, True)
             Do
-                Strng = Foff.ReadLine
-                If IsNothing(Strng) Then Exit Do
-                If Strng.Trim = "[Group]" Then
+                LineIn = GroupFileReader.ReadLine
+                If IsNothing(LineIn) Then Exit Do
+                If LineIn.Trim = "[Group]" Then
                     Dim tarpGroup As New tarpGroup
 
-                    tarpGroup.ReadFromSession(Foff)
-                    TryAgain = False
+                    tarpGroup.ReadFromSession(GroupFileReader)
+                    ParentFound = False
                     For a = 0 To Me.Count - 1
                         If Me(a).GroupName = tarpGroup.ParentGroup Then
-                            TryAgain = True
+                            ParentFound = True
                             Exit For
                         End If
                     Next a
 
-                    If TryAgain = True Then
+                    If ParentFound = True Then
                         For a = 0 To Me.Count - 1
                             If Me(a).GroupName = tarpGroup.GroupName AndAlso Me(a).ParentGroup = tarpGroup.ParentGroup Then
                                 If Me(a).ParentGroup <> "Root" Then
@@ -433,7 +433,7 @@ A:
                     End If
                 End If
             Loop
-            Foff.Close()
+            GroupFileReader.Close()
 
             ' Runs after all five passes, so duplicates are judged against the complete set of
             ' groups.
