@@ -29,7 +29,7 @@ Partial Public Class tarpSession
                 Dim StartArb As Integer
                 Dim TSVals() As String
                 Dim TimeArray() As Object
-                Dim cmdString As String, Op1 As Integer
+                Dim cmdString As String, HeatNodeIndex As Integer
 
                 On Error GoTo HandleError
 
@@ -176,9 +176,9 @@ Partial Public Class tarpSession
                                         If Heat1DataSet.TimeSteps(0) = "SS" Then ReDim OutputList(Heat1DataSet.NoTimesteps - 2)
                                         BLMax = 0.0
                                         For j = IIf(Heat1DataSet.TimeSteps(0) = "SS", 1, 0) To Heat1DataSet.NoTimesteps - 1
-                                            Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                            OutputList(j - IIf(Heat1DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat1DataSet.GetDataPoint(Op1, j) * HeatRateScale1
-                                            If Heat1DataSet.GetDataPoint(Op1, j) > BLMax Then BLMax = Heat1DataSet.GetDataPoint(Op1, j)
+                                            HeatNodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
+                                            OutputList(j - IIf(Heat1DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat1DataSet.GetDataPoint(HeatNodeIndex, j) * HeatRateScale1
+                                            If Heat1DataSet.GetDataPoint(HeatNodeIndex, j) > BLMax Then BLMax = Heat1DataSet.GetDataPoint(HeatNodeIndex, j)
                                         Next
 
                                         If BLMax > 1.0E-20 Then
@@ -194,7 +194,7 @@ Partial Public Class tarpSession
                                             ' 1e-20 peak checks in the later blocks, so that
                                             ' node also takes no HT number there.
                                             For j = 0 To Heat1DataSet.NoTimesteps - 1
-                                                Heat1DataSet.SetDataPoint(Op1, j, 0.0)
+                                                Heat1DataSet.SetDataPoint(HeatNodeIndex, j, 0.0)
                                             Next
                                         End If
                                     End If
@@ -218,9 +218,9 @@ Partial Public Class tarpSession
                                         If Heat2DataSet.TimeSteps(0) = "SS" Then ReDim OutputList(Heat2DataSet.NoTimesteps - 2)
                                         BLMax = 0.0
                                         For j = IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0) To Heat2DataSet.NoTimesteps - 1
-                                            Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                            OutputList(j - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(Op1, j) * HeatRateScale2
-                                            If Heat2DataSet.GetDataPoint(Op1, j) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(Op1, j)
+                                            HeatNodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
+                                            OutputList(j - IIf(Heat2DataSet.TimeSteps(0) = "SS", 1, 0)) = Heat2DataSet.GetDataPoint(HeatNodeIndex, j) * HeatRateScale2
+                                            If Heat2DataSet.GetDataPoint(HeatNodeIndex, j) > BLMax Then BLMax = Heat2DataSet.GetDataPoint(HeatNodeIndex, j)
                                         Next
                                         If BLMax > 1.0E-20 Then
                                             TSVals(rc) = TSVals(rc) & " + HT" & StartArb
@@ -229,7 +229,7 @@ Partial Public Class tarpSession
                                             StartArb = StartArb + 1
                                         Else
                                             For j = 0 To Heat2DataSet.NoTimesteps - 1
-                                                Heat2DataSet.SetDataPoint(Op1, j, 0.0)
+                                                Heat2DataSet.SetDataPoint(HeatNodeIndex, j, 0.0)
                                             Next
                                         End If
                                     End If
@@ -300,9 +300,9 @@ Partial Public Class tarpSession
                                 For i = 0 To Heat1DataSet.NoNodes - 1
                                     rc = BinarySearch(Heat1DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If rc <> -1 Then
-                                        Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                        If PeakHeat(Heat1DataSet, Op1) > 1.0E-20 Then
-                                            cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat1DataSet.GetDataPoint(Op1, 0) * HeatRateScale1
+                                        HeatNodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
+                                        If PeakHeat(Heat1DataSet, HeatNodeIndex) > 1.0E-20 Then
+                                            cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat1DataSet.GetDataPoint(HeatNodeIndex, 0) * HeatRateScale1
                                             ' Padding to 80 characters puts the "$ Node" trailing
                                             ' comment at column 81. Longer lines are left
                                             ' unpadded.
@@ -333,9 +333,9 @@ Partial Public Class tarpSession
                                 For i = 0 To Heat2DataSet.NoNodes - 1
                                     rc = BinarySearch(Heat2DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If rc <> -1 Then
-                                        Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                        If PeakHeat(Heat2DataSet, Op1) > 1.0E-20 Then
-                                            cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat2DataSet.GetDataPoint(Op1, 0) * HeatRateScale2
+                                        HeatNodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
+                                        If PeakHeat(Heat2DataSet, HeatNodeIndex) > 1.0E-20 Then
+                                            cmdString = "M" & VB.Space(7) & "HT" & StartArb & " = " & Heat2DataSet.GetDataPoint(HeatNodeIndex, 0) * HeatRateScale2
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(rc)
                                             .WriteLine(cmdString)
@@ -402,8 +402,8 @@ Partial Public Class tarpSession
                                 For i = 0 To Heat1DataSet.NoNodes - 1
                                     j = BinarySearch(Heat1DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If j <> -1 Then
-                                        Op1 = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
-                                        If PeakHeat(Heat1DataSet, Op1) > 1.0E-20 Then
+                                        HeatNodeIndex = Heat1DataSet.GetNodeIndex(Heat1DataSet.NodeList(i))
+                                        If PeakHeat(Heat1DataSet, HeatNodeIndex) > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "CALL DA11MC(" & Heat1DataSet.TimeSteps(Heat1DataSet.NoTimesteps - 1) & ", TIMEN, A" & rc & ", A" & StartArb & ", 1.0, HT" & StartArb & ")"
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(j)
@@ -424,8 +424,8 @@ Partial Public Class tarpSession
                                 For i = 0 To Heat2DataSet.NoNodes - 1
                                     j = BinarySearch(Heat2DataSet.NodeList(i), BLNodeList, Common.CompareOptions.Binary, -1, 0, -1)
                                     If j <> -1 Then
-                                        Op1 = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
-                                        If PeakHeat(Heat2DataSet, Op1) > 1.0E-20 Then
+                                        HeatNodeIndex = Heat2DataSet.GetNodeIndex(Heat2DataSet.NodeList(i))
+                                        If PeakHeat(Heat2DataSet, HeatNodeIndex) > 1.0E-20 Then
                                             cmdString = "M" & VB.Space(7) & "CALL DA11MC(" & Heat2DataSet.TimeSteps(Heat2DataSet.NoTimesteps - 1) & ", TIMEN, A" & rc & ", A" & StartArb & ", 1.0, HT" & StartArb & ")"
                                             If cmdString.Length < 80 Then cmdString = cmdString & VB.Space(80 - cmdString.Length)
                                             cmdString = cmdString & "$ Node " & BLNodeList(j)
