@@ -14,7 +14,7 @@ Partial Public Class GraphicalHMObjects
         Dim MaxX, MaxY As Single
         Dim XSizes As SizeF
         Dim MaxSize As New RectangleF
-        Dim SummaryPosition As String
+        Dim ToolTipText As String
         Dim SplitArray() As String
         Dim lin As Integer
         Dim Startingdate As Date
@@ -458,14 +458,14 @@ Partial Public Class GraphicalHMObjects
         If ShowSummary And Not LockSummary Then
             If coverGlobals.ToolTipObject.ToolTipObject <> "" Then
                 If coverGlobals.ToolTipObject.ToolTipType = "Box" Then
-                    SummaryPosition = HMBoxes.Item(coverGlobals.ToolTipObject.ToolTipObject).Tag
-                    If Not HMBoxes.Item(coverGlobals.ToolTipObject.ToolTipObject).Visible Then SummaryPosition = ""
+                    ToolTipText = HMBoxes.Item(coverGlobals.ToolTipObject.ToolTipObject).Tag
+                    If Not HMBoxes.Item(coverGlobals.ToolTipObject.ToolTipObject).Visible Then ToolTipText = ""
                 ElseIf coverGlobals.ToolTipObject.ToolTipType = "Connector" Then
-                    SummaryPosition = HMConnectors.Item(coverGlobals.ToolTipObject.ToolTipObject).Tag
-                    If Not HMConnectors.Item(coverGlobals.ToolTipObject.ToolTipObject).Visible Then SummaryPosition = ""
+                    ToolTipText = HMConnectors.Item(coverGlobals.ToolTipObject.ToolTipObject).Tag
+                    If Not HMConnectors.Item(coverGlobals.ToolTipObject.ToolTipObject).Visible Then ToolTipText = ""
                 End If
-                If SummaryPosition <> "" Then   'Don't do this if the tooltip is empty
-                    XSizes = G.MeasureString(SummaryPosition, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize))
+                If ToolTipText <> "" Then   'Don't do this if the tooltip is empty
+                    XSizes = G.MeasureString(ToolTipText, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize))
                     MaxSize.Width = XSizes.Width
                     MaxSize.Height = XSizes.Height
                     Dim Wshift As Single = 0
@@ -474,7 +474,7 @@ Partial Public Class GraphicalHMObjects
                     If coverGlobals.ToolTipObject.Y + MaxSize.Height > G.VisibleClipBounds.Bottom Then Hshift = -MaxSize.Height
                     G.FillRectangle(New SolidBrush(Color.PaleGoldenrod), coverGlobals.ToolTipObject.X + Wshift, coverGlobals.ToolTipObject.Y + Hshift, XSizes.Width, XSizes.Height)
                     G.DrawRectangle(New Pen(Color.Black), coverGlobals.ToolTipObject.X + Wshift, coverGlobals.ToolTipObject.Y + Hshift, XSizes.Width, XSizes.Height)
-                    G.DrawString(SummaryPosition, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), New SolidBrush(Color.Black), coverGlobals.ToolTipObject.X + Wshift, coverGlobals.ToolTipObject.Y + Hshift)
+                    G.DrawString(ToolTipText, New Font(tarpSession.tarpPreference.GraphicsFont, tarpSession.tarpPreference.GraphicsFontSize), New SolidBrush(Color.Black), coverGlobals.ToolTipObject.X + Wshift, coverGlobals.ToolTipObject.Y + Hshift)
                 End If
             End If
         End If
