@@ -23,30 +23,30 @@ Partial Public Class GraphicalHMObjects
                 Dim Tol As Single = 5
                 Dim MyEndY As Single
                 Dim MyEndX As Single
-                Dim taNodeOK As Boolean
+                Dim HadLeadingStar As Boolean
 
                 'check for leading "*" in TextStr, this is conductance multiplier indicator
                 If TextStr.Substring(0, 1) = "*" Then
-                    taNodeOK = True
+                    HadLeadingStar = True
                     TextStr = TextStr.Substring(1)
                 Else
-                    taNodeOK = False
+                    HadLeadingStar = False
                 End If
 
                 'get the location in pointlocations of the text
                 HitTest = 0
                 'check the points in the connector object...not the text position
                 If IsNothing(PointLocations) Then
-                    If taNodeOK = True Then TextStr = "*" & TextStr
+                    If HadLeadingStar = True Then TextStr = "*" & TextStr
                 Else
                     If Visible = False Then
-                        If taNodeOK = True Then TextStr = "*" & TextStr
+                        If HadLeadingStar = True Then TextStr = "*" & TextStr
                         Exit Function
                     End If
                     ' A zero value makes the whole connector unhittable, label and segments alike.
                     ' TextStr must parse as a number.
                     If CSng(TextStr) = 0.0# Then
-                        If taNodeOK = True Then TextStr = "*" & TextStr
+                        If HadLeadingStar = True Then TextStr = "*" & TextStr
                         Exit Function
                     End If
                     Dim MyStrDistance As SizeF
@@ -88,7 +88,7 @@ Partial Public Class GraphicalHMObjects
                     If x >= MyX - MyStrDistance.Width / 2.0# And x <= MyX + MyStrDistance.Width / 2.0# And y >= MyEndX - MyStrDistance.Height / 2.0# And y <= MyEndX + MyStrDistance.Height / 2.0# Then
                         'did hit text
                         HitTest = 255
-                        If taNodeOK = True Then TextStr = "*" & TextStr
+                        If HadLeadingStar = True Then TextStr = "*" & TextStr
                     Else
                         'not in text
                         'test to see if clicked in line segments
@@ -116,7 +116,7 @@ Partial Public Class GraphicalHMObjects
                                     'did click within connector
                                     HitTest = I + 1
 
-                                    If taNodeOK = True Then TextStr = "*" & TextStr
+                                    If HadLeadingStar = True Then TextStr = "*" & TextStr
                                     Exit Function
                                 End If
                             Else
@@ -139,14 +139,14 @@ Partial Public Class GraphicalHMObjects
                                     'did click within connector
                                     HitTest = I + 1
 
-                                    If taNodeOK = True Then TextStr = "*" & TextStr
+                                    If HadLeadingStar = True Then TextStr = "*" & TextStr
                                     Exit Function
                                 End If
 
                             End If
                         Next
 
-                        If taNodeOK = True Then TextStr = "*" & TextStr
+                        If HadLeadingStar = True Then TextStr = "*" & TextStr
 
                     End If
                 End If
