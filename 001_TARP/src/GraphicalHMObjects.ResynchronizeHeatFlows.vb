@@ -2,7 +2,7 @@ Imports TARP.tarpSession
 Namespace TARP
 Partial Public Class GraphicalHMObjects
     Public Sub ResynchronizeHeatFlows(ByVal GroupLevel As Byte, ByVal TimestepIndex As Integer)
-        Dim i As Integer, UBnd As Integer, UpperBound As Integer
+        Dim i As Integer, UBnd As Integer, WriteIndex As Integer
         Dim heatmatrixindex As Integer, Dummy As Single, TotalDummy As Single, strTemp As String
         ' Any runtime error jumps to ErrHandler, which shows the last strTemp checkpoint. Whatever
         ' was already written to boxes and connectors stays as it is. The strTemp assignments only
@@ -276,11 +276,11 @@ Partial Public Class GraphicalHMObjects
                                             If Not .AutoDraw Then
                                                 'need to flip point locations
                                                 ReDim PtLocTemp(1, .PointLocations.GetUpperBound(1))
-                                                UpperBound = 0
+                                                WriteIndex = 0
                                                 For UBnd = .PointLocations.GetUpperBound(1) To 0 Step -1
-                                                    PtLocTemp(0, UpperBound) = .PointLocations(0, UBnd)
-                                                    PtLocTemp(1, UpperBound) = .PointLocations(1, UBnd)
-                                                    UpperBound += 1
+                                                    PtLocTemp(0, WriteIndex) = .PointLocations(0, UBnd)
+                                                    PtLocTemp(1, WriteIndex) = .PointLocations(1, UBnd)
+                                                    WriteIndex += 1
                                                 Next
                                                 For UBnd = 0 To .PointLocations.GetUpperBound(1)
                                                     .PointLocations(0, UBnd) = PtLocTemp(0, UBnd)
@@ -312,11 +312,11 @@ Partial Public Class GraphicalHMObjects
                                             If Not .AutoDraw Then
                                                 'need to flip point locations
                                                 ReDim PtLocTemp(1, .PointLocations.GetUpperBound(1))
-                                                UpperBound = 0
+                                                WriteIndex = 0
                                                 For UBnd = .PointLocations.GetUpperBound(1) To 0 Step -1
-                                                    PtLocTemp(0, UpperBound) = .PointLocations(0, UBnd)
-                                                    PtLocTemp(1, UpperBound) = .PointLocations(1, UBnd)
-                                                    UpperBound += 1
+                                                    PtLocTemp(0, WriteIndex) = .PointLocations(0, UBnd)
+                                                    PtLocTemp(1, WriteIndex) = .PointLocations(1, UBnd)
+                                                    WriteIndex += 1
                                                 Next
                                                 For UBnd = 0 To .PointLocations.GetUpperBound(1)
                                                     .PointLocations(0, UBnd) = PtLocTemp(0, UBnd)
@@ -634,11 +634,11 @@ Partial Public Class GraphicalHMObjects
                                         If Not .AutoDraw Then
                                             'need to flip point locations
                                             ReDim PtLocTemp(1, .PointLocations.GetUpperBound(1))
-                                            UpperBound = 0
+                                            WriteIndex = 0
                                             For UBnd = .PointLocations.GetUpperBound(1) To 0 Step -1
-                                                PtLocTemp(0, UpperBound) = .PointLocations(0, UBnd)
-                                                PtLocTemp(1, UpperBound) = .PointLocations(1, UBnd)
-                                                UpperBound += 1
+                                                PtLocTemp(0, WriteIndex) = .PointLocations(0, UBnd)
+                                                PtLocTemp(1, WriteIndex) = .PointLocations(1, UBnd)
+                                                WriteIndex += 1
                                             Next
                                             For UBnd = 0 To .PointLocations.GetUpperBound(1)
                                                 .PointLocations(0, UBnd) = PtLocTemp(0, UBnd)
@@ -665,11 +665,11 @@ Partial Public Class GraphicalHMObjects
                                         If Not .AutoDraw Then
                                             'need to flip point locations
                                             ReDim PtLocTemp(1, .PointLocations.GetUpperBound(1))
-                                            UpperBound = 0
+                                            WriteIndex = 0
                                             For UBnd = .PointLocations.GetUpperBound(1) To 0 Step -1
-                                                PtLocTemp(0, UpperBound) = .PointLocations(0, UBnd)
-                                                PtLocTemp(1, UpperBound) = .PointLocations(1, UBnd)
-                                                UpperBound += 1
+                                                PtLocTemp(0, WriteIndex) = .PointLocations(0, UBnd)
+                                                PtLocTemp(1, WriteIndex) = .PointLocations(1, UBnd)
+                                                WriteIndex += 1
                                             Next
                                             For UBnd = 0 To .PointLocations.GetUpperBound(1)
                                                 .PointLocations(0, UBnd) = PtLocTemp(0, UBnd)
