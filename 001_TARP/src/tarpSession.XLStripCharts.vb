@@ -43,7 +43,7 @@ Partial Public Class tarpSession
         Dim ChartHeight As Single
         Dim TempString1 As String
         Dim QuantityChain As String
-        Dim currentLocation As Integer
+        Dim StripChartNo As Integer
         Dim YUnitsStr As String
         Dim MinimumXValue As Single
         Dim MaximumXValue As Single
@@ -70,14 +70,14 @@ Partial Public Class tarpSession
         ' be supplied.
         If FormOutput Then Progress.Visible = True
 
-        For currentLocation = 0 To tarpStripCharts.Count - 1
+        For StripChartNo = 0 To tarpStripCharts.Count - 1
 
             If FormOutput Then
-                Status.Panels(0).Text = "Creating StripChart (" & tarpStripCharts(currentLocation).SheetName & ")"
+                Status.Panels(0).Text = "Creating StripChart (" & tarpStripCharts(StripChartNo).SheetName & ")"
                 ' 1 / 2 binds before the addition, so the bar shows the midpoint of the current
                 ' sheet's share. With 4 sheets the first shows 0.5 / 4 * 100 = 12.5, stored in the
                 ' Integer Value as 12.
-                Progress.Value = (currentLocation + 1 / 2) / tarpStripCharts.Count * 100
+                Progress.Value = (StripChartNo + 1 / 2) / tarpStripCharts.Count * 100
                 Status.Panels(2).Text = Progress.Value.ToString & "%"
 
                 ' DoEvents lets the form repaint and take a cancel. Cancelling stops only between
@@ -95,21 +95,21 @@ Partial Public Class tarpSession
             ' ChartHeight is the total height in points shared by the charts on the sheet. 16
             ' points are kept free for the title row set after the charts.
             ChartHeight = 750
-            If tarpStripCharts(currentLocation).Title <> "" Then ChartHeight -= 16.0
+            If tarpStripCharts(StripChartNo).Title <> "" Then ChartHeight -= 16.0
 
-            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Adding Sheet " & tarpStripCharts(currentLocation).SheetName
+            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Adding Sheet " & tarpStripCharts(StripChartNo).SheetName
             LogStream.WriteLine(MSG)
 
 
             ' Worksheets.Add inserts the sheet before the active one. A duplicate or invalid
             ' SheetName makes the Name assignment fail and ends the run in the error handler.
             XLSht = XLBook.Worksheets.Add()
-            XLSht.Name = tarpStripCharts(currentLocation).SheetName
+            XLSht.Name = tarpStripCharts(StripChartNo).SheetName
 
             XLSht.Columns("A:A").columnwidth = 100.56
             XLSht.Columns("A:A").columnwidth = 95
 
-            NoCharts = tarpStripCharts(currentLocation).NoCharts
+            NoCharts = tarpStripCharts(StripChartNo).NoCharts
             For PlotNo = 1 To NoCharts
 
                 If tarpPreference.DebugPlot Then MsgBox(MSG)
@@ -118,7 +118,7 @@ Partial Public Class tarpSession
                 ChartSht.Location(Excel.XlChartLocation.xlLocationAsNewSheet)
 
 
-                MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Sheet " & tarpStripCharts(currentLocation).SheetName & " added"
+                MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Sheet " & tarpStripCharts(StripChartNo).SheetName & " added"
                 LogStream.WriteLine(MSG)
 
                 If tarpPreference.DebugPlot Then MsgBox(MSG)
@@ -148,9 +148,9 @@ Partial Public Class tarpSession
 
                 ' Element 0 of SeriesData is skipped. The time range covers every series on the
                 ' sheet regardless of ChartLocation, so all stacked charts share one time axis.
-                For SrsNo = 1 To tarpStripCharts(currentLocation).SeriesData.GetUpperBound(0)
+                For SrsNo = 1 To tarpStripCharts(StripChartNo).SeriesData.GetUpperBound(0)
 
-                    With tarpDataSets(tarpStripCharts(currentLocation).SeriesData(SrsNo).SourceSheetName)
+                    With tarpDataSets(tarpStripCharts(StripChartNo).SeriesData(SrsNo).SourceSheetName)
 
                         'Get Minimum and Maximum X (Time) values
                         If .TimeSteps(.LastCycleStart) < MinimumXValue Then
@@ -166,21 +166,21 @@ Partial Public Class tarpSession
                         End If
 
                         'Get Minimum and Maximum Y (Data) values for each chart location
-                        arrayvalue = .GetNodeIndex(tarpStripCharts(currentLocation).SeriesData(SrsNo).NodeNo)
+                        arrayvalue = .GetNodeIndex(tarpStripCharts(StripChartNo).SeriesData(SrsNo).NodeNo)
 
                         ' GetNodeIndex returns -1 for names that are not nodes. The range then
                         ' comes from the local group list, or failing that from the local
                         ' parameter list.
                         If arrayvalue <> -1 Then
-                            If .MinOverLastCycle(arrayvalue) < MinimumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) = .MinOverLastCycle(arrayvalue)
-                            If .MaxOverLastCycle(arrayvalue) > MaximumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) = .MaxOverLastCycle(arrayvalue)
+                            If .MinOverLastCycle(arrayvalue) < MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .MinOverLastCycle(arrayvalue)
+                            If .MaxOverLastCycle(arrayvalue) > MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .MaxOverLastCycle(arrayvalue)
                         Else 'Otherwise get the min and max values for the local group
                             For cnt = 0 To .LocalGroupList.GetUpperBound(0)
                                 ' Group entries are trimmed here because they carry indentation;
                                 ' parameter entries below are compared untrimmed.
-                                If .LocalGroupList(cnt).ToUpper.Trim = tarpStripCharts(currentLocation).SeriesData(SrsNo).NodeNo.ToUpper Then
-                                    If .LocalGroupMinOverLastCycle(cnt) < MinimumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) = .LocalGroupMinOverLastCycle(cnt)
-                                    If .LocalGroupMaxOverLastCycle(cnt) > MaximumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) = .LocalGroupMaxOverLastCycle(cnt)
+                                If .LocalGroupList(cnt).ToUpper.Trim = tarpStripCharts(StripChartNo).SeriesData(SrsNo).NodeNo.ToUpper Then
+                                    If .LocalGroupMinOverLastCycle(cnt) < MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .LocalGroupMinOverLastCycle(cnt)
+                                    If .LocalGroupMaxOverLastCycle(cnt) > MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .LocalGroupMaxOverLastCycle(cnt)
                                     Exit For
                                 End If
                             Next
@@ -189,9 +189,9 @@ Partial Public Class tarpSession
                             ' bound, so this test means the name was not among the local groups.
                             If cnt = .LocalGroupList.GetUpperBound(0) + 1 Then 'if not found in local group list then find min and max values for the plotted local parameter
                                 For cnt = 0 To .LocalParameterList.GetUpperBound(0)
-                                    If .LocalParameterList(cnt).ToUpper = tarpStripCharts(currentLocation).SeriesData(SrsNo).NodeNo.ToUpper Then
-                                        If .LocalParamMinOverLastCycle(cnt) < MinimumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) = .LocalParamMinOverLastCycle(cnt)
-                                        If .LocalParamMaxOverLastCycle(cnt) > MaximumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(currentLocation).SeriesData(SrsNo).ChartLocation) = .LocalParamMaxOverLastCycle(cnt)
+                                    If .LocalParameterList(cnt).ToUpper = tarpStripCharts(StripChartNo).SeriesData(SrsNo).NodeNo.ToUpper Then
+                                        If .LocalParamMinOverLastCycle(cnt) < MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .LocalParamMinOverLastCycle(cnt)
+                                        If .LocalParamMaxOverLastCycle(cnt) > MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .LocalParamMaxOverLastCycle(cnt)
                                         Exit For
                                     End If
                                 Next
@@ -201,8 +201,8 @@ Partial Public Class tarpSession
 
                 Next
 
-                X_Axis_Major = tarpStripCharts(currentLocation).XAxis.MajorDivision
-                X_Axis_Minor = tarpStripCharts(currentLocation).XAxis.MinorDivision
+                X_Axis_Major = tarpStripCharts(StripChartNo).XAxis.MajorDivision
+                X_Axis_Minor = tarpStripCharts(StripChartNo).XAxis.MinorDivision
 
                 ' Spans over 5000 round to the major division when it exceeds 1000, otherwise to
                 ' 1000. The major unit is then raised to at least 500, and a minor unit above 10
@@ -296,9 +296,9 @@ Partial Public Class tarpSession
                 Next
 
 
-                For tplot = 1 To tarpStripCharts(currentLocation).SeriesData.GetUpperBound(0)
+                For tplot = 1 To tarpStripCharts(StripChartNo).SeriesData.GetUpperBound(0)
 
-                    If tarpStripCharts(currentLocation).SeriesData(tplot).ChartLocation = PlotNo Then
+                    If tarpStripCharts(StripChartNo).SeriesData(tplot).ChartLocation = PlotNo Then
 
                         With ChartSht
 
@@ -322,7 +322,7 @@ Partial Public Class tarpSession
                             SeriesFound = False
 
 
-                            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Searching for specified DataSet for series " & tplot & " (" & tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ")"
+                            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Searching for specified DataSet for series " & tplot & " (" & tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & ")"
                             LogStream.WriteLine(MSG)
                             If tarpPreference.DebugPlot Then MsgBox(MSG)
 
@@ -331,10 +331,10 @@ Partial Public Class tarpSession
                             'all the legacy functions will work, and should get a non-zero
                             'index.
                             For datasetno = 0 To tarpDataSets.Count - 1
-                                If tarpDataSets(datasetno).SheetName = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName Then
+                                If tarpDataSets(datasetno).SheetName = tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName Then
 
 
-                                    MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Searching for specified Node series " & tplot & " (" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo & ")"
+                                    MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Searching for specified Node series " & tplot & " (" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo & ")"
 
                                     ' The search walks one combined index over three lists: output
                                     ' nodes first, then local groups, then local parameters. With
@@ -355,15 +355,15 @@ Partial Public Class tarpSession
                                         If arrayvalue <= UBound(tarpDataSets(datasetno).OutputNodeList) Then
 
                                             'Look in dataset output node list
-                                            If tarpDataSets(datasetno).OutputNodeList(arrayvalue).ToUpper = tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo.ToUpper Then AddSeries = True
+                                            If tarpDataSets(datasetno).OutputNodeList(arrayvalue).ToUpper = tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo.ToUpper Then AddSeries = True
                                             ' An entry prefixed with "-" also matches the
                                             ' requested node.
-                                            If tarpDataSets(datasetno).OutputNodeList(arrayvalue).ToUpper = "-" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo.ToUpper Then AddSeries = True
+                                            If tarpDataSets(datasetno).OutputNodeList(arrayvalue).ToUpper = "-" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo.ToUpper Then AddSeries = True
 
                                         ElseIf arrayvalue <= UBound(tarpDataSets(datasetno).OutputNodeList) + UBound(tarpDataSets(datasetno).LocalGroupList) + 1 Then
 
                                             'Look in dataset local group list
-                                            If Trim(tarpDataSets(datasetno).LocalGroupList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1)).ToUpper = tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo.ToUpper Then
+                                            If Trim(tarpDataSets(datasetno).LocalGroupList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1)).ToUpper = tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo.ToUpper Then
 
                                                 'look if group is "actually output"
                                                 For cnt = 0 To tarpGroups.Count - 1
@@ -381,7 +381,7 @@ Partial Public Class tarpSession
 
                                         Else
                                             'Look in dataset local parameter list
-                                            If Trim(tarpDataSets(datasetno).LocalParameterList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1 - UBound(tarpDataSets(datasetno).LocalGroupList) - 1)).ToUpper = tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo.ToUpper Then
+                                            If Trim(tarpDataSets(datasetno).LocalParameterList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1 - UBound(tarpDataSets(datasetno).LocalGroupList) - 1)).ToUpper = tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo.ToUpper Then
 
                                                 'look if local parameter is "actually output"
                                                 For cnt = 0 To tarpParameters.Count - 1
@@ -482,19 +482,19 @@ Partial Public Class tarpSession
                                             ' UseDescriptionsAsLabels is set and one exists;
                                             ' otherwise SheetName:NodeNo. A BinarySearch result of
                                             ' -1 means no description.
-                                            If tarpStripCharts(currentLocation).SeriesData(tplot).LabelText = "" Then
-                                                If tarpStripCharts(currentLocation).UseDescriptionsAsLabels Then
+                                            If tarpStripCharts(StripChartNo).SeriesData(tplot).LabelText = "" Then
+                                                If tarpStripCharts(StripChartNo).UseDescriptionsAsLabels Then
 
-                                                    If BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
-                                                        ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo
+                                                    If BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1) = -1 Then
+                                                        ChartGroupSeries.Name = tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo
                                                     Else
-                                                        ChartGroupSeries.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1))
+                                                        ChartGroupSeries.Name = AdditionalFiles.DescriptionValues(BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo, AdditionalFiles.DescriptionNodes, CompareOptions.LongThenString, -1, 0, -1))
                                                     End If
                                                 Else
-                                                    ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo
+                                                    ChartGroupSeries.Name = tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & ":" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo
                                                 End If
                                             Else
-                                                ChartGroupSeries.Name = tarpStripCharts(currentLocation).SeriesData(tplot).LabelText
+                                                ChartGroupSeries.Name = tarpStripCharts(StripChartNo).SeriesData(tplot).LabelText
                                             End If
 
                                             MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Defining Series " & tplot & " X and Y Values"
@@ -511,17 +511,17 @@ Partial Public Class tarpSession
                                             ' quoted so names with spaces still form a valid
                                             ' reference.
                                             If tarpDataSets(datasetno).DoNotOutputNodalData Then
-                                                ChartGroupSeries.XValues = "=" & "'" & tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
+                                                ChartGroupSeries.XValues = "=" & "'" & tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
                                                 ' With DoNotOutputNodalData set, the value row moves
                                                 ' up by NoOutputNodes. For example arrayvalue 5,
                                                 ' NoOutputNodes 3 and Inc 0 give row 5 - 3 + 2 + 0 =
                                                 ' 4.
-                                                ChartGroupSeries.Values = "=" & "'" & tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & arrayvalue - tarpDataSets(datasetno).NoOutputNodes + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & arrayvalue - tarpDataSets(datasetno).NoOutputNodes + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
+                                                ChartGroupSeries.Values = "=" & "'" & tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & arrayvalue - tarpDataSets(datasetno).NoOutputNodes + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & arrayvalue - tarpDataSets(datasetno).NoOutputNodes + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
                                             Else
-                                                ChartGroupSeries.XValues = "=" & "'" & tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
+                                                ChartGroupSeries.XValues = "=" & "'" & tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & 1 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
                                                 ' Here a quantity sits at row arrayvalue + 2 + Inc,
                                                 ' so arrayvalue 4 with Inc 1 reads row 7.
-                                                ChartGroupSeries.Values = "=" & "'" & tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & arrayvalue + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & arrayvalue + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
+                                                ChartGroupSeries.Values = "=" & "'" & tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName & "'" & "!" & tarpGlobals.RowChar & arrayvalue + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleStartFiltered + LeftColumnCount + 2) & ":" & tarpGlobals.RowChar & arrayvalue + 2 + Inc & tarpGlobals.ColChar & (tarpDataSets(datasetno).LastCycleEndFiltered + LeftColumnCount + 2)
                                             End If
 
 
@@ -538,8 +538,8 @@ Partial Public Class tarpSession
 
                                             'Define Linestyle & Color
                                             If ExcelVer > 12 Then
-                                                If tarpStripCharts(currentLocation).SeriesData(tplot).Linetype.ToLower Like "*density" Then
-                                                    tarpStripCharts(currentLocation).SeriesData(tplot).Linetype = "Solid"
+                                                If tarpStripCharts(StripChartNo).SeriesData(tplot).Linetype.ToLower Like "*density" Then
+                                                    tarpStripCharts(StripChartNo).SeriesData(tplot).Linetype = "Solid"
                                                     For X = 0 To xlLineTypes.GetUpperBound(0)
                                                         If xlLineTypes(X, 0) = "High Density" Then
                                                             xlLineTypes(X, 1) = "-4126"
@@ -556,25 +556,25 @@ Partial Public Class tarpSession
                                             ' Style tables hold a name in column 0 and the Excel
                                             ' value as text in column 1. A name that is not found
                                             ' (-1) leaves the property unchanged.
-                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Linetype, xlLineTypes, CompareOptions.LongThenString, 0, -1)
+                                            LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).Linetype, xlLineTypes, CompareOptions.LongThenString, 0, -1)
 
                                             If LookupIndex <> -1 Then
                                                 ChartGroupSeries.Border.LineStyle = CInt(xlLineTypes(LookupIndex, 1))
                                             End If
 
-                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Color, xlColors, CompareOptions.LongThenString, 0, -1)
+                                            LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).Color, xlColors, CompareOptions.LongThenString, 0, -1)
 
                                             If LookupIndex <> -1 Then
                                                 ChartGroupSeries.Border.ColorIndex = CInt(xlColors(LookupIndex, 1))
                                             End If
 
-                                            LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).Weight, xlWeights, CompareOptions.LongThenString, 0, -1)
+                                            LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).Weight, xlWeights, CompareOptions.LongThenString, 0, -1)
 
                                             If LookupIndex <> -1 Then
                                                 ChartGroupSeries.Border.Weight = CInt(xlWeights(LookupIndex, 1))
                                             End If
 
-                                            Select Case tarpStripCharts(currentLocation).SeriesData(tplot).Linetype
+                                            Select Case tarpStripCharts(StripChartNo).SeriesData(tplot).Linetype
                                                 Case "Solid"
                                                     ChartSht.FullSeriesCollection(SeriesNo).select()
                                                     xlApp.Selection.format.line.dashstyle = 1 ' (msodashsolid)
@@ -593,30 +593,30 @@ Partial Public Class tarpSession
                                             ' A MarkerFrequency of 1 marks every point through the
                                             ' series settings. Other frequencies are handled point
                                             ' by point in the second pass below.
-                                            If tarpStripCharts(currentLocation).SeriesData(tplot).MarkerFrequency = 1 Then
+                                            If tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerFrequency = 1 Then
                                                 MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Defining Series " & tplot & " marker properties (1)"
                                                 LogStream.WriteLine(MSG)
 
                                                 If tarpPreference.DebugPlot Then MsgBox(MSG)
 
 
-                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
+                                                LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
 
                                                 If LookupIndex <> -1 Then
 
                                                     ChartGroupSeries.MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
-                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                     If LookupIndex <> -1 Then ChartGroupSeries.MarkerForegroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
 
                                                     If LookupIndex <> -1 Then ChartGroupSeries.MarkerBackgroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                    ChartGroupSeries.MarkerSize = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerSize
-                                                    ChartGroupSeries.Shadow = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerShadow
+                                                    ChartGroupSeries.MarkerSize = tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerSize
+                                                    ChartGroupSeries.Shadow = tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerShadow
 
-                                                    LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
+                                                    LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                     ChartGroupSeries.MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
                                                 End If
@@ -633,7 +633,7 @@ Partial Public Class tarpSession
                                     If SeriesFound Then Exit For
 
                                     If arrayvalue = tarpDataSets(datasetno).OutputNodeList.GetUpperBound(0) + tarpDataSets(datasetno).LocalGroupList.GetUpperBound(0) + tarpDataSets(datasetno).LocalParameterList.GetUpperBound(0) + 1 Then
-                                        MsgBox("DataSet was found, but specified node (" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo & ") was not found in DataSet (" & tarpDataSets(datasetno).SheetName & ")")
+                                        MsgBox("DataSet was found, but specified node (" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo & ") was not found in DataSet (" & tarpDataSets(datasetno).SheetName & ")")
                                     End If
 
                                 End If
@@ -652,7 +652,7 @@ Partial Public Class tarpSession
                             SeriesFound = False
 
                             For datasetno = 0 To tarpDataSets.Count - 1
-                                If tarpDataSets(datasetno).SheetName = tarpStripCharts(currentLocation).SeriesData(tplot).SourceSheetName Then
+                                If tarpDataSets(datasetno).SheetName = tarpStripCharts(StripChartNo).SeriesData(tplot).SourceSheetName Then
 
 
                                     For arrayvalue = 0 To tarpDataSets(datasetno).OutputNodeList.GetUpperBound(0) + tarpDataSets(datasetno).LocalGroupList.GetUpperBound(0) + tarpDataSets(datasetno).LocalParameterList.GetUpperBound(0) + 2
@@ -663,17 +663,17 @@ Partial Public Class tarpSession
                                         If arrayvalue <= UBound(tarpDataSets(datasetno).OutputNodeList) Then
 
                                             'Look in dataset output node list
-                                            If tarpDataSets(datasetno).NodeList(arrayvalue) = tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo Then
+                                            If tarpDataSets(datasetno).NodeList(arrayvalue) = tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo Then
                                                 AddSeries = True
                                             End If
-                                            If tarpDataSets(datasetno).NodeList(arrayvalue) = "-" & tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo Then
+                                            If tarpDataSets(datasetno).NodeList(arrayvalue) = "-" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo Then
                                                 AddSeries = True
                                             End If
 
                                         ElseIf arrayvalue <= UBound(tarpDataSets(datasetno).OutputNodeList) + UBound(tarpDataSets(datasetno).LocalGroupList) + 1 Then
 
                                             'Look in dataset local group list
-                                            If Trim(tarpDataSets(datasetno).LocalGroupList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1)) = tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo Then
+                                            If Trim(tarpDataSets(datasetno).LocalGroupList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1)) = tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo Then
                                                 'look if group is "actually output"
                                                 For cnt = 0 To tarpGroups.Count - 1
                                                     If tarpDataSets(datasetno).LocalGroupList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1) = Space((tarpGroups(cnt).GroupLevel - 1) * 2) & tarpGroups(cnt).GroupName Then
@@ -686,7 +686,7 @@ Partial Public Class tarpSession
                                         Else
                                             'Look in dataset local parameter list
                                             For cnt = 0 To tarpParameters.Count - 1
-                                                If tarpDataSets(datasetno).LocalParameterList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1 - UBound(tarpDataSets(datasetno).LocalGroupList) - 1).ToUpper = tarpStripCharts(currentLocation).SeriesData(tplot).NodeNo.ToUpper Then
+                                                If tarpDataSets(datasetno).LocalParameterList(arrayvalue - UBound(tarpDataSets(datasetno).OutputNodeList) - 1 - UBound(tarpDataSets(datasetno).LocalGroupList) - 1).ToUpper = tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo.ToUpper Then
                                                     AddSeries = True
                                                     Exit For
                                                 End If
@@ -705,14 +705,14 @@ Partial Public Class tarpSession
 
 
                                             'Define Marker Type and Marker Color
-                                            If tarpStripCharts(currentLocation).SeriesData(tplot).MarkerFrequency <> 1 Then
+                                            If tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerFrequency <> 1 Then
 
                                                 MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Defining Series " & tplot & " marker properties (non 1)"
                                                 LogStream.WriteLine(MSG)
 
                                                 If tarpPreference.DebugPlot Then MsgBox(MSG)
 
-                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
+                                                LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
 
                                                 If LookupIndex <> -1 Then
                                                     ' The legend key is styled on its own so the legend
@@ -720,17 +720,17 @@ Partial Public Class tarpSession
                                                     ' one.
                                                     With ChartSht.Legend.LegendEntries(SeriesNo).LegendKey
 
-                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
+                                                        LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                         .MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
-                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
+                                                        LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                         If LookupIndex <> -1 Then .MarkerForegroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                        LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
+                                                        LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                         If LookupIndex <> -1 Then .MarkerBackgroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                        .MarkerSize = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerSize
-                                                        .Shadow = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerShadow
+                                                        .MarkerSize = tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerSize
+                                                        .Shadow = tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerShadow
 
                                                     End With
 
@@ -739,22 +739,22 @@ Partial Public Class tarpSession
                                                         ' starting at the first. A frequency of 5 marks
                                                         ' points 1, 6 and 11 and clears the rest with
                                                         ' MarkerStyle 0.
-                                                        If (point - 1) Mod tarpStripCharts(currentLocation).SeriesData(tplot).MarkerFrequency = 0 Then
+                                                        If (point - 1) Mod tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerFrequency = 0 Then
                                                             With (.SeriesCollection(SeriesNo).Points(point))
 
-                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
+                                                                LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerType, xlSymbols, CompareOptions.LongThenString, 0, -1)
                                                                 ' The same MarkerType was found at the check above,
                                                                 ' so this lookup cannot return -1.
                                                                 .MarkerStyle = CInt(xlSymbols(LookupIndex, 1))
 
-                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
+                                                                LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerForeColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                                 If LookupIndex <> -1 Then .MarkerForegroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                                LookupIndex = BinarySearch(tarpStripCharts(currentLocation).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
+                                                                LookupIndex = BinarySearch(tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerBackColor, xlColors, CompareOptions.LongThenString, 0, -1)
                                                                 If LookupIndex <> -1 Then .MarkerBackgroundColorIndex = CInt(xlColors(LookupIndex, 1))
 
-                                                                .MarkerSize = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerSize
-                                                                .Shadow = tarpStripCharts(currentLocation).SeriesData(tplot).MarkerShadow
+                                                                .MarkerSize = tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerSize
+                                                                .Shadow = tarpStripCharts(StripChartNo).SeriesData(tplot).MarkerShadow
 
                                                             End With
                                                         Else
@@ -790,7 +790,7 @@ Partial Public Class tarpSession
                             With .Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary)
                                 ' The time axis title appears only on the bottom chart unless
                                 ' ShowTimeAxisOnEachChart is set.
-                                If tarpStripCharts(currentLocation).ShowTimeAxisOnEachChart Or PlotNo = tarpStripCharts(currentLocation).NoCharts Then
+                                If tarpStripCharts(StripChartNo).ShowTimeAxisOnEachChart Or PlotNo = tarpStripCharts(StripChartNo).NoCharts Then
                                     .HasTitle = True
                                     .AxisTitle.Characters.text = QuantityChain
                                     .AxisTitle.Font.Size = 12
@@ -807,20 +807,20 @@ Partial Public Class tarpSession
 
                                 ' A minimum of -100000 or a maximum of 100000 selects the computed
                                 ' range; any other value is used as given.
-                                If tarpStripCharts(currentLocation).XAxis.Minimum = -100000 Then
+                                If tarpStripCharts(StripChartNo).XAxis.Minimum = -100000 Then
                                     .MinimumScaleIsAuto = False
                                     .MinimumScale = FormatPlus(MinimumXValue, "0.00000")
                                 Else
                                     .MinimumScaleIsAuto = False
-                                    .MinimumScale = FormatPlus(tarpStripCharts(currentLocation).XAxis.Minimum, "0.00000")
+                                    .MinimumScale = FormatPlus(tarpStripCharts(StripChartNo).XAxis.Minimum, "0.00000")
                                 End If
 
-                                If tarpStripCharts(currentLocation).XAxis.Maximum = 100000 Then
+                                If tarpStripCharts(StripChartNo).XAxis.Maximum = 100000 Then
                                     .MaximumScaleIsAuto = False
                                     .MaximumScale = FormatPlus(MaximumXValue, "0.00000")
                                 Else
                                     .MaximumScaleIsAuto = False
-                                    .MaximumScale = FormatPlus(tarpStripCharts(currentLocation).XAxis.Maximum, "0.00000")
+                                    .MaximumScale = FormatPlus(tarpStripCharts(StripChartNo).XAxis.Maximum, "0.00000")
                                 End If
 
                                 .HasMajorGridlines = True
@@ -888,13 +888,12 @@ Partial Public Class tarpSession
 
                             If tarpPreference.DebugPlot Then MsgBox(MSG)
 
-                            Dim UL1 As Object
+                            Dim LegendEntriesPerRow As Object
 
 
-                            ' UL1 counts legend entries on the first row. Entries are walked until
-                            ' one lines up with the left edge of entry 1, which means it starts
-                            ' the second row.
-                            UL1 = 1
+                            ' Entries are walked until one lines up with the left edge of entry 1,
+                            ' which means it starts the second row.
+                            LegendEntriesPerRow = 1
 
                             .HasLegend = True
                             With .Legend
@@ -912,12 +911,12 @@ Partial Public Class tarpSession
 
                                 For cnt = 2 To .LegendEntries.Count
                                     If .LegendEntries(cnt).Left = .LegendEntries(1).Left Then Exit For
-                                    UL1 += 1
+                                    LegendEntriesPerRow += 1
                                 Next
 
                                 ' Each legend row gets 30 points: 5 series at 3 per row need
                                 ' Fix(5/3) + 1 = 2 rows, a height of 60.
-                                .Height = 30 * (Fix(SeriesNo / UL1) + IIf(SeriesNo Mod UL1 = 0, 0, 1))
+                                .Height = 30 * (Fix(SeriesNo / LegendEntriesPerRow) + IIf(SeriesNo Mod LegendEntriesPerRow = 0, 0, 1))
                                 .Top = 1
 
                             End With
@@ -939,7 +938,7 @@ Partial Public Class tarpSession
                                 ' height is 300 - 71 - 12 - 5 = 212, or 200 with the time title.
                                 .Top = CInt(ChartSht.Legend.Top + ChartSht.Legend.Height + 10)
                                 .Height = ChartSht.ChartArea.Height - .Top - ChartSht.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).axistitle.font.size - 5
-                                If tarpStripCharts(currentLocation).ShowTimeAxisOnEachChart Or PlotNo = tarpStripCharts(currentLocation).NoCharts Then
+                                If tarpStripCharts(StripChartNo).ShowTimeAxisOnEachChart Or PlotNo = tarpStripCharts(StripChartNo).NoCharts Then
                                     .Height -= 12
                                 End If
 
@@ -954,8 +953,8 @@ Partial Public Class tarpSession
 
                 ' The chart is built as its own chart sheet and then moved onto the worksheet as
                 ' an embedded chart, which makes it one of XLSht's shapes for the sizing below.
-                If ChartSht.Name.ToUpper <> tarpStripCharts(currentLocation).SheetName.ToUpper Then
-                    ChartSht.Location(Excel.XlChartLocation.xlLocationAsObject, tarpStripCharts(currentLocation).SheetName)
+                If ChartSht.Name.ToUpper <> tarpStripCharts(StripChartNo).SheetName.ToUpper Then
+                    ChartSht.Location(Excel.XlChartLocation.xlLocationAsObject, tarpStripCharts(StripChartNo).SheetName)
                 End If
 
                 ChartWidth = 500
@@ -965,16 +964,16 @@ Partial Public Class tarpSession
                 ' is 734, each chart is 244.67 points tall, and chart 2 starts at 244.67 + 16 =
                 ' 260.67. Shapes.Item(PlotNo) relies on the embedded charts being the sheet's only
                 ' shapes, added in PlotNo order.
-                If tarpStripCharts(currentLocation).Title <> "" Then
+                If tarpStripCharts(StripChartNo).Title <> "" Then
                     XLSht.Shapes.Item(PlotNo).Left = 0
                     XLSht.Shapes.Item(PlotNo).Width = ChartWidth
-                    XLSht.Shapes.Item(PlotNo).Top = (PlotNo - 1) * ((ChartHeight) / tarpStripCharts(currentLocation).NoCharts) + 16.0
-                    XLSht.Shapes.Item(PlotNo).Height = (ChartHeight) / tarpStripCharts(currentLocation).NoCharts
+                    XLSht.Shapes.Item(PlotNo).Top = (PlotNo - 1) * ((ChartHeight) / tarpStripCharts(StripChartNo).NoCharts) + 16.0
+                    XLSht.Shapes.Item(PlotNo).Height = (ChartHeight) / tarpStripCharts(StripChartNo).NoCharts
                 Else
                     XLSht.Shapes.Item(PlotNo).Left = 0
                     XLSht.Shapes.Item(PlotNo).Width = ChartWidth
-                    XLSht.Shapes.Item(PlotNo).Top = (PlotNo - 1) * ((ChartHeight) / tarpStripCharts(currentLocation).NoCharts)
-                    XLSht.Shapes.Item(PlotNo).Height = (ChartHeight) / tarpStripCharts(currentLocation).NoCharts
+                    XLSht.Shapes.Item(PlotNo).Top = (PlotNo - 1) * ((ChartHeight) / tarpStripCharts(StripChartNo).NoCharts)
+                    XLSht.Shapes.Item(PlotNo).Height = (ChartHeight) / tarpStripCharts(StripChartNo).NoCharts
                 End If
 
             Next
@@ -992,17 +991,17 @@ Partial Public Class tarpSession
                 .CenterVertically = True
             End With
 
-            If tarpStripCharts(currentLocation).Title <> "" Then
+            If tarpStripCharts(StripChartNo).Title <> "" Then
                 ' Row 1 holds the title at 16.2 points, matching the 16 points the charts were
                 ' pushed down.
                 XLSht.Rows(1).RowHeight = 16.2
                 XLSht.Cells(1, 1).horizontalalignment = Excel.XlHAlign.xlHAlignCenter 'center
-                XLSht.Cells(1, 1).Value = tarpStripCharts(currentLocation).Title
+                XLSht.Cells(1, 1).Value = tarpStripCharts(StripChartNo).Title
                 XLSht.Cells(1, 1).Font.Bold = True
                 XLSht.Cells(1, 1).Font.size = 14
             End If
 
-            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Plot " & tarpStripCharts(currentLocation).SheetName & " Created"
+            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Plot " & tarpStripCharts(StripChartNo).SheetName & " Created"
             LogStream.WriteLine(MSG)
 
             If tarpPreference.DebugPlot Then MsgBox(MSG)
@@ -1022,8 +1021,8 @@ Partial Public Class tarpSession
 errorhandler:
         ' The handler reports the last MSG checkpoint and the sheet being built, then leaves.
         ' Sheets already added, including one only partly built, remain in XLBook.
-        MsgBox("Error in tarpSession.CreateXLStripCharts" & vbCrLf & "Last known checkpoint was " & MSG & vbCrLf & " on StripChart " & tarpStripCharts(currentLocation).SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        LogStream.WriteLine("Error in tarpSession.CreateXLStripCharts" & vbCrLf & "Last known checkpoint was " & MSG & vbCrLf & " on StripChart " & tarpStripCharts(currentLocation).SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error in tarpSession.CreateXLStripCharts" & vbCrLf & "Last known checkpoint was " & MSG & vbCrLf & " on StripChart " & tarpStripCharts(StripChartNo).SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        LogStream.WriteLine("Error in tarpSession.CreateXLStripCharts" & vbCrLf & "Last known checkpoint was " & MSG & vbCrLf & " on StripChart " & tarpStripCharts(StripChartNo).SheetName & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         If FormOutput Then Progress.Visible = False
         ' ErrorEncountered lets code running after this call see that the run stopped early.
         ErrorEncountered = True
