@@ -37,7 +37,7 @@ Partial Public Class tarpSession
         Dim SeriesIndexOf() As Integer
         Dim LookupIndex As Integer
         Dim XAxisLabel As String
-        Dim Y1AxisLabel, Y1AxisLabelTest As String
+        Dim Y1AxisLabel, Y2AxisLabel As String
         Dim LocationString As String
         Dim AlreadySearched As Boolean
         Dim FoundData As Boolean
@@ -678,15 +678,13 @@ Partial Public Class tarpSession
                                             LocationString = "Lin Cond (" & tarpDerivedDataSets.Item(Y).ConversionUnits(2, tarpDerivedDataSets.Item(Y).ConvertParam1To) & ") or Rad Cond (" & tarpDerivedDataSets.Item(Y).ConversionUnits(3, tarpDerivedDataSets.Item(Y).ConvertParam2To) & ")"
                                         End If
 
-                                        ' Labels of secondary-axis series collect in
-                                        ' Y1AxisLabelTest, which later titles the secondary axis.
                                         If tarpPlots.Item(X).SeriesData(A).PrimaryAxis Then
                                             If InStr(1, Y1AxisLabel, LocationString) = 0 Then
                                                 Y1AxisLabel = Y1AxisLabel & IIf(Y1AxisLabel <> "", " or ", "").ToString & LocationString
                                             End If
                                         Else
-                                            If InStr(1, Y1AxisLabelTest, LocationString) = 0 Then
-                                                Y1AxisLabelTest = Y1AxisLabelTest & IIf(Y1AxisLabelTest <> "", " or ", "").ToString & LocationString
+                                            If InStr(1, Y2AxisLabel, LocationString) = 0 Then
+                                                Y2AxisLabel = Y2AxisLabel & IIf(Y2AxisLabel <> "", " or ", "").ToString & LocationString
                                             End If
                                         End If
 
@@ -962,8 +960,8 @@ Partial Public Class tarpSession
                                                 Y1AxisLabel = Y1AxisLabel & IIf(Y1AxisLabel <> "", " or ", "").ToString & LocationString
                                             End If
                                         Else
-                                            If InStr(1, Y1AxisLabelTest, LocationString) = 0 Then
-                                                Y1AxisLabelTest = Y1AxisLabelTest & IIf(Y1AxisLabelTest <> "", " or ", "").ToString & LocationString
+                                            If InStr(1, Y2AxisLabel, LocationString) = 0 Then
+                                                Y2AxisLabel = Y2AxisLabel & IIf(Y2AxisLabel <> "", " or ", "").ToString & LocationString
                                             End If
                                         End If
 
@@ -1498,7 +1496,7 @@ Partial Public Class tarpSession
                 If UseSecondaryAxis Then
                     With .Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlSecondary)
                         .HasTitle = True
-                        .AxisTitle.Characters.Text = Y1AxisLabelTest
+                        .AxisTitle.Characters.Text = Y2AxisLabel
                         .axistitle.characters.font.size = 14
 
                         If tarpPlots.Item(X).YAxisSecondary.Minimum = -100000 Then
