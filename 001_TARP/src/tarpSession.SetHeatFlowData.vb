@@ -28,7 +28,7 @@ Namespace TARP
                     Dim CondValAbs As Integer
                     Dim TotalVariables As Integer
                     Dim StartTempSingle As Single
-                    Dim StartHeatSingle As Single
+                    Dim NodeTempSingle As Single
                     Dim CondVal As Single
                     Dim TempValI As Single
                     Dim TempValJ As Single
@@ -385,13 +385,13 @@ Namespace TARP
                                                         ' slot 1.
                                                         For TimeStepI = 0 To Temps.NoTimesteps - 1
                                                             If Temps.OutputTimeStepsBool(TimeStepI) Then
-                                                                StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeIIndex, TextMatrixColI)
+                                                                NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeIIndex, TextMatrixColI)
                                                                 ' The value is round-tripped through its default
                                                                 ' text form. With Option Strict Off, CType parses
                                                                 ' that text back under the current culture.
-                                                                TempValI = CType(StartHeatSingle.ToString, Single)
-                                                                StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
-                                                                TempValJ = CType(StartHeatSingle.ToString, Single)
+                                                                TempValI = CType(NodeTempSingle.ToString, Single)
+                                                                NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
+                                                                TempValJ = CType(NodeTempSingle.ToString, Single)
                                                                 If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                     CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                 Else
@@ -473,10 +473,10 @@ Namespace TARP
                                                         TextMatrixColI = 0
                                                         For TimeStepI = 0 To Temps.NoTimesteps - 1
                                                             If Temps.OutputTimeStepsBool(TimeStepI) Then
-                                                                StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex, TextMatrixColI)
-                                                                TempValI = CType(StartHeatSingle.ToString, Single)
-                                                                StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
-                                                                TempValJ = CType(StartHeatSingle.ToString, Single)
+                                                                NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex, TextMatrixColI)
+                                                                TempValI = CType(NodeTempSingle.ToString, Single)
+                                                                NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
+                                                                TempValJ = CType(NodeTempSingle.ToString, Single)
                                                                 If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                     CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                 Else
@@ -747,10 +747,10 @@ Namespace TARP
                                                             TextMatrixColI = 0
                                                             For TimeStepI = 0 To Temps.NoTimesteps - 1
                                                                 If Temps.OutputTimeStepsBool(TimeStepI) Then
-                                                                    StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeIIndex, TextMatrixColI)
-                                                                    TempValI = CType(StartHeatSingle.ToString, Single)
-                                                                    StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
-                                                                    TempValJ = CType(StartHeatSingle.ToString, Single)
+                                                                    NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeIIndex, TextMatrixColI)
+                                                                    TempValI = CType(NodeTempSingle.ToString, Single)
+                                                                    NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
+                                                                    TempValJ = CType(NodeTempSingle.ToString, Single)
                                                                     If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                         CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                     Else
@@ -883,10 +883,10 @@ Namespace TARP
                                                             TextMatrixColI = 0
                                                             For TimeStepI = 0 To Temps.NoTimesteps - 1
                                                                 If Temps.OutputTimeStepsBool(TimeStepI) Then
-                                                                    StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex, TextMatrixColI)
-                                                                    TempValI = CType(StartHeatSingle.ToString, Single)
-                                                                    StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
-                                                                    TempValJ = CType(StartHeatSingle.ToString, Single)
+                                                                    NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex, TextMatrixColI)
+                                                                    TempValI = CType(NodeTempSingle.ToString, Single)
+                                                                    NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
+                                                                    TempValJ = CType(NodeTempSingle.ToString, Single)
                                                                     If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                                         CondVal = Conds.GetDataPoint(CondIndexI, TextMatrixColI)
                                                                     Else
@@ -1013,8 +1013,8 @@ Namespace TARP
                                             For TextMatrixColI = 0 To Temps.NoTimesteps - 1
                                                 StartTempSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeIIndex, TextMatrixColI)
                                                 NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex)
-                                                StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
-                                                TempValJ = CType(StartHeatSingle.ToString, Single)
+                                                NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeICondIndex(NodeIndexI)).NodeJIndex, TextMatrixColI)
+                                                TempValJ = CType(NodeTempSingle.ToString, Single)
                                                 ' When Conds has fewer steps than Temps, the
                                                 ' conductance of step 0 is used.
                                                 If TextMatrixColI <= Conds.NoTimesteps - 1 Then
@@ -1096,8 +1096,8 @@ Namespace TARP
                                             For TextMatrixColI = 0 To Temps.NoTimesteps - 1
                                                 StartTempSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeJIndex, TextMatrixColI)
                                                 NodeStrB = Temps.GetNodeStr(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex)
-                                                StartHeatSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex, TextMatrixColI)
-                                                TempValI = CType(StartHeatSingle.ToString, Single)
+                                                NodeTempSingle = Temps.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).NodeIIndex, TextMatrixColI)
+                                                TempValI = CType(NodeTempSingle.ToString, Single)
                                                 If TextMatrixColI <= Conds.NoTimesteps - 1 Then
                                                     CondVal = Conds.GetDataPoint(CondLinks(CondNodeJCondIndex(NodeIndexJ)).CondIndex, TextMatrixColI)
                                                 Else
