@@ -29,7 +29,7 @@ Partial Public Class tarpSession
 
                 Dim SubModelIndex As Integer
 
-                Dim TempOneNodeList() As String
+                Dim SubModelNames() As String
                 Dim str As String
                 Dim i As Integer
                 Dim j As Integer
@@ -59,13 +59,13 @@ Partial Public Class tarpSession
                 tmm = New ThermalModel
                 Dim TempSubNodes() As String
                 Dim CondSubNodes() As String
-                Dim lngBoundaryNodeList() As String
+                Dim BoundaryNodeList() As String
 
                 On Error GoTo ErrorHandler
 
                 'Get all existing model nodes so user can make sure he selects the right nodes
-                ReDim lngBoundaryNodeList(100)
-                ReDim TempOneNodeList(0)
+                ReDim BoundaryNodeList(100)
+                ReDim SubModelNames(0)
 
                 ' The model is read only when NodeSubNetwork has more than one element.
                 ' FindSubNetwork still runs either way.
@@ -224,8 +224,8 @@ Partial Public Class tarpSession
                 tmm.tmmNodes.Clear()
                 tmm.ReadModel(False, True, False, FormOutput, Status, Progress, False, Nothing)
 
-                ReDim TempOneNodeList(0)
-                TempOneNodeList(0) = ""
+                ReDim SubModelNames(0)
+                SubModelNames(0) = ""
                 CurrentProgress = 0
                 ProgressIncrement = 5
                 If Not IsNothing(Progress) Then
@@ -239,48 +239,48 @@ Partial Public Class tarpSession
                 'at the beginning of the BinaryHeatmap file
                 For i = 0 To tmm.tmmConductors.Count - 1
                     If i = 0 Then
-                        TempOneNodeList(0) = tmm.tmmConductors(i).Submodel
+                        SubModelNames(0) = tmm.tmmConductors(i).Submodel
                     Else
                         SubModel = tmm.tmmConductors(i).Submodel
-                        SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1)
+                        SubModelIndex = Common.BinarySearch(SubModel, SubModelNames, CompareOptions.LongThenString, -1, 0, -1)
                         If SubModelIndex = -1 Then
-                            ReDim Preserve TempOneNodeList(TempOneNodeList.GetUpperBound(0) + 1)
-                            TempOneNodeList(TempOneNodeList.GetUpperBound(0)) = tmm.tmmConductors(i).Submodel
-                            Common.QuickSort(TempOneNodeList, 0, TempOneNodeList.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
+                            ReDim Preserve SubModelNames(SubModelNames.GetUpperBound(0) + 1)
+                            SubModelNames(SubModelNames.GetUpperBound(0)) = tmm.tmmConductors(i).Submodel
+                            Common.QuickSort(SubModelNames, 0, SubModelNames.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
                         End If
                     End If
 
                     SubModel = tmm.tmmConductors(i).SubmodelI
-                    SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1)
+                    SubModelIndex = Common.BinarySearch(SubModel, SubModelNames, CompareOptions.LongThenString, -1, 0, -1)
                     If SubModelIndex = -1 Then
-                        ReDim Preserve TempOneNodeList(TempOneNodeList.GetUpperBound(0) + 1)
-                        TempOneNodeList(TempOneNodeList.GetUpperBound(0)) = tmm.tmmConductors(i).SubmodelI
+                        ReDim Preserve SubModelNames(SubModelNames.GetUpperBound(0) + 1)
+                        SubModelNames(SubModelNames.GetUpperBound(0)) = tmm.tmmConductors(i).SubmodelI
                         ' With only two entries the pair is swapped directly instead of calling
                         ' QuickSort.
-                        If UBound(TempOneNodeList) = 1 Then
-                            If Common.CompareValues(TempOneNodeList(0), TempOneNodeList(1), ">", Common.CompareOptions.LongThenString) Then
-                                str = TempOneNodeList(0)
-                                TempOneNodeList(0) = TempOneNodeList(1)
-                                TempOneNodeList(1) = str
+                        If UBound(SubModelNames) = 1 Then
+                            If Common.CompareValues(SubModelNames(0), SubModelNames(1), ">", Common.CompareOptions.LongThenString) Then
+                                str = SubModelNames(0)
+                                SubModelNames(0) = SubModelNames(1)
+                                SubModelNames(1) = str
                             End If
                         Else
-                            Common.QuickSort(TempOneNodeList, 0, TempOneNodeList.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
+                            Common.QuickSort(SubModelNames, 0, SubModelNames.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
                         End If
                     End If
 
                     SubModel = tmm.tmmConductors(i).SubmodelJ
-                    SubModelIndex = Common.BinarySearch(SubModel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1)
+                    SubModelIndex = Common.BinarySearch(SubModel, SubModelNames, CompareOptions.LongThenString, -1, 0, -1)
                     If SubModelIndex = -1 Then
-                        ReDim Preserve TempOneNodeList(TempOneNodeList.GetUpperBound(0) + 1)
-                        TempOneNodeList(TempOneNodeList.GetUpperBound(0)) = tmm.tmmConductors(i).SubmodelJ
-                        If UBound(TempOneNodeList) = 1 Then
-                            If Common.CompareValues(TempOneNodeList(0), TempOneNodeList(1), ">", Common.CompareOptions.LongThenString) Then
-                                str = TempOneNodeList(0)
-                                TempOneNodeList(0) = TempOneNodeList(1)
-                                TempOneNodeList(1) = str
+                        ReDim Preserve SubModelNames(SubModelNames.GetUpperBound(0) + 1)
+                        SubModelNames(SubModelNames.GetUpperBound(0)) = tmm.tmmConductors(i).SubmodelJ
+                        If UBound(SubModelNames) = 1 Then
+                            If Common.CompareValues(SubModelNames(0), SubModelNames(1), ">", Common.CompareOptions.LongThenString) Then
+                                str = SubModelNames(0)
+                                SubModelNames(0) = SubModelNames(1)
+                                SubModelNames(1) = str
                             End If
                         Else
-                            Common.QuickSort(TempOneNodeList, 0, TempOneNodeList.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
+                            Common.QuickSort(SubModelNames, 0, SubModelNames.GetUpperBound(0), True, Common.CompareOptions.LongThenString, "Unknown", False)
                         End If
                     End If
                     'the array is sorted when a new element is added
@@ -335,7 +335,7 @@ Partial Public Class tarpSession
                 ' conductor count as a negated Int32. More than 255 submodel names overflows the
                 ' Byte conversion and ends in ErrorHandler.
                 br.Write(CByte(11)) 'the 11 means these are TMM Conductor definitions
-                br.Write(CType(TempOneNodeList.GetUpperBound(0) + 1, Byte))
+                br.Write(CType(SubModelNames.GetUpperBound(0) + 1, Byte))
                 br.Write(-NoLinks)
 
                 'write these list of TMM submodels to the beginning of the
@@ -343,8 +343,8 @@ Partial Public Class tarpSession
                 If IsRunning = False Then
                     GoTo Finished
                 End If
-                For i = 0 To TempOneNodeList.GetUpperBound(0)
-                    str = TempOneNodeList(i)
+                For i = 0 To SubModelNames.GetUpperBound(0)
+                    str = SubModelNames(i)
                     If str.Length <= MaxSubModelNameLength Then
                         str = str & Space(MaxSubModelNameLength - str.Length)
                     Else
@@ -363,14 +363,14 @@ Partial Public Class tarpSession
                         ' The indexes refer to the sorted name list written just above, so that
                         ' list must not be reordered between writing the names and writing the
                         ' records.
-                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).Submodel, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1), Byte))
+                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).Submodel, SubModelNames, CompareOptions.LongThenString, -1, 0, -1), Byte))
                         br.Write(tmm.tmmConductors(i).CondNo)
                         If tmm.tmmConductors(i).CondNo = 0 Then
                             Stop
                         End If
-                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelI, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1), Byte))
+                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelI, SubModelNames, CompareOptions.LongThenString, -1, 0, -1), Byte))
                         br.Write(tmm.tmmConductors(i).NodeI)
-                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelJ, TempOneNodeList, CompareOptions.LongThenString, -1, 0, -1), Byte))
+                        br.Write(CType(Common.BinarySearch(tmm.tmmConductors(i).SubmodelJ, SubModelNames, CompareOptions.LongThenString, -1, 0, -1), Byte))
                         br.Write(tmm.tmmConductors(i).NodeJ)
                     End If
 
