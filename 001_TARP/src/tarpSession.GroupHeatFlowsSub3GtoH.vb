@@ -37,7 +37,7 @@ Partial Public Class tarpSession
                 Dim ITimeStep As Integer, TimeStep As Integer, TempA As Single, TempB As Single
                 Dim cLNodeI As String = "", cLNodeJ As String = "", NodeIndexA As String = ""
                 Dim i As Integer, curCon As ThermalModel.tmmConductorsCollection.tmmConductor
-                Dim CurCondIDQ As Single, curdiffQ As Single
+                Dim HeatFlow As Single, CondValue As Single
                 Dim EL1 = "L,L,L,L,L,R,R,R,R,R,Rk,Rk,Rk,Rk,Rk".Split(","c)
                 For i = 0 To Temps.NoNodes
                     NodeIndexMap(i) = -1
@@ -151,9 +151,9 @@ Partial Public Class tarpSession
                                         ' When TimeStep is at or beyond Conds.NoTimesteps, the
                                         ' conductance at step 0 is used.
                                         If TimeStep >= Conds.NoTimesteps Then
-                                            curdiffQ = Conds.GetDataPoint(CondAIndex, 0)
+                                            CondValue = Conds.GetDataPoint(CondAIndex, 0)
                                         Else
-                                            curdiffQ = Conds.GetDataPoint(CondAIndex, TimeStep)
+                                            CondValue = Conds.GetDataPoint(CondAIndex, TimeStep)
                                         End If
                                         ' First index of the flow array: 0 and 1 hold the summed
                                         ' conductance and flow for "L", 2 and 3 for "R", 4 and 5
@@ -162,11 +162,11 @@ Partial Public Class tarpSession
                                         ' With G = 2, TA = 300 and TB = 290, Q = -20 is added at
                                         ' (A,B) and +20 at (B,A).
                                         If curCon.CondType = "L" Then
-                                            CurCondIDQ = (-curdiffQ * (TempA - TempB))
-                                            If Not bINode Then Sub3GroupHeatFlowsG(0, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
-                                            If Not bINode Then Sub3GroupHeatFlowsG(1, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
-                                            If Not bJNode Then Sub3GroupHeatFlowsG(0, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
-                                            If Not bJNode Then Sub3GroupHeatFlowsG(1, ITimeStep, GroupBIndex, GroupAIndex) -= CurCondIDQ
+                                            HeatFlow = (-CondValue * (TempA - TempB))
+                                            If Not bINode Then Sub3GroupHeatFlowsG(0, ITimeStep, GroupAIndex, GroupBIndex) += CondValue
+                                            If Not bINode Then Sub3GroupHeatFlowsG(1, ITimeStep, GroupAIndex, GroupBIndex) += HeatFlow
+                                            If Not bJNode Then Sub3GroupHeatFlowsG(0, ITimeStep, GroupBIndex, GroupAIndex) += CondValue
+                                            If Not bJNode Then Sub3GroupHeatFlowsG(1, ITimeStep, GroupBIndex, GroupAIndex) -= HeatFlow
                                         ElseIf curCon.CondType = "R" Then
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
@@ -175,20 +175,20 @@ Partial Public Class tarpSession
                                             ' temperatures shifted by Toffset. It is computed in
                                             ' Double and stored as Single. The signs match the
                                             ' linear case.
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
-                                            Sub3GroupHeatFlowsG(2, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsG(3, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
-                                            Sub3GroupHeatFlowsG(2, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsG(3, ITimeStep, GroupBIndex, GroupAIndex) -= CurCondIDQ
+                                            HeatFlow = (-CondValue * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
+                                            Sub3GroupHeatFlowsG(2, ITimeStep, GroupAIndex, GroupBIndex) += CondValue
+                                            Sub3GroupHeatFlowsG(3, ITimeStep, GroupAIndex, GroupBIndex) += HeatFlow
+                                            Sub3GroupHeatFlowsG(2, ITimeStep, GroupBIndex, GroupAIndex) += CondValue
+                                            Sub3GroupHeatFlowsG(3, ITimeStep, GroupBIndex, GroupAIndex) -= HeatFlow
                                         ElseIf curCon.CondType = "Rk" Then
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
-                                            Sub3GroupHeatFlowsG(4, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsG(5, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
-                                            Sub3GroupHeatFlowsG(4, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsG(5, ITimeStep, GroupBIndex, GroupAIndex) -= CurCondIDQ
+                                            HeatFlow = (-CondValue * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
+                                            Sub3GroupHeatFlowsG(4, ITimeStep, GroupAIndex, GroupBIndex) += CondValue
+                                            Sub3GroupHeatFlowsG(5, ITimeStep, GroupAIndex, GroupBIndex) += HeatFlow
+                                            Sub3GroupHeatFlowsG(4, ITimeStep, GroupBIndex, GroupAIndex) += CondValue
+                                            Sub3GroupHeatFlowsG(5, ITimeStep, GroupBIndex, GroupAIndex) -= HeatFlow
                                         End If
                                         ITimeStep += 1
                                     End If
@@ -226,7 +226,7 @@ eh:
                 Dim ITimeStep As Integer, TimeStep As Integer, TempA As Single, TempB As Single
                 Dim cLNodeI As String = "", cLNodeJ As String = "", NodeIndexA As String = ""
                 Dim i As Integer, curCon As ThermalModel.tmmConductorsCollection.tmmConductor
-                Dim CurCondIDQ As Single, curdiffQ As Single
+                Dim HeatFlow As Single, CondValue As Single
                 Dim EL1 = "L,L,L,L,L,R,R,R,R,R,Rk,Rk,Rk,Rk,Rk".Split(","c)
                 For i = 0 To Temps.NoNodes
                     NodeIndexMap(i) = -1
@@ -314,38 +314,38 @@ eh:
                                         TempA = Temps.GetDataPoint(NodeIIndex, TimeStep).ToString
                                         TempB = Temps.GetDataPoint(NodeJIndex, TimeStep).ToString
                                         If TimeStep >= Conds.NoTimesteps Then
-                                            curdiffQ = Conds.GetDataPoint(CondAIndex, 0)
+                                            CondValue = Conds.GetDataPoint(CondAIndex, 0)
                                         Else
-                                            curdiffQ = Conds.GetDataPoint(CondAIndex, TimeStep)
+                                            CondValue = Conds.GetDataPoint(CondAIndex, TimeStep)
                                         End If
                                         ' Same layout and sign rule as Sub3GroupHeatFlowsG:
                                         ' indexes 0 to 5 hold conductance and flow pairs for "L",
                                         ' "R" and "Rk", and the flow is negated between (A,B) and
                                         ' (B,A).
                                         If curCon.CondType = "L" Then
-                                            CurCondIDQ = (-curdiffQ * (TempA - TempB))
-                                            If Not bINode Then Sub3GroupHeatFlowsH(0, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
-                                            If Not bINode Then Sub3GroupHeatFlowsH(1, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
-                                            If Not bJNode Then Sub3GroupHeatFlowsH(0, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
-                                            If Not bJNode Then Sub3GroupHeatFlowsH(1, ITimeStep, GroupBIndex, GroupAIndex) -= CurCondIDQ
+                                            HeatFlow = (-CondValue * (TempA - TempB))
+                                            If Not bINode Then Sub3GroupHeatFlowsH(0, ITimeStep, GroupAIndex, GroupBIndex) += CondValue
+                                            If Not bINode Then Sub3GroupHeatFlowsH(1, ITimeStep, GroupAIndex, GroupBIndex) += HeatFlow
+                                            If Not bJNode Then Sub3GroupHeatFlowsH(0, ITimeStep, GroupBIndex, GroupAIndex) += CondValue
+                                            If Not bJNode Then Sub3GroupHeatFlowsH(1, ITimeStep, GroupBIndex, GroupAIndex) -= HeatFlow
                                         ElseIf curCon.CondType = "R" Then
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
-                                            Sub3GroupHeatFlowsH(2, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsH(3, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
-                                            Sub3GroupHeatFlowsH(2, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsH(3, ITimeStep, GroupBIndex, GroupAIndex) -= CurCondIDQ
+                                            HeatFlow = (-CondValue * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
+                                            Sub3GroupHeatFlowsH(2, ITimeStep, GroupAIndex, GroupBIndex) += CondValue
+                                            Sub3GroupHeatFlowsH(3, ITimeStep, GroupAIndex, GroupBIndex) += HeatFlow
+                                            Sub3GroupHeatFlowsH(2, ITimeStep, GroupBIndex, GroupAIndex) += CondValue
+                                            Sub3GroupHeatFlowsH(3, ITimeStep, GroupBIndex, GroupAIndex) -= HeatFlow
                                         ElseIf curCon.CondType = "Rk" Then
                                             If bINode Or bJNode Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            CurCondIDQ = (-curdiffQ * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
-                                            Sub3GroupHeatFlowsH(4, ITimeStep, GroupAIndex, GroupBIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsH(5, ITimeStep, GroupAIndex, GroupBIndex) += CurCondIDQ
-                                            Sub3GroupHeatFlowsH(4, ITimeStep, GroupBIndex, GroupAIndex) += curdiffQ
-                                            Sub3GroupHeatFlowsH(5, ITimeStep, GroupBIndex, GroupAIndex) -= CurCondIDQ
+                                            HeatFlow = (-CondValue * SigmaVal * ((TempA + Toffset) ^ 4 - (TempB + Toffset) ^ 4))
+                                            Sub3GroupHeatFlowsH(4, ITimeStep, GroupAIndex, GroupBIndex) += CondValue
+                                            Sub3GroupHeatFlowsH(5, ITimeStep, GroupAIndex, GroupBIndex) += HeatFlow
+                                            Sub3GroupHeatFlowsH(4, ITimeStep, GroupBIndex, GroupAIndex) += CondValue
+                                            Sub3GroupHeatFlowsH(5, ITimeStep, GroupBIndex, GroupAIndex) -= HeatFlow
                                         End If
                                         ITimeStep += 1
                                     End If
