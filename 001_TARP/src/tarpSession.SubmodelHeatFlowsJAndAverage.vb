@@ -41,8 +41,8 @@ Partial Public Class tarpSession
                 Dim i, j, k As Integer
                 Dim Cond, TempI, TempJ, HeatFlow As Single
                 Dim CondTypes() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
-                Dim JnodeSubID, FnodeSubID, JnodeSubIndex, FnodeSubIndex, JnodeIndex, F As Integer
-                Dim R9 As Integer = 0
+                Dim JnodeSubID, FnodeSubID, JnodeSubIndex, FnodeSubIndex, JnodeIndex, FnodeIndex As Integer
+                Dim OutputStepIndex As Integer = 0
                 Dim LastFnodestr As String = ""
                 Dim FnodeStr As String = ""
                 Dim JnodeStr As String = ""
@@ -76,7 +76,7 @@ Partial Public Class tarpSession
                         JnodeStr = Conductor.SubmodelJ.Trim & Conductor.NodeJ.ToString.Replace("-", "")
 
                         If LastFnodestr <> FnodeStr Then
-                            F = Temps.GetNodeIndex(FnodeStr)
+                            FnodeIndex = Temps.GetNodeIndex(FnodeStr)
                             LastFnodestr = ""
                         End If
                         'Next check to see if next J node index may be the next index position to start...
@@ -90,10 +90,10 @@ Partial Public Class tarpSession
                             JnodeIndex = Temps.GetNodeIndex(JnodeStr)
                         End If
 
-                        If F <> -1 And JnodeIndex <> -1 Then
+                        If FnodeIndex <> -1 And JnodeIndex <> -1 Then
                             'Only process submodel heat flows for nodes that are not the same submodel and if we found nodes present in shell temperature input array...
                             If LastFnodestr <> FnodeStr Then
-                                If FinalJnodeSubGroup(F) = -1 Then
+                                If FinalJnodeSubGroup(FnodeIndex) = -1 Then
                                     'Must find FnodeSubID...
                                     FnodeSubIndex = Common.BinarySearch(FnodeStr, NodeSubmodelGroupNames, Common.CompareOptions.None, -1, 0, -1)
                                     If FnodeSubIndex <> -1 Then
@@ -108,9 +108,9 @@ Partial Public Class tarpSession
                                         ' group.
                                         FnodeSubID = Sub3SubmodelGroupNames.GetUpperBound(0)
                                     End If
-                                    FinalJnodeSubGroup(F) = FnodeSubID
+                                    FinalJnodeSubGroup(FnodeIndex) = FnodeSubID
                                 Else
-                                    FnodeSubID = FinalJnodeSubGroup(F)
+                                    FnodeSubID = FinalJnodeSubGroup(FnodeIndex)
                                 End If
                                 LastFnodestr = FnodeStr
                             End If
@@ -141,26 +141,26 @@ Partial Public Class tarpSession
                                     Continue For
                                 End If
                                 'Now initiate loop through time...
-                                R9 = 0
-                                ' R9 counts only selected output steps and is the time column used
-                                ' for Temps, Conds and the result array, so the data sets are read
-                                ' as holding the selected steps packed together. With selections
-                                ' {True, False, True}, step j = 2 uses column 1. R9 restarts at 0
-                                ' for each conductor.
+                                OutputStepIndex = 0
+                                ' OutputStepIndex counts only selected output steps and is the time
+                                ' column used for Temps, Conds and the result array, so the data
+                                ' sets are read as holding the selected steps packed together. With
+                                ' selections {True, False, True}, step j = 2 uses column 1.
+                                ' OutputStepIndex restarts at 0 for each conductor.
                                 For j = 0 To Temps.NoTimesteps - 1
                                     If Not Temps.OutputTimeStepsBool(j) Then Continue For
                                     ' The node temperatures are converted to Single through their
                                     ' string form.
-                                    TempI = CSng(Temps.GetDataPoint(F, R9).ToString) 'User node being investigated.
-                                    TempJ = CSng(Temps.GetDataPoint(JnodeIndex, R9).ToString) 'Available node (present in input arrays)...
+                                    TempI = CSng(Temps.GetDataPoint(FnodeIndex, OutputStepIndex).ToString) 'User node being investigated.
+                                    TempJ = CSng(Temps.GetDataPoint(JnodeIndex, OutputStepIndex).ToString) 'Available node (present in input arrays)...
 
-                                    ' The time column R9 is compared with the conductance set's
-                                    ' step count. From that count on, column 0 is used as a constant
-                                    ' value.
-                                    If R9 >= Conds.NoTimesteps Then
+                                    ' The time column OutputStepIndex is compared with the
+                                    ' conductance set's step count. From that count on, column 0 is
+                                    ' used as a constant value.
+                                    If OutputStepIndex >= Conds.NoTimesteps Then
                                         Cond = Conds.GetDataPoint(k, 0) 'Cond time varying - use element value if extends beyond last time step...
                                     Else
-                                        Cond = Conds.GetDataPoint(k, R9)
+                                        Cond = Conds.GetDataPoint(k, OutputStepIndex)
                                     End If
 
                                     If Conductor.CondType = "L" Then
@@ -169,40 +169,40 @@ Partial Public Class tarpSession
                                             ' Totals are accumulated with +=, so the array must be
                                             ' zeroed before the first call, and a second call over
                                             ' the same slice doubles them.
-                                            Sub3SubmodelGroupHeatFlowsJ(0, R9, FnodeSubID, JnodeSubID) += Cond
+                                            Sub3SubmodelGroupHeatFlowsJ(0, OutputStepIndex, FnodeSubID, JnodeSubID) += Cond
                                         End If
                                         If Not ONE_WAY_FROM Then
-                                            Sub3SubmodelGroupHeatFlowsJ(1, R9, FnodeSubID, JnodeSubID) += HeatFlow
+                                            Sub3SubmodelGroupHeatFlowsJ(1, OutputStepIndex, FnodeSubID, JnodeSubID) += HeatFlow
                                         End If
                                         If Not ONE_WAY_TO Then
-                                            Sub3SubmodelGroupHeatFlowsJ(0, R9, JnodeSubID, FnodeSubID) += Cond
+                                            Sub3SubmodelGroupHeatFlowsJ(0, OutputStepIndex, JnodeSubID, FnodeSubID) += Cond
                                         End If
                                         If Not ONE_WAY_TO Then
-                                            Sub3SubmodelGroupHeatFlowsJ(1, R9, JnodeSubID, FnodeSubID) -= HeatFlow
+                                            Sub3SubmodelGroupHeatFlowsJ(1, OutputStepIndex, JnodeSubID, FnodeSubID) -= HeatFlow
                                         End If
                                     ElseIf Conductor.CondType = "R" Then
                                         ' Radiative one-way conductors are reported but still
                                         ' booked in both directions.
-                                        If (ONE_WAY_FROM Or ONE_WAY_TO) And R9 = 0 Then MsgBox("Error Processing one-way conductors")
+                                        If (ONE_WAY_FROM Or ONE_WAY_TO) And OutputStepIndex = 0 Then MsgBox("Error Processing one-way conductors")
                                         'Radiant Link
                                         HeatFlow = -Cond * coverGlobals.SigmaVal * ((TempI + coverGlobals.Toffset) ^ 4 - (TempJ + coverGlobals.Toffset) ^ 4)
                                         ' Layers 2 and 3 hold R conductance and flow. Rk uses
                                         ' layers 4 and 5, and linear links use 0 and 1.
-                                        Sub3SubmodelGroupHeatFlowsJ(2, R9, FnodeSubID, JnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(3, R9, FnodeSubID, JnodeSubID) += HeatFlow
-                                        Sub3SubmodelGroupHeatFlowsJ(2, R9, JnodeSubID, FnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(3, R9, JnodeSubID, FnodeSubID) -= HeatFlow
+                                        Sub3SubmodelGroupHeatFlowsJ(2, OutputStepIndex, FnodeSubID, JnodeSubID) += Cond
+                                        Sub3SubmodelGroupHeatFlowsJ(3, OutputStepIndex, FnodeSubID, JnodeSubID) += HeatFlow
+                                        Sub3SubmodelGroupHeatFlowsJ(2, OutputStepIndex, JnodeSubID, FnodeSubID) += Cond
+                                        Sub3SubmodelGroupHeatFlowsJ(3, OutputStepIndex, JnodeSubID, FnodeSubID) -= HeatFlow
                                     ElseIf Conductor.CondType = "Rk" Then
-                                        If (ONE_WAY_FROM Or ONE_WAY_TO) And R9 = 0 Then MsgBox("Error Processing one-way conductors")
+                                        If (ONE_WAY_FROM Or ONE_WAY_TO) And OutputStepIndex = 0 Then MsgBox("Error Processing one-way conductors")
                                         'Radiant Link
                                         HeatFlow = -Cond * coverGlobals.SigmaVal * ((TempI + coverGlobals.Toffset) ^ 4 - (TempJ + coverGlobals.Toffset) ^ 4)
-                                        Sub3SubmodelGroupHeatFlowsJ(4, R9, FnodeSubID, JnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(5, R9, FnodeSubID, JnodeSubID) += HeatFlow
-                                        Sub3SubmodelGroupHeatFlowsJ(4, R9, JnodeSubID, FnodeSubID) += Cond
-                                        Sub3SubmodelGroupHeatFlowsJ(5, R9, JnodeSubID, FnodeSubID) -= HeatFlow
+                                        Sub3SubmodelGroupHeatFlowsJ(4, OutputStepIndex, FnodeSubID, JnodeSubID) += Cond
+                                        Sub3SubmodelGroupHeatFlowsJ(5, OutputStepIndex, FnodeSubID, JnodeSubID) += HeatFlow
+                                        Sub3SubmodelGroupHeatFlowsJ(4, OutputStepIndex, JnodeSubID, FnodeSubID) += Cond
+                                        Sub3SubmodelGroupHeatFlowsJ(5, OutputStepIndex, JnodeSubID, FnodeSubID) -= HeatFlow
                                     End If
                                     ' ................................................ finished this element/timestep
-                                    R9 = R9 + 1
+                                    OutputStepIndex = OutputStepIndex + 1
                                 Next j
                             End If
                         End If
@@ -246,9 +246,9 @@ Err_Renamed:
                         MajorSubmodelGroupHeatFlows(3, Temps.NoTimesteps, i, d) = 0
                         MajorSubmodelGroupHeatFlows(4, Temps.NoTimesteps, i, d) = 0
                         MajorSubmodelGroupHeatFlows(5, Temps.NoTimesteps, i, d) = 0
-                        ' Here the time column is the raw step index f, unlike the packed R9
-                        ' column in MakeSubmodelHeatFlowsJofJ. Example: values 4 at step 0 and 8
-                        ' at step 2, with step 1 unselected, give an average of 6.
+                        ' Here the time column is the raw step index f, unlike the packed
+                        ' OutputStepIndex column in MakeSubmodelHeatFlowsJofJ. Example: values 4
+                        ' at step 0 and 8 at step 2, with step 1 unselected, give an average of 6.
                         For f = 0 To Temps.NoTimesteps - 1
                             If Not Temps.OutputTimeStepsBool(f) Then Continue For
                             AvgN = AvgN + 1
