@@ -32,14 +32,14 @@ Inherits Control
                     CoverLogStream.Flush()
                 End If
                 Dim i, Timestep, gi, gj As Integer
-                Dim Ej As Single
+                Dim CondValue As Single
                 Dim TotalHeat As Single
                 Dim CondName() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
                 Dim SubI, SubJ, CondI As Integer
                 Dim GroupIndexI, GroupIndexJ As Integer
                 Dim TempI, TempJ As Single
                 Dim LastCondModelI, CondModelI, CondModelJ As String
-                Dim CondNode As Integer
+                Dim OutputStepIndex As Integer
                 LastCondModelI = ""
                 CondModelI = ""
                 CondModelJ = ""
@@ -135,10 +135,10 @@ Inherits Control
                                 If CondI = -1 Then MsgBox("Conductor: " & TC.Submodel.Trim & TC.CondNo & " not found...") : Continue For
 
 
-                                ' CondNode counts only the steps flagged in OutputTimeStepsBool,
-                                ' so the second array dimension needs one slot per output step,
-                                ' not per time step.
-                                CondNode = 0
+                                ' OutputStepIndex counts only the steps flagged in
+                                ' OutputTimeStepsBool, so the second array dimension needs one slot
+                                ' per output step, not per time step.
+                                OutputStepIndex = 0
                                 For Timestep = 0 To Temps.NoTimesteps - 1
                                     If Temps.OutputTimeStepsBool(Timestep) Then
                                         TempI = CSng(Temps.GetDataPoint(SubI, Timestep).ToString)
@@ -147,28 +147,28 @@ Inherits Control
                                         ' step 0, so a conductance set with fewer steps than the
                                         ' temperatures still gives a value.
                                         If Timestep >= Conds.NoTimesteps Then
-                                            Ej = Conds.GetDataPoint(CondI, 0)
+                                            CondValue = Conds.GetDataPoint(CondI, 0)
                                         Else
-                                            Ej = Conds.GetDataPoint(CondI, Timestep)
+                                            CondValue = Conds.GetDataPoint(CondI, Timestep)
                                         End If
                                         If TC.CondType = "L" Then
-                                            ' Equals Ej * (TempJ - TempI), the heat flowing from J
-                                            ' into I. With Ej = 2, TempI = 100 and TempJ = 50 this
-                                            ' is -100, so the (gi, gj) entry gets -100 and the
-                                            ' (gj, gi) entry gets +100.
-                                            TotalHeat = -Ej * (TempI - TempJ)
+                                            ' Equals CondValue * (TempJ - TempI), the heat flowing
+                                            ' from J into I. With CondValue = 2, TempI = 100 and
+                                            ' TempJ = 50 this is -100, so the (gi, gj) entry gets
+                                            ' -100 and the (gj, gi) entry gets +100.
+                                            TotalHeat = -CondValue * (TempI - TempJ)
                                             'Don't add the heat in on the boundary nodes because the heat gets
                                             'added elsewhere
                                             If ignoreNodeI = False Then
                                                 ' Conductance is skipped along with the heat, so a
                                                 ' boundary conductor is recorded in one direction
                                                 ' only.
-                                                Sub3GroupHeatFlowsE(0, CondNode, gi, gj) += Ej
-                                                Sub3GroupHeatFlowsE(1, CondNode, gi, gj) += TotalHeat
+                                                Sub3GroupHeatFlowsE(0, OutputStepIndex, gi, gj) += CondValue
+                                                Sub3GroupHeatFlowsE(1, OutputStepIndex, gi, gj) += TotalHeat
                                             End If
                                             If ignoreNodeJ = False Then
-                                                Sub3GroupHeatFlowsE(0, CondNode, gj, gi) += Ej
-                                                Sub3GroupHeatFlowsE(1, CondNode, gj, gi) -= TotalHeat
+                                                Sub3GroupHeatFlowsE(0, OutputStepIndex, gj, gi) += CondValue
+                                                Sub3GroupHeatFlowsE(1, OutputStepIndex, gj, gi) -= TotalHeat
                                             End If
                                         ElseIf TC.CondType = "R" Then
                                             ' A boundary node is reported here, but both
@@ -180,24 +180,24 @@ Inherits Control
                                             ' the stored temperatures onto the absolute scale it
                                             ' needs. Equal node temperatures give zero heat. The
                                             ' Double result is narrowed to Single on assignment.
-                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlowsE(2, CondNode, gi, gj) += Ej
-                                            Sub3GroupHeatFlowsE(3, CondNode, gi, gj) += TotalHeat
-                                            Sub3GroupHeatFlowsE(2, CondNode, gj, gi) += Ej
-                                            Sub3GroupHeatFlowsE(3, CondNode, gj, gi) -= TotalHeat
+                                            TotalHeat = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlowsE(2, OutputStepIndex, gi, gj) += CondValue
+                                            Sub3GroupHeatFlowsE(3, OutputStepIndex, gi, gj) += TotalHeat
+                                            Sub3GroupHeatFlowsE(2, OutputStepIndex, gj, gi) += CondValue
+                                            Sub3GroupHeatFlowsE(3, OutputStepIndex, gj, gi) -= TotalHeat
                                         ElseIf TC.CondType = "Rk" Then 'everything for the K type conductors
                                             If ignoreNodeI = True Or ignoreNodeJ = True Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
                                             ' Rk conductors use the same radiation formula as R,
                                             ' kept apart in quantities 4 and 5.
-                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlowsE(4, CondNode, gi, gj) += Ej
-                                            Sub3GroupHeatFlowsE(5, CondNode, gi, gj) += TotalHeat
-                                            Sub3GroupHeatFlowsE(4, CondNode, gj, gi) += Ej
-                                            Sub3GroupHeatFlowsE(5, CondNode, gj, gi) -= TotalHeat
+                                            TotalHeat = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlowsE(4, OutputStepIndex, gi, gj) += CondValue
+                                            Sub3GroupHeatFlowsE(5, OutputStepIndex, gi, gj) += TotalHeat
+                                            Sub3GroupHeatFlowsE(4, OutputStepIndex, gj, gi) += CondValue
+                                            Sub3GroupHeatFlowsE(5, OutputStepIndex, gj, gi) -= TotalHeat
                                         End If
-                                        CondNode += 1
+                                        OutputStepIndex += 1
                                     End If
                                 Next Timestep
                             End If
@@ -231,14 +231,14 @@ L0:
                     CoverLogStream.Flush()
                 End If
                 Dim i, Timestep, gi, gj As Integer
-                Dim Ej As Single
+                Dim CondValue As Single
                 Dim TotalHeat As Single
                 Dim CondName() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
                 Dim SubI, SubJ, CondI As Integer
                 Dim GroupIndexI, GroupIndexJ As Integer
                 Dim TempI, TempJ As Single
                 Dim LastCondModelI, CondModelI, CondModelJ As String
-                Dim CondNode As Integer
+                Dim OutputStepIndex As Integer
                 LastCondModelI = ""
                 CondModelI = ""
                 CondModelJ = ""
@@ -313,48 +313,48 @@ L0:
                                 If CondI = -1 Then MsgBox("Conductor: " & TC.Submodel.Trim & TC.CondNo & " not found...") : Continue For
 
 
-                                CondNode = 0
+                                OutputStepIndex = 0
                                 For Timestep = 0 To Temps.NoTimesteps - 1
                                     If Temps.OutputTimeStepsBool(Timestep) Then
                                         TempI = CSng(Temps.GetDataPoint(SubI, Timestep).ToString)
                                         TempJ = CSng(Temps.GetDataPoint(SubJ, Timestep).ToString)
                                         If Timestep >= Conds.NoTimesteps Then
-                                            Ej = Conds.GetDataPoint(CondI, 0)
+                                            CondValue = Conds.GetDataPoint(CondI, 0)
                                         Else
-                                            Ej = Conds.GetDataPoint(CondI, Timestep)
+                                            CondValue = Conds.GetDataPoint(CondI, Timestep)
                                         End If
                                         If TC.CondType = "L" Then
-                                            TotalHeat = -Ej * (TempI - TempJ)
+                                            TotalHeat = -CondValue * (TempI - TempJ)
                                             'Don't add the heat in on the boundary nodes because the heat gets
                                             'added elsewhere
                                             If ignoreNodeI = False Then
-                                                Sub3GroupHeatFlowsF(0, CondNode, gi, gj) += Ej
-                                                Sub3GroupHeatFlowsF(1, CondNode, gi, gj) += TotalHeat
+                                                Sub3GroupHeatFlowsF(0, OutputStepIndex, gi, gj) += CondValue
+                                                Sub3GroupHeatFlowsF(1, OutputStepIndex, gi, gj) += TotalHeat
                                             End If
                                             If ignoreNodeJ = False Then
-                                                Sub3GroupHeatFlowsF(0, CondNode, gj, gi) += Ej
-                                                Sub3GroupHeatFlowsF(1, CondNode, gj, gi) -= TotalHeat
+                                                Sub3GroupHeatFlowsF(0, OutputStepIndex, gj, gi) += CondValue
+                                                Sub3GroupHeatFlowsF(1, OutputStepIndex, gj, gi) -= TotalHeat
                                             End If
                                         ElseIf TC.CondType = "R" Then
                                             If ignoreNodeI = True Or ignoreNodeJ = True Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlowsF(2, CondNode, gi, gj) += Ej
-                                            Sub3GroupHeatFlowsF(3, CondNode, gi, gj) += TotalHeat
-                                            Sub3GroupHeatFlowsF(2, CondNode, gj, gi) += Ej
-                                            Sub3GroupHeatFlowsF(3, CondNode, gj, gi) -= TotalHeat
+                                            TotalHeat = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlowsF(2, OutputStepIndex, gi, gj) += CondValue
+                                            Sub3GroupHeatFlowsF(3, OutputStepIndex, gi, gj) += TotalHeat
+                                            Sub3GroupHeatFlowsF(2, OutputStepIndex, gj, gi) += CondValue
+                                            Sub3GroupHeatFlowsF(3, OutputStepIndex, gj, gi) -= TotalHeat
                                         ElseIf TC.CondType = "Rk" Then 'everything for the K type conductors
                                             If ignoreNodeI = True Or ignoreNodeJ = True Then
                                                 MsgBox("Error Processing one-way conductors")
                                             End If
-                                            TotalHeat = -Ej * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlowsF(4, CondNode, gi, gj) += Ej
-                                            Sub3GroupHeatFlowsF(5, CondNode, gi, gj) += TotalHeat
-                                            Sub3GroupHeatFlowsF(4, CondNode, gj, gi) += Ej
-                                            Sub3GroupHeatFlowsF(5, CondNode, gj, gi) -= TotalHeat
+                                            TotalHeat = -CondValue * SigmaVal * ((TempI + Toffset) ^ 4 - (TempJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlowsF(4, OutputStepIndex, gi, gj) += CondValue
+                                            Sub3GroupHeatFlowsF(5, OutputStepIndex, gi, gj) += TotalHeat
+                                            Sub3GroupHeatFlowsF(4, OutputStepIndex, gj, gi) += CondValue
+                                            Sub3GroupHeatFlowsF(5, OutputStepIndex, gj, gi) -= TotalHeat
                                         End If
-                                        CondNode += 1
+                                        OutputStepIndex += 1
                                     End If
                                 Next Timestep
                             End If
