@@ -31,20 +31,19 @@ Partial Public Class tarpSession
         ' removed by this routine.
         On Error GoTo ErrorHandler
 
-        ' Throughout this routine TimeRow holds a sheet column number and ColumnOffset holds a
-        ' sheet row number (the header row). RowOffset counts the node rows on the current sheet.
-        ' NodeRowOffset is the offset from ColumnOffset of the next row below the nodes that group
+        ' RowOffset counts the node rows on the current sheet.
+        ' NodeRowOffset is the offset from HeaderRow of the next row below the nodes that group
         ' or parameter data fills.
-        Dim p, i, j, k, TimeRow, ColCount, RowOffset, NodeRowOffset As Integer
+        Dim p, i, j, k, LastColumn, ColCount, RowOffset, NodeRowOffset As Integer
         Dim msg As String
         Dim LogInterval, LogCount, BlockCount, BatchCount, BlockListIndex As Integer
         Dim BatchTextStream As StreamWriterPlus
         Dim QueryTextStream As StreamReaderPlus
         Dim MajorListNormalOutput(), MinorListNormalOutput(), SubListNormalOutput(), Sub2ListNormalOutput(), Sub3ListNormalOutput() As String
         Dim GroupingCriteria, ParamLine As String
-        Dim ColumnOffset As Integer
+        Dim HeaderRow As Integer
         Dim BinarySearchResult As Integer
-        Dim DescriminatorFlag As Byte
+        Dim FallbackColumn As Byte
         Dim MappingArray() As String
         Dim tempString As String
         Dim templateColCount As Integer
@@ -89,7 +88,7 @@ Partial Public Class tarpSession
         End If
 
         'If Include Column Numbers is selected than start on the second row instead of the first
-        ColumnOffset = IIf(ColumnNumberHeadersIncluded, 2, 1)
+        HeaderRow = IIf(ColumnNumberHeadersIncluded, 2, 1)
 
         ' MajorGroupCount stays 1, so LeftColumnCount - MajorGroupCount decides how many levels
         ' below Major get rows in the hierarchy block. Minor rows need more than 1, Sub more than
@@ -163,8 +162,8 @@ Partial Public Class tarpSession
                 templateColCount = AdditionalFiles.NoNodes + 1
             End If
 
-            ' This is the first row below the node rows, as an offset from ColumnOffset. Example:
-            ' 200 output nodes give 201, so with ColumnOffset 2 the first group row is sheet row
+            ' This is the first row below the node rows, as an offset from HeaderRow. Example:
+            ' 200 output nodes give 201, so with HeaderRow 2 the first group row is sheet row
             ' 203.
             NodeRowOffset = ((.NoOutputNodes + 1) Mod RowLimit)
             bufferedGroupCount = 0
@@ -199,24 +198,24 @@ Partial Public Class tarpSession
                 End If
 
                 'Highlight the Steady-State time step as well as the time steps of the last cycle
-                TimeRow = LeftColumnCount + 1
+                LastColumn = LeftColumnCount + 1
                 ' U and V become the first and last columns of the last cycle, with the
                 ' steady-state column excluded. The steady-state column is only made bold and
-                ' italic. TimeRow moves forward only for output timesteps, so after the loop it is
+                ' italic. LastColumn moves forward only for output timesteps, so after the loop it is
                 ' the column of the last output timestep. The first output timestep sits at
                 ' LeftColumnCount + 2, and LeftColumnCount + 1 holds the row name.
                 ' OutputTimeStepsBool must hold at least NoTimesteps entries.
                 U = -1
                 V = -1
                 For k = 0 To .NoTimesteps - 1
-                    If .OutputTimeStepsBool(k) Then TimeRow = TimeRow + 1
+                    If .OutputTimeStepsBool(k) Then LastColumn = LastColumn + 1
                     If k = .SSIndex OrElse (k >= .LastCycleStart AndAlso k <= .LastCycleEnd) Then
-                        xlsheet.Cells(ColumnOffset, TimeRow).Font.Italic = True
-                        xlsheet.Cells(ColumnOffset, TimeRow).Font.Bold = True
+                        xlsheet.Cells(HeaderRow, LastColumn).Font.Italic = True
+                        xlsheet.Cells(HeaderRow, LastColumn).Font.Bold = True
                         ' The single-line nested If sets U once, at the first non-steady-state
                         ' column in the range. V keeps moving to the latest one.
-                        If U = -1 Then If Not k = .SSIndex Then U = TimeRow
-                        If Not k = .SSIndex Then V = TimeRow
+                        If U = -1 Then If Not k = .SSIndex Then U = LastColumn
+                        If Not k = .SSIndex Then V = LastColumn
                     End If
                 Next
 
@@ -231,25 +230,25 @@ Partial Public Class tarpSession
                 End If
 
                 ' The summary block may not run past the column limit: 16384 columns for version
-                ' 12 and above, 256 otherwise. When it would, TimeRow is pulled back so the last
+                ' 12 and above, 256 otherwise. When it would, LastColumn is pulled back so the last
                 ' summary column lands on the limit, and those summary columns overwrite the
-                ' timestep columns beyond TimeRow. Example: six summaries enabled with the 16384
-                ' limit give TimeRow 16378 and summaries in 16379 to 16384. V is clamped to the
-                ' new TimeRow.
-                If ((TimeRow + IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0)) > ColumnLimit) Then
-                    TimeRow = ColumnLimit - (IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0))
-                    If V > TimeRow Then V = TimeRow
+                ' timestep columns beyond LastColumn. Example: six summaries enabled with the 16384
+                ' limit give LastColumn 16378 and summaries in 16379 to 16384. V is clamped to the
+                ' new LastColumn.
+                If ((LastColumn + IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0)) > ColumnLimit) Then
+                    LastColumn = ColumnLimit - (IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0))
+                    If V > LastColumn Then V = LastColumn
                 End If
 
-                ' When no last-cycle column was found, both branches set U and V to TimeRow, so
+                ' When no last-cycle column was found, both branches set U and V to LastColumn, so
                 ' the summaries cover only the final output column.
                 If (U = -1 And V = -1) Then
                     If Not .SourceParameter = "G" Then
-                        U = TimeRow
-                        V = TimeRow
+                        U = LastColumn
+                        V = LastColumn
                     Else
-                        U = TimeRow
-                        V = TimeRow
+                        U = LastColumn
+                        V = LastColumn
                     End If
                 End If
 
@@ -265,13 +264,13 @@ Partial Public Class tarpSession
                     MsgBox(msg)
                 End If
 
-                ' ColCount is fixed at 5, so DescriminatorFlag is 8 and the zero-ColCount step
+                ' ColCount is fixed at 5, so FallbackColumn is 8 and the zero-ColCount step
                 ' never adds to it. When the first cycle cell of a row is blank, the Min, Avg, Max
                 ' and Delta formulas return column 8 of the same row instead. As a Byte it cannot
                 ' exceed 255.
-                DescriminatorFlag = ColCount + 2
-                DescriminatorFlag = DescriminatorFlag + 1
-                If ColCount = 0 Then DescriminatorFlag = DescriminatorFlag + 1
+                FallbackColumn = ColCount + 2
+                FallbackColumn = FallbackColumn + 1
+                If ColCount = 0 Then FallbackColumn = FallbackColumn + 1
                 If U <> -1 And V <> -1 Then
                     AdditionalOffset = 0
 
@@ -281,93 +280,93 @@ Partial Public Class tarpSession
                         AdditionalOffset = AdditionalOffset + 1
                         ' These checks only write to the log. The summary cells are still written
                         ' when a limit is exceeded.
-                        If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
+                        If LastColumn + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If HeaderRow + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMin Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
 
                         ' The label row above the header carries the sheet column number. Example:
                         ' Min at column 41 is labelled "(41) Min".
-                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Min"
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(HeaderRow - 1, LastColumn + AdditionalOffset).value2 = "(" + CStr(LastColumn + AdditionalOffset) + ") Min"
 
-                        With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
+                        With xlsheet.Cells(HeaderRow, LastColumn + AdditionalOffset)
                             .value2 = "Min"
                         End With
                         'when using formular1c1 there should be no "$" symbols in the formula text
-                        xlsheet.Cells(ColumnOffset + 1, TimeRow + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & DescriminatorFlag.ToString & ",MIN(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
+                        xlsheet.Cells(HeaderRow + 1, LastColumn + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
 
                         LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Added Min Data")
                     End If
                     If .IncludeAvg Then
                         AdditionalOffset = AdditionalOffset + 1
-                        If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Avg"
-                        With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
+                        If LastColumn + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If HeaderRow + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeAvg Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(HeaderRow - 1, LastColumn + AdditionalOffset).value2 = "(" + CStr(LastColumn + AdditionalOffset) + ") Avg"
+                        With xlsheet.Cells(HeaderRow, LastColumn + AdditionalOffset)
                             .value2 = "Avg"
                         End With
-                        xlsheet.Cells(ColumnOffset + 1, TimeRow + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & DescriminatorFlag.ToString & ",AVERAGE(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
+                        xlsheet.Cells(HeaderRow + 1, LastColumn + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
                         LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Added Avg Data")
                     End If
                     If .IncludeMax Then
                         AdditionalOffset = AdditionalOffset + 1
-                        If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Max"
-                        With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
+                        If LastColumn + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If HeaderRow + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(HeaderRow - 1, LastColumn + AdditionalOffset).value2 = "(" + CStr(LastColumn + AdditionalOffset) + ") Max"
+                        With xlsheet.Cells(HeaderRow, LastColumn + AdditionalOffset)
                             .value2 = "Max"
                         End With
-                        xlsheet.Cells(ColumnOffset + 1, TimeRow + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & DescriminatorFlag.ToString & ",MAX(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
+                        xlsheet.Cells(HeaderRow + 1, LastColumn + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
                         LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Added Max Data")
                     End If
                     If .IncludeTimeMin Then
                         AdditionalOffset = AdditionalOffset + 1
-                        If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMin"
-                        With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
+                        If LastColumn + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If HeaderRow + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMin Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(HeaderRow - 1, LastColumn + AdditionalOffset).value2 = "(" + CStr(LastColumn + AdditionalOffset) + ") TimeMin"
+                        With xlsheet.Cells(HeaderRow, LastColumn + AdditionalOffset)
                             .value2 = "TimeMin"
                         End With
-                        ' A blank first-cycle cell returns row 2, column DescriminatorFlag.
+                        ' A blank first-cycle cell returns row 2, column FallbackColumn.
                         ' Otherwise the formula returns the header-row cell above the first column
                         ' holding the minimum. MATCH with 0 finds the earliest of equal values, so
                         ' ties report the earliest time.
-                        xlsheet.Cells(ColumnOffset + 1, TimeRow + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & "2" & ColChar & DescriminatorFlag.ToString & ",INDEX(" & RowChar & CStr(ColumnOffset) & ColChar & CStr(U) & ":" & RowChar & CStr(ColumnOffset) & ColChar & CStr(V) & ",MATCH(MIN(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ")," & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ",0)))"
+                        xlsheet.Cells(HeaderRow + 1, LastColumn + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & CStr(HeaderRow) & ColChar & CStr(U) & ":" & RowChar & CStr(HeaderRow) & ColChar & CStr(V) & ",MATCH(MIN(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ")," & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ",0)))"
                         LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Added TimeMin Data")
                     End If
                     If .IncludeTimeMax Then
                         AdditionalOffset = AdditionalOffset + 1
-                        If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") TimeMax"
-                        With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
+                        If LastColumn + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If HeaderRow + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(HeaderRow - 1, LastColumn + AdditionalOffset).value2 = "(" + CStr(LastColumn + AdditionalOffset) + ") TimeMax"
+                        With xlsheet.Cells(HeaderRow, LastColumn + AdditionalOffset)
                             .value2 = "TimeMax"
                         End With
                         ' Same lookup as TimeMin, using MAX. Ties again report the earliest
                         ' column.
-                        xlsheet.Cells(ColumnOffset + 1, TimeRow + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & "2" & ColChar & DescriminatorFlag.ToString & ",INDEX(" & RowChar & CStr(ColumnOffset) & ColChar & CStr(U) & ":" & RowChar & CStr(ColumnOffset) & ColChar & CStr(V) & ",MATCH(MAX(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ")," & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ",0)))"
+                        xlsheet.Cells(HeaderRow + 1, LastColumn + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & CStr(HeaderRow) & ColChar & CStr(U) & ":" & RowChar & CStr(HeaderRow) & ColChar & CStr(V) & ",MATCH(MAX(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ")," & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ",0)))"
                         LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Added TimeMax Data")
                     End If
                     If .IncludeDelta Then
                         AdditionalOffset = AdditionalOffset + 1
-                        If TimeRow + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If ColumnOffset + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(ColumnOffset - 1, TimeRow + AdditionalOffset).value2 = "(" + CStr(TimeRow + AdditionalOffset) + ") Delta"
-                        With xlsheet.Cells(ColumnOffset, TimeRow + AdditionalOffset)
+                        If LastColumn + AdditionalOffset > 65536 Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If HeaderRow + 1 > ColumnLimit Then LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") + ": IncludeTimeMax Error:: AdditionalOffset+1 > " + CStr(ColumnLimit) + " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then xlsheet.Cells(HeaderRow - 1, LastColumn + AdditionalOffset).value2 = "(" + CStr(LastColumn + AdditionalOffset) + ") Delta"
+                        With xlsheet.Cells(HeaderRow, LastColumn + AdditionalOffset)
                             .value2 = "Delta"
                         End With
                         ' Both halves share the blank fallback, so a row whose first cycle cell is
                         ' blank gives the fallback minus itself, which is 0 when that value is
                         ' numeric.
-                        xlsheet.Cells(ColumnOffset + 1, TimeRow + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & DescriminatorFlag.ToString & ",MAX(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ")) - IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & DescriminatorFlag.ToString & ",MIN(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
+                        xlsheet.Cells(HeaderRow + 1, LastColumn + AdditionalOffset).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & ")) - IF(ISBLANK(" & RowChar & ColChar & CStr(U) & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & CStr(U) & ":" & RowChar & ColChar & CStr(V) & "))"
                         LogStream.WriteLine("Added Delta Data")
                     End If
 
                     If AdditionalOffset <> 0 Then
                         If Not RowOffset = 1 Then
                             ' Formulas are written only on the first node row and then filled down
-                            ' to the last node row on this sheet. Example: ColumnOffset 2 and
+                            ' to the last node row on this sheet. Example: HeaderRow 2 and
                             ' RowOffset 200 give rows 3 to 202. With a single node the formula is
                             ' already on the only row.
-                            xlsheet.range(xlsheet.Cells(ColumnOffset + 1, TimeRow + 1).address & ":" & xlsheet.Cells(RowOffset + ColumnOffset, TimeRow + AdditionalOffset).address).filldown()
+                            xlsheet.range(xlsheet.Cells(HeaderRow + 1, LastColumn + 1).address & ":" & xlsheet.Cells(RowOffset + HeaderRow, LastColumn + AdditionalOffset).address).filldown()
                         End If
                     End If
                 End If
@@ -383,12 +382,12 @@ Partial Public Class tarpSession
                 ' there. Example: LeftColumnCount 3 gives MajorGroup, MinorGroup, Weighting, and
                 ' SubGroup is not written. With 6, all five group labels stay and Weighting lands
                 ' in column 6.
-                xlsheet.Cells(ColumnOffset, 1) = "MajorGroup"
-                If LeftColumnCount > 2 Then xlsheet.Cells(ColumnOffset, 2) = "MinorGroup"
-                If LeftColumnCount > 3 Then xlsheet.Cells(ColumnOffset, 3) = "SubGroup"
-                If LeftColumnCount > 4 Then xlsheet.Cells(ColumnOffset, 4) = "Sub2Group"
-                If LeftColumnCount > 5 Then xlsheet.Cells(ColumnOffset, 5) = "Sub3Group"
-                xlsheet.cells(ColumnOffset, LeftColumnCount) = "Weighting"
+                xlsheet.Cells(HeaderRow, 1) = "MajorGroup"
+                If LeftColumnCount > 2 Then xlsheet.Cells(HeaderRow, 2) = "MinorGroup"
+                If LeftColumnCount > 3 Then xlsheet.Cells(HeaderRow, 3) = "SubGroup"
+                If LeftColumnCount > 4 Then xlsheet.Cells(HeaderRow, 4) = "Sub2Group"
+                If LeftColumnCount > 5 Then xlsheet.Cells(HeaderRow, 5) = "Sub3Group"
+                xlsheet.cells(HeaderRow, LeftColumnCount) = "Weighting"
                 msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Setting Status Panel"
                 LogStream.WriteLine(msg)
                 If FormOutput Then
@@ -630,7 +629,7 @@ Partial Public Class tarpSession
                                 MsgBox("Error opening TextStream for:" + ControlChars.NewLine + DatasetGroupFileName)
                             End If
                             ' The header line is the first imported row. The values start on the
-                            ' row below it, aligned with the first node row when ColumnOffset is
+                            ' row below it, aligned with the first node row when HeaderRow is
                             ' 2.
                             DatasetGroupListing.WriteLine("Weighting")
 
@@ -789,7 +788,7 @@ Partial Public Class tarpSession
                                 msg = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Names/Values Query"
                                 LogStream.WriteLine(msg)
 
-                                With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + ColumnOffset, LeftColumnCount))
+                                With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + HeaderRow, LeftColumnCount))
                                     .Name = "Data1"
                                     .FieldNames = True
                                     .RowNumbers = False
@@ -937,7 +936,7 @@ Partial Public Class tarpSession
 
                                     LogStream.WriteLine(msg)
 
-                                    With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + ColumnOffset, LeftColumnCount))
+                                    With xlsheet.querytables.Add(Connection:="TEXT;" + DatasetGroupFileName, Destination:=xlsheet.cells(NodeRowOffset + HeaderRow, LeftColumnCount))
                                         .Name = "Data1"
                                         .FieldNames = True
                                         .RowNumbers = False
@@ -991,13 +990,13 @@ Partial Public Class tarpSession
                             MsgBox(msg)
                         End If
                         If ColumnNumberHeadersIncluded = True Then
-                            Group1ColFull = RowChar + "3" + ColChar + "1:" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar + "1"
-                            Group2ColFull = RowChar + "3" + ColChar + "2:" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar + "2"
-                            Group3ColFull = RowChar + "3" + ColChar + "3:" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar + "3"
-                            Group4ColFull = RowChar + "3" + ColChar + "4:" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar + "4"
-                            Group5ColFull = RowChar + "3" + ColChar + "5:" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar + "5"
-                            NodeListFull = RowChar + "3" + ColChar + CStr(LeftColumnCount) + ":" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar + CStr(LeftColumnCount)
-                            NodeStartRowTemp = RowChar + "3" + ColChar + ":" + RowChar + CStr(RowOffset + ColumnOffset) + ColChar
+                            Group1ColFull = RowChar + "3" + ColChar + "1:" + RowChar + CStr(RowOffset + HeaderRow) + ColChar + "1"
+                            Group2ColFull = RowChar + "3" + ColChar + "2:" + RowChar + CStr(RowOffset + HeaderRow) + ColChar + "2"
+                            Group3ColFull = RowChar + "3" + ColChar + "3:" + RowChar + CStr(RowOffset + HeaderRow) + ColChar + "3"
+                            Group4ColFull = RowChar + "3" + ColChar + "4:" + RowChar + CStr(RowOffset + HeaderRow) + ColChar + "4"
+                            Group5ColFull = RowChar + "3" + ColChar + "5:" + RowChar + CStr(RowOffset + HeaderRow) + ColChar + "5"
+                            NodeListFull = RowChar + "3" + ColChar + CStr(LeftColumnCount) + ":" + RowChar + CStr(RowOffset + HeaderRow) + ColChar + CStr(LeftColumnCount)
+                            NodeStartRowTemp = RowChar + "3" + ColChar + ":" + RowChar + CStr(RowOffset + HeaderRow) + ColChar
 
                             tempTimeInterval = "TRIM(" + RowChar + ColChar + CStr(LeftColumnCount + 1) + ")"
 
@@ -1259,7 +1258,7 @@ Partial Public Class tarpSession
                         If FileLen(BatchTextStream.Filename) > 0 Then
 
                             'Query imports the group names into the left columns
-                            With xlsheet.querytables.Add(Connection:="TEXT;" + BatchTextStream.Filename, Destination:=xlsheet.cells(FirstNodeRow + ColumnOffset, LeftColumnCount))
+                            With xlsheet.querytables.Add(Connection:="TEXT;" + BatchTextStream.Filename, Destination:=xlsheet.cells(FirstNodeRow + HeaderRow, LeftColumnCount))
                                 .Name = "Data1"
                                 .FieldNames = True
                                 .RowNumbers = False
@@ -1317,7 +1316,7 @@ Partial Public Class tarpSession
 
                     ' Parameter lookup rows begin right after the hierarchy rows for T, Q* and C
                     ' sources. For other sources they begin at the first row below the nodes.
-                    NodeStartRow = (NodeRowOffset + ColumnOffset)
+                    NodeStartRow = (NodeRowOffset + HeaderRow)
 
                     DatasetGroupFileName = TARPScratchDirectory + "\GroupInfo" + fso2.GetBaseName(LogFile) + ".csv_TARP"
                     QueryFilenameLoopCount = 0
@@ -1421,7 +1420,7 @@ Partial Public Class tarpSession
                 End If
 
                 ' Extends the summary formulas from the last node row over the group and parameter
-                ' rows. Example: ColumnOffset 2, RowOffset 200 and NodeRowOffset 221 after the
+                ' rows. Example: HeaderRow 2, RowOffset 200 and NodeRowOffset 221 after the
                 ' additions fill rows 202 to 222 across the summary columns. Row 202 already holds
                 ' the formulas, so FillDown copies them downward.
                 If ((tarpParameters.Count + tarpGroups.Count) <> 0) And (AdditionalOffset <> 0) Then
@@ -1431,7 +1430,7 @@ Partial Public Class tarpSession
                     ' RowOffset and there is nothing to extend.
                     If Not RowOffset = NodeRowOffset - 1 Then
                         'extend the Min/Avg/Max formulas over the group and parameter rows
-                        xlsheet.range(xlsheet.Cells(RowOffset + ColumnOffset, TimeRow + 1).address & ":" & xlsheet.Cells(NodeRowOffset - 1 + ColumnOffset, TimeRow + AdditionalOffset).address).filldown()
+                        xlsheet.range(xlsheet.Cells(RowOffset + HeaderRow, LastColumn + 1).address & ":" & xlsheet.Cells(NodeRowOffset - 1 + HeaderRow, LastColumn + AdditionalOffset).address).filldown()
                     End If
                 End If
 
@@ -1455,7 +1454,7 @@ Partial Public Class tarpSession
                     ' The node rows, from the row below the header, are removed. The group and
                     ' parameter rows move up, and Excel adjusts the references in their formulas.
                     With xlbook.Worksheets(.SheetName)
-                        .Range(.Rows(ColumnOffset + 1), .Rows(ColumnOffset + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                        .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                     End With
                 End If
 
