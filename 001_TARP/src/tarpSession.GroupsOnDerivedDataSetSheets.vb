@@ -30,8 +30,8 @@ Partial Public Class tarpSession
         Dim GroupListCount As Integer
         Dim SheetNumber As Integer
         Dim NoSheets As Integer
-        Dim FoundIndex As Integer
-        Dim NoIndexes As Integer
+        Dim ColStart As Integer
+        Dim ColEnd As Integer
         Dim HeaderRow As Integer
         Dim Counter As Byte
         Dim Temp As String
@@ -80,7 +80,7 @@ Partial Public Class tarpSession
         Dim SubGroup() As String
         Dim Sub2Group() As String
         Dim Sub3Group() As String
-        Dim OffsetColumn As Byte
+        Dim FallbackColumn As Byte
         Dim MajorRange As String
         Dim MinorRange As String
         Dim SubRange As String
@@ -185,8 +185,8 @@ Partial Public Class tarpSession
                 ' step adds one column after it. For example, LeftColumnCount 3 with 10 displayed
                 ' steps gives time columns 5 to 14 and LastColumn ends at 14.
                 LastColumn = LeftColumnCount + 1
-                FoundIndex = -1
-                NoIndexes = -1
+                ColStart = -1
+                ColEnd = -1
 
                 For m = 0 To .NoTimesteps - 1
                     'Toggle to see if this time step is displayed
@@ -195,11 +195,11 @@ Partial Public Class tarpSession
                         Sheet.cells(HeaderRow, LastColumn).font.italic = True
                         Sheet.cells(HeaderRow, LastColumn).font.bold = True
 
-                        ' FoundIndex becomes the first last-cycle column and NoIndexes the last
+                        ' ColStart becomes the first last-cycle column and ColEnd the last
                         ' one, and these bound every statistic formula below. The steady-state
                         ' column is highlighted but kept out of that range.
-                        If FoundIndex = -1 Then If m <> .SSIndex Then FoundIndex = LastColumn
-                        If m <> .SSIndex Then NoIndexes = LastColumn
+                        If ColStart = -1 Then If m <> .SSIndex Then ColStart = LastColumn
+                        If m <> .SSIndex Then ColEnd = LastColumn
                     End If
                 Next m
 
@@ -216,18 +216,18 @@ Partial Public Class tarpSession
                 ' in columns 251 to 256.
                 If (LastColumn + IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0)) > MaxCol Then
                     LastColumn = MaxCol - (IIf(.IncludeMin, 1, 0) + IIf(.IncludeAvg, 1, 0) + IIf(.IncludeMax, 1, 0) + IIf(.IncludeTimeMin, 1, 0) + IIf(.IncludeTimeMax, 1, 0) + IIf(.IncludeDelta, 1, 0))
-                    If NoIndexes > LastColumn Then NoIndexes = LastColumn
+                    If ColEnd > LastColumn Then ColEnd = LastColumn
                 End If
 
                 ' With no last-cycle step found, both bounds collapse onto the last displayed
                 ' column, so every statistic is taken over that single column.
-                If (FoundIndex = -1) And (NoIndexes = -1) Then
+                If (ColStart = -1) And (ColEnd = -1) Then
                     If .SourceParameter <> "G" Then
-                        FoundIndex = LastColumn
-                        NoIndexes = LastColumn
+                        ColStart = LastColumn
+                        ColEnd = LastColumn
                     Else
-                        FoundIndex = LastColumn
-                        NoIndexes = LastColumn
+                        ColStart = LastColumn
+                        ColEnd = LastColumn
                     End If
                 End If
 
@@ -242,11 +242,11 @@ Partial Public Class tarpSession
 
                 ' Column used as the fallback reference in the statistic formulas. With
                 ' GroupColumnCount 5 this is 5 + 2 + 1 = 8. It is a Byte, so it is limited to 255.
-                OffsetColumn = GroupColumnCount + 2
-                OffsetColumn = OffsetColumn + 1
-                If GroupColumnCount = 0 Then OffsetColumn = OffsetColumn + 1
+                FallbackColumn = GroupColumnCount + 2
+                FallbackColumn = FallbackColumn + 1
+                If GroupColumnCount = 0 Then FallbackColumn = FallbackColumn + 1
 
-                If (FoundIndex <> -1) And (NoIndexes <> -1) Then
+                If (ColStart <> -1) And (ColEnd <> -1) Then
                     IncludeCount = 0
 
                     If .IncludeMin Then
@@ -263,8 +263,8 @@ Partial Public Class tarpSession
                         ' RowChar and ColChar build R1C1 references. A reference that names only a
                         ' column stays on the formula's own row, so filling it down keeps each row
                         ' pointing at its own data. A blank first last-cycle cell makes the
-                        ' formula return the OffsetColumn cell instead of MIN.
-                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",MIN(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
+                        ' formula return the FallbackColumn cell instead of MIN.
+                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                         tarpGlobals.LogStream.WriteLine("Added Min Data")
                     End If
 
@@ -275,7 +275,7 @@ Partial Public Class tarpSession
 
                         If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Avg"
-                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",AVERAGE(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
+                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
                     End If
 
@@ -286,7 +286,7 @@ Partial Public Class tarpSession
 
                         If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Max"
-                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
+                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
                     End If
 
@@ -299,9 +299,9 @@ Partial Public Class tarpSession
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMin"
                         ' INDEX and MATCH with match type 0 return the header-row label of the
                         ' first column holding the minimum, so ties resolve to the earliest time
-                        ' step. The blank fallback here reads row 2 of column OffsetColumn, not
+                        ' step. The blank fallback here reads row 2 of column FallbackColumn, not
                         ' the current row.
-                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & "2" & ColChar & OffsetColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & FoundIndex & ":" & RowChar & HeaderRow & ColChar & NoIndexes & ",MATCH(MIN(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ")," & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ",0)))"
+                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & ColStart & ":" & RowChar & HeaderRow & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMin Data")
                     End If
 
@@ -312,7 +312,7 @@ Partial Public Class tarpSession
 
                         If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMax"
-                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & "2" & ColChar & OffsetColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & FoundIndex & ":" & RowChar & HeaderRow & ColChar & NoIndexes & ",MATCH(MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ")," & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ",0)))"
+                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & ColStart & ":" & RowChar & HeaderRow & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
                     End If
 
@@ -325,7 +325,7 @@ Partial Public Class tarpSession
                         Sheet.cells(HeaderRow, LastColumn + IncludeCount).value2 = "Delta"
                         ' Both terms share the same blank fallback, so a row whose first
                         ' last-cycle cell is blank gets a Delta of 0.
-                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",MAX(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & ")) - IF(ISBLANK(" & RowChar & ColChar & FoundIndex & ")," & RowChar & ColChar & OffsetColumn.ToString & ",MIN(" & RowChar & ColChar & FoundIndex & ":" & RowChar & ColChar & NoIndexes & "))"
+                        Sheet.cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
 
