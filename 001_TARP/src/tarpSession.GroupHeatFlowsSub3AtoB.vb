@@ -41,7 +41,7 @@ L0:
                 End If
 
                 Dim k, j As Integer
-                Dim CondHeatFlow, CondFlux As Single
+                Dim CondValue, HeatFlow As Single
                 Dim TdI, TdJ As Single
                 Dim CondType() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
 
@@ -189,9 +189,9 @@ L0:
                                         ' When j is at or beyond Conds.NoTimesteps, the conductor
                                         ' value from step 0 is used for that step.
                                         If j >= Conds.NoTimesteps Then
-                                            CondHeatFlow = Conds.GetDataPoint(CondIndex, 0)
+                                            CondValue = Conds.GetDataPoint(CondIndex, 0)
                                         Else
-                                            CondHeatFlow = Conds.GetDataPoint(CondIndex, j)
+                                            CondValue = Conds.GetDataPoint(CondIndex, j)
                                         End If
                                         If Cond.CondType = "L" Then
                                             ' The linear flux is -G * (TdI - TdJ). For example, G
@@ -199,11 +199,11 @@ L0:
                                             ' +20 at [J, I]. Both directions add the same
                                             ' conductance, so the even slots are symmetric and the
                                             ' odd slots are antisymmetric.
-                                            CondFlux = -CondHeatFlow * (TdI - TdJ)
-                                            If NNIGrp = False Then Sub3GroupHeatFlows(0, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondHeatFlow
-                                            If NNIGrp = False Then Sub3GroupHeatFlows(1, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondFlux
-                                            If NNJGrp = False Then Sub3GroupHeatFlows(0, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondHeatFlow
-                                            If NNJGrp = False Then Sub3GroupHeatFlows(1, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= CondFlux
+                                            HeatFlow = -CondValue * (TdI - TdJ)
+                                            If NNIGrp = False Then Sub3GroupHeatFlows(0, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondValue
+                                            If NNIGrp = False Then Sub3GroupHeatFlows(1, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += HeatFlow
+                                            If NNJGrp = False Then Sub3GroupHeatFlows(0, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondValue
+                                            If NNJGrp = False Then Sub3GroupHeatFlows(1, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= HeatFlow
                                         ElseIf Cond.CondType = "R" Then
                                             ' This message does not stop processing. Both
                                             ' directions are still added for radiation conductors
@@ -214,18 +214,18 @@ L0:
                                             ' before it is stored as Single. The sign convention
                                             ' and the mirrored [J, I] entry are the same as for
                                             ' "L".
-                                            CondFlux = -CondHeatFlow * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlows(2, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlows(3, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondFlux
-                                            Sub3GroupHeatFlows(2, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlows(3, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= CondFlux
+                                            HeatFlow = -CondValue * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlows(2, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondValue
+                                            Sub3GroupHeatFlows(3, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += HeatFlow
+                                            Sub3GroupHeatFlows(2, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondValue
+                                            Sub3GroupHeatFlows(3, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= HeatFlow
                                         ElseIf Cond.CondType = "Rk" Then
                                             If NNIGrp Or NNJGrp Then MsgBox("Error Processing one-way conductors")
-                                            CondFlux = -CondHeatFlow * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlows(4, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlows(5, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondFlux
-                                            Sub3GroupHeatFlows(4, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlows(5, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= CondFlux
+                                            HeatFlow = -CondValue * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlows(4, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondValue
+                                            Sub3GroupHeatFlows(5, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += HeatFlow
+                                            Sub3GroupHeatFlows(4, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondValue
+                                            Sub3GroupHeatFlows(5, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= HeatFlow
                                         End If
                                         HeatFlowListIndex += 1
                                     End If
@@ -267,7 +267,7 @@ L0:
                 End If
 
                 Dim k, j As Integer
-                Dim CondHeatFlow, CondFlux As Single
+                Dim CondValue, HeatFlow As Single
                 Dim TdI, TdJ As Single
                 Dim CondType() As String = {"L", "L", "L", "L", "L", "R", "R", "R", "R", "R", "Rk", "Rk", "Rk", "Rk", "Rk"}
 
@@ -371,30 +371,30 @@ L0:
                                         TdI = CSng(Temps.GetDataPoint(FromNodeIGroupName, j).ToString)
                                         TdJ = CSng(Temps.GetDataPoint(m, j).ToString)
                                         If j >= Conds.NoTimesteps Then
-                                            CondHeatFlow = Conds.GetDataPoint(CondIndex, 0)
+                                            CondValue = Conds.GetDataPoint(CondIndex, 0)
                                         Else
-                                            CondHeatFlow = Conds.GetDataPoint(CondIndex, j)
+                                            CondValue = Conds.GetDataPoint(CondIndex, j)
                                         End If
                                         If Cond.CondType = "L" Then
-                                            CondFlux = -CondHeatFlow * (TdI - TdJ)
-                                            If NNIGrp = False Then Sub3GroupHeatFlowsB(0, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondHeatFlow
-                                            If NNIGrp = False Then Sub3GroupHeatFlowsB(1, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondFlux
-                                            If NNJGrp = False Then Sub3GroupHeatFlowsB(0, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondHeatFlow
-                                            If NNJGrp = False Then Sub3GroupHeatFlowsB(1, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= CondFlux
+                                            HeatFlow = -CondValue * (TdI - TdJ)
+                                            If NNIGrp = False Then Sub3GroupHeatFlowsB(0, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondValue
+                                            If NNIGrp = False Then Sub3GroupHeatFlowsB(1, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += HeatFlow
+                                            If NNJGrp = False Then Sub3GroupHeatFlowsB(0, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondValue
+                                            If NNJGrp = False Then Sub3GroupHeatFlowsB(1, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= HeatFlow
                                         ElseIf Cond.CondType = "R" Then
                                             If NNIGrp Or NNJGrp Then MsgBox("Error Processing one-way conductors")
-                                            CondFlux = -CondHeatFlow * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlowsB(2, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlowsB(3, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondFlux
-                                            Sub3GroupHeatFlowsB(2, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlowsB(3, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= CondFlux
+                                            HeatFlow = -CondValue * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlowsB(2, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondValue
+                                            Sub3GroupHeatFlowsB(3, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += HeatFlow
+                                            Sub3GroupHeatFlowsB(2, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondValue
+                                            Sub3GroupHeatFlowsB(3, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= HeatFlow
                                         ElseIf Cond.CondType = "Rk" Then
                                             If NNIGrp Or NNJGrp Then MsgBox("Error Processing one-way conductors")
-                                            CondFlux = -CondHeatFlow * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
-                                            Sub3GroupHeatFlowsB(4, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlowsB(5, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondFlux
-                                            Sub3GroupHeatFlowsB(4, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondHeatFlow
-                                            Sub3GroupHeatFlowsB(5, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= CondFlux
+                                            HeatFlow = -CondValue * SigmaVal * ((TdI + Toffset) ^ 4 - (TdJ + Toffset) ^ 4)
+                                            Sub3GroupHeatFlowsB(4, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += CondValue
+                                            Sub3GroupHeatFlowsB(5, HeatFlowListIndex, NodeIGroupNo, NodeJGroupNo) += HeatFlow
+                                            Sub3GroupHeatFlowsB(4, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) += CondValue
+                                            Sub3GroupHeatFlowsB(5, HeatFlowListIndex, NodeJGroupNo, NodeIGroupNo) -= HeatFlow
                                         End If
                                         HeatFlowListIndex += 1
                                     End If

@@ -49,8 +49,8 @@ Partial Public Class tarpSession
                 Dim curNodeI As String = ""
                 Dim curNodeJ As String = ""
                 Dim CurCon As String = ""                      'current conductor
-                Dim heatCapacity As Single                      'Heat capacity of node for timestep
-                Dim heatRate As Single                          'Heat rate for conductor for given timestep
+                Dim CondValue As Single                         'Conductance of the conductor for timestep
+                Dim HeatFlow As Single                          'Heat rate for conductor for given timestep
                 Dim Ti3 As Single                               'Temps of node I
                 Dim Tj3 As Single                               'Temps of node J
                 Dim GGIndex() As Integer
@@ -170,32 +170,32 @@ Partial Public Class tarpSession
                                             ' Steps at or beyond Conds.NoTimesteps reuse the
                                             ' conductor value from step 0.
                                             If (i) >= Me.Conds.NoTimesteps Then
-                                                heatCapacity = Me.Conds.GetDataPoint(CondIndex, 0)
+                                                CondValue = Me.Conds.GetDataPoint(CondIndex, 0)
                                             Else
-                                                heatCapacity = Me.Conds.GetDataPoint(CondIndex, i)
+                                                CondValue = Me.Conds.GetDataPoint(CondIndex, i)
                                             End If
 
                                             ' Layer 0 sums linear conductance and layer 1 sums
                                             ' linear heat rate. Each conductor is stored at (I,J)
                                             ' and mirrored at (J,I) with the opposite sign.
-                                            ' Example: G = 2, Ti3 = 300, Tj3 = 310 gives heatRate
+                                            ' Example: G = 2, Ti3 = 300, Tj3 = 310 gives HeatFlow
                                             ' = 20 at (I,J) and -20 at (J,I).
                                             If .CondType = "L" Then
-                                                heatRate = -heatCapacity * (Ti3 - Tj3) 'heat rate through conductor
+                                                HeatFlow = -CondValue * (Ti3 - Tj3) 'heat rate through conductor
                                                 ' A side whose node number is negative gets no
                                                 ' entry, so that conductor is recorded in one
                                                 ' direction only.
                                                 If nodeIisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsI(0, TimeIndex, GroupIndexI, GroupIndexJ) += heatCapacity
+                                                    Me.Sub3GroupHeatFlowsI(0, TimeIndex, GroupIndexI, GroupIndexJ) += CondValue
                                                 End If
                                                 If nodeIisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsI(1, TimeIndex, GroupIndexI, GroupIndexJ) += heatRate
+                                                    Me.Sub3GroupHeatFlowsI(1, TimeIndex, GroupIndexI, GroupIndexJ) += HeatFlow
                                                 End If
                                                 If nodeJisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsI(0, TimeIndex, GroupIndexJ, GroupIndexI) += heatCapacity
+                                                    Me.Sub3GroupHeatFlowsI(0, TimeIndex, GroupIndexJ, GroupIndexI) += CondValue
                                                 End If
                                                 If nodeJisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsI(1, TimeIndex, GroupIndexJ, GroupIndexI) -= heatRate
+                                                    Me.Sub3GroupHeatFlowsI(1, TimeIndex, GroupIndexJ, GroupIndexI) -= HeatFlow
                                                 End If
                                             ElseIf .CondType = "R" Then
                                                 ' The message does not stop processing; both
@@ -205,22 +205,22 @@ Partial Public Class tarpSession
                                                 ' because radiation exchange needs absolute
                                                 ' temperatures. Radiative results go to layers 2 and
                                                 ' 3.
-                                                heatRate = -heatCapacity * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
-                                                Me.Sub3GroupHeatFlowsI(2, TimeIndex, GroupIndexI, GroupIndexJ) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsI(3, TimeIndex, GroupIndexI, GroupIndexJ) += heatRate
+                                                HeatFlow = -CondValue * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
+                                                Me.Sub3GroupHeatFlowsI(2, TimeIndex, GroupIndexI, GroupIndexJ) += CondValue
+                                                Me.Sub3GroupHeatFlowsI(3, TimeIndex, GroupIndexI, GroupIndexJ) += HeatFlow
 
-                                                Me.Sub3GroupHeatFlowsI(2, TimeIndex, GroupIndexJ, GroupIndexI) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsI(3, TimeIndex, GroupIndexJ, GroupIndexI) -= heatRate
+                                                Me.Sub3GroupHeatFlowsI(2, TimeIndex, GroupIndexJ, GroupIndexI) += CondValue
+                                                Me.Sub3GroupHeatFlowsI(3, TimeIndex, GroupIndexJ, GroupIndexI) -= HeatFlow
                                             ' Uses the same formula as "R", but results go to
                                             ' layers 4 and 5.
                                             ElseIf .CondType = "Rk" Then
                                                 If nodeIisgrounded Or nodeJisgrounded Then MsgBox("Error Processing one-way conductors")
-                                                heatRate = -heatCapacity * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
-                                                Me.Sub3GroupHeatFlowsI(4, TimeIndex, GroupIndexI, GroupIndexJ) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsI(5, TimeIndex, GroupIndexI, GroupIndexJ) += heatRate
+                                                HeatFlow = -CondValue * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
+                                                Me.Sub3GroupHeatFlowsI(4, TimeIndex, GroupIndexI, GroupIndexJ) += CondValue
+                                                Me.Sub3GroupHeatFlowsI(5, TimeIndex, GroupIndexI, GroupIndexJ) += HeatFlow
 
-                                                Me.Sub3GroupHeatFlowsI(4, TimeIndex, GroupIndexJ, GroupIndexI) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsI(5, TimeIndex, GroupIndexJ, GroupIndexI) -= heatRate
+                                                Me.Sub3GroupHeatFlowsI(4, TimeIndex, GroupIndexJ, GroupIndexI) += CondValue
+                                                Me.Sub3GroupHeatFlowsI(5, TimeIndex, GroupIndexJ, GroupIndexI) -= HeatFlow
                                             End If
                                             TimeIndex += 1
                                         End If
@@ -270,8 +270,8 @@ E:
                 Dim curNodeI As String = ""
                 Dim curNodeJ As String = ""
                 Dim CurCon As String = ""                      'current conductor
-                Dim heatCapacity As Single                      'Heat capacity of node for timestep
-                Dim heatRate As Single                          'Heat rate for conductor for given timestep
+                Dim CondValue As Single                         'Conductance of the conductor for timestep
+                Dim HeatFlow As Single                          'Heat rate for conductor for given timestep
                 Dim Ti3 As Single                               'Temps of node I
                 Dim Tj3 As Single                               'Temps of node J
                 Dim GGIndex() As Integer
@@ -361,41 +361,41 @@ E:
                                             Tj3 = Me.Temps.GetDataPoint(GIndexJ, i).ToString
 
                                             If (i) >= Me.Conds.NoTimesteps Then
-                                                heatCapacity = Me.Conds.GetDataPoint(CondIndex, 0)
+                                                CondValue = Me.Conds.GetDataPoint(CondIndex, 0)
                                             Else
-                                                heatCapacity = Me.Conds.GetDataPoint(CondIndex, i)
+                                                CondValue = Me.Conds.GetDataPoint(CondIndex, i)
                                             End If
 
                                             If .CondType = "L" Then
-                                                heatRate = -heatCapacity * (Ti3 - Tj3) 'heat rate through conductor
+                                                HeatFlow = -CondValue * (Ti3 - Tj3) 'heat rate through conductor
                                                 If nodeIisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsJ(0, TimeIndex, GroupIndexI, GroupIndexJ) += heatCapacity
+                                                    Me.Sub3GroupHeatFlowsJ(0, TimeIndex, GroupIndexI, GroupIndexJ) += CondValue
                                                 End If
                                                 If nodeIisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsJ(1, TimeIndex, GroupIndexI, GroupIndexJ) += heatRate
+                                                    Me.Sub3GroupHeatFlowsJ(1, TimeIndex, GroupIndexI, GroupIndexJ) += HeatFlow
                                                 End If
                                                 If nodeJisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsJ(0, TimeIndex, GroupIndexJ, GroupIndexI) += heatCapacity
+                                                    Me.Sub3GroupHeatFlowsJ(0, TimeIndex, GroupIndexJ, GroupIndexI) += CondValue
                                                 End If
                                                 If nodeJisgrounded = False Then
-                                                    Me.Sub3GroupHeatFlowsJ(1, TimeIndex, GroupIndexJ, GroupIndexI) -= heatRate
+                                                    Me.Sub3GroupHeatFlowsJ(1, TimeIndex, GroupIndexJ, GroupIndexI) -= HeatFlow
                                                 End If
                                             ElseIf .CondType = "R" Then
                                                 If nodeIisgrounded Or nodeJisgrounded Then MsgBox("Error Processing one-way conductors")
-                                                heatRate = -heatCapacity * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
-                                                Me.Sub3GroupHeatFlowsJ(2, TimeIndex, GroupIndexI, GroupIndexJ) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsJ(3, TimeIndex, GroupIndexI, GroupIndexJ) += heatRate
+                                                HeatFlow = -CondValue * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
+                                                Me.Sub3GroupHeatFlowsJ(2, TimeIndex, GroupIndexI, GroupIndexJ) += CondValue
+                                                Me.Sub3GroupHeatFlowsJ(3, TimeIndex, GroupIndexI, GroupIndexJ) += HeatFlow
 
-                                                Me.Sub3GroupHeatFlowsJ(2, TimeIndex, GroupIndexJ, GroupIndexI) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsJ(3, TimeIndex, GroupIndexJ, GroupIndexI) -= heatRate
+                                                Me.Sub3GroupHeatFlowsJ(2, TimeIndex, GroupIndexJ, GroupIndexI) += CondValue
+                                                Me.Sub3GroupHeatFlowsJ(3, TimeIndex, GroupIndexJ, GroupIndexI) -= HeatFlow
                                             ElseIf .CondType = "Rk" Then
                                                 If nodeIisgrounded Or nodeJisgrounded Then MsgBox("Error Processing one-way conductors")
-                                                heatRate = -heatCapacity * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
-                                                Me.Sub3GroupHeatFlowsJ(4, TimeIndex, GroupIndexI, GroupIndexJ) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsJ(5, TimeIndex, GroupIndexI, GroupIndexJ) += heatRate
+                                                HeatFlow = -CondValue * SigmaVal * ((Ti3 + Toffset) ^ 4 - (Tj3 + Toffset) ^ 4)
+                                                Me.Sub3GroupHeatFlowsJ(4, TimeIndex, GroupIndexI, GroupIndexJ) += CondValue
+                                                Me.Sub3GroupHeatFlowsJ(5, TimeIndex, GroupIndexI, GroupIndexJ) += HeatFlow
 
-                                                Me.Sub3GroupHeatFlowsJ(4, TimeIndex, GroupIndexJ, GroupIndexI) += heatCapacity
-                                                Me.Sub3GroupHeatFlowsJ(5, TimeIndex, GroupIndexJ, GroupIndexI) -= heatRate
+                                                Me.Sub3GroupHeatFlowsJ(4, TimeIndex, GroupIndexJ, GroupIndexI) += CondValue
+                                                Me.Sub3GroupHeatFlowsJ(5, TimeIndex, GroupIndexJ, GroupIndexI) -= HeatFlow
                                             End If
                                             TimeIndex += 1
                                         End If

@@ -40,7 +40,7 @@ Partial Public Class tarpSession
                 Dim ConductorNo As Integer
                 Dim Conductor As ThermalModel.tmmConductorsCollection.tmmConductor
                 Dim ConductorHeatFlow As Single
-                Dim InterzoneFlow As Single
+                Dim CondValue As Single
                 Dim TC1 As Single
                 Dim TC2 As Single
                 Dim ConductorI As Integer
@@ -377,54 +377,54 @@ Partial Public Class tarpSession
                                     ' When the step lies past the conductor data, the first
                                     ' conductor value is used instead.
                                     If DataPosition >= Conds.NoTimesteps Then
-                                        InterzoneFlow = Conds.GetDataPoint(ConductorK, 0)
+                                        CondValue = Conds.GetDataPoint(ConductorK, 0)
                                     Else
-                                        InterzoneFlow = Conds.GetDataPoint(ConductorK, DataPosition)
+                                        CondValue = Conds.GetDataPoint(ConductorK, DataPosition)
                                     End If
                                     If Conductor.CondType = "L" Then
-                                        ConductorHeatFlow = -InterzoneFlow * (TC1 - TC2)
+                                        ConductorHeatFlow = -CondValue * (TC1 - TC2)
                                         If Not (OneWayI) Then
-                                            MajorSubmodelGroupHeatFlows(0, DataPosition, ICMajorNode, JCMajorNode) += InterzoneFlow
+                                            MajorSubmodelGroupHeatFlows(0, DataPosition, ICMajorNode, JCMajorNode) += CondValue
                                             MajorSubmodelGroupHeatFlows(1, DataPosition, ICMajorNode, JCMajorNode) += ConductorHeatFlow
                                         End If
                                         If Not (OneWayJ) Then
-                                            MajorSubmodelGroupHeatFlows(0, DataPosition, JCMajorNode, ICMajorNode) += InterzoneFlow
+                                            MajorSubmodelGroupHeatFlows(0, DataPosition, JCMajorNode, ICMajorNode) += CondValue
                                             MajorSubmodelGroupHeatFlows(1, DataPosition, JCMajorNode, ICMajorNode) -= ConductorHeatFlow
                                         End If
 
                                         If Not (OneWayI) Then
-                                            MinorSubmodelGroupHeatFlows(0, DataPosition, ICMinorNode, JCMinorNode) += InterzoneFlow
+                                            MinorSubmodelGroupHeatFlows(0, DataPosition, ICMinorNode, JCMinorNode) += CondValue
                                             MinorSubmodelGroupHeatFlows(1, DataPosition, ICMinorNode, JCMinorNode) += ConductorHeatFlow
                                         End If
                                         If Not (OneWayJ) Then
-                                            MinorSubmodelGroupHeatFlows(0, DataPosition, JCMinorNode, ICMinorNode) += InterzoneFlow
+                                            MinorSubmodelGroupHeatFlows(0, DataPosition, JCMinorNode, ICMinorNode) += CondValue
                                             MinorSubmodelGroupHeatFlows(1, DataPosition, JCMinorNode, ICMinorNode) -= ConductorHeatFlow
                                         End If
 
                                         If Not (OneWayI) Then
-                                            SubSubmodelGroupHeatFlows(0, DataPosition, ICSubNode, JCSubNode) += InterzoneFlow
+                                            SubSubmodelGroupHeatFlows(0, DataPosition, ICSubNode, JCSubNode) += CondValue
                                             SubSubmodelGroupHeatFlows(1, DataPosition, ICSubNode, JCSubNode) += ConductorHeatFlow
                                         End If
                                         If Not (OneWayJ) Then
-                                            SubSubmodelGroupHeatFlows(0, DataPosition, JCSubNode, ICSubNode) += InterzoneFlow
+                                            SubSubmodelGroupHeatFlows(0, DataPosition, JCSubNode, ICSubNode) += CondValue
                                             SubSubmodelGroupHeatFlows(1, DataPosition, JCSubNode, ICSubNode) -= ConductorHeatFlow
                                         End If
 
                                         If Not (OneWayI) Then
-                                            Sub2SubmodelGroupHeatFlows(0, DataPosition, ICSub2Node, JCSub2Node) += InterzoneFlow
+                                            Sub2SubmodelGroupHeatFlows(0, DataPosition, ICSub2Node, JCSub2Node) += CondValue
                                             Sub2SubmodelGroupHeatFlows(1, DataPosition, ICSub2Node, JCSub2Node) += ConductorHeatFlow
                                         End If
                                         If Not (OneWayJ) Then
-                                            Sub2SubmodelGroupHeatFlows(0, DataPosition, JCSub2Node, ICSub2Node) += InterzoneFlow
+                                            Sub2SubmodelGroupHeatFlows(0, DataPosition, JCSub2Node, ICSub2Node) += CondValue
                                             Sub2SubmodelGroupHeatFlows(1, DataPosition, JCSub2Node, ICSub2Node) -= ConductorHeatFlow
                                         End If
 
                                         If Not (OneWayI) Then
-                                            Sub3SubmodelGroupHeatFlows(0, DataPosition, ICSub3Node, JCSub3Node) += InterzoneFlow
+                                            Sub3SubmodelGroupHeatFlows(0, DataPosition, ICSub3Node, JCSub3Node) += CondValue
                                             Sub3SubmodelGroupHeatFlows(1, DataPosition, ICSub3Node, JCSub3Node) += ConductorHeatFlow
                                         End If
                                         If Not (OneWayJ) Then
-                                            Sub3SubmodelGroupHeatFlows(0, DataPosition, JCSub3Node, ICSub3Node) += InterzoneFlow
+                                            Sub3SubmodelGroupHeatFlows(0, DataPosition, JCSub3Node, ICSub3Node) += CondValue
                                             Sub3SubmodelGroupHeatFlows(1, DataPosition, JCSub3Node, ICSub3Node) -= ConductorHeatFlow
                                         End If
                                     ElseIf Conductor.CondType = "R" Then
@@ -437,31 +437,31 @@ Partial Public Class tarpSession
                                         ' Uses the same sign convention as the linear case, with
                                         ' both temperatures shifted by Toffset before the fourth
                                         ' power. Results go to slots 2 and 3.
-                                        ConductorHeatFlow = -InterzoneFlow * coverGlobals.SigmaVal * ((TC1 + coverGlobals.Toffset) ^ 4 - (TC2 + coverGlobals.Toffset) ^ 4)
+                                        ConductorHeatFlow = -CondValue * coverGlobals.SigmaVal * ((TC1 + coverGlobals.Toffset) ^ 4 - (TC2 + coverGlobals.Toffset) ^ 4)
 
-                                        MajorSubmodelGroupHeatFlows(2, DataPosition, ICMajorNode, JCMajorNode) += InterzoneFlow
+                                        MajorSubmodelGroupHeatFlows(2, DataPosition, ICMajorNode, JCMajorNode) += CondValue
                                         MajorSubmodelGroupHeatFlows(3, DataPosition, ICMajorNode, JCMajorNode) += ConductorHeatFlow
-                                        MajorSubmodelGroupHeatFlows(2, DataPosition, JCMajorNode, ICMajorNode) += InterzoneFlow
+                                        MajorSubmodelGroupHeatFlows(2, DataPosition, JCMajorNode, ICMajorNode) += CondValue
                                         MajorSubmodelGroupHeatFlows(3, DataPosition, JCMajorNode, ICMajorNode) -= ConductorHeatFlow
 
-                                        MinorSubmodelGroupHeatFlows(2, DataPosition, ICMinorNode, JCMinorNode) += InterzoneFlow
+                                        MinorSubmodelGroupHeatFlows(2, DataPosition, ICMinorNode, JCMinorNode) += CondValue
                                         MinorSubmodelGroupHeatFlows(3, DataPosition, ICMinorNode, JCMinorNode) += ConductorHeatFlow
-                                        MinorSubmodelGroupHeatFlows(2, DataPosition, JCMinorNode, ICMinorNode) += InterzoneFlow
+                                        MinorSubmodelGroupHeatFlows(2, DataPosition, JCMinorNode, ICMinorNode) += CondValue
                                         MinorSubmodelGroupHeatFlows(3, DataPosition, JCMinorNode, ICMinorNode) -= ConductorHeatFlow
 
-                                        SubSubmodelGroupHeatFlows(2, DataPosition, ICSubNode, JCSubNode) += InterzoneFlow
+                                        SubSubmodelGroupHeatFlows(2, DataPosition, ICSubNode, JCSubNode) += CondValue
                                         SubSubmodelGroupHeatFlows(3, DataPosition, ICSubNode, JCSubNode) += ConductorHeatFlow
-                                        SubSubmodelGroupHeatFlows(2, DataPosition, JCSubNode, ICSubNode) += InterzoneFlow
+                                        SubSubmodelGroupHeatFlows(2, DataPosition, JCSubNode, ICSubNode) += CondValue
                                         SubSubmodelGroupHeatFlows(3, DataPosition, JCSubNode, ICSubNode) -= ConductorHeatFlow
 
-                                        Sub2SubmodelGroupHeatFlows(2, DataPosition, ICSub2Node, JCSub2Node) += InterzoneFlow
+                                        Sub2SubmodelGroupHeatFlows(2, DataPosition, ICSub2Node, JCSub2Node) += CondValue
                                         Sub2SubmodelGroupHeatFlows(3, DataPosition, ICSub2Node, JCSub2Node) += ConductorHeatFlow
-                                        Sub2SubmodelGroupHeatFlows(2, DataPosition, JCSub2Node, ICSub2Node) += InterzoneFlow
+                                        Sub2SubmodelGroupHeatFlows(2, DataPosition, JCSub2Node, ICSub2Node) += CondValue
                                         Sub2SubmodelGroupHeatFlows(3, DataPosition, JCSub2Node, ICSub2Node) -= ConductorHeatFlow
 
-                                        Sub3SubmodelGroupHeatFlows(2, DataPosition, ICSub3Node, JCSub3Node) += InterzoneFlow
+                                        Sub3SubmodelGroupHeatFlows(2, DataPosition, ICSub3Node, JCSub3Node) += CondValue
                                         Sub3SubmodelGroupHeatFlows(3, DataPosition, ICSub3Node, JCSub3Node) += ConductorHeatFlow
-                                        Sub3SubmodelGroupHeatFlows(2, DataPosition, JCSub3Node, ICSub3Node) += InterzoneFlow
+                                        Sub3SubmodelGroupHeatFlows(2, DataPosition, JCSub3Node, ICSub3Node) += CondValue
                                         Sub3SubmodelGroupHeatFlows(3, DataPosition, JCSub3Node, ICSub3Node) -= ConductorHeatFlow
 
                                     ElseIf Conductor.CondType = "Rk" Then
@@ -474,31 +474,31 @@ Partial Public Class tarpSession
                                         ' keeping it apart from the R totals. Conductor types
                                         ' other than L, R and Rk add nothing, though DataPosition
                                         ' still advances.
-                                        ConductorHeatFlow = -InterzoneFlow * coverGlobals.SigmaVal * ((TC1 + coverGlobals.Toffset) ^ 4 - (TC2 + coverGlobals.Toffset) ^ 4)
+                                        ConductorHeatFlow = -CondValue * coverGlobals.SigmaVal * ((TC1 + coverGlobals.Toffset) ^ 4 - (TC2 + coverGlobals.Toffset) ^ 4)
 
-                                        MajorSubmodelGroupHeatFlows(4, DataPosition, ICMajorNode, JCMajorNode) += InterzoneFlow
+                                        MajorSubmodelGroupHeatFlows(4, DataPosition, ICMajorNode, JCMajorNode) += CondValue
                                         MajorSubmodelGroupHeatFlows(5, DataPosition, ICMajorNode, JCMajorNode) += ConductorHeatFlow
-                                        MajorSubmodelGroupHeatFlows(4, DataPosition, JCMajorNode, ICMajorNode) += InterzoneFlow
+                                        MajorSubmodelGroupHeatFlows(4, DataPosition, JCMajorNode, ICMajorNode) += CondValue
                                         MajorSubmodelGroupHeatFlows(5, DataPosition, JCMajorNode, ICMajorNode) -= ConductorHeatFlow
 
-                                        MinorSubmodelGroupHeatFlows(4, DataPosition, ICMinorNode, JCMinorNode) += InterzoneFlow
+                                        MinorSubmodelGroupHeatFlows(4, DataPosition, ICMinorNode, JCMinorNode) += CondValue
                                         MinorSubmodelGroupHeatFlows(5, DataPosition, ICMinorNode, JCMinorNode) += ConductorHeatFlow
-                                        MinorSubmodelGroupHeatFlows(4, DataPosition, JCMinorNode, ICMinorNode) += InterzoneFlow
+                                        MinorSubmodelGroupHeatFlows(4, DataPosition, JCMinorNode, ICMinorNode) += CondValue
                                         MinorSubmodelGroupHeatFlows(5, DataPosition, JCMinorNode, ICMinorNode) -= ConductorHeatFlow
 
-                                        SubSubmodelGroupHeatFlows(4, DataPosition, ICSubNode, JCSubNode) += InterzoneFlow
+                                        SubSubmodelGroupHeatFlows(4, DataPosition, ICSubNode, JCSubNode) += CondValue
                                         SubSubmodelGroupHeatFlows(5, DataPosition, ICSubNode, JCSubNode) += ConductorHeatFlow
-                                        SubSubmodelGroupHeatFlows(4, DataPosition, JCSubNode, ICSubNode) += InterzoneFlow
+                                        SubSubmodelGroupHeatFlows(4, DataPosition, JCSubNode, ICSubNode) += CondValue
                                         SubSubmodelGroupHeatFlows(5, DataPosition, JCSubNode, ICSubNode) -= ConductorHeatFlow
 
-                                        Sub2SubmodelGroupHeatFlows(4, DataPosition, ICSub2Node, JCSub2Node) += InterzoneFlow
+                                        Sub2SubmodelGroupHeatFlows(4, DataPosition, ICSub2Node, JCSub2Node) += CondValue
                                         Sub2SubmodelGroupHeatFlows(5, DataPosition, ICSub2Node, JCSub2Node) += ConductorHeatFlow
-                                        Sub2SubmodelGroupHeatFlows(4, DataPosition, JCSub2Node, ICSub2Node) += InterzoneFlow
+                                        Sub2SubmodelGroupHeatFlows(4, DataPosition, JCSub2Node, ICSub2Node) += CondValue
                                         Sub2SubmodelGroupHeatFlows(5, DataPosition, JCSub2Node, ICSub2Node) -= ConductorHeatFlow
 
-                                        Sub3SubmodelGroupHeatFlows(4, DataPosition, ICSub3Node, JCSub3Node) += InterzoneFlow
+                                        Sub3SubmodelGroupHeatFlows(4, DataPosition, ICSub3Node, JCSub3Node) += CondValue
                                         Sub3SubmodelGroupHeatFlows(5, DataPosition, ICSub3Node, JCSub3Node) += ConductorHeatFlow
-                                        Sub3SubmodelGroupHeatFlows(4, DataPosition, JCSub3Node, ICSub3Node) += InterzoneFlow
+                                        Sub3SubmodelGroupHeatFlows(4, DataPosition, JCSub3Node, ICSub3Node) += CondValue
                                         Sub3SubmodelGroupHeatFlows(5, DataPosition, JCSub3Node, ICSub3Node) -= ConductorHeatFlow
 
                                     End If
