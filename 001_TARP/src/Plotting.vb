@@ -1391,7 +1391,7 @@ ErrorHandler:
         Dim aStringFormat As StringFormat = New StringFormat
         Dim CanvasArea As RectangleF
         Dim iCount As Integer
-        Dim dPlotDataAvg() As Single
+        Dim dDashPattern() As Single
         'Set the format for writing the axis labels
         aStringFormat.FormatFlags = StringFormatFlags.DirectionVertical
 
@@ -1664,70 +1664,70 @@ ErrorHandler:
                         Case "Dashed"
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 2
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8.0
-                            dPlotDataAvg(1) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8.0
+                            dDashPattern(1) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case "Dotted"
                             alttpen.DashStyle = Drawing2D.DashStyle.Dot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 2
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 4.0
-                            dPlotDataAvg(1) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 4.0
+                            dDashPattern(1) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case "Ditted"
                             alttpen.DashStyle = Drawing2D.DashStyle.Dot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 2
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 2.0
-                            dPlotDataAvg(1) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 2.0
+                            dDashPattern(1) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDot"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 4
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8.0
-                            dPlotDataAvg(1) = 3.0
-                            dPlotDataAvg(2) = 4.0
-                            dPlotDataAvg(3) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8.0
+                            dDashPattern(1) = 3.0
+                            dDashPattern(2) = 4.0
+                            dDashPattern(3) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDit"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 4
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8.0
-                            dPlotDataAvg(1) = 3.0
-                            dPlotDataAvg(2) = 2.0
-                            dPlotDataAvg(3) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8.0
+                            dDashPattern(1) = 3.0
+                            dDashPattern(2) = 2.0
+                            dDashPattern(3) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDotDot"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDotDot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 6
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8.0
-                            dPlotDataAvg(1) = 3.0
-                            dPlotDataAvg(2) = 4.0
-                            dPlotDataAvg(3) = 3.0
-                            dPlotDataAvg(4) = 4.0
-                            dPlotDataAvg(5) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8.0
+                            dDashPattern(1) = 3.0
+                            dDashPattern(2) = 4.0
+                            dDashPattern(3) = 3.0
+                            dDashPattern(4) = 4.0
+                            dDashPattern(5) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDitDit"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDotDot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 6
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8.0
-                            dPlotDataAvg(1) = 3.0
-                            dPlotDataAvg(2) = 2.0
-                            dPlotDataAvg(3) = 3.0
-                            dPlotDataAvg(4) = 2.0
-                            dPlotDataAvg(5) = 3.0
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8.0
+                            dDashPattern(1) = 3.0
+                            dDashPattern(2) = 2.0
+                            dDashPattern(3) = 3.0
+                            dDashPattern(4) = 2.0
+                            dDashPattern(5) = 3.0
+                            alttpen.DashPattern = dDashPattern
                         Case Else : alttpen.DashStyle = Drawing2D.DashStyle.Solid
 
                     End Select
@@ -1854,69 +1854,69 @@ ErrorHandler:
                         Case "Dashed"
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 2
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8
-                            dPlotDataAvg(1) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8
+                            dDashPattern(1) = 3
+                            alttpen.DashPattern = dDashPattern
                         Case "Dotted"
                             alttpen.DashStyle = Drawing2D.DashStyle.Dot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 2
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 4
-                            dPlotDataAvg(1) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 4
+                            dDashPattern(1) = 3
+                            alttpen.DashPattern = dDashPattern
 
                         Case "Ditted"
                             alttpen.DashStyle = Drawing2D.DashStyle.Dot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 2
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 2
-                            dPlotDataAvg(1) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 2
+                            dDashPattern(1) = 3
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDot"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 4
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8
-                            dPlotDataAvg(1) = 3
-                            dPlotDataAvg(2) = 4
-                            dPlotDataAvg(3) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8
+                            dDashPattern(1) = 3
+                            dDashPattern(2) = 4
+                            dDashPattern(3) = 3
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDit"
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 4
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8
-                            dPlotDataAvg(1) = 3
-                            dPlotDataAvg(2) = 2
-                            dPlotDataAvg(3) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8
+                            dDashPattern(1) = 3
+                            dDashPattern(2) = 2
+                            dDashPattern(3) = 3
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDotDot"
                             alttpen.DashStyle = Drawing2D.DashStyle.DashDotDot
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 6
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8
-                            dPlotDataAvg(1) = 3
-                            dPlotDataAvg(2) = 4
-                            dPlotDataAvg(3) = 3
-                            dPlotDataAvg(4) = 4
-                            dPlotDataAvg(5) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8
+                            dDashPattern(1) = 3
+                            dDashPattern(2) = 4
+                            dDashPattern(3) = 3
+                            dDashPattern(4) = 4
+                            dDashPattern(5) = 3
+                            alttpen.DashPattern = dDashPattern
                         Case "DashDitDit"
                             alttpen.DashStyle = Drawing2D.DashStyle.Custom
                             iCount = 6
-                            ReDim dPlotDataAvg(iCount - 1)
-                            dPlotDataAvg(0) = 8
-                            dPlotDataAvg(1) = 3
-                            dPlotDataAvg(2) = 2
-                            dPlotDataAvg(3) = 3
-                            dPlotDataAvg(4) = 2
-                            dPlotDataAvg(5) = 3
-                            alttpen.DashPattern = dPlotDataAvg
+                            ReDim dDashPattern(iCount - 1)
+                            dDashPattern(0) = 8
+                            dDashPattern(1) = 3
+                            dDashPattern(2) = 2
+                            dDashPattern(3) = 3
+                            dDashPattern(4) = 2
+                            dDashPattern(5) = 3
+                            alttpen.DashPattern = dDashPattern
                         Case Else : alttpen.DashStyle = Drawing2D.DashStyle.Solid
                     End Select
                     If Series(iSet).Visible = True Then
