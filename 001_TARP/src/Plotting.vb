@@ -1105,7 +1105,7 @@ ErrorHandler:
         Dim iSet As Integer           'variable series
         Dim iCol As Integer           'column index
         Dim iRow As Integer           'row index
-        Dim lSete As Integer
+        Dim iGridCol As Integer
         Dim sCellEntry As Object()    'values to be written in a row
         Dim sRowSelected As Integer
         Dim sCellSelected As Integer
@@ -1310,11 +1310,11 @@ ErrorHandler:
         LastCol = PlotDataGrid.Columns.Count - 1
         ' Runs down to column 1 but never column 0. Column 1's first cell holds the first time
         ' from GeneratePlotData, a number or "SS", so that column always stays.
-        For lSete = LastCol To 1 Step -1
-            If IsNothing(PlotDataGrid.Rows(6).Cells(lSete).Value) = True Then
-                PlotDataGrid.Columns.RemoveAt(lSete)
-            ElseIf PlotDataGrid.Rows(6).Cells(lSete).Value.ToString.Trim = "" Then
-                PlotDataGrid.Columns.RemoveAt(lSete)
+        For iGridCol = LastCol To 1 Step -1
+            If IsNothing(PlotDataGrid.Rows(6).Cells(iGridCol).Value) = True Then
+                PlotDataGrid.Columns.RemoveAt(iGridCol)
+            ElseIf PlotDataGrid.Rows(6).Cells(iGridCol).Value.ToString.Trim = "" Then
+                PlotDataGrid.Columns.RemoveAt(iGridCol)
             End If
 
         Next
