@@ -55,10 +55,10 @@ Partial Module Common
         Dim j As Integer
         Dim k As Integer
         Dim Temp As Object
-        Dim LTempis2D As Boolean
-        Dim STempis2D As Boolean
-        Dim ThirdArrayIs2D As Boolean
-        Dim FourthArrayIs2D As Boolean
+        Dim HasThirdArray As Boolean
+        Dim HasSecondArray As Boolean
+        Dim HasFourthArray As Boolean
+        Dim HasFifthArray As Boolean
         Dim MiddleVariable As String
         Dim ChoseMiddle As Integer
         Dim ErrTest As Byte = 0
@@ -75,16 +75,16 @@ Partial Module Common
         ' Each flag records only whether the matching companion array was passed. Later code
         ' touches a companion only when its flag is set.
         If Not IsNothing(SecondArray) Then
-            STempis2D = True
+            HasSecondArray = True
         End If
         If Not IsNothing(ThirdArray) Then
-            LTempis2D = True
+            HasThirdArray = True
         End If
         If Not IsNothing(FourthArray) Then
-            ThirdArrayIs2D = True
+            HasFourthArray = True
         End If
         If Not IsNothing(FifthArray) Then
-            FourthArrayIs2D = True
+            HasFifthArray = True
         End If
 
         Dim ChangeSTempis2D As Boolean
@@ -131,19 +131,19 @@ Partial Module Common
                                 If SortArray(Last).IndexOf(".") <> -1 Then
                                     ' Buffers for absent companions stay Nothing, and the
                                     ' recursive calls below read Nothing as no such companion.
-                                    If STempis2D = False Then
+                                    If HasSecondArray = False Then
                                         FirstOfSecondArray = Nothing
                                         SecondOfSecondArray = Nothing
                                     End If
-                                    If LTempis2D = False Then
+                                    If HasThirdArray = False Then
                                         FirstOfThirdArray = Nothing
                                         SecondOfThirdArray = Nothing
                                     End If
-                                    If ThirdArrayIs2D = False Then
+                                    If HasFourthArray = False Then
                                         FirstOfFourthArray = Nothing
                                         SecondOfFourthArray = Nothing
                                     End If
-                                    If FourthArrayIs2D = False Then
+                                    If HasFifthArray = False Then
                                         FirstOfFifthArray = Nothing
                                         SecondOfFifthArray = Nothing
                                     End If
@@ -219,19 +219,19 @@ Partial Module Common
                                             ' below.
                                             ReDim FirstOfNumbers(Last - First - (EndIndex - BeginningIndex))
                                             ReDim SecondOfNumbers(Last - First - (EndIndex - BeginningIndex))
-                                            If STempis2D = True Then
+                                            If HasSecondArray = True Then
                                                 ReDim FirstOfSecondArray(Last - First - (EndIndex - BeginningIndex))
                                                 ReDim SecondOfSecondArray(Last - First - (EndIndex - BeginningIndex))
                                             End If
-                                            If LTempis2D = True Then
+                                            If HasThirdArray = True Then
                                                 ReDim FirstOfThirdArray(Last - First - (EndIndex - BeginningIndex))
                                                 ReDim SecondOfThirdArray(Last - First - (EndIndex - BeginningIndex))
                                             End If
-                                            If ThirdArrayIs2D = True Then
+                                            If HasFourthArray = True Then
                                                 ReDim FirstOfFourthArray(Last - First - (EndIndex - BeginningIndex))
                                                 ReDim SecondOfFourthArray(Last - First - (EndIndex - BeginningIndex))
                                             End If
-                                            If FourthArrayIs2D = True Then
+                                            If HasFifthArray = True Then
                                                 ReDim FirstOfFifthArray(Last - First - (EndIndex - BeginningIndex))
                                                 ReDim SecondOfFifthArray(Last - First - (EndIndex - BeginningIndex))
                                             End If
@@ -244,33 +244,33 @@ Partial Module Common
                                             For k = First To BeginningIndex - 1
                                                 If CompareValues(SortArray(k), SortArray(BeginningIndex), ">", CompareOptions.LongThenString) Then
                                                     SecondOfNumbers(SecondOfIndex) = SortArray(k)
-                                                    If STempis2D = True Then
+                                                    If HasSecondArray = True Then
                                                         SecondOfSecondArray(SecondOfIndex) = SecondArray(k)
                                                     End If
-                                                    If LTempis2D = True Then
+                                                    If HasThirdArray = True Then
                                                         ' Third to fifth companion values are held in Object
                                                         ' buffers, so they keep their type.
                                                         SecondOfThirdArray(SecondOfIndex) = ThirdArray(k)
                                                     End If
-                                                    If ThirdArrayIs2D = True Then
+                                                    If HasFourthArray = True Then
                                                         SecondOfFourthArray(SecondOfIndex) = FourthArray(k)
                                                     End If
-                                                    If FourthArrayIs2D = True Then
+                                                    If HasFifthArray = True Then
                                                         SecondOfFifthArray(SecondOfIndex) = FifthArray(k)
                                                     End If
                                                     SecondOfIndex = SecondOfIndex + 1
                                                 Else
                                                     FirstOfNumbers(FirstOfIndex) = SortArray(k)
-                                                    If STempis2D = True Then
+                                                    If HasSecondArray = True Then
                                                         FirstOfSecondArray(FirstOfIndex) = SecondArray(k)
                                                     End If
-                                                    If LTempis2D = True Then
+                                                    If HasThirdArray = True Then
                                                         FirstOfThirdArray(FirstOfIndex) = ThirdArray(k)
                                                     End If
-                                                    If ThirdArrayIs2D = True Then
+                                                    If HasFourthArray = True Then
                                                         FirstOfFourthArray(FirstOfIndex) = FourthArray(k)
                                                     End If
-                                                    If FourthArrayIs2D = True Then
+                                                    If HasFifthArray = True Then
                                                         FirstOfFifthArray(FirstOfIndex) = FifthArray(k)
                                                     End If
                                                     FirstOfIndex = FirstOfIndex + 1
@@ -279,31 +279,31 @@ Partial Module Common
                                             For k = EndIndex + 1 To Last
                                                 If CompareValues(SortArray(BeginningIndex), SortArray(k), "<", CompareOptions.LongThenString) Then
                                                     SecondOfNumbers(SecondOfIndex) = SortArray(k)
-                                                    If STempis2D = True Then
+                                                    If HasSecondArray = True Then
                                                         SecondOfSecondArray(SecondOfIndex) = SecondArray(k)
                                                     End If
-                                                    If LTempis2D = True Then
+                                                    If HasThirdArray = True Then
                                                         SecondOfThirdArray(SecondOfIndex) = ThirdArray(k)
                                                     End If
-                                                    If ThirdArrayIs2D = True Then
+                                                    If HasFourthArray = True Then
                                                         SecondOfFourthArray(SecondOfIndex) = FourthArray(k)
                                                     End If
-                                                    If FourthArrayIs2D = True Then
+                                                    If HasFifthArray = True Then
                                                         SecondOfFifthArray(SecondOfIndex) = FifthArray(k)
                                                     End If
                                                     SecondOfIndex = SecondOfIndex + 1
                                                 Else
                                                     FirstOfNumbers(FirstOfIndex) = SortArray(k)
-                                                    If STempis2D = True Then
+                                                    If HasSecondArray = True Then
                                                         FirstOfSecondArray(FirstOfIndex) = SecondArray(k)
                                                     End If
-                                                    If LTempis2D = True Then
+                                                    If HasThirdArray = True Then
                                                         FirstOfThirdArray(FirstOfIndex) = ThirdArray(k)
                                                     End If
-                                                    If ThirdArrayIs2D = True Then
+                                                    If HasFourthArray = True Then
                                                         FirstOfFourthArray(FirstOfIndex) = FourthArray(k)
                                                     End If
-                                                    If FourthArrayIs2D = True Then
+                                                    If HasFifthArray = True Then
                                                         FirstOfFifthArray(FirstOfIndex) = FifthArray(k)
                                                     End If
                                                     FirstOfIndex = FirstOfIndex + 1
@@ -313,32 +313,32 @@ Partial Module Common
                                             ' and sorted on its own, with the shortcut off.
                                             If FirstOfIndex > 0 Then
                                                 ReDim Preserve FirstOfNumbers(FirstOfIndex - 1)
-                                                If STempis2D = True Then
+                                                If HasSecondArray = True Then
                                                     ReDim Preserve FirstOfSecondArray(FirstOfIndex - 1)
                                                 End If
-                                                If LTempis2D = True Then
+                                                If HasThirdArray = True Then
                                                     ReDim Preserve FirstOfThirdArray(FirstOfIndex - 1)
                                                 End If
-                                                If ThirdArrayIs2D = True Then
+                                                If HasFourthArray = True Then
                                                     ReDim Preserve FirstOfFourthArray(FirstOfIndex - 1)
                                                 End If
-                                                If FourthArrayIs2D = True Then
+                                                If HasFifthArray = True Then
                                                     ReDim Preserve FirstOfFifthArray(FirstOfIndex - 1)
                                                 End If
                                                 QuickSort(FirstOfNumbers, 0, FirstOfIndex - 1, SortAscending, CompareMethod, FirstOfSecondArray, FirstOfThirdArray, FirstOfFourthArray, FirstOfFifthArray, SortIndexFor2D, KeepIndexesTogether, CallingFunction, False)
                                             End If
                                             If SecondOfIndex > 0 Then
                                                 ReDim Preserve SecondOfNumbers(SecondOfIndex - 1)
-                                                If STempis2D = True Then
+                                                If HasSecondArray = True Then
                                                     ReDim Preserve SecondOfSecondArray(SecondOfIndex - 1)
                                                 End If
-                                                If LTempis2D = True Then
+                                                If HasThirdArray = True Then
                                                     ReDim Preserve SecondOfThirdArray(SecondOfIndex - 1)
                                                 End If
-                                                If ThirdArrayIs2D = True Then
+                                                If HasFourthArray = True Then
                                                     ReDim Preserve SecondOfFourthArray(SecondOfIndex - 1)
                                                 End If
-                                                If FourthArrayIs2D = True Then
+                                                If HasFifthArray = True Then
                                                     ReDim Preserve SecondOfFifthArray(SecondOfIndex - 1)
                                                 End If
                                                 QuickSort(SecondOfNumbers, 0, SecondOfIndex - 1, SortAscending, CompareMethod, SecondOfSecondArray, SecondOfThirdArray, SecondOfFourthArray, SecondOfFifthArray, SortIndexFor2D, KeepIndexesTogether, CallingFunction, False)
@@ -351,16 +351,16 @@ Partial Module Common
                                                     ' because each target is below its source.
                                                     For k = BeginningIndex To EndIndex
                                                         SortArray(k - BeginningIndex + First) = SortArray(k)
-                                                        If STempis2D = True Then
+                                                        If HasSecondArray = True Then
                                                             SecondArray(k - BeginningIndex + First) = SecondArray(k)
                                                         End If
-                                                        If LTempis2D = True Then
+                                                        If HasThirdArray = True Then
                                                             ThirdArray(k - BeginningIndex + First) = ThirdArray(k)
                                                         End If
-                                                        If ThirdArrayIs2D = True Then
+                                                        If HasFourthArray = True Then
                                                             FourthArray(k - BeginningIndex + First) = FourthArray(k)
                                                         End If
-                                                        If FourthArrayIs2D = True Then
+                                                        If HasFifthArray = True Then
                                                             FifthArray(k - BeginningIndex + First) = FifthArray(k)
                                                         End If
                                                     Next k
@@ -370,16 +370,16 @@ Partial Module Common
                                                 ' BeginningIndex + 1.
                                                 For k = 0 To SecondOfIndex - 1
                                                     SortArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfNumbers(k)
-                                                    If STempis2D = True Then
+                                                    If HasSecondArray = True Then
                                                         SecondArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfSecondArray(k)
                                                     End If
-                                                    If LTempis2D = True Then
+                                                    If HasThirdArray = True Then
                                                         ThirdArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfThirdArray(k)
                                                     End If
-                                                    If ThirdArrayIs2D = True Then
+                                                    If HasFourthArray = True Then
                                                         FourthArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfFourthArray(k)
                                                     End If
-                                                    If FourthArrayIs2D = True Then
+                                                    If HasFifthArray = True Then
                                                         FifthArray(k + (EndIndex - BeginningIndex) + 1 + First) = SecondOfFifthArray(k)
                                                     End If
                                                 Next k
@@ -393,32 +393,32 @@ Partial Module Common
                                                     ' yet.
                                                     For k = EndIndex To BeginningIndex Step -1
                                                         SortArray(Last - (EndIndex - k)) = SortArray(k)
-                                                        If STempis2D = True Then
+                                                        If HasSecondArray = True Then
                                                             SecondArray(Last - (EndIndex - k)) = SecondArray(k)
                                                         End If
-                                                        If LTempis2D = True Then
+                                                        If HasThirdArray = True Then
                                                             ThirdArray(Last - (EndIndex - k)) = ThirdArray(k)
                                                         End If
-                                                        If ThirdArrayIs2D = True Then
+                                                        If HasFourthArray = True Then
                                                             FourthArray(Last - (EndIndex - k)) = FourthArray(k)
                                                         End If
-                                                        If FourthArrayIs2D = True Then
+                                                        If HasFifthArray = True Then
                                                             FifthArray(Last - (EndIndex - k)) = FifthArray(k)
                                                         End If
                                                     Next k
                                                 End If
                                                 For k = 0 To FirstOfIndex - 1
                                                     SortArray(k + First) = FirstOfNumbers(k)
-                                                    If STempis2D = True Then
+                                                    If HasSecondArray = True Then
                                                         SecondArray(k + First) = FirstOfSecondArray(k)
                                                     End If
-                                                    If LTempis2D = True Then
+                                                    If HasThirdArray = True Then
                                                         ThirdArray(k + First) = FirstOfThirdArray(k)
                                                     End If
-                                                    If ThirdArrayIs2D = True Then
+                                                    If HasFourthArray = True Then
                                                         FourthArray(k + First) = FirstOfFourthArray(k)
                                                     End If
-                                                    If FourthArrayIs2D = True Then
+                                                    If HasFifthArray = True Then
                                                         FifthArray(k + First) = FirstOfFifthArray(k)
                                                     End If
                                                 Next k
@@ -435,10 +435,10 @@ Partial Module Common
                                                     ' so no run key is overwritten before it is copied.
                                                     For k = 0 To SecondOfIndex - 1
                                                         SortArray(TrueIndex - k) = SecondOfNumbers(SecondOfIndex - k - 1)
-                                                        If STempis2D Then SecondArray(TrueIndex - k) = SecondOfSecondArray(SecondOfIndex - k - 1)
-                                                        If LTempis2D Then ThirdArray(TrueIndex - k) = SecondOfThirdArray(SecondOfIndex - k - 1)
-                                                        If ThirdArrayIs2D Then FourthArray(TrueIndex - k) = SecondOfFourthArray(SecondOfIndex - k - 1)
-                                                        If FourthArrayIs2D Then FifthArray(TrueIndex - k) = SecondOfFifthArray(SecondOfIndex - k - 1)
+                                                        If HasSecondArray Then SecondArray(TrueIndex - k) = SecondOfSecondArray(SecondOfIndex - k - 1)
+                                                        If HasThirdArray Then ThirdArray(TrueIndex - k) = SecondOfThirdArray(SecondOfIndex - k - 1)
+                                                        If HasFourthArray Then FourthArray(TrueIndex - k) = SecondOfFourthArray(SecondOfIndex - k - 1)
+                                                        If HasFifthArray Then FifthArray(TrueIndex - k) = SecondOfFifthArray(SecondOfIndex - k - 1)
                                                     Next k
                                                     TrueIndex = SortArray.GetUpperBound(0) - EndIndex
                                                     ' The run then shifts right so it starts at
@@ -448,19 +448,19 @@ Partial Module Common
                                                     ' 5..9 copies 7 to 9 first.
                                                     For k = EndIndex - BeginningIndex To 0 Step -1
                                                         SortArray(First + FirstOfIndex + k) = SortArray(k + BeginningIndex)
-                                                        If STempis2D Then SecondArray(First + FirstOfIndex + k) = SecondArray(k + BeginningIndex)
-                                                        If LTempis2D Then ThirdArray(First + FirstOfIndex + k) = ThirdArray(k + BeginningIndex)
-                                                        If ThirdArrayIs2D Then FourthArray(First + FirstOfIndex + k) = FourthArray(k + BeginningIndex)
-                                                        If FourthArrayIs2D Then FifthArray(First + FirstOfIndex + k) = FifthArray(k + BeginningIndex)
+                                                        If HasSecondArray Then SecondArray(First + FirstOfIndex + k) = SecondArray(k + BeginningIndex)
+                                                        If HasThirdArray Then ThirdArray(First + FirstOfIndex + k) = ThirdArray(k + BeginningIndex)
+                                                        If HasFourthArray Then FourthArray(First + FirstOfIndex + k) = FourthArray(k + BeginningIndex)
+                                                        If HasFifthArray Then FifthArray(First + FirstOfIndex + k) = FifthArray(k + BeginningIndex)
                                                     Next k
                                                     ' The First buffer can only fill slots First to
                                                     ' First + FirstOfIndex - 1 after the run has left them.
                                                     For k = 0 To FirstOfIndex - 1
                                                         SortArray(k + First) = FirstOfNumbers(k)
-                                                        If STempis2D Then SecondArray(k + First) = FirstOfSecondArray(k)
-                                                        If LTempis2D Then ThirdArray(k + First) = FirstOfThirdArray(k)
-                                                        If ThirdArrayIs2D Then FourthArray(k + First) = FirstOfFourthArray(k)
-                                                        If FourthArrayIs2D Then FifthArray(k + First) = FirstOfFifthArray(k)
+                                                        If HasSecondArray Then SecondArray(k + First) = FirstOfSecondArray(k)
+                                                        If HasThirdArray Then ThirdArray(k + First) = FirstOfThirdArray(k)
+                                                        If HasFourthArray Then FourthArray(k + First) = FirstOfFourthArray(k)
+                                                        If HasFifthArray Then FifthArray(k + First) = FirstOfFifthArray(k)
                                                     Next k
                                                 Else
                                                     ' Here the run moves left or stays put, so slots First
@@ -468,10 +468,10 @@ Partial Module Common
                                                     ' and can be filled before the run moves.
                                                     For k = 0 To FirstOfIndex - 1
                                                         SortArray(k + First) = FirstOfNumbers(k)
-                                                        If STempis2D Then SecondArray(k + First) = FirstOfSecondArray(k)
-                                                        If LTempis2D Then ThirdArray(k + First) = FirstOfThirdArray(k)
-                                                        If ThirdArrayIs2D Then FourthArray(k + First) = FirstOfFourthArray(k)
-                                                        If FourthArrayIs2D Then FifthArray(k + First) = FirstOfFifthArray(k)
+                                                        If HasSecondArray Then SecondArray(k + First) = FirstOfSecondArray(k)
+                                                        If HasThirdArray Then ThirdArray(k + First) = FirstOfThirdArray(k)
+                                                        If HasFourthArray Then FourthArray(k + First) = FirstOfFourthArray(k)
+                                                        If HasFifthArray Then FifthArray(k + First) = FirstOfFifthArray(k)
                                                     Next k
                                                     ' TrueIndex is the leftward shift. Example: First = 0,
                                                     ' BeginningIndex = 6 and FirstOfIndex = 2 give a
@@ -481,20 +481,20 @@ Partial Module Common
                                                     TrueIndex = BeginningIndex - FirstOfIndex - First
                                                     For k = BeginningIndex To EndIndex
                                                         SortArray(k - TrueIndex) = SortArray(k)
-                                                        If STempis2D Then SecondArray(k - TrueIndex) = SecondArray(k)
-                                                        If LTempis2D Then ThirdArray(k - TrueIndex) = ThirdArray(k)
-                                                        If ThirdArrayIs2D Then FourthArray(k - TrueIndex) = FourthArray(k)
-                                                        If FourthArrayIs2D Then FifthArray(k - TrueIndex) = FifthArray(k)
+                                                        If HasSecondArray Then SecondArray(k - TrueIndex) = SecondArray(k)
+                                                        If HasThirdArray Then ThirdArray(k - TrueIndex) = ThirdArray(k)
+                                                        If HasFourthArray Then FourthArray(k - TrueIndex) = FourthArray(k)
+                                                        If HasFifthArray Then FifthArray(k - TrueIndex) = FifthArray(k)
                                                     Next k
                                                     ' The Second buffer goes directly after the run's
                                                     ' new end. It is written last because these slots
                                                     ' can overlap where the run used to be.
                                                     For k = 0 To SecondOfIndex - 1
                                                         SortArray(k - TrueIndex + EndIndex + 1) = SecondOfNumbers(k)
-                                                        If STempis2D Then SecondArray(k - TrueIndex + EndIndex + 1) = SecondOfSecondArray(k)
-                                                        If LTempis2D Then ThirdArray(k - TrueIndex + EndIndex + 1) = SecondOfThirdArray(k)
-                                                        If ThirdArrayIs2D Then FourthArray(k - TrueIndex + EndIndex + 1) = SecondOfFourthArray(k)
-                                                        If FourthArrayIs2D Then FifthArray(k - TrueIndex + EndIndex + 1) = SecondOfFifthArray(k)
+                                                        If HasSecondArray Then SecondArray(k - TrueIndex + EndIndex + 1) = SecondOfSecondArray(k)
+                                                        If HasThirdArray Then ThirdArray(k - TrueIndex + EndIndex + 1) = SecondOfThirdArray(k)
+                                                        If HasFourthArray Then FourthArray(k - TrueIndex + EndIndex + 1) = SecondOfFourthArray(k)
+                                                        If HasFifthArray Then FifthArray(k - TrueIndex + EndIndex + 1) = SecondOfFifthArray(k)
                                                     Next k
                                                 End If
                                             End If
@@ -571,24 +571,24 @@ Partial Module Common
                     SortArray(i) = SortArray(j)
                     SortArray(j) = Temp
 
-                    If STempis2D = True Then
+                    If HasSecondArray = True Then
                         ' Temp is an Object, so companion values keep their type, and
                         ' the SecondArray value is converted back with CInt.
                         Temp = SecondArray(i)
                         SecondArray(i) = SecondArray(j)
                         SecondArray(j) = CInt(Temp)
                     End If
-                    If LTempis2D = True Then
+                    If HasThirdArray = True Then
                         Temp = ThirdArray(i)
                         ThirdArray(i) = ThirdArray(j)
                         ThirdArray(j) = Temp
                     End If
-                    If ThirdArrayIs2D = True Then
+                    If HasFourthArray = True Then
                         Temp = FourthArray(i)
                         FourthArray(i) = FourthArray(j)
                         FourthArray(j) = Temp
                     End If
-                    If FourthArrayIs2D = True Then
+                    If HasFifthArray = True Then
                         Temp = FifthArray(i)
                         FifthArray(i) = FifthArray(j)
                         FifthArray(j) = Temp
