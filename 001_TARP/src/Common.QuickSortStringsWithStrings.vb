@@ -34,7 +34,7 @@ Partial Module Common
             'but not in any significant way for small data sets relative to the whole of the data
             'Check that the first element has a unique and the last item in the array is not the same.
             Dim LargerBlockPivotText As String
-            Dim CenterBuildRow, LastBuildRow As Integer
+            Dim CurrentRunStart, CurrentRunEnd As Integer
             ' The fast path runs only for whole-array sorts (Last is the upper bound and First is
             ' 0) using LongThenString, and only when the first and last entries both contain
             ' a period.
@@ -43,7 +43,7 @@ Partial Module Common
                 'None of the sorting will likely be done with multi-dimensional arrays in this code
                 Dim TempBuildCenter2Dim, TempBuildCenter3Dim, TempBuildCenter4Dim, TempBuildCenter5Dim As String()
                 Dim TempBuildOutBottom2Dim, TempBuildOutBottom3Dim, TempBuildOutBottom4Dim, TempBuildOutBottom5Dim As String()
-                Dim LastBuildCount, CenterBuildRow2Dim As Integer
+                Dim LongestRunStart, LongestRunEnd As Integer
                 Dim StrPart As String
                 If Not SecondExists Then
                     ' Missing companions stay Nothing here, so the recursive sorts of the pieces
@@ -59,9 +59,9 @@ Partial Module Common
                 If Not FifthExists Then
                     TempBuildCenter5Dim = Nothing : TempBuildOutBottom5Dim = Nothing
                 End If
-                LastBuildCount = 0
-                CenterBuildRow2Dim = 0
-                CenterBuildRow = First : LastBuildRow = First
+                LongestRunStart = 0
+                LongestRunEnd = 0
+                CurrentRunStart = First : CurrentRunEnd = First
                 ' The run key is the text before the first period. Runs are contiguous, so the
                 ' same prefix appearing again later starts a new run.
                 StrPart = SortArray(First).Substring(0, SortArray(First).IndexOf(".")) 'ends up being the pivot text
@@ -72,49 +72,48 @@ Partial Module Common
                     If SortArray(BuildRow).IndexOf(".") = -1 Then GoTo Larger_Sectors_Are_Sorted
                     If StrPart = SortArray(BuildRow).Substring(0, SortArray(BuildRow).IndexOf(".")) Then
                         'this is part of the bigger block
-                        LastBuildRow += 1
+                        CurrentRunEnd += 1
                     Else
                         ' A run replaces the best one only when it is strictly longer, so on a tie
                         ' the earliest run is kept. A one-entry run spans 0 and never beats the
                         ' starting best of 0..0.
-                        If LastBuildRow - CenterBuildRow > CenterBuildRow2Dim - LastBuildCount Then
-                            ' LastBuildCount and CenterBuildRow2Dim hold the start and end of the
-                            ' longest run found so far. For example, prefixes A,A,B,B,B,C at rows
-                            ' 0..5 give 2 and 4.
-                            LastBuildCount = CenterBuildRow : CenterBuildRow2Dim = LastBuildRow
+                        If CurrentRunEnd - CurrentRunStart > LongestRunEnd - LongestRunStart Then
+                            ' For example, prefixes A,A,B,B,B,C at rows 0..5 give a longest run
+                            ' from 2 to 4.
+                            LongestRunStart = CurrentRunStart : LongestRunEnd = CurrentRunEnd
                             LargerBlockPivotText = StrPart
                         End If
                         StrPart = SortArray(BuildRow).Substring(0, SortArray(BuildRow).IndexOf("."))
-                        CenterBuildRow = BuildRow : LastBuildRow = BuildRow
+                        CurrentRunStart = BuildRow : CurrentRunEnd = BuildRow
                     End If
                 Next
                 'last check - if it is larger than test, then update the center
-                If LastBuildRow - CenterBuildRow > CenterBuildRow2Dim - LastBuildCount Then
-                    LastBuildCount = CenterBuildRow : CenterBuildRow2Dim = LastBuildRow
+                If CurrentRunEnd - CurrentRunStart > LongestRunEnd - LongestRunStart Then
+                    LongestRunStart = CurrentRunStart : LongestRunEnd = CurrentRunEnd
                     LargerBlockPivotText = StrPart
                 End If
                 'This code is generally going to skip the sort because the larger array just might be sorted.  Depends on the dataset
-                If CenterBuildRow2Dim = Last And LastBuildCount = First Then GoTo Larger_Sectors_Are_Sorted
+                If LongestRunEnd = Last And LongestRunStart = First Then GoTo Larger_Sectors_Are_Sorted
                 'Rough Quicksort test is to sort the data, checking the date portion of the compare.  If already sorted, skip this code
                 'Because the center block is only part of the items, we want to check that the size of the block is at least somewhat
                 'larger to justify this work. 2500 items is roughly the size of the test.txt file (the test file) - 40000 is for real world files
-                Dim SortedOnDate As Boolean
-                SortedOnDate = False
+                Dim LongestRunIsSorted As Boolean
+                LongestRunIsSorted = False
                 ' The block is used only if its span exceeds a quarter of the range. VB "/"
                 ' divides as floating point, so with First=0 and Last=1000 the span must be over
                 ' 250.
-                If SortAscending AndAlso CenterBuildRow2Dim - LastBuildCount > (Last - First) / 4 Then
-                    SortedOnDate = True
-                    For SectorItem = LastBuildCount + 1 To CenterBuildRow2Dim
+                If SortAscending AndAlso LongestRunEnd - LongestRunStart > (Last - First) / 4 Then
+                    LongestRunIsSorted = True
+                    For SectorItem = LongestRunStart + 1 To LongestRunEnd
                         ' The block must already be in non-decreasing LongThenString order. If any
                         ' neighbour pair is out of order, the fast path is dropped and the
                         ' ordinary quicksort below runs.
                         If CompareValues(SortArray(SectorItem - 1), SortArray(SectorItem), ">", CompareOptions.LongThenString) Then
-                            SortedOnDate = False : Exit For
+                            LongestRunIsSorted = False : Exit For
                         End If
                     Next
                 End If
-                If SortedOnDate Then
+                If LongestRunIsSorted Then
                     Dim TempBuildCenter1Dim, TempBuildOutBottom1Dim As String()
                     Dim CenterCountTotal, BuildBottomCount As Integer
                     CenterCountTotal = 0 : BuildBottomCount = 0
@@ -122,34 +121,34 @@ Partial Module Common
                     ' slot. For example, First=0, Last=999 and a block 200..699 give 999-499 =
                     ' 500, which is slots 0..500 for 500 outside entries. ReDim Preserve trims
                     ' them later.
-                    ReDim TempBuildCenter1Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
-                    ReDim TempBuildOutBottom1Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
+                    ReDim TempBuildCenter1Dim(Last - First - (LongestRunEnd - LongestRunStart))
+                    ReDim TempBuildOutBottom1Dim(Last - First - (LongestRunEnd - LongestRunStart))
                     If SecondExists Then
-                        ReDim TempBuildCenter2Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
-                        ReDim TempBuildOutBottom2Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
+                        ReDim TempBuildCenter2Dim(Last - First - (LongestRunEnd - LongestRunStart))
+                        ReDim TempBuildOutBottom2Dim(Last - First - (LongestRunEnd - LongestRunStart))
                     End If
                     If ThirdExists Then
-                        ReDim TempBuildCenter3Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
-                        ReDim TempBuildOutBottom3Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
+                        ReDim TempBuildCenter3Dim(Last - First - (LongestRunEnd - LongestRunStart))
+                        ReDim TempBuildOutBottom3Dim(Last - First - (LongestRunEnd - LongestRunStart))
                     End If
                     If FourthExists Then
-                        ReDim TempBuildCenter4Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
-                        ReDim TempBuildOutBottom4Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
+                        ReDim TempBuildCenter4Dim(Last - First - (LongestRunEnd - LongestRunStart))
+                        ReDim TempBuildOutBottom4Dim(Last - First - (LongestRunEnd - LongestRunStart))
                     End If
                     If FifthExists Then
-                        ReDim TempBuildCenter5Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
-                        ReDim TempBuildOutBottom5Dim(Last - First - (CenterBuildRow2Dim - LastBuildCount))
+                        ReDim TempBuildCenter5Dim(Last - First - (LongestRunEnd - LongestRunStart))
+                        ReDim TempBuildOutBottom5Dim(Last - First - (LongestRunEnd - LongestRunStart))
                     End If
                     'Note that during the sort, we need to maintain the StackIndex order.  In other words, in the case of positions 500 - 1500 are sorted and 1500 - 5000 are sorted, 
                     'this should always be true.   500 - 1500 = SortArray(1500) should be greater than any value that is in 1500 - 5000 sector.  Same logic should apply if only one value is different
-                    For BuildRowT2B = First To LastBuildCount - 1
+                    For BuildRowT2B = First To LongestRunStart - 1
                         ' An entry strictly between the block's first and last entries sends the
                         ' sort to the ordinary quicksort. Entries greater than the block's first
                         ' entry go to the bottom piece, which is placed
                         ' after the block. All others go to the center piece, which is placed
                         ' before it.
-                        If CompareValues(SortArray(BuildRowT2B), SortArray(LastBuildCount), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(BuildRowT2B), SortArray(CenterBuildRow2Dim), "<", CompareOptions.LongThenString) Then GoTo Larger_Sectors_Are_Sorted
-                        If CompareValues(SortArray(BuildRowT2B), SortArray(LastBuildCount), ">", CompareOptions.LongThenString) Then
+                        If CompareValues(SortArray(BuildRowT2B), SortArray(LongestRunStart), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(BuildRowT2B), SortArray(LongestRunEnd), "<", CompareOptions.LongThenString) Then GoTo Larger_Sectors_Are_Sorted
+                        If CompareValues(SortArray(BuildRowT2B), SortArray(LongestRunStart), ">", CompareOptions.LongThenString) Then
                             TempBuildOutBottom1Dim(BuildBottomCount) = SortArray(BuildRowT2B)
                             If SecondExists Then TempBuildOutBottom2Dim(BuildBottomCount) = SecondArray(BuildRowT2B)
                             If ThirdExists Then TempBuildOutBottom3Dim(BuildBottomCount) = ThirdArray(BuildRowT2B)
@@ -165,9 +164,9 @@ Partial Module Common
                             CenterCountTotal += 1
                         End If
                     Next
-                    For BuildRowT2B = CenterBuildRow2Dim + 1 To Last
-                        If CompareValues(SortArray(BuildRowT2B), SortArray(LastBuildCount), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(BuildRowT2B), SortArray(CenterBuildRow2Dim), "<", CompareOptions.LongThenString) Then GoTo Larger_Sectors_Are_Sorted
-                        If CompareValues(SortArray(LastBuildCount), SortArray(BuildRowT2B), "<", CompareOptions.LongThenString) Then
+                    For BuildRowT2B = LongestRunEnd + 1 To Last
+                        If CompareValues(SortArray(BuildRowT2B), SortArray(LongestRunStart), ">", CompareOptions.LongThenString) AndAlso CompareValues(SortArray(BuildRowT2B), SortArray(LongestRunEnd), "<", CompareOptions.LongThenString) Then GoTo Larger_Sectors_Are_Sorted
+                        If CompareValues(SortArray(LongestRunStart), SortArray(BuildRowT2B), "<", CompareOptions.LongThenString) Then
                             TempBuildOutBottom1Dim(BuildBottomCount) = SortArray(BuildRowT2B)
                             If SecondExists Then TempBuildOutBottom2Dim(BuildBottomCount) = SecondArray(BuildRowT2B)
                             If ThirdExists Then TempBuildOutBottom3Dim(BuildBottomCount) = ThirdArray(BuildRowT2B)
@@ -212,34 +211,34 @@ Partial Module Common
                     ' slid in place and each branch orders its writes so no unread entry is
                     ' overwritten.
                     If CenterCountTotal = 0 Then
-                        If LastBuildCount <> First Then
+                        If LongestRunStart <> First Then
                             ' The block moves left to start at 0, so copying upward reads each
                             ' slot before it is overwritten.
-                            For BuildRowR2L = LastBuildCount To CenterBuildRow2Dim
-                                SortArray(BuildRowR2L - LastBuildCount) = SortArray(BuildRowR2L)
-                                If SecondExists Then SecondArray(BuildRowR2L - LastBuildCount) = SecondArray(BuildRowR2L)
-                                If ThirdExists Then ThirdArray(BuildRowR2L - LastBuildCount) = ThirdArray(BuildRowR2L)
-                                If FourthExists Then FourthArray(BuildRowR2L - LastBuildCount) = FourthArray(BuildRowR2L)
-                                If FifthExists Then FifthArray(BuildRowR2L - LastBuildCount) = FifthArray(BuildRowR2L)
+                            For BuildRowR2L = LongestRunStart To LongestRunEnd
+                                SortArray(BuildRowR2L - LongestRunStart) = SortArray(BuildRowR2L)
+                                If SecondExists Then SecondArray(BuildRowR2L - LongestRunStart) = SecondArray(BuildRowR2L)
+                                If ThirdExists Then ThirdArray(BuildRowR2L - LongestRunStart) = ThirdArray(BuildRowR2L)
+                                If FourthExists Then FourthArray(BuildRowR2L - LongestRunStart) = FourthArray(BuildRowR2L)
+                                If FifthExists Then FifthArray(BuildRowR2L - LongestRunStart) = FifthArray(BuildRowR2L)
                             Next
                         End If
                         For BuildItem = 0 To BuildBottomCount - 1
-                            SortArray(BuildItem + (CenterBuildRow2Dim - LastBuildCount) + 1) = TempBuildOutBottom1Dim(BuildItem)
-                            If SecondExists Then SecondArray(BuildItem + (CenterBuildRow2Dim - LastBuildCount) + 1) = TempBuildOutBottom2Dim(BuildItem)
-                            If ThirdExists Then ThirdArray(BuildItem + (CenterBuildRow2Dim - LastBuildCount) + 1) = TempBuildOutBottom3Dim(BuildItem)
-                            If FourthExists Then FourthArray(BuildItem + (CenterBuildRow2Dim - LastBuildCount) + 1) = TempBuildOutBottom4Dim(BuildItem)
-                            If FifthExists Then FifthArray(BuildItem + (CenterBuildRow2Dim - LastBuildCount) + 1) = TempBuildOutBottom5Dim(BuildItem)
+                            SortArray(BuildItem + (LongestRunEnd - LongestRunStart) + 1) = TempBuildOutBottom1Dim(BuildItem)
+                            If SecondExists Then SecondArray(BuildItem + (LongestRunEnd - LongestRunStart) + 1) = TempBuildOutBottom2Dim(BuildItem)
+                            If ThirdExists Then ThirdArray(BuildItem + (LongestRunEnd - LongestRunStart) + 1) = TempBuildOutBottom3Dim(BuildItem)
+                            If FourthExists Then FourthArray(BuildItem + (LongestRunEnd - LongestRunStart) + 1) = TempBuildOutBottom4Dim(BuildItem)
+                            If FifthExists Then FifthArray(BuildItem + (LongestRunEnd - LongestRunStart) + 1) = TempBuildOutBottom5Dim(BuildItem)
                         Next
                     ElseIf BuildBottomCount = 0 Then
-                        If CenterBuildRow2Dim <> Last Then
+                        If LongestRunEnd <> Last Then
                             ' The block moves right to end at Last, so copying downward from its
                             ' top reads each slot before it is overwritten.
-                            For BuildRowR2L = CenterBuildRow2Dim To LastBuildCount Step -1
-                                SortArray(Last - (CenterBuildRow2Dim - BuildRowR2L)) = SortArray(BuildRowR2L)
-                                If SecondExists Then SecondArray(Last - (CenterBuildRow2Dim - BuildRowR2L)) = SecondArray(BuildRowR2L)
-                                If ThirdExists Then ThirdArray(Last - (CenterBuildRow2Dim - BuildRowR2L)) = ThirdArray(BuildRowR2L)
-                                If FourthExists Then FourthArray(Last - (CenterBuildRow2Dim - BuildRowR2L)) = FourthArray(BuildRowR2L)
-                                If FifthExists Then FifthArray(Last - (CenterBuildRow2Dim - BuildRowR2L)) = FifthArray(BuildRowR2L)
+                            For BuildRowR2L = LongestRunEnd To LongestRunStart Step -1
+                                SortArray(Last - (LongestRunEnd - BuildRowR2L)) = SortArray(BuildRowR2L)
+                                If SecondExists Then SecondArray(Last - (LongestRunEnd - BuildRowR2L)) = SecondArray(BuildRowR2L)
+                                If ThirdExists Then ThirdArray(Last - (LongestRunEnd - BuildRowR2L)) = ThirdArray(BuildRowR2L)
+                                If FourthExists Then FourthArray(Last - (LongestRunEnd - BuildRowR2L)) = FourthArray(BuildRowR2L)
+                                If FifthExists Then FifthArray(Last - (LongestRunEnd - BuildRowR2L)) = FifthArray(BuildRowR2L)
                             Next
                         End If
                         For BuildItem = 0 To CenterCountTotal - 1
@@ -252,7 +251,7 @@ Partial Module Common
                     Else
                         ' If there are more center entries than slots in front of the block, the
                         ' block has to move right to start at CenterCountTotal.
-                        If Not (CenterCountTotal - 1 < LastBuildCount) Then
+                        If Not (CenterCountTotal - 1 < LongestRunStart) Then
                             Dim StoreIndex As Integer
                             StoreIndex = SortArray.GetUpperBound(0)
                             ' Bottom entries are written first, into the last slots of the array.
@@ -264,15 +263,15 @@ Partial Module Common
                                 If FourthExists Then FourthArray(StoreIndex - BuildItem) = TempBuildOutBottom4Dim(BuildBottomCount - BuildItem - 1)
                                 If FifthExists Then FifthArray(StoreIndex - BuildItem) = TempBuildOutBottom5Dim(BuildBottomCount - BuildItem - 1)
                             Next
-                            StoreIndex = SortArray.GetUpperBound(0) - CenterBuildRow2Dim
+                            StoreIndex = SortArray.GetUpperBound(0) - LongestRunEnd
                             ' This moves the block right, so it goes top-down, like the
                             ' BuildBottomCount = 0 case.
-                            For BuildItem = CenterBuildRow2Dim - LastBuildCount To 0 Step -1
-                                SortArray(CenterCountTotal + BuildItem) = SortArray(BuildItem + LastBuildCount)
-                                If SecondExists Then SecondArray(CenterCountTotal + BuildItem) = SecondArray(BuildItem + LastBuildCount)
-                                If ThirdExists Then ThirdArray(CenterCountTotal + BuildItem) = ThirdArray(BuildItem + LastBuildCount)
-                                If FourthExists Then FourthArray(CenterCountTotal + BuildItem) = FourthArray(BuildItem + LastBuildCount)
-                                If FifthExists Then FifthArray(CenterCountTotal + BuildItem) = FifthArray(BuildItem + LastBuildCount)
+                            For BuildItem = LongestRunEnd - LongestRunStart To 0 Step -1
+                                SortArray(CenterCountTotal + BuildItem) = SortArray(BuildItem + LongestRunStart)
+                                If SecondExists Then SecondArray(CenterCountTotal + BuildItem) = SecondArray(BuildItem + LongestRunStart)
+                                If ThirdExists Then ThirdArray(CenterCountTotal + BuildItem) = ThirdArray(BuildItem + LongestRunStart)
+                                If FourthExists Then FourthArray(CenterCountTotal + BuildItem) = FourthArray(BuildItem + LongestRunStart)
+                                If FifthExists Then FifthArray(CenterCountTotal + BuildItem) = FifthArray(BuildItem + LongestRunStart)
                             Next
                             For BuildItem = 0 To CenterCountTotal - 1
                                 SortArray(BuildItem) = TempBuildCenter1Dim(BuildItem)
@@ -295,8 +294,8 @@ Partial Module Common
                             Dim StoreIndex As Integer
                             ' This is how far the block slides left. For example, a block starting
                             ' at 300 with 120 center entries moves 180 places to start at 120.
-                            StoreIndex = LastBuildCount - CenterCountTotal
-                            For BuildItem = LastBuildCount To CenterBuildRow2Dim
+                            StoreIndex = LongestRunStart - CenterCountTotal
+                            For BuildItem = LongestRunStart To LongestRunEnd
                                 SortArray(BuildItem - StoreIndex) = SortArray(BuildItem)
                                 If SecondExists Then SecondArray(BuildItem - StoreIndex) = SecondArray(BuildItem)
                                 If ThirdExists Then ThirdArray(BuildItem - StoreIndex) = ThirdArray(BuildItem)
@@ -305,12 +304,12 @@ Partial Module Common
                             Next
                             For BuildItem = 0 To BuildBottomCount - 1
                                 ' The bottom piece starts one past the block's new end,
-                                ' CenterBuildRow2Dim - StoreIndex.
-                                SortArray(BuildItem - StoreIndex + CenterBuildRow2Dim + 1) = TempBuildOutBottom1Dim(BuildItem)
-                                If SecondExists Then SecondArray(BuildItem - StoreIndex + CenterBuildRow2Dim + 1) = TempBuildOutBottom2Dim(BuildItem)
-                                If ThirdExists Then ThirdArray(BuildItem - StoreIndex + CenterBuildRow2Dim + 1) = TempBuildOutBottom3Dim(BuildItem)
-                                If FourthExists Then FourthArray(BuildItem - StoreIndex + CenterBuildRow2Dim + 1) = TempBuildOutBottom4Dim(BuildItem)
-                                If FifthExists Then FifthArray(BuildItem - StoreIndex + CenterBuildRow2Dim + 1) = TempBuildOutBottom5Dim(BuildItem)
+                                ' LongestRunEnd - StoreIndex.
+                                SortArray(BuildItem - StoreIndex + LongestRunEnd + 1) = TempBuildOutBottom1Dim(BuildItem)
+                                If SecondExists Then SecondArray(BuildItem - StoreIndex + LongestRunEnd + 1) = TempBuildOutBottom2Dim(BuildItem)
+                                If ThirdExists Then ThirdArray(BuildItem - StoreIndex + LongestRunEnd + 1) = TempBuildOutBottom3Dim(BuildItem)
+                                If FourthExists Then FourthArray(BuildItem - StoreIndex + LongestRunEnd + 1) = TempBuildOutBottom4Dim(BuildItem)
+                                If FifthExists Then FifthArray(BuildItem - StoreIndex + LongestRunEnd + 1) = TempBuildOutBottom5Dim(BuildItem)
                             Next
                         End If
                     End If
