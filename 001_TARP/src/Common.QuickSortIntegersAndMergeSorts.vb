@@ -262,14 +262,14 @@ ErrHandler:
                 Dim i As Long
                 Dim BestFirst As Integer
                 Dim BestLast As Integer
-                Dim BestMatch As Integer
-                Dim TestForLargeMatch As Integer
+                Dim CurrentRunEnd As Integer
+                Dim CurrentRunStart As Integer
                 Dim BestMatchString As String
 
                 BestFirst = 0
                 BestLast = 0
-                TestForLargeMatch = First
-                BestMatch = First
+                CurrentRunStart = First
+                CurrentRunEnd = First
                 ' Groups are keyed by the text before the first ".", or the whole element when it
                 ' has none. Every element in the range must be non-null. The error handler is
                 ' not armed yet, so an exception here reaches the caller.
@@ -278,22 +278,22 @@ ErrHandler:
                 ' BestFirst..BestLast marks it.
                 For i = First + 1 To Last
                     If BestMatchString = SortArray(i).Split("."c)(0) Then
-                        BestMatch = BestMatch + 1
+                        CurrentRunEnd = CurrentRunEnd + 1
                     Else
                         ' Run lengths are compared with a strict ">", so on a tie the earlier run
                         ' is kept.
-                        If BestMatch - TestForLargeMatch > BestLast - BestFirst Then
-                            BestFirst = TestForLargeMatch
-                            BestLast = BestMatch
+                        If CurrentRunEnd - CurrentRunStart > BestLast - BestFirst Then
+                            BestFirst = CurrentRunStart
+                            BestLast = CurrentRunEnd
                         End If
                         BestMatchString = SortArray(i).Split("."c)(0)
-                        TestForLargeMatch = i
-                        BestMatch = i
+                        CurrentRunStart = i
+                        CurrentRunEnd = i
                     End If
                 Next
-                If BestMatch - TestForLargeMatch > BestLast - BestFirst Then
-                    BestFirst = TestForLargeMatch
-                    BestLast = BestMatch
+                If CurrentRunEnd - CurrentRunStart > BestLast - BestFirst Then
+                    BestFirst = CurrentRunStart
+                    BestLast = CurrentRunEnd
                 End If
 
                 ' A run covering the whole range skips the shortcut and falls through to the
