@@ -239,7 +239,7 @@ Partial Public Class tarpSession
             End Function
 
             Sub MakeCondLinks()
-                Dim NodeTimeIndex As Integer
+                Dim RiskSubmodelIndex As Integer
                 Dim CondTimeIndex As Integer
                 Dim bCondJIsReversed As Boolean = False
                 Dim ErrorFound As Boolean = False
@@ -315,14 +315,14 @@ Partial Public Class tarpSession
                                     RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                     RiskSubmodelCount += 1
                                 Else
-                                    For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                        If RiskSubmodels(NodeTimeIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
+                                    For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                        If RiskSubmodels(RiskSubmodelIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
                                     Next
                                     ' A VB For loop that runs to its end leaves the counter one
-                                    ' past the last value. NodeTimeIndex equals RiskSubmodelCount
+                                    ' past the last value. RiskSubmodelIndex equals RiskSubmodelCount
                                     ' only when no entry matched and Exit For was not taken, so
                                     ' the submodel is new and is appended.
-                                    If NodeTimeIndex = RiskSubmodelCount Then
+                                    If RiskSubmodelIndex = RiskSubmodelCount Then
                                         RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                         RiskSubmodelCount += 1
                                     End If
@@ -343,10 +343,10 @@ Partial Public Class tarpSession
                                     RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                     RiskSubmodelCount += 1
                                 Else
-                                    For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                        If RiskSubmodels(NodeTimeIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
+                                    For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                        If RiskSubmodels(RiskSubmodelIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
                                     Next
-                                    If NodeTimeIndex = RiskSubmodelCount Then
+                                    If RiskSubmodelIndex = RiskSubmodelCount Then
                                         RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                         RiskSubmodelCount += 1
                                     End If
@@ -411,10 +411,10 @@ Partial Public Class tarpSession
                                     RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                     RiskSubmodelCount += 1
                                 Else
-                                    For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                        If RiskSubmodels(NodeTimeIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
+                                    For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                        If RiskSubmodels(RiskSubmodelIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
                                     Next
-                                    If NodeTimeIndex = RiskSubmodelCount Then
+                                    If RiskSubmodelIndex = RiskSubmodelCount Then
                                         RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                         RiskSubmodelCount += 1
                                     End If
@@ -433,10 +433,10 @@ Partial Public Class tarpSession
                                     RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                     RiskSubmodelCount += 1
                                 Else
-                                    For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                        If RiskSubmodels(NodeTimeIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
+                                    For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                        If RiskSubmodels(RiskSubmodelIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
                                     Next
-                                    If NodeTimeIndex = RiskSubmodelCount Then
+                                    If RiskSubmodelIndex = RiskSubmodelCount Then
                                         RiskSubmodels(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
                                         RiskSubmodelCount += 1
                                     End If
@@ -473,10 +473,10 @@ Partial Public Class tarpSession
                             ' recorded them. RiskSubmodels grows by one slot each time, so every
                             ' submodel appears once in the warning.
                             For CondTimeIndex = 0 To RiskSubmodelsPt2.GetUpperBound(0)
-                                For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                    If RiskSubmodels(NodeTimeIndex) = RiskSubmodelsPt2(CondTimeIndex) Then Exit For
+                                For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                    If RiskSubmodels(RiskSubmodelIndex) = RiskSubmodelsPt2(CondTimeIndex) Then Exit For
                                 Next
-                                If NodeTimeIndex = RiskSubmodelCount Then
+                                If RiskSubmodelIndex = RiskSubmodelCount Then
                                     ReDim Preserve RiskSubmodels(RiskSubmodelCount)
                                     RiskSubmodels(RiskSubmodelCount) = RiskSubmodelsPt2(CondTimeIndex)
                                     RiskSubmodelCount += 1
@@ -484,8 +484,8 @@ Partial Public Class tarpSession
                             Next
 
                         End If
-                        For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                            ErrorMsg = ErrorMsg & RiskSubmodels(NodeTimeIndex) & vbCrLf
+                        For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                            ErrorMsg = ErrorMsg & RiskSubmodels(RiskSubmodelIndex) & vbCrLf
                         Next
                         ' Lists one submodel per line. MsgBox blocks this method until the analyst
                         ' closes the box.
