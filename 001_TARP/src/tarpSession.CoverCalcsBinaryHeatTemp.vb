@@ -502,8 +502,8 @@ Partial Public Class tarpSession
             ''' applies. It reports no progress.
             ''' </summary>
             Sub MakeCondLinksPt2()
-                Dim NodeTimeIndex As Integer
-                Dim CondTimeIndex As Integer
+                Dim RiskSubmodelIndex As Integer
+                Dim ConductorIndex As Integer
                 Dim bCondJIsReversed As Boolean = False
                 Dim ErrorFound As Boolean = False
                 Dim RiskSubmodelCount As Integer = 0
@@ -519,68 +519,68 @@ Partial Public Class tarpSession
                     End If
 
                     ' Starts one past the last conductor the main thread handles.
-                    For CondTimeIndex = (Int((.tmmConductors.Count - 1) / 2) + 1) To .tmmConductors.Count - 1
-                        CondNodeIMaster(CondTimeIndex) = .tmmConductors(CondTimeIndex).SubmodelI.Replace(".", "").Trim & "." & .tmmConductors(CondTimeIndex).NodeI.ToString.Replace("-", "")
-                        CondNodeICondIndex(CondTimeIndex) = CondTimeIndex
+                    For ConductorIndex = (Int((.tmmConductors.Count - 1) / 2) + 1) To .tmmConductors.Count - 1
+                        CondNodeIMaster(ConductorIndex) = .tmmConductors(ConductorIndex).SubmodelI.Replace(".", "").Trim & "." & .tmmConductors(ConductorIndex).NodeI.ToString.Replace("-", "")
+                        CondNodeICondIndex(ConductorIndex) = ConductorIndex
                         If bCondJIsReversed = True Then
-                            CondNodeJMaster(.tmmConductors(CondTimeIndex).IndexForNodeJ) = .tmmConductors(CondTimeIndex).SubmodelJ.Replace(".", "").Trim & "." & .tmmConductors(CondTimeIndex).NodeJ.ToString.Replace("-", "")
-                            CondNodeJCondIndex(.tmmConductors(CondTimeIndex).IndexForNodeJ) = CondTimeIndex
+                            CondNodeJMaster(.tmmConductors(ConductorIndex).IndexForNodeJ) = .tmmConductors(ConductorIndex).SubmodelJ.Replace(".", "").Trim & "." & .tmmConductors(ConductorIndex).NodeJ.ToString.Replace("-", "")
+                            CondNodeJCondIndex(.tmmConductors(ConductorIndex).IndexForNodeJ) = ConductorIndex
                         Else
-                            CondNodeJMaster(CondTimeIndex) = .tmmConductors(CondTimeIndex).SubmodelJ.Replace(".", "").Trim & "." & .tmmConductors(CondTimeIndex).NodeJ.ToString.Replace("-", "")
-                            CondNodeJCondIndex(CondTimeIndex) = CondTimeIndex
+                            CondNodeJMaster(ConductorIndex) = .tmmConductors(ConductorIndex).SubmodelJ.Replace(".", "").Trim & "." & .tmmConductors(ConductorIndex).NodeJ.ToString.Replace("-", "")
+                            CondNodeJCondIndex(ConductorIndex) = ConductorIndex
                         End If
 
-                        CondLinks(CondTimeIndex).CondNo = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim & "." & .tmmConductors(CondTimeIndex).CondNo.ToString
-                        CondLinks(CondTimeIndex).NodeIIndex = Temps.GetNodeIndex(CondNodeIMaster(CondTimeIndex).Replace("-", ""))
-                        If CondLinks(CondTimeIndex).NodeIIndex = -1 Then
+                        CondLinks(ConductorIndex).CondNo = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim & "." & .tmmConductors(ConductorIndex).CondNo.ToString
+                        CondLinks(ConductorIndex).NodeIIndex = Temps.GetNodeIndex(CondNodeIMaster(ConductorIndex).Replace("-", ""))
+                        If CondLinks(ConductorIndex).NodeIIndex = -1 Then
                             ErrorFound = True
                             If RiskSubmodelCount = 0 Then
-                                RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
+                                RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim
                                 RiskSubmodelCount += 1
                             Else
-                                For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                    If RiskSubmodelsPt2(NodeTimeIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
+                                For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                    If RiskSubmodelsPt2(RiskSubmodelIndex) = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim Then Exit For
                                 Next
-                                If NodeTimeIndex = RiskSubmodelCount Then
-                                    RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
+                                If RiskSubmodelIndex = RiskSubmodelCount Then
+                                    RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim
                                     RiskSubmodelCount += 1
                                 End If
                             End If
                         End If
 
                         If bCondJIsReversed = True Then
-                            CondLinks(CondTimeIndex).NodeJIndex = Temps.GetNodeIndex(CondNodeJMaster(.tmmConductors(CondTimeIndex).IndexForNodeJ))
+                            CondLinks(ConductorIndex).NodeJIndex = Temps.GetNodeIndex(CondNodeJMaster(.tmmConductors(ConductorIndex).IndexForNodeJ))
                         Else
-                            CondLinks(CondTimeIndex).NodeJIndex = Temps.GetNodeIndex(CondNodeJMaster(CondTimeIndex).Replace("-", ""))
+                            CondLinks(ConductorIndex).NodeJIndex = Temps.GetNodeIndex(CondNodeJMaster(ConductorIndex).Replace("-", ""))
                         End If
-                        If CondLinks(CondTimeIndex).NodeJIndex = -1 Then
+                        If CondLinks(ConductorIndex).NodeJIndex = -1 Then
                             ErrorFound = True
                             If RiskSubmodelCount = 0 Then
-                                RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
+                                RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim
                                 RiskSubmodelCount += 1
                             Else
-                                For NodeTimeIndex = 0 To RiskSubmodelCount - 1
-                                    If RiskSubmodelsPt2(NodeTimeIndex) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim Then Exit For
+                                For RiskSubmodelIndex = 0 To RiskSubmodelCount - 1
+                                    If RiskSubmodelsPt2(RiskSubmodelIndex) = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim Then Exit For
                                 Next
-                                If NodeTimeIndex = RiskSubmodelCount Then
-                                    RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(CondTimeIndex).Submodel.Replace(".", "").Trim
+                                If RiskSubmodelIndex = RiskSubmodelCount Then
+                                    RiskSubmodelsPt2(RiskSubmodelCount) = .tmmConductors(ConductorIndex).Submodel.Replace(".", "").Trim
                                     RiskSubmodelCount += 1
                                 End If
                             End If
                         End If
-                        CondLinks(CondTimeIndex).CondIndex = Conds.GetNodeIndex(CondLinks(CondTimeIndex).CondNo.Replace("-", ""))
-                        If CondLinks(CondTimeIndex).CondIndex = -1 Then CondLinks(CondTimeIndex).CondIndex = Conds.GetNodeIndex(CondLinks(CondTimeIndex).CondNo.Replace(" ", ""))
-                        If .tmmConductors(CondTimeIndex).CondType = "L" Then
-                            CondLinks(CondTimeIndex).CondType = 0
-                            If .tmmConductors(CondTimeIndex).NodeI < 0 Then
-                                CondLinks(CondTimeIndex).CondType = 1
-                            ElseIf .tmmConductors(CondTimeIndex).NodeJ < 0 Then
-                                CondLinks(CondTimeIndex).CondType = 2
+                        CondLinks(ConductorIndex).CondIndex = Conds.GetNodeIndex(CondLinks(ConductorIndex).CondNo.Replace("-", ""))
+                        If CondLinks(ConductorIndex).CondIndex = -1 Then CondLinks(ConductorIndex).CondIndex = Conds.GetNodeIndex(CondLinks(ConductorIndex).CondNo.Replace(" ", ""))
+                        If .tmmConductors(ConductorIndex).CondType = "L" Then
+                            CondLinks(ConductorIndex).CondType = 0
+                            If .tmmConductors(ConductorIndex).NodeI < 0 Then
+                                CondLinks(ConductorIndex).CondType = 1
+                            ElseIf .tmmConductors(ConductorIndex).NodeJ < 0 Then
+                                CondLinks(ConductorIndex).CondType = 2
                             End If
-                        ElseIf .tmmConductors(CondTimeIndex).CondType = "R" Then
-                            CondLinks(CondTimeIndex).CondType = 5
-                        ElseIf .tmmConductors(CondTimeIndex).CondType = "Rk" Then
-                            CondLinks(CondTimeIndex).CondType = 10
+                        ElseIf .tmmConductors(ConductorIndex).CondType = "R" Then
+                            CondLinks(ConductorIndex).CondType = 5
+                        ElseIf .tmmConductors(ConductorIndex).CondType = "Rk" Then
+                            CondLinks(ConductorIndex).CondType = 10
                         End If
 
                     Next
