@@ -257,53 +257,53 @@ Partial Public Class tarpSession
                                                 ' Values below -9000 are passed through without
                                                 ' conversion in value mode. In formula mode the
                                                 ' matching cell gets "* 0" instead.
-                                                If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j))).Trim
+                                                If GetDataPoint(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j)).Trim
                                                 Else
                                                     ' Temperature gets a scale and an offset. For
                                                     ' example, a raw 100 with scale 1.8 and offset 32 is
                                                     ' written as "=212".
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "DT" Then
-                                                If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j))).Trim
+                                                If GetDataPoint(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j)).Trim
                                                 Else
                                                     ' A difference gets only the scale and never the
                                                     ' offset, so a step of 10 with scale 1.8 becomes 18.
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "DT/DT" Then
-                                                If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j))).Trim
+                                                If GetDataPoint(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j)).Trim
                                                 Else
                                                     ' A rate is also divided by the time factor, so the
                                                     ' result stays consistent with the converted time
                                                     ' header.
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "Q" Or SourceParameter = "DQ" Then
-                                                If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j))).Trim
+                                                If GetDataPoint(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "DQ/DT" Then
-                                                If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j))).Trim
+                                                If GetDataPoint(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "Q""" Then
-                                                If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j))).Trim
+                                                If GetDataPoint(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "G" Then
@@ -312,68 +312,68 @@ Partial Public Class tarpSession
                                                 ' with Param1, and "R" uses table 3 with Param2. Any
                                                 ' other type appends nothing for this cell.
                                                 If NodeTypeList(i) = "L" Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(4, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(4, ConvertParam1From, ConvertParam1To, 0)).Trim
 
                                                 ElseIf NodeTypeList(i) = "R" Then
-                                                    cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(3, ConvertParam2From, ConvertParam2To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(3, ConvertParam2From, ConvertParam2To, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "C" Then
                                                 ' Unlike the other parameters, "C" has no sentinel
                                                 ' check, so every value is scaled.
-                                                cmdtext &= ",=" & CStr(CSng(GetDataPoint(NodeIndex, j)) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                cmdtext &= ",=" & CStr(GetDataPoint(NodeIndex, j) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)).Trim
 
                                             End If
                                         Else
                                             If SourceParameter = "T" Then
-                                                If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j))).Trim
+                                                If GetDataPointD(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) + ConversionArray(1, ConvertParam1From, ConvertParam1To, 1)).Trim
                                                 End If
                                             ElseIf SourceParameter = "DT" Then
-                                                If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j))).Trim
+                                                If GetDataPointD(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
                                             ElseIf SourceParameter = "DT/DT" Then
-                                                If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j))).Trim
+                                                If GetDataPointD(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
                                                 End If
                                             ElseIf SourceParameter = "Q" Or SourceParameter = "DQ" Then
-                                                If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j))).Trim
+                                                If GetDataPointD(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
                                             ElseIf SourceParameter = "DQ/DT" Then
-                                                If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j))).Trim
+                                                If GetDataPointD(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "Q""" Then
-                                                If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j))).Trim
+                                                If GetDataPointD(NodeIndex, j) < -9000 Then
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j)).Trim
                                                 Else
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) / ConversionArray(3, ConvertParam1From, ConvertParam1To, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "G" Then
 
                                                 If NodeTypeList(i) = "L" Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(4, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(4, ConvertParam1From, ConvertParam1To, 0)).Trim
 
                                                 ElseIf NodeTypeList(i) = "R" Then
-                                                    cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(3, ConvertParam2From, ConvertParam2To, 0)).Trim
+                                                    cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(3, ConvertParam2From, ConvertParam2To, 0)).Trim
                                                 End If
 
                                             ElseIf SourceParameter = "C" Then
-                                                cmdtext &= ",=" & CStr(CDbl(GetDataPointD(NodeIndex, j)) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)).Trim
+                                                cmdtext &= ",=" & CStr(GetDataPointD(NodeIndex, j) * ConversionArray(5, ConvertParam1From, ConvertParam1To, 0)).Trim
 
                                             End If
                                         End If
@@ -399,7 +399,7 @@ Partial Public Class tarpSession
                                         Else
                                             If SourceFormat <> "TMG" Then
                                                 If SourceParameter = "T" Then
-                                                    If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
+                                                    If GetDataPoint(NodeIndex, j) < -9000 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)
@@ -410,35 +410,35 @@ Partial Public Class tarpSession
                                                     ' In formula mode, the first timestep of a
                                                     ' difference or rate parameter is forced to zero by
                                                     ' "* 0".
-                                                    If CSng(GetDataPoint(NodeIndex, j)) < -9000 Or j = 0 Then
+                                                    If GetDataPoint(NodeIndex, j) < -9000 Or j = 0 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "DT/DT" Then
-                                                    If CSng(GetDataPoint(NodeIndex, j)) < -9000 Or j = 0 Then
+                                                    If GetDataPoint(NodeIndex, j) < -9000 Or j = 0 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) & " / " & ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "Q" Or SourceParameter = "DQ" Then
-                                                    If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
+                                                    If GetDataPoint(NodeIndex, j) < -9000 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "DQ/DT" Then
-                                                    If CSng(GetDataPoint(NodeIndex, j)) < -9000 Or j = 0 Then
+                                                    If GetDataPoint(NodeIndex, j) < -9000 Or j = 0 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) & " / " & ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "Q""" Then
-                                                    If CSng(GetDataPoint(NodeIndex, j)) < -9000 Then
+                                                    If GetDataPoint(NodeIndex, j) < -9000 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
@@ -460,7 +460,7 @@ Partial Public Class tarpSession
                                                 End If
                                             ElseIf SourceFormat = "TMG" Then
                                                 If SourceParameter = "T" Then
-                                                    If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
+                                                    If GetDataPointD(NodeIndex, j) < -9000 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)
@@ -468,35 +468,35 @@ Partial Public Class tarpSession
                                                     End If
 
                                                 ElseIf SourceParameter = "DT" Then
-                                                    If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Or j = 0 Then
+                                                    If GetDataPointD(NodeIndex, j) < -9000 Or j = 0 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(1, ConvertParam1From, ConvertParam1To, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "DT/DT" Then
-                                                    If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Or j = 0 Then
+                                                    If GetDataPointD(NodeIndex, j) < -9000 Or j = 0 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(1, ConvertParam1From, ConvertParam1To, 0) & " / " & ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "Q" Or SourceParameter = "DQ" Then
-                                                    If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
+                                                    If GetDataPointD(NodeIndex, j) < -9000 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "DQ/DT" Then
-                                                    If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Or j = 0 Then
+                                                    If GetDataPointD(NodeIndex, j) < -9000 Or j = 0 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(2, ConvertParam1From, ConvertParam1To, 0) & " / " & ConversionArray(0, ConvertTimeFrom, ConvertTimeTo, 0)
                                                     End If
 
                                                 ElseIf SourceParameter = "Q""" Then
-                                                    If CDbl(GetDataPointD(NodeIndex, j)) < -9000 Then
+                                                    If GetDataPointD(NodeIndex, j) < -9000 Then
                                                         cmdtext &= "* 0"
                                                     Else
                                                         cmdtext &= " * " & ConversionArray(2, ConvertParam1From, ConvertParam1To, 0)
