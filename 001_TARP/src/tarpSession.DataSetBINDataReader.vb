@@ -36,7 +36,7 @@ Partial Public Class tarpSession
                 Dim j As Integer
                 Dim Marker As Byte
                 ' Counts bytes consumed so far. Used only for progress.
-                Dim BytesWritten As Long
+                Dim BytesRead As Long
                 Dim TimeStepsSingle() As Single
                 Dim TimeStepsDouble() As Double
                 Dim ConstantDataSingle() As Single
@@ -158,14 +158,14 @@ Partial Public Class tarpSession
                 End If
 
                 ' ItemCount estimates the block size in bytes, used only as the 100% mark for
-                ' progress. BytesWritten counts toward it from the header size.
+                ' progress. BytesRead counts toward it from the header size.
                 If (FileTypeCode = 4) Or (FileTypeCode = 5) Then
                     ItemCount = 14
                 Else
                     ItemCount = 13
                 End If
 
-                BytesWritten = ItemCount
+                BytesRead = ItemCount
                 If FileTypeCode < 2 Then
                     ' Names are counted at a fixed 9 or 258 bytes each, not their real length, so
                     ' the percentage is approximate. Types 6 and above add nothing for names.
@@ -200,13 +200,13 @@ Partial Public Class tarpSession
                     NodeNames(i - 1) = BinReader.ReadString()
 
                     If FileTypeCode < 2 Then
-                        BytesWritten = BytesWritten + 9
+                        BytesRead = BytesRead + 9
                     ElseIf FileTypeCode < 6 Then 'Files 2, 3, 4, 5
-                        BytesWritten = BytesWritten + 258
+                        BytesRead = BytesRead + 258
                     End If
 
                     If FormOutput Then
-                        If ((BytesWritten * 100) / ItemCount) > Marker + percent Then
+                        If ((BytesRead * 100) / ItemCount) > Marker + percent Then
                             Marker = Marker + percent
                             Progress.Value = Marker
                             Progress.Refresh()
@@ -234,23 +234,23 @@ Partial Public Class tarpSession
                         'Version 1st array index is an int16 while everything else is an int32 (extra 2 tmg bytes and Flags are in varying array now)
                         ConstantNodeNameIndexes(i) = BinReader.ReadInt16()
                         ConstantNodeSubIndexes(i) = BinReader.ReadInt32()
-                        BytesWritten = BytesWritten + 6
+                        BytesRead = BytesRead + 6
                     Else
                         'All other versions array 1st index is byte and the rest are int32
                         ConstantNodeNameIndexes(i) = BinReader.ReadByte()
                         ConstantNodeSubIndexes(i) = BinReader.ReadInt32()
-                        BytesWritten = BytesWritten + 5
+                        BytesRead = BytesRead + 5
                     End If
 
                     ' For Sink data, the weighting directly follows each index entry, so this read
                     ' must stay between index entries.
                     If SourceParameter = "Sink" Then
                         NodeWeighting(i - 1) = BinReader.ReadSingle()
-                        BytesWritten = BytesWritten + 4
+                        BytesRead = BytesRead + 4
                     End If
 
                     If FormOutput Then
-                        If ((BytesWritten * 100) / ItemCount) > Marker + percent Then
+                        If ((BytesRead * 100) / ItemCount) > Marker + percent Then
                             Marker = Marker + percent
                             Progress.Value = Marker
                             Progress.Refresh()
@@ -275,21 +275,21 @@ Partial Public Class tarpSession
                         'Version 1st array index is an int16 while everything else is an int32 (extra 2 tmg bytes and Flags are in varying array now)
                         VaryingNodeNameIndexes(i) = BinReader.ReadInt16()
                         VaryingNodeSubIndexes(i) = BinReader.ReadInt32()
-                        BytesWritten = BytesWritten + 6
+                        BytesRead = BytesRead + 6
                     Else
                         'All other versions array 1st index is byte and the rest are int32
                         VaryingNodeNameIndexes(i) = BinReader.ReadByte()
                         VaryingNodeSubIndexes(i) = BinReader.ReadInt32()
-                        BytesWritten = BytesWritten + 5
+                        BytesRead = BytesRead + 5
                     End If
 
                     If SourceParameter = "Sink" Then
                         NodeWeighting(i - 1 + noConstants) = BinReader.ReadSingle()
-                        BytesWritten = BytesWritten + 4
+                        BytesRead = BytesRead + 4
                     End If
 
                     If FormOutput Then
-                        If ((BytesWritten * 100) / ItemCount) > Marker + percent Then
+                        If ((BytesRead * 100) / ItemCount) > Marker + percent Then
                             Marker = Marker + percent
                             Progress.Value = Marker
 
@@ -315,11 +315,11 @@ Partial Public Class tarpSession
                 ' Constants are stored only once.
                 If (FileTypeCode = 0) Or (FileTypeCode = 2) Or (FileTypeCode = 4) Then
                     TimeStepsSingle(0) = BinReader.ReadSingle()
-                    BytesWritten = BytesWritten + 4
+                    BytesRead = BytesRead + 4
                 Else
                     If (FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5) Then
                         TimeStepsDouble(0) = BinReader.ReadDouble()
-                        BytesWritten = BytesWritten + 8
+                        BytesRead = BytesRead + 8
                     End If
                 End If
 
@@ -327,20 +327,20 @@ Partial Public Class tarpSession
                 For i = 1 To noConstants + noVaryings
                     If ((FileTypeCode = 0) Or (FileTypeCode = 2) Or (FileTypeCode = 4)) And i <= noConstants Then
                         ConstantDataSingle(i) = BinReader.ReadSingle()
-                        BytesWritten = BytesWritten + 4
+                        BytesRead = BytesRead + 4
                     ElseIf ((FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5)) And i <= noConstants Then
                         ConstantDataDouble(i) = BinReader.ReadDouble()
-                        BytesWritten = BytesWritten + 8
+                        BytesRead = BytesRead + 8
                     ElseIf ((FileTypeCode = 0) Or (FileTypeCode = 2) Or (FileTypeCode = 4)) And i > noConstants Then
                         VaryingDataSingle(i - noConstants, 0) = BinReader.ReadSingle()
-                        BytesWritten = BytesWritten + 4
+                        BytesRead = BytesRead + 4
                     ElseIf ((FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5)) And i > noConstants Then
                         VaryingDataDouble(i - noConstants, 0) = BinReader.ReadDouble()
-                        BytesWritten = BytesWritten + 8
+                        BytesRead = BytesRead + 8
                     End If
 
                     If FormOutput Then
-                        If ((BytesWritten * 100) / ItemCount) > Marker + percent Then
+                        If ((BytesRead * 100) / ItemCount) > Marker + percent Then
                             Marker = Marker + percent
                             Progress.Value = Marker
                             Progress.Refresh()
@@ -362,23 +362,23 @@ Partial Public Class tarpSession
                 For i = 1 To noTimeStepsInFile - 1
                     If (FileTypeCode = 0) Or (FileTypeCode = 2) Or (FileTypeCode = 4) Then
                         TimeStepsSingle(i) = BinReader.ReadSingle()
-                        BytesWritten = BytesWritten + 4
+                        BytesRead = BytesRead + 4
                     ElseIf (FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5) Then
                         TimeStepsDouble(i) = BinReader.ReadDouble()
-                        BytesWritten = BytesWritten + 8
+                        BytesRead = BytesRead + 8
                     End If
 
                     For j = 1 To noVaryings
                         If (FileTypeCode = 0) Or (FileTypeCode = 2) Or (FileTypeCode = 4) Then
                             VaryingDataSingle(j, i) = BinReader.ReadSingle()
-                            BytesWritten = BytesWritten + 4
+                            BytesRead = BytesRead + 4
                         ElseIf (FileTypeCode = 1) Or (FileTypeCode = 3) Or (FileTypeCode = 5) Then
                             VaryingDataDouble(j, i) = BinReader.ReadDouble()
-                            BytesWritten = BytesWritten + 8
+                            BytesRead = BytesRead + 8
                         End If
 
                         If FormOutput Then
-                            If ((BytesWritten * 100) / ItemCount) > Marker + percent Then
+                            If ((BytesRead * 100) / ItemCount) > Marker + percent Then
                                 Marker = Marker + percent
                                 Progress.Value = Marker
                                 Progress.Refresh()
