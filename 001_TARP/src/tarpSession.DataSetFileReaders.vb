@@ -20,7 +20,7 @@ Namespace TARP
 
                     Dim i%, j%
                     Dim NodeTypeI As Byte
-                    Dim NodeName$, NodeNameLOI$, LastNodeName$
+                    Dim SubmodelHeaderName$, SubmodelHeaderNameCopy$, LastNodeName$
                     Dim GlobalNodeCounter&
                     Dim NonConvergedSolutions$
                     Dim ParsedString$()
@@ -40,7 +40,7 @@ Namespace TARP
                     Dim CurrentSearchCharacter$
                     Dim DataNext As Boolean
                     Dim TestString$, LastString$
-                    Dim DataGrid%
+                    Dim NextSubmodelSlot%
                     Dim TimerStart&, TimerEnd&
                     Dim Tiempo As Long = Now.Ticks
                     Dim VSPseudoTime$ = "-99999.0"
@@ -142,7 +142,7 @@ Namespace TARP
                     RedimTime += (TimerEnd - TimerStart)
                     ' Slot 0 is a placeholder with an empty name, and real submodels start at slot
                     ' 1. Later loops skip IDs for any slot whose name is "".
-                    DataGrid = 1
+                    NextSubmodelSlot = 1
                     Submodels(0) = New SubmodelData
                     Submodels(0).SubmodelName = ""
                     DataNext = True
@@ -238,38 +238,38 @@ NotANewDataSet:
                                 ' The switch to a new submodel slot waits for the first matching
                                 ' data line after a SUBMODEL NAME header or a new timestep. A
                                 ' submodel with no matching data lines therefore gets no slot.
-                                If LastNodeName <> NodeNameLOI And DataState = CurrentSearchCharacter Then
+                                If LastNodeName <> SubmodelHeaderNameCopy And DataState = CurrentSearchCharacter Then
                                     ' During the first block, shrink the previous submodel's
                                     ' arrays to the IDs actually read. For example, 250 IDs read
                                     ' into 1001 slots leaves an upper bound of 249.
-                                    If NoTimesteps = 1 And DataGrid > 1 Then
+                                    If NoTimesteps = 1 And NextSubmodelSlot > 1 Then
                                         TimerStart = Now.Ticks
-                                        ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter - 1)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter - 1)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter - 1))
+                                        ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter - 1)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter - 1)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter - 1))
                                         TimerEnd = Now.Ticks
                                         RedimTime += (TimerEnd - TimerStart)
                                     End If
-                                    LastNodeName = NodeNameLOI
+                                    LastNodeName = SubmodelHeaderNameCopy
                                     ' A header with the first submodel's name marks the start of
-                                    ' the next output block. DataGrid goes back to 2 so slot 1
+                                    ' the next output block. NextSubmodelSlot goes back to 2 so slot 1
                                     ' takes the data. After that each new submodel only advances
-                                    ' DataGrid, so later blocks must list submodels in the same
+                                    ' NextSubmodelSlot, so later blocks must list submodels in the same
                                     ' order as the first block or values land in the wrong slot.
-                                    If Not IsNothing(Submodels(1)) AndAlso NodeNameLOI = Submodels(1).SubmodelName Then
+                                    If Not IsNothing(Submodels(1)) AndAlso SubmodelHeaderNameCopy = Submodels(1).SubmodelName Then
                                         ' During the first block a submodel's arrays are trimmed
                                         ' only when the next submodel starts. The last submodel of
                                         ' that block is therefore trimmed here, when the second
                                         ' block begins.
                                         If NoTimesteps = 2 Then
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter - 1)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter - 1)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter - 1))
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter - 1)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter - 1)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter - 1))
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
                                         End If
-                                        DataGrid = 2
+                                        NextSubmodelSlot = 2
                                         GlobalNodeCounter = 0
                                     Else
                                         GlobalNodeCounter = 0
-                                        If DataGrid > Submodels.GetUpperBound(0) Then
+                                        If NextSubmodelSlot > Submodels.GetUpperBound(0) Then
                                             TimerStart = Now.Ticks
                                             ReDim Preserve Submodels(Submodels.GetUpperBound(0) + 100)
                                             TimerEnd = Now.Ticks
@@ -278,9 +278,9 @@ NotANewDataSet:
                                         ' Submodel slots are created only during the first
                                         ' timestep; later blocks reuse them.
                                         If NoTimesteps = 1 Then
-                                            Submodels(DataGrid) = New SubmodelData
-                                            With Submodels(DataGrid)
-                                                .SubmodelName = NodeName
+                                            Submodels(NextSubmodelSlot) = New SubmodelData
+                                            With Submodels(NextSubmodelSlot)
+                                                .SubmodelName = SubmodelHeaderName
                                                 ' Parameters starting with "G" begin with 10001
                                                 ' slots per list, all others with 1001.
                                                 If SourceParameter.Substring(0, 1) = "G" Then
@@ -302,8 +302,8 @@ NotANewDataSet:
                                                 .NoVaryingIDs = 0
                                             End With
                                         End If
-                                        ' The slot being filled is always DataGrid - 1.
-                                        DataGrid += 1
+                                        ' The slot being filled is always NextSubmodelSlot - 1.
+                                        NextSubmodelSlot += 1
                                         GlobalNodeCounter = 0
                                     End If
                                 End If
@@ -327,42 +327,42 @@ NotANewDataSet:
                                     End If
                                 End If
 
-                                If DataGrid > 1 Then
+                                If NextSubmodelSlot > 1 Then
                                     ' Capacity is checked once per line against all IDs on that
                                     ' line, which is enough because the loop writes only
                                     ' NodeCounter - 1 entries. The step size matches the current
                                     ' size. Example: upper bound 1000, GlobalNodeCounter 995 and
                                     ' NodeCounter 10 gives 1005 > 1000, so the arrays grow to
                                     ' upper bound 1995. Below 1000 the upper bound is set to 1000.
-                                    If GlobalNodeCounter + NodeCounter > Submodels(DataGrid - 1).IDList.GetUpperBound(0) Then
-                                        If Submodels(DataGrid - 1).IDList.GetUpperBound(0) >= 10000000 Then
+                                    If GlobalNodeCounter + NodeCounter > Submodels(NextSubmodelSlot - 1).IDList.GetUpperBound(0) Then
+                                        If Submodels(NextSubmodelSlot - 1).IDList.GetUpperBound(0) >= 10000000 Then
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter + 10000000)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter + 10000000)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter + 10000000))
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter + 10000000)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter + 10000000)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter + 10000000))
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
-                                        ElseIf Submodels(DataGrid - 1).IDList.GetUpperBound(0) >= 1000000 Then
+                                        ElseIf Submodels(NextSubmodelSlot - 1).IDList.GetUpperBound(0) >= 1000000 Then
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter + 1000000)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter + 1000000)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter + 1000000))
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter + 1000000)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter + 1000000)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter + 1000000))
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
-                                        ElseIf Submodels(DataGrid - 1).IDList.GetUpperBound(0) >= 100000 Then
+                                        ElseIf Submodels(NextSubmodelSlot - 1).IDList.GetUpperBound(0) >= 100000 Then
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter + 100000)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter + 100000)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter + 100000))
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter + 100000)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter + 100000)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter + 100000))
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
-                                        ElseIf Submodels(DataGrid - 1).IDList.GetUpperBound(0) >= 10000 Then
+                                        ElseIf Submodels(NextSubmodelSlot - 1).IDList.GetUpperBound(0) >= 10000 Then
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter + 10000)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter + 10000)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter + 10000))
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter + 10000)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter + 10000)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter + 10000))
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
-                                        ElseIf Submodels(DataGrid - 1).IDList.GetUpperBound(0) >= 1000 Then
+                                        ElseIf Submodels(NextSubmodelSlot - 1).IDList.GetUpperBound(0) >= 1000 Then
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(CInt(GlobalNodeCounter + 1000)), Submodels(DataGrid - 1).IDIndexList(CInt(GlobalNodeCounter + 1000)), Submodels(DataGrid - 1).DataList(CInt(GlobalNodeCounter + 1000))
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(CInt(GlobalNodeCounter + 1000)), Submodels(NextSubmodelSlot - 1).IDIndexList(CInt(GlobalNodeCounter + 1000)), Submodels(NextSubmodelSlot - 1).DataList(CInt(GlobalNodeCounter + 1000))
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
                                         Else
                                             TimerStart = Now.Ticks
-                                            ReDim Preserve Submodels(DataGrid - 1).IDList(1000), Submodels(DataGrid - 1).IDIndexList(1000), Submodels(DataGrid - 1).DataList(1000)
+                                            ReDim Preserve Submodels(NextSubmodelSlot - 1).IDList(1000), Submodels(NextSubmodelSlot - 1).IDIndexList(1000), Submodels(NextSubmodelSlot - 1).DataList(1000)
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
                                         End If
@@ -371,21 +371,21 @@ NotANewDataSet:
                                 'Dimension each data point as a data object, if it doesn't exist
                                 For i = 1 To NodeCounter - 1
                                     'Find new nodes in submodel
-                                    Submodels(DataGrid - 1).IDList(GlobalNodeCounter) = CStr(CInt(ParsedString(i).Substring(0, ParsedString(i).IndexOf("=")).Trim))
+                                    Submodels(NextSubmodelSlot - 1).IDList(GlobalNodeCounter) = CStr(CInt(ParsedString(i).Substring(0, ParsedString(i).IndexOf("=")).Trim))
                                     ' IDIndexList records each ID's position in DataList before
                                     ' any sort.
-                                    Submodels(DataGrid - 1).IDIndexList(GlobalNodeCounter) = CStr(GlobalNodeCounter)
+                                    Submodels(NextSubmodelSlot - 1).IDIndexList(GlobalNodeCounter) = CStr(GlobalNodeCounter)
                                     DataValue = CSng(ParsedString(i).Substring(ParsedString(i).IndexOf("=") + 1).Trim)
 
                                     If NoTimesteps = 1 Then
-                                        Submodels(DataGrid - 1).DataList(GlobalNodeCounter) = New SubmodelData.Data
-                                        Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue
-                                        Submodels(DataGrid - 1).DataList(GlobalNodeCounter).IDType = NodeTypeI
+                                        Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter) = New SubmodelData.Data
+                                        Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).ConstantData = DataValue
+                                        Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).IDType = NodeTypeI
                                     ElseIf DataToGet = ValidData.AllData Then
                                         'Fill in new timestep(s)
-                                        If Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue AndAlso IsNothing(Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData) Then
-                                        ElseIf Not Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData = DataValue And
-                                               IsNothing(Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData) Then
+                                        If Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).ConstantData = DataValue AndAlso IsNothing(Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData) Then
+                                        ElseIf Not Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).ConstantData = DataValue And
+                                               IsNothing(Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData) Then
                                             ' NoTimesteps has already been incremented for this
                                             ' block, so this block's value goes to index
                                             ' NoTimesteps and all earlier indexes are back-filled
@@ -394,24 +394,24 @@ NotANewDataSet:
                                             ' puts the new value at 3, and leaves 104 as the upper
                                             ' bound.
                                             TimerStart = Now.Ticks
-                                            ReDim Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps + 100)
+                                            ReDim Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps + 100)
                                             TimerEnd = Now.Ticks
                                             RedimTime += (TimerEnd - TimerStart)
                                             For j = 0 To NoTimesteps
-                                                Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData(j) = Submodels(DataGrid - 1).DataList(GlobalNodeCounter).ConstantData
+                                                Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData(j) = Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).ConstantData
                                             Next
                                             'set the value to the non-constant value in the correct timestep
-                                            Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps) = DataValue
+                                            Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps) = DataValue
                                         Else
                                             ' Grow in steps of 100 once the current timestep index
                                             ' passes the upper bound.
-                                            If NoTimesteps > Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData.GetUpperBound(0) Then
+                                            If NoTimesteps > Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData.GetUpperBound(0) Then
                                                 TimerStart = Now.Ticks
-                                                ReDim Preserve Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps + 100)
+                                                ReDim Preserve Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps + 100)
                                                 TimerEnd = Now.Ticks
                                                 RedimTime += (TimerEnd - TimerStart)
                                             End If
-                                            Submodels(DataGrid - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps) = DataValue
+                                            Submodels(NextSubmodelSlot - 1).DataList(GlobalNodeCounter).VaryingData(NoTimesteps) = DataValue
                                         End If
                                     End If
                                     ' GlobalNodeCounter runs across all lines of one submodel and
@@ -423,8 +423,8 @@ NotANewDataSet:
                                 TimingString = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Found Submodel Name"
                                 If DebugDataset And Not IsNothing(tarpGlobals.LogStream) Then tarpGlobals.LogStream.Write(TimingString)
                                 'we have a new Submodel
-                                NodeName = TestString.Substring(TestString.IndexOf("=") + 1).Trim
-                                NodeNameLOI = NodeName
+                                SubmodelHeaderName = TestString.Substring(TestString.IndexOf("=") + 1).Trim
+                                SubmodelHeaderNameCopy = SubmodelHeaderName
                                 SubmodelDataTime += (Now.Ticks - TimerStart)
                             ElseIf (TestString.Length > 5 AndAlso TestString = "STDSTL") Or
                                    TestString = "FASTIC" Or TestString = "FWDBCK" Or
@@ -514,16 +514,16 @@ NotANewDataSet:
 
                                 If Common.IsNumericPlus(CStr(NumberofIterationsInteger)) AndAlso Common.IsNumericPlus(NumberofIterations) Then
                                     ' An iteration count equal to the limit is taken as not
-                                    ' converged. The message names NodeName, the most recent
+                                    ' converged. The message names SubmodelHeaderName, the most recent
                                     ' SUBMODEL NAME seen, and for transients the latest problem
                                     ' time.
                                     If CLng(NumberofIterations) = NumberofIterationsInteger Then
                                         If ProblemType = "TR" Then
-                                            NonConvergedSolutions = NonConvergedSolutions & vbNewLine & "Solution did not converge at " & VSSolution & " for Submodel " & NodeName
+                                            NonConvergedSolutions = NonConvergedSolutions & vbNewLine & "Solution did not converge at " & VSSolution & " for Submodel " & SubmodelHeaderName
                                         ElseIf ProblemType = "SS" Then
-                                            NonConvergedSolutions = NonConvergedSolutions & vbNewLine & "Solution did not converge at steady-state for Submodel " & NodeName
+                                            NonConvergedSolutions = NonConvergedSolutions & vbNewLine & "Solution did not converge at steady-state for Submodel " & SubmodelHeaderName
                                         ElseIf ProblemType = "Initial" Then
-                                            NonConvergedSolutions = NonConvergedSolutions & vbNewLine & "Solution did not converge at first timestep for Submodel " & NodeName
+                                            NonConvergedSolutions = NonConvergedSolutions & vbNewLine & "Solution did not converge at first timestep for Submodel " & SubmodelHeaderName
                                         End If
                                     End If
                                 End If
@@ -545,10 +545,10 @@ NotANewDataSet:
                     Loop
                     ThisStreamReader.Close()
                     OverallTime = Now.Ticks - OverallTime
-                    ' Drop unused capacity, keeping slots 0 to DataGrid - 1, including placeholder
+                    ' Drop unused capacity, keeping slots 0 to NextSubmodelSlot - 1, including placeholder
                     ' slot 0.
-                    ReDim Preserve Submodels(DataGrid - 1)
-                    ReDim SubmodelList(DataGrid - 1), SubmodelIndexes(DataGrid - 1)
+                    ReDim Preserve Submodels(NextSubmodelSlot - 1)
+                    ReDim SubmodelList(NextSubmodelSlot - 1), SubmodelIndexes(NextSubmodelSlot - 1)
                     If FormOutput Then Status.Panels(0).Text = SheetName & ":Sorting Nodes in Submodels..."
 
                     NoNodes = 0
