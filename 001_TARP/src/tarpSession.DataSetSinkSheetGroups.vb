@@ -20,8 +20,8 @@ Partial Public Class tarpSession
            Optional ByVal Status As System.Windows.Forms.StatusBar = Nothing,
            Optional ByVal Progress As System.Windows.Forms.ProgressBar = Nothing,
            Optional ByVal LeftColumnCount As Integer = 3)
-                Dim i, j, n, p, l, m, jj, jjj, NoSheetsInDataSet, DatasetOffset, PercentageAddition, PercentComplete, WorkbookIndex, t4offset,
-                    LeftColumnOffset, MinMaxColumnOffset, AdditionalOffset, Counter, LineCount, SSColumn, LastCyclestartColumn, LastCycleEndColumn As Int32
+                Dim i, j, n, p, l, m, jj, jjj, NoSheetsInDataSet, DatasetOffset, PercentageAddition, PercentComplete, WorkbookIndex, SheetIndex,
+                    LeftColumnOffset, NoNodeRowsOnSheet, AdditionalOffset, Counter, LineCount, SSColumn, LastCyclestartColumn, LastCycleEndColumn As Int32
                 Dim ParenLoc, NoLines, NodeLineCount, UnattachedGroupLookupOffset, NewLUGroupCount, PureLookupCount, LocGroupSum, BeginOffset, CalcFieldAddr As Int32
                 Dim CalcGroupsAndParams As tarpDataSetCollection.tarpDataSet.GroupAndParamCalculationWithArguments
                 Dim GroupCodeLine, NodeLookupList, GroupLine, FileLine, SinkFileName, BLSTextName, ParamData As String
@@ -127,7 +127,7 @@ Partial Public Class tarpSession
                 NoSheetsInDataSet = 1
 
 
-                For t4offset = 0 To NoSheetsInDataSet - 1
+                For SheetIndex = 0 To NoSheetsInDataSet - 1
 
                     WorkbookIndex = WorkbookIndex + 1
                     ' The backload key is the sheet name up to its last "_"; for example "ABC_Snk"
@@ -145,13 +145,13 @@ Partial Public Class tarpSession
                     ws = xlbook.Worksheets(Me.SheetName & IIf(WorkbookIndex = 1, "", WorkbookIndex).ToString)
                     ws.select()
 
-                    ' Number of node rows on this sheet. The last node row is MinMaxColumnOffset +
+                    ' Number of node rows on this sheet. The last node row is NoNodeRowsOnSheet +
                     ' AdditionalOffset, which is the bottom of every fill-down and every group
                     ' range below.
-                    MinMaxColumnOffset = NoOutputNodes Mod 65534
+                    NoNodeRowsOnSheet = NoOutputNodes Mod 65534
                     ' Every sheet of a multi-sheet data set except the last is taken as full, at
                     ' 65534 node rows.
-                    If NoSheetsInDataSet > 1 And WorkbookIndex <> NoSheetsInDataSet Then MinMaxColumnOffset = 65534
+                    If NoSheetsInDataSet > 1 And WorkbookIndex <> NoSheetsInDataSet Then NoNodeRowsOnSheet = 65534
 
                     GroupCodeLine = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
                     LogStream.WriteLine(GroupCodeLine)
@@ -324,8 +324,8 @@ Partial Public Class tarpSession
                         ' exactly one node the formula row is already the last row, so nothing is
                         ' filled.
                         If Counter <> 0 Then
-                            If Not MinMaxColumnOffset = 1 Then
-                                ws.range(ws.cells(AdditionalOffset + 1, SSColumn + 1).address & ":" & ws.cells(MinMaxColumnOffset + AdditionalOffset, SSColumn + Counter).address).filldown()
+                            If Not NoNodeRowsOnSheet = 1 Then
+                                ws.range(ws.cells(AdditionalOffset + 1, SSColumn + 1).address & ":" & ws.cells(NoNodeRowsOnSheet + AdditionalOffset, SSColumn + Counter).address).filldown()
                             End If
 
                         End If
@@ -941,18 +941,18 @@ Partial Public Class tarpSession
                             If ColumnNumberHeadersIncluded Then
                                 ' Group columns 1 to 5 hold the major to sub3 group name of each
                                 ' node row, from row 3 down to the last node row.
-                                GroupMajor = RowChar & "3" & ColChar & "1:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "1"
-                                GroupMinor = RowChar & "3" & ColChar & "2:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "2"
-                                GroupSub = RowChar & "3" & ColChar & "3:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "3"
-                                GroupSub2 = RowChar & "3" & ColChar & "4:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "4"
-                                GroupSub3 = RowChar & "3" & ColChar & "5:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "5"
+                                GroupMajor = RowChar & "3" & ColChar & "1:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "1"
+                                GroupMinor = RowChar & "3" & ColChar & "2:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "2"
+                                GroupSub = RowChar & "3" & ColChar & "3:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "3"
+                                GroupSub2 = RowChar & "3" & ColChar & "4:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "4"
+                                GroupSub3 = RowChar & "3" & ColChar & "5:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "5"
                                 ' Column LeftColumnCount of the node rows holds the weighting for
                                 ' each node, used as the SUMIF weights below.
-                                NodeIndexList = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & LeftColumnCount
+                                NodeIndexList = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & LeftColumnCount
                                 ' NodeRange has no column number, so it points at the formula's
                                 ' own column. Filling or copying the formula across the timestep
                                 ' columns moves it along with them.
-                                NodeRange = RowChar & "3" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar
+                                NodeRange = RowChar & "3" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar
                                 ' HeaderArray trims the name cell, because group names are written
                                 ' indented by two spaces per level ("  NAME", "    NAME"). Without
                                 ' TRIM they would never equal the names in the group columns.
@@ -997,7 +997,7 @@ Partial Public Class tarpSession
                                 ' Without column-number headers, only Major, Minor and Sub labels
                                 ' get a value. For "T" the SUMIF is divided by COUNTIF, giving a
                                 ' plain mean; other sources give the sum.
-                                ws.Cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount + 2).Formular1c1 = "=IF(" & RowChar & ColChar & CStr(LeftColumnCount) & "=""Major""," & "SUMIF(" & RowChar & "2" & ColChar & "1:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "1,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & ")," & RowChar & "2" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & ")" & IIf(SourceParameter = "T", "/COUNTIF(" & RowChar & "2" & ColChar & "1:" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "1,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & "))", "").ToString & "," & "IF(" & RowChar & ColChar & CStr(LeftColumnCount) & "=""Minor""," & "SUMIF(" & RowChar & "2" & ColChar & "2:" & RowChar & CStr(MinMaxColumnOffset + 2) & ColChar & "2,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & ")," & RowChar & "2" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + 2) & ColChar & ")" & IIf(SourceParameter = "T", "/COUNTIF(" & RowChar & "2" & ColChar & "2:" & RowChar & CStr(MinMaxColumnOffset + 2) & ColChar & "2,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & "))", "").ToString & "," & "IF(" & RowChar & ColChar & CStr(LeftColumnCount) & "=""Sub""," & "SUMIF(" & RowChar & "2" & ColChar & "3:" & RowChar & CStr(MinMaxColumnOffset + 2) & ColChar & "3,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & ")," & RowChar & "2" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + 2) & ColChar & ")" & IIf(SourceParameter = "T", "/COUNTIF(" & RowChar & "2" & ColChar & "3:" & RowChar & CStr(MinMaxColumnOffset + 2) & ColChar & "3,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & "))", "").ToString & "," & """"")))"
+                                ws.Cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount + 2).Formular1c1 = "=IF(" & RowChar & ColChar & CStr(LeftColumnCount) & "=""Major""," & "SUMIF(" & RowChar & "2" & ColChar & "1:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "1,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & ")," & RowChar & "2" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & ")" & IIf(SourceParameter = "T", "/COUNTIF(" & RowChar & "2" & ColChar & "1:" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "1,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & "))", "").ToString & "," & "IF(" & RowChar & ColChar & CStr(LeftColumnCount) & "=""Minor""," & "SUMIF(" & RowChar & "2" & ColChar & "2:" & RowChar & CStr(NoNodeRowsOnSheet + 2) & ColChar & "2,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & ")," & RowChar & "2" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + 2) & ColChar & ")" & IIf(SourceParameter = "T", "/COUNTIF(" & RowChar & "2" & ColChar & "2:" & RowChar & CStr(NoNodeRowsOnSheet + 2) & ColChar & "2,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & "))", "").ToString & "," & "IF(" & RowChar & ColChar & CStr(LeftColumnCount) & "=""Sub""," & "SUMIF(" & RowChar & "2" & ColChar & "3:" & RowChar & CStr(NoNodeRowsOnSheet + 2) & ColChar & "3,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & ")," & RowChar & "2" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + 2) & ColChar & ")" & IIf(SourceParameter = "T", "/COUNTIF(" & RowChar & "2" & ColChar & "3:" & RowChar & CStr(NoNodeRowsOnSheet + 2) & ColChar & "3,TRIM(" & RowChar & ColChar & CStr(LeftColumnCount + 1) & "))", "").ToString & "," & """"")))"
 
                             End If
 
@@ -1387,7 +1387,7 @@ Partial Public Class tarpSession
                                     'Here, we must add in some logic to deal with two types of parameters that return with no node values
                                     'Difference(--) and Numeric constants
                                     'Difference must subtract... the others must at least return the constant number...
-                                    ws.cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount + 2).formular1c1 = "=IF(MID(" & RowChar & ColChar & CStr(LeftColumnCount) & ",1,10)=""Difference""," & "SUMIF(" & RowChar & "3" & ColChar & CStr(LeftColumnCount + 1) & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & CStr(LeftColumnCount + 1) & ",MID(" & RowChar & ColChar & CStr(LeftColumnCount) & ",12,FIND("",""," & RowChar & ColChar & CStr(LeftColumnCount) & ")-12)," & RowChar & "3" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & ")" & " " & "-" & " " & "SUMIF(" & RowChar & "3" & ColChar & CStr(LeftColumnCount + 1) & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & CStr(LeftColumnCount + 1) & ",MID(" & RowChar & ColChar & CStr(LeftColumnCount) & ",FIND("",""," & RowChar & ColChar & CStr(LeftColumnCount) & ")+1,LEN(" & RowChar & ColChar & CStr(LeftColumnCount) & ")-1-FIND("",""," & RowChar & ColChar & CStr(LeftColumnCount) & "))," & RowChar & "3" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "),tarpParameter(" & RowChar & ColChar & CStr(LeftColumnCount) & "," & RowChar & "3" & ColChar & ":" & RowChar & CStr(MinMaxColumnOffset + AdditionalOffset) & ColChar & "))"
+                                    ws.cells(UnattachedGroupLookupOffset + AdditionalOffset, LeftColumnCount + 2).formular1c1 = "=IF(MID(" & RowChar & ColChar & CStr(LeftColumnCount) & ",1,10)=""Difference""," & "SUMIF(" & RowChar & "3" & ColChar & CStr(LeftColumnCount + 1) & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & CStr(LeftColumnCount + 1) & ",MID(" & RowChar & ColChar & CStr(LeftColumnCount) & ",12,FIND("",""," & RowChar & ColChar & CStr(LeftColumnCount) & ")-12)," & RowChar & "3" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & ")" & " " & "-" & " " & "SUMIF(" & RowChar & "3" & ColChar & CStr(LeftColumnCount + 1) & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & CStr(LeftColumnCount + 1) & ",MID(" & RowChar & ColChar & CStr(LeftColumnCount) & ",FIND("",""," & RowChar & ColChar & CStr(LeftColumnCount) & ")+1,LEN(" & RowChar & ColChar & CStr(LeftColumnCount) & ")-1-FIND("",""," & RowChar & ColChar & CStr(LeftColumnCount) & "))," & RowChar & "3" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "),tarpParameter(" & RowChar & ColChar & CStr(LeftColumnCount) & "," & RowChar & "3" & ColChar & ":" & RowChar & CStr(NoNodeRowsOnSheet + AdditionalOffset) & ColChar & "))"
                                     ' Copy the parameter formula across every output timestep
                                     ' column, LeftColumnCount+2 through
                                     ' NoOutputTimeSteps+LeftColumnCount+1. A single timestep has
@@ -1459,12 +1459,12 @@ Partial Public Class tarpSession
 
                         ' If no group or parameter rows were added, the range would be the single
                         ' last node row, so the fill is skipped.
-                        If Not MinMaxColumnOffset = UnattachedGroupLookupOffset - 1 Then
+                        If Not NoNodeRowsOnSheet = UnattachedGroupLookupOffset - 1 Then
                             ' The range starts on the last node row, which already holds formulas,
                             ' and ends on the last added group or parameter row. For example, 200
                             ' nodes, AdditionalOffset 2 and a final offset of 215 fill rows 202 to
                             ' 216.
-                            ws.range(ws.cells(MinMaxColumnOffset + AdditionalOffset, SSColumn + 1).address & ":" & ws.cells(UnattachedGroupLookupOffset - 1 + AdditionalOffset, SSColumn + Counter).address).filldown()
+                            ws.range(ws.cells(NoNodeRowsOnSheet + AdditionalOffset, SSColumn + 1).address & ":" & ws.cells(UnattachedGroupLookupOffset - 1 + AdditionalOffset, SSColumn + Counter).address).filldown()
                         End If
 
                     End If
