@@ -432,8 +432,8 @@ Label1:
         Dim RadkNodeCount As Integer = 0
         Dim RadkNodeList() As String
         ReDim RadkNodeList(1000)
-        Dim Temp() As Single
-        ReDim Temp(1000)
+        Dim RadkNodeConductance() As Single
+        ReDim RadkNodeConductance(1000)
         Dim ItemName As String
 
         For Indx4 = 0 To tmmConductors.Count - 1
@@ -446,26 +446,26 @@ Label1:
                     ' Both arrays grow in chunks of 1000.
                     If RadkNodeList.GetUpperBound(0) < RadkNodeCount Then
                         ReDim Preserve RadkNodeList(RadkNodeCount + 1000)
-                        ReDim Preserve Temp(RadkNodeCount + 1000)
+                        ReDim Preserve RadkNodeConductance(RadkNodeCount + 1000)
                     End If
                     RadkNodeList(RadkNodeCount) = tmmConductors(Indx4).SubmodelI & tmmConductors(Indx4).NodeI
-                    Temp(RadkNodeCount) = CSng(tmmConductors(Indx4).CondExpression)
+                    RadkNodeConductance(RadkNodeCount) = CSng(tmmConductors(Indx4).CondExpression)
                     RadkNodeCount = RadkNodeCount + 1
                     If Indx4 = 0 Then
                         RadkNodeList(RadkNodeCount) = tmmConductors(Indx4).SubmodelJ & tmmConductors(Indx4).NodeJ
-                        Temp(RadkNodeCount) = CSng(tmmConductors(Indx4).CondExpression)
+                        RadkNodeConductance(RadkNodeCount) = CSng(tmmConductors(Indx4).CondExpression)
                         RadkNodeCount = RadkNodeCount + 1
                     Else
-                        Temp(1) = Temp(1) + CSng(tmmConductors(Indx4).CondExpression)
+                        RadkNodeConductance(1) = RadkNodeConductance(1) + CSng(tmmConductors(Indx4).CondExpression)
                     End If
                 Else
                     ' From here on, RadkNodeCount is the index of the last entry rather than a
                     ' count. For example, 3 seeded names give 2.
                     RadkNodeCount = RadkNodeCount - 1
                     ReDim Preserve RadkNodeList(RadkNodeCount)
-                    ReDim Preserve Temp(RadkNodeCount)
-                    ' Temp is passed so each summed value moves with its name.
-                    QuickSort(RadkNodeList, 0, RadkNodeCount, True, CompareOptions.LongThenString, Temp)
+                    ReDim Preserve RadkNodeConductance(RadkNodeCount)
+                    ' RadkNodeConductance is passed so each summed value moves with its name.
+                    QuickSort(RadkNodeList, 0, RadkNodeCount, True, CompareOptions.LongThenString, RadkNodeConductance)
                     Proceed = True
                 End If
             End If
@@ -481,15 +481,15 @@ Label1:
                         End If
                     End If
                     RadkNodeCount += 1
-                    ReDim Preserve RadkNodeList(RadkNodeCount), Temp(RadkNodeCount)
+                    ReDim Preserve RadkNodeList(RadkNodeCount), RadkNodeConductance(RadkNodeCount)
                     For NameIndex = RadkNodeCount To BeforeVal + 1 Step -1
                         RadkNodeList(NameIndex) = RadkNodeList(NameIndex - 1)
-                        Temp(NameIndex) = Temp(NameIndex - 1)
+                        RadkNodeConductance(NameIndex) = RadkNodeConductance(NameIndex - 1)
                     Next
                     RadkNodeList(BeforeVal) = ItemName
-                    Temp(BeforeVal) = CSng(tmmConductors(Indx4).CondExpression)
+                    RadkNodeConductance(BeforeVal) = CSng(tmmConductors(Indx4).CondExpression)
                 Else
-                    Temp(BinarySearch(ItemName, RadkNodeList)) += tmmConductors(Indx4).CondValue
+                    RadkNodeConductance(BinarySearch(ItemName, RadkNodeList)) += tmmConductors(Indx4).CondValue
                 End If
                 'Populate second subnode into the sorted list
                 ItemName = tmmConductors(Indx4).SubmodelJ & tmmConductors(Indx4).NodeJ
@@ -504,15 +504,15 @@ Label1:
                         End If
                     End If
                     RadkNodeCount += 1
-                    ReDim Preserve RadkNodeList(RadkNodeCount), Temp(RadkNodeCount)
+                    ReDim Preserve RadkNodeList(RadkNodeCount), RadkNodeConductance(RadkNodeCount)
                     For NameIndex = RadkNodeCount To BeforeVal + 1 Step -1
                         RadkNodeList(NameIndex) = RadkNodeList(NameIndex - 1)
-                        Temp(NameIndex) = Temp(NameIndex - 1)
+                        RadkNodeConductance(NameIndex) = RadkNodeConductance(NameIndex - 1)
                     Next
                     RadkNodeList(BeforeVal) = ItemName
-                    Temp(BeforeVal) = CSng(tmmConductors(Indx4).CondExpression)
+                    RadkNodeConductance(BeforeVal) = CSng(tmmConductors(Indx4).CondExpression)
                 Else
-                    Temp(BinarySearch(ItemName, RadkNodeList)) += CSng(tmmConductors(Indx4).CondExpression)
+                    RadkNodeConductance(BinarySearch(ItemName, RadkNodeList)) += CSng(tmmConductors(Indx4).CondExpression)
                 End If
             End If
             If FormOutput Then
@@ -528,8 +528,8 @@ Label1:
         If Proceed = False Then
             RadkNodeCount = RadkNodeCount - 1
             ReDim Preserve RadkNodeList(RadkNodeCount)
-            ReDim Preserve Temp(RadkNodeCount)
-            QuickSort(RadkNodeList, 0, RadkNodeCount, True, CompareOptions.LongThenString, Temp)
+            ReDim Preserve RadkNodeConductance(RadkNodeCount)
+            QuickSort(RadkNodeList, 0, RadkNodeCount, True, CompareOptions.LongThenString, RadkNodeConductance)
         End If
 
         ' Nodes are created in sorted order. tmmNodes(Indx4) assumes tmmNodes was empty before
@@ -537,7 +537,7 @@ Label1:
         For Indx4 = 0 To RadkNodeCount
             tmmNodes.Add(RadkNodeList(Indx4))
             ' The summed conductance is stored as CapValue.
-            tmmNodes(Indx4).CapValue = Temp(Indx4)
+            tmmNodes(Indx4).CapValue = RadkNodeConductance(Indx4)
             ' Submodel keeps the trailing "." ("WALL.12" gives "WALL." and 12). The text after the
             ' "." must be an integer.
             tmmNodes(Indx4).Submodel = RadkNodeList(Indx4).Substring(0, RadkNodeList(Indx4).IndexOf(".") + 1)
