@@ -17,8 +17,8 @@ Partial Public Class ThermalModel
         Dim i As Integer, stringHold As String
         Dim dataArray() As String, NoEntries As Integer
         Dim iStartCountTotal As Long
-        Dim TempSubmodel As String, TempSubmodelIndex As String, TempNodeiIndex As Integer
-        Dim TempSubmodelj As String, TempNodejIndex As Integer
+        Dim TempSubmodel As String, TempSubmodeli As String, TempNodeiNumber As Integer
+        Dim TempSubmodelj As String, TempNodejNumber As Integer
         Dim IsFirstIteration As Boolean
         Dim tempStr As String, str1 As String, x As String
 
@@ -136,34 +136,34 @@ Partial Public Class ThermalModel
                     dataArray(2) = dataArray(2).Replace("-", "")
                     IsFirstIteration = True
                     If IsNumericPlus(dataArray(1)) Then
-                        TempSubmodelIndex = CurrentSubmodel
-                        TempNodeiIndex = CInt(dataArray(1))
+                        TempSubmodeli = CurrentSubmodel
+                        TempNodeiNumber = CInt(dataArray(1))
                         If tmmConductors.Count > 1 Then
-                            If (TempSubmodelIndex = tmmConductors(tmmConductors.Count - 2).SubmodelI) AndAlso (TempNodeiIndex = tmmConductors(tmmConductors.Count - 2).NodeI) Then
+                            If (TempSubmodeli = tmmConductors(tmmConductors.Count - 2).SubmodelI) AndAlso (TempNodeiNumber = tmmConductors(tmmConductors.Count - 2).NodeI) Then
                                 .NodeIIndex = tmmConductors(tmmConductors.Count - 2).NodeIIndex
                             Else
                                 If Radk Then
-                                    .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                    .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                     If .NodeIIndex = -1 Then
                                         ' Node names may be stored with a leading "-", so a miss
                                         ' on the plain name is retried as "-WALL.5". A result of
                                         ' -1 after both searches means the node is unknown.
-                                        .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                        .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                     End If
                                 Else
-                                    .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
-                                    If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                    .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
+                                    If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                                 End If
                             End If
                         Else
                             If Radk Then
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                 If .NodeIIndex = -1 Then
-                                    .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                    .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                 End If
                             Else
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
-                                If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
+                                If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                         End If
                     Else
@@ -173,38 +173,38 @@ Partial Public Class ThermalModel
                         ' empty and the whole field is the number. Assigning the text to an
                         ' Integer converts it, and a non-numeric remainder throws into
                         ' ErrorRoutine.
-                        TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                        TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                        TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                        TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
                         If tmmConductors.Count > 1 Then
-                            If (TempSubmodelIndex = tmmConductors(tmmConductors.Count - 2).SubmodelI) AndAlso (TempNodeiIndex = tmmConductors(tmmConductors.Count - 2).NodeI) Then
+                            If (TempSubmodeli = tmmConductors(tmmConductors.Count - 2).SubmodelI) AndAlso (TempNodeiNumber = tmmConductors(tmmConductors.Count - 2).NodeI) Then
                                 .NodeIIndex = tmmConductors(tmmConductors.Count - 2).NodeIIndex
                             Else
                                 If Radk Then
-                                    .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                    .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                     If .NodeIIndex = -1 Then
-                                        .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                        .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                     End If
                                 Else
-                                    .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
-                                    If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                    .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
+                                    If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                                 End If
                             End If
                         Else
                             If Radk Then
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                 If .NodeIIndex = -1 Then
-                                    .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmRadkNodeList)
+                                    .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmRadkNodeList)
                                 End If
                             Else
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
-                                If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
+                                If .NodeIIndex = -1 Then .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                         End If
                     End If
                     If IsNumericPlus(dataArray(2)) Then
                         TempSubmodelj = CurrentSubmodel
-                        TempNodejIndex = CInt(dataArray(2))
-                        str1 = TempSubmodelj & TempNodejIndex.ToString
+                        TempNodejNumber = CInt(dataArray(2))
+                        str1 = TempSubmodelj & TempNodejNumber.ToString
                         If tmmConductors.Count > 1 AndAlso Not Radk Then
                             ' Node J is first looked for among the 20 tmmNodeList entries just
                             ' after the previous conductor's node J index. A hit sets the index
@@ -229,19 +229,19 @@ Partial Public Class ThermalModel
                         ' no nearby entry matched.
                         If i = 21 Then
                             If Radk Then
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmRadkNodeList)
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmRadkNodeList)
                                 If .NodeJIndex = -1 Then
-                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejIndex.ToString, tmmRadkNodeList)
+                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejNumber.ToString, tmmRadkNodeList)
                                 End If
                             Else
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
-                                If .NodeJIndex = -1 Then .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
+                                If .NodeJIndex = -1 Then .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                         End If 'if previous node matched
                     Else
                         TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                        TempNodejIndex = CInt(dataArray(2).Substring(dataArray(2).IndexOf(".") + 1))
-                        str1 = TempSubmodelj & TempNodejIndex.ToString
+                        TempNodejNumber = CInt(dataArray(2).Substring(dataArray(2).IndexOf(".") + 1))
+                        str1 = TempSubmodelj & TempNodejNumber.ToString
                         If tmmConductors.Count > 1 AndAlso Not Radk Then
                             For i = 1 To 20
                                 If i + tmmConductors(tmmConductors.Count - 2).NodeJIndex >= 0 AndAlso i + tmmConductors(tmmConductors.Count - 2).NodeJIndex <= tmmNodeList.GetUpperBound(0) Then
@@ -256,13 +256,13 @@ Partial Public Class ThermalModel
                         End If
                         If i = 21 Then
                             If Radk Then
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmRadkNodeList)
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmRadkNodeList)
                                 If .NodeJIndex = -1 Then
-                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejIndex.ToString, tmmRadkNodeList)
+                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejNumber.ToString, tmmRadkNodeList)
                                 End If
                             Else
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
-                                If .NodeJIndex = -1 Then .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
+                                If .NodeJIndex = -1 Then .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                         End If 'if previous node matched
                     End If
@@ -278,8 +278,8 @@ Partial Public Class ThermalModel
                     ' already be set here.
                     .CondType = If(.CondNo < 0, "R", "L")
                     If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
-                    If (TempNodeiIndex < 0) And (TempNodejIndex > 0) Then
-                    ElseIf (TempNodeiIndex > 0) And (TempNodejIndex < 0) Then
+                    If (TempNodeiNumber < 0) And (TempNodejNumber > 0) Then
+                    ElseIf (TempNodeiNumber > 0) And (TempNodejNumber < 0) Then
                     End If
                 End With
             Else
@@ -316,22 +316,22 @@ Partial Public Class ThermalModel
                             ' prefixed retry.
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(4 * i + 1)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(4 * i + 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(4 * i + 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(4 * i + 1).Substring(0, dataArray(4 * i + 1).IndexOf(".") + 1)
-                                TempNodeiIndex = dataArray(4 * i + 1).Substring(dataArray(4 * i + 1).IndexOf(".") + 1)
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(4 * i + 1).Substring(0, dataArray(4 * i + 1).IndexOf(".") + 1)
+                                TempNodeiNumber = dataArray(4 * i + 1).Substring(dataArray(4 * i + 1).IndexOf(".") + 1)
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(4 * i + 2)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(4 * i + 2))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(4 * i + 2))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(4 * i + 2).Substring(0, dataArray(4 * i + 2).IndexOf(".") + 1)
-                                TempNodejIndex = dataArray(4 * i + 2).Substring(dataArray(4 * i + 2).IndexOf(".") + 1)
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = dataArray(4 * i + 2).Substring(dataArray(4 * i + 2).IndexOf(".") + 1)
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             'Cond offset section
                             .CondExpression = dataArray(4 * i + 3)
@@ -356,22 +356,22 @@ Partial Public Class ThermalModel
                             .CondNo = dataArray(0)
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(2 * i - 1)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(2 * i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(2 * i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(2 * i - 1).Substring(0, dataArray(2 * i - 1).IndexOf(".") + 1)
-                                TempNodeiIndex = dataArray(2 * i - 1).Substring(dataArray(2 * i - 1).IndexOf(".") + 1)
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(2 * i - 1).Substring(0, dataArray(2 * i - 1).IndexOf(".") + 1)
+                                TempNodeiNumber = dataArray(2 * i - 1).Substring(dataArray(2 * i - 1).IndexOf(".") + 1)
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(2 * i)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(2 * i))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(2 * i))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(2 * i).Substring(0, dataArray(2 * i).IndexOf(".") + 1)
-                                TempNodejIndex = dataArray(2 * i).Substring(dataArray(2 * i).IndexOf(".") + 1)
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = dataArray(2 * i).Substring(dataArray(2 * i).IndexOf(".") + 1)
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             'Cond offset section
                             .CondExpression = dataArray(dataArray.GetUpperBound(0))
@@ -426,22 +426,22 @@ Partial Public Class ThermalModel
                         .CondNo = x
                         .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         ' Fields 3 to 6 are joined as a*b*c/d, so fields 2, 3, 4, 6 give the
                         ' expression "2*3*4/6".
@@ -458,24 +458,24 @@ Partial Public Class ThermalModel
                             .CondNo = CInt(x) + ((i - 1) * CInt(dataArray(2)))
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(3)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
+                                TempSubmodeli = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
                                 ' In a dotted start such as "HTR.100", only the number after the
                                 ' dot is stepped; the prefix is kept.
-                                TempNodeiIndex = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempNodeiNumber = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(5)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(5).Substring(0, dataArray(5).IndexOf(".") + 1)
-                                TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             .CondExpression = dataArray(7)
                             .CondGenerationType = "GEN"
@@ -495,22 +495,22 @@ Partial Public Class ThermalModel
                         dataArray(1) = dataArray(1).Replace("-", "")
                         dataArray(2) = dataArray(2).Replace("-", "")
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
@@ -531,22 +531,22 @@ Partial Public Class ThermalModel
                             .CondNo = CInt(x) + ((i - 1) * CInt(dataArray(2)))
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(3)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
-                                TempNodeiIndex = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
+                                TempNodeiNumber = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(5)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(5).Substring(0, dataArray(5).IndexOf(".") + 1)
-                                TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             ' The expression is fields 7 and 8 multiplied, e.g. "2*3", qualified
                             ' like a single expression.
@@ -569,22 +569,22 @@ Partial Public Class ThermalModel
                         dataArray(1) = dataArray(1).Replace("-", "")
                         dataArray(2) = dataArray(2).Replace("-", "")
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
@@ -606,22 +606,22 @@ Partial Public Class ThermalModel
                             .CondNo = CInt(x) + ((i - 1) * CInt(dataArray(2)))
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(3)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
-                                TempNodeiIndex = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
+                                TempNodeiNumber = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(5)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(5).Substring(0, dataArray(5).IndexOf(".") + 1)
-                                TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             stringHold = dataArray(7) & "*" & dataArray(8)
                             If stringHold Like "A#*" Or stringHold Like "A(#*)" Then
@@ -653,22 +653,22 @@ Partial Public Class ThermalModel
                         dataArray(1) = dataArray(1).Replace("-", "")
                         dataArray(2) = dataArray(2).Replace("-", "")
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
@@ -686,22 +686,22 @@ Partial Public Class ThermalModel
                             .CondNo = CInt(x) + ((i - 1) * CInt(dataArray(2)))
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(3)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
-                                TempNodeiIndex = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
+                                TempNodeiNumber = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(5)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(5).Substring(0, dataArray(5).IndexOf(".") + 1)
-                                TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             .CondType = If(.CondNo < 0, "R", "L")
                             If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
@@ -718,22 +718,22 @@ Partial Public Class ThermalModel
                         dataArray(1) = dataArray(1).Replace("-", "")
                         dataArray(2) = dataArray(2).Replace("-", "")
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
@@ -750,22 +750,22 @@ Partial Public Class ThermalModel
                             .CondNo = CInt(x) + ((i - 1) * CInt(dataArray(2)))
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(3)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             Else
-                                TempSubmodelIndex = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
-                                TempNodeiIndex = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
+                                TempNodeiNumber = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                             End If
                             If IsNumericPlus(dataArray(5)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             Else
                                 TempSubmodelj = dataArray(5).Substring(0, dataArray(5).IndexOf(".") + 1)
-                                TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                             End If
                             .CondType = If(.CondNo < 0, "R", "L")
                             If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
@@ -780,22 +780,22 @@ Partial Public Class ThermalModel
                         .CondNo = x
                         .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         .CondType = If(.CondNo < 0, "R", "L")
@@ -812,22 +812,22 @@ Partial Public Class ThermalModel
                         dataArray(1) = dataArray(1).Replace("-", "")
                         dataArray(2) = dataArray(2).Replace("-", "")
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         If tempStr.IndexOf("-") <> -1 AndAlso .NodeIIndex <> -1 Then .NodeIIndex = -.NodeIIndex
@@ -842,22 +842,22 @@ Partial Public Class ThermalModel
                         .CondNo = x
                         .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         .CondType = If(.CondNo < 0, "R", "L")
@@ -870,22 +870,22 @@ Partial Public Class ThermalModel
                         .CondNo = x
                         .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         .CondType = If(.CondNo < 0, "R", "L")
@@ -898,22 +898,22 @@ Partial Public Class ThermalModel
                         .CondNo = x
                         .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         .CondType = If(.CondNo < 0, "R", "L")
                         If .CondType = "R" And IsExtRadk Then .CondType = "Rk"
@@ -925,22 +925,22 @@ Partial Public Class ThermalModel
                         .CondNo = x
                         .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                         If IsNumericPlus(dataArray(1)) Then
-                            TempSubmodelIndex = CurrentSubmodel
-                            TempNodeiIndex = CInt(dataArray(1))
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = CurrentSubmodel
+                            TempNodeiNumber = CInt(dataArray(1))
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         Else
-                            TempSubmodelIndex = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
-                            TempNodeiIndex = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
-                            .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                            TempSubmodeli = dataArray(1).Substring(0, dataArray(1).IndexOf(".") + 1)
+                            TempNodeiNumber = dataArray(1).Substring(dataArray(1).IndexOf(".") + 1)
+                            .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                         End If
                         If IsNumericPlus(dataArray(2)) Then
                             TempSubmodelj = CurrentSubmodel
-                            TempNodejIndex = CInt(dataArray(2))
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = CInt(dataArray(2))
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         Else
                             TempSubmodelj = dataArray(2).Substring(0, dataArray(2).IndexOf(".") + 1)
-                            TempNodejIndex = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
-                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                            TempNodejNumber = dataArray(2).Substring(dataArray(2).IndexOf(".") + 1)
+                            .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                         End If
                         'Cond offset section
                         .CondType = If(.CondNo < 0, "R", "L")
@@ -955,35 +955,35 @@ Partial Public Class ThermalModel
                             .CondNo = CInt(x) + ((i - 1) * CInt(dataArray(2)))
                             .SubmodelIndex = BinarySearch(CurrentSubmodel, tmmSubmodels)
                             If IsNumericPlus(dataArray(3)) Then
-                                TempSubmodelIndex = CurrentSubmodel
-                                TempNodeiIndex = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = CurrentSubmodel
+                                TempNodeiNumber = CInt(dataArray(3)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                                 ' Unlike the other generated forms, CSM retries each node under
                                 ' its "-" prefixed name.
                                 If .NodeIIndex = -1 Then
-                                    .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                    .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                                 End If
                             Else
-                                TempSubmodelIndex = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
-                                TempNodeiIndex = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
-                                .NodeIIndex = BinarySearch(TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                TempSubmodeli = dataArray(3).Substring(0, dataArray(3).IndexOf(".") + 1)
+                                TempNodeiNumber = CInt(dataArray(3).Substring(dataArray(3).IndexOf(".") + 1)) + (CInt(dataArray(4)) * (i - 1))
+                                .NodeIIndex = BinarySearch(TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                                 If .NodeIIndex = -1 Then
-                                    .NodeIIndex = BinarySearch("-" & TempSubmodelIndex & TempNodeiIndex.ToString, tmmNodeList)
+                                    .NodeIIndex = BinarySearch("-" & TempSubmodeli & TempNodeiNumber.ToString, tmmNodeList)
                                 End If
                             End If
                             If IsNumericPlus(dataArray(5)) Then
                                 TempSubmodelj = CurrentSubmodel
-                                TempNodejIndex = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                                 If .NodeJIndex = -1 Then
-                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                                 End If
                             Else
                                 TempSubmodelj = dataArray(5).Substring(0, dataArray(5).IndexOf(".") + 1)
-                                TempNodejIndex = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
-                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                TempNodejNumber = CInt(dataArray(5).Substring(dataArray(5).IndexOf(".") + 1)) + (CInt(dataArray(6)) * (i - 1))
+                                .NodeJIndex = BinarySearch(TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                                 If .NodeJIndex = -1 Then
-                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejIndex.ToString, tmmNodeList)
+                                    .NodeJIndex = BinarySearch("-" & TempSubmodelj & TempNodejNumber.ToString, tmmNodeList)
                                 End If
                             End If
                             .CondType = If(.CondNo < 0, "R", "L")
@@ -994,14 +994,14 @@ Partial Public Class ThermalModel
             End Select
         End If
         ' Only the last entry added by this call is checked. A node index of -1 means BinarySearch
-        ' found neither the plain name nor the "-" prefixed name. TempSubmodelIndex and
+        ' found neither the plain name nor the "-" prefixed name. TempSubmodeli and
         ' TempSubmodelj still hold that entry's two node prefixes, for example "WALL.", or the
         ' current submodel for bare node numbers.
         If tmmConductors(tmmConductors.Count - 1).NodeIIndex = -1 Or tmmConductors(tmmConductors.Count - 1).NodeJIndex = -1 Then
             ' If either prefix is not in BuiltSubmodels, the conductor is treated as belonging to
             ' a submodel that was not built, and every entry from this call is dropped without a
             ' message.
-            If BinarySearch(TempSubmodelIndex, BuiltSubmodels) = -1 Or BinarySearch(TempSubmodelj, BuiltSubmodels) = -1 Then
+            If BinarySearch(TempSubmodeli, BuiltSubmodels) = -1 Or BinarySearch(TempSubmodelj, BuiltSubmodels) = -1 Then
                 ' Removing back to iStartCountTotal undoes a whole generated block. A GEN line
                 ' with a count of 5 loses all 5 entries, not just the one that failed.
                 Do Until tmmConductors.Count = iStartCountTotal
