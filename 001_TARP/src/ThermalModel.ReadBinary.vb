@@ -43,7 +43,7 @@ Partial Public Class ThermalModel
         Dim btr As New System.IO.BinaryReader(fs)
         Try
 
-        Dim small As Boolean = False
+        Dim WideSubmodelIndexes As Boolean = False
 
         Dim sm As String
         Dim recordLen As Short = 8
@@ -62,7 +62,7 @@ Partial Public Class ThermalModel
         SubmodelCount = btr.ReadByte
         If SubmodelCount = 0 Then
             SubmodelCount = btr.ReadInt16
-            small = True
+            WideSubmodelIndexes = True
         End If
 
         If recordType = 18 Then TotalNodesInFile = btr.ReadInt32
@@ -114,7 +114,7 @@ Partial Public Class ThermalModel
 
 
         For subi = 1 To TotalNodesInFile
-            If small Then
+            If WideSubmodelIndexes Then
                 Submodel = btr.ReadInt16
             Else
                 Submodel = btr.ReadByte
@@ -178,13 +178,13 @@ Partial Public Class ThermalModel
                 ReDim CondAndNodeString(ccn - 1)
                 UniqueNodeCount = 0
                 For subi = 1 To NumberOfConductors
-                    If small Then
+                    If WideSubmodelIndexes Then
                         Submodel = btr.ReadInt16
                     Else
                         Submodel = btr.ReadByte
                     End If
                     CondNo = btr.ReadInt32
-                    If small Then
+                    If WideSubmodelIndexes Then
                         Submodel = btr.ReadInt16
                     Else
                         Submodel = btr.ReadByte
@@ -218,7 +218,7 @@ Partial Public Class ThermalModel
                             QuickSort(tmmNodeList, 0, tmmNodeList.GetUpperBound(0), True)
                         End If
                     End If
-                    If small Then
+                    If WideSubmodelIndexes Then
                         Submodel = btr.ReadInt16
                     Else
                         Submodel = btr.ReadByte
@@ -340,7 +340,7 @@ Partial Public Class ThermalModel
         ts = System.Diagnostics.Stopwatch.StartNew
         stpws.Start()
         For subi = 1 To NumberOfConductors
-            If small Then
+            If WideSubmodelIndexes Then
                 Submodel = btr.ReadInt16
             Else
                 Submodel = btr.ReadByte
@@ -355,7 +355,7 @@ Partial Public Class ThermalModel
                 tmmConductors(tmmConductors.Count - 1).CondType = "L"
             End If
 
-            If small Then
+            If WideSubmodelIndexes Then
                 Submodel = btr.ReadInt16
             Else
                 Submodel = btr.ReadByte
@@ -372,7 +372,7 @@ Partial Public Class ThermalModel
                 LastNodei = NodeIname
                 LastNodeIIndex = tmmConductors(tmmConductors.Count - 1).NodeIIndex
             End If
-            If small Then
+            If WideSubmodelIndexes Then
                 Submodel = btr.ReadInt16
             Else
                 Submodel = btr.ReadByte
