@@ -8,15 +8,15 @@ Partial Public Class tarpDataSet
 
         ' Writes one block: the header, the padded submodel names, the node records, and then, for
         ' each selected timestep, its time followed by the node values.
-        Dim TempVaryingIndexes() As Integer
-        Dim TempVaryingIndexes2() As Integer
-        Dim TempVaryingStringList() As String
-        Dim TempVaryingStringList2() As String
+        Dim ConstantNodeIndexesHalf1() As Integer
+        Dim ConstantNodeIndexesHalf2() As Integer
+        Dim ConstantNodeListHalf1() As String
+        Dim ConstantNodeListHalf2() As String
         Dim ParameterIndex As Byte 'Code for Parameter written to .CVR file. If ParameterIndex=0, Parameter = Temperature. If ParameterIndex=1, Parameter = Heat Input to Node.
-        Dim TempersX() As Integer
-        Dim TemperX2() As Integer
-        Dim Tempers() As String
-        Dim Temper2() As String
+        Dim VaryingNodeIndexesHalf1() As Integer
+        Dim VaryingNodeIndexesHalf2() As Integer
+        Dim VaryingNodeListHalf1() As String
+        Dim VaryingNodeListHalf2() As String
         Dim j As Long
         Dim k As Long 'j loops nodes, k loops timesteps
         Dim s As FileStream
@@ -171,66 +171,66 @@ Partial Public Class tarpDataSet
                 ' the values are written. An upper bound of 4 gives a first half of indexes 0 to 2
                 ' and a second half of 3 to 4.
                 If ConstantNodeList.GetUpperBound(0) = 0 Then
-                    ReDim TempVaryingStringList(Int(ConstantNodeList.GetUpperBound(0)))
-                    ReDim TempVaryingIndexes(Int(ConstantNodeList.GetUpperBound(0)))
-                    ReDim TempVaryingStringList2(0)
-                    ReDim TempVaryingIndexes2(0)
+                    ReDim ConstantNodeListHalf1(Int(ConstantNodeList.GetUpperBound(0)))
+                    ReDim ConstantNodeIndexesHalf1(Int(ConstantNodeList.GetUpperBound(0)))
+                    ReDim ConstantNodeListHalf2(0)
+                    ReDim ConstantNodeIndexesHalf2(0)
                     For l2 = 0 To Int(ConstantNodeList.GetUpperBound(0))
-                        TempVaryingStringList(l2) = ConstantNodeList(l2)
-                        TempVaryingIndexes(l2) = ConstantNodeIndexes(l2)
+                        ConstantNodeListHalf1(l2) = ConstantNodeList(l2)
+                        ConstantNodeIndexesHalf1(l2) = ConstantNodeIndexes(l2)
                     Next
                 Else
-                    ReDim TempVaryingStringList(Int(ConstantNodeList.GetUpperBound(0) / 2))
-                    ReDim TempVaryingIndexes(Int(ConstantNodeList.GetUpperBound(0) / 2))
+                    ReDim ConstantNodeListHalf1(Int(ConstantNodeList.GetUpperBound(0) / 2))
+                    ReDim ConstantNodeIndexesHalf1(Int(ConstantNodeList.GetUpperBound(0) / 2))
                     ' The second half gets one more slot than it is filled with (an upper bound of
                     ' 4 gives 3 slots for 2 entries). Its last slot therefore stays Nothing and is
                     ' trimmed just below.
-                    ReDim TempVaryingStringList2(ConstantNodeList.GetUpperBound(0) - Int(ConstantNodeList.GetUpperBound(0) / 2))
-                    ReDim TempVaryingIndexes2(ConstantNodeList.GetUpperBound(0) - Int(ConstantNodeList.GetUpperBound(0) / 2))
+                    ReDim ConstantNodeListHalf2(ConstantNodeList.GetUpperBound(0) - Int(ConstantNodeList.GetUpperBound(0) / 2))
+                    ReDim ConstantNodeIndexesHalf2(ConstantNodeList.GetUpperBound(0) - Int(ConstantNodeList.GetUpperBound(0) / 2))
                     For l2 = 0 To Int(ConstantNodeList.GetUpperBound(0) / 2)
-                        TempVaryingStringList(l2) = ConstantNodeList(l2)
-                        TempVaryingIndexes(l2) = ConstantNodeIndexes(l2)
+                        ConstantNodeListHalf1(l2) = ConstantNodeList(l2)
+                        ConstantNodeIndexesHalf1(l2) = ConstantNodeIndexes(l2)
                     Next
                     For l3 = Int(ConstantNodeList.GetUpperBound(0) / 2) + 1 To ConstantNodeList.GetUpperBound(0)
-                        TempVaryingStringList2(l3 - Int(ConstantNodeList.GetUpperBound(0) / 2) - 1) = ConstantNodeList(l3)
-                        TempVaryingIndexes2(l3 - Int(ConstantNodeList.GetUpperBound(0) / 2) - 1) = ConstantNodeIndexes(l3)
+                        ConstantNodeListHalf2(l3 - Int(ConstantNodeList.GetUpperBound(0) / 2) - 1) = ConstantNodeList(l3)
+                        ConstantNodeIndexesHalf2(l3 - Int(ConstantNodeList.GetUpperBound(0) / 2) - 1) = ConstantNodeIndexes(l3)
                     Next
-                    If IsNothing(TempVaryingStringList2(TempVaryingStringList2.GetUpperBound(0))) Then
-                        ReDim Preserve TempVaryingStringList2(TempVaryingStringList2.GetUpperBound(0) - 1)
-                        ReDim Preserve TempVaryingIndexes2(TempVaryingIndexes2.GetUpperBound(0) - 1)
+                    If IsNothing(ConstantNodeListHalf2(ConstantNodeListHalf2.GetUpperBound(0))) Then
+                        ReDim Preserve ConstantNodeListHalf2(ConstantNodeListHalf2.GetUpperBound(0) - 1)
+                        ReDim Preserve ConstantNodeIndexesHalf2(ConstantNodeIndexesHalf2.GetUpperBound(0) - 1)
                     End If
-                    QuickSort(TempVaryingStringList, 0, TempVaryingStringList.GetUpperBound(0), True, CompareOptions.LongThenString, TempVaryingIndexes, Nothing, Nothing, Nothing, -1, False)
-                    QuickSort(TempVaryingStringList2, 0, TempVaryingStringList2.GetUpperBound(0), True, CompareOptions.LongThenString, TempVaryingIndexes2, Nothing, Nothing, Nothing, -1, False)
+                    QuickSort(ConstantNodeListHalf1, 0, ConstantNodeListHalf1.GetUpperBound(0), True, CompareOptions.LongThenString, ConstantNodeIndexesHalf1, Nothing, Nothing, Nothing, -1, False)
+                    QuickSort(ConstantNodeListHalf2, 0, ConstantNodeListHalf2.GetUpperBound(0), True, CompareOptions.LongThenString, ConstantNodeIndexesHalf2, Nothing, Nothing, Nothing, -1, False)
                 End If
 
                 If VaryingNodeList.GetUpperBound(0) = 0 Then
-                    ReDim Tempers(Int(VaryingNodeList.GetUpperBound(0)))
-                    ReDim TempersX(Int(VaryingNodeList.GetUpperBound(0)))
-                    ReDim Temper2(0)
-                    ReDim TemperX2(0)
+                    ReDim VaryingNodeListHalf1(Int(VaryingNodeList.GetUpperBound(0)))
+                    ReDim VaryingNodeIndexesHalf1(Int(VaryingNodeList.GetUpperBound(0)))
+                    ReDim VaryingNodeListHalf2(0)
+                    ReDim VaryingNodeIndexesHalf2(0)
                     For l2 = 0 To Int(VaryingNodeList.GetUpperBound(0))
-                        Tempers(l2) = VaryingNodeList(l2)
-                        TempersX(l2) = VaryingNodeIndexes(l2)
+                        VaryingNodeListHalf1(l2) = VaryingNodeList(l2)
+                        VaryingNodeIndexesHalf1(l2) = VaryingNodeIndexes(l2)
                     Next
                 Else
-                    ReDim Tempers(Int(VaryingNodeList.GetUpperBound(0) / 2))
-                    ReDim TempersX(Int(VaryingNodeList.GetUpperBound(0) / 2))
-                    ReDim Temper2(VaryingNodeList.GetUpperBound(0) - Int(VaryingNodeList.GetUpperBound(0) / 2))
-                    ReDim TemperX2(VaryingNodeList.GetUpperBound(0) - Int(VaryingNodeList.GetUpperBound(0) / 2))
+                    ReDim VaryingNodeListHalf1(Int(VaryingNodeList.GetUpperBound(0) / 2))
+                    ReDim VaryingNodeIndexesHalf1(Int(VaryingNodeList.GetUpperBound(0) / 2))
+                    ReDim VaryingNodeListHalf2(VaryingNodeList.GetUpperBound(0) - Int(VaryingNodeList.GetUpperBound(0) / 2))
+                    ReDim VaryingNodeIndexesHalf2(VaryingNodeList.GetUpperBound(0) - Int(VaryingNodeList.GetUpperBound(0) / 2))
                     For l2 = 0 To Int(VaryingNodeList.GetUpperBound(0) / 2)
-                        Tempers(l2) = VaryingNodeList(l2)
-                        TempersX(l2) = VaryingNodeIndexes(l2)
+                        VaryingNodeListHalf1(l2) = VaryingNodeList(l2)
+                        VaryingNodeIndexesHalf1(l2) = VaryingNodeIndexes(l2)
                     Next
                     For l3 = Int(VaryingNodeList.GetUpperBound(0) / 2) + 1 To VaryingNodeList.GetUpperBound(0)
-                        Temper2(l3 - Int(VaryingNodeList.GetUpperBound(0) / 2) - 1) = VaryingNodeList(l3)
-                        TemperX2(l3 - Int(VaryingNodeList.GetUpperBound(0) / 2) - 1) = VaryingNodeIndexes(l3)
+                        VaryingNodeListHalf2(l3 - Int(VaryingNodeList.GetUpperBound(0) / 2) - 1) = VaryingNodeList(l3)
+                        VaryingNodeIndexesHalf2(l3 - Int(VaryingNodeList.GetUpperBound(0) / 2) - 1) = VaryingNodeIndexes(l3)
                     Next
-                    If IsNothing(Temper2(Temper2.GetUpperBound(0))) Then
-                        ReDim Preserve Temper2(Temper2.GetUpperBound(0) - 1)
-                        ReDim Preserve TemperX2(TemperX2.GetUpperBound(0) - 1)
+                    If IsNothing(VaryingNodeListHalf2(VaryingNodeListHalf2.GetUpperBound(0))) Then
+                        ReDim Preserve VaryingNodeListHalf2(VaryingNodeListHalf2.GetUpperBound(0) - 1)
+                        ReDim Preserve VaryingNodeIndexesHalf2(VaryingNodeIndexesHalf2.GetUpperBound(0) - 1)
                     End If
-                    QuickSort(Tempers, 0, Tempers.GetUpperBound(0), True, CompareOptions.LongThenString, TempersX, Nothing, Nothing, Nothing, -1, False)
-                    QuickSort(Temper2, 0, Temper2.GetUpperBound(0), True, CompareOptions.LongThenString, TemperX2, Nothing, Nothing, Nothing, -1, False)
+                    QuickSort(VaryingNodeListHalf1, 0, VaryingNodeListHalf1.GetUpperBound(0), True, CompareOptions.LongThenString, VaryingNodeIndexesHalf1, Nothing, Nothing, Nothing, -1, False)
+                    QuickSort(VaryingNodeListHalf2, 0, VaryingNodeListHalf2.GetUpperBound(0), True, CompareOptions.LongThenString, VaryingNodeIndexesHalf2, Nothing, Nothing, Nothing, -1, False)
                 End If
             End If
         End If
@@ -402,82 +402,82 @@ Partial Public Class tarpDataSet
                 'Constant Data Results Output
                 If SortPriorToWriting And Not NeedToWriteTimes Then
                     ' A half whose first entry is Nothing is read from index 1.
-                    If Not IsNothing(TempVaryingStringList(0)) Then
+                    If Not IsNothing(ConstantNodeListHalf1(0)) Then
                         l = 0
                     Else
                         l = 1
                     End If
-                    If Not IsNothing(TempVaryingStringList2(0)) Then
+                    If Not IsNothing(ConstantNodeListHalf2(0)) Then
                         m = 0
                     Else
                         m = 1
                     End If
                     ' This merges the two sorted halves by writing the smaller head first, so the
                     ' values follow the combined sort order; on a tie the first half is taken.
-                    Do Until l > TempVaryingStringList.GetUpperBound(0) And m > TempVaryingStringList2.GetUpperBound(0)        'Print out the output values in the correct order from the node arrangements and data indexes
-                        If l > TempVaryingStringList.GetUpperBound(0) Then
+                    Do Until l > ConstantNodeListHalf1.GetUpperBound(0) And m > ConstantNodeListHalf2.GetUpperBound(0)        'Print out the output values in the correct order from the node arrangements and data indexes
+                        If l > ConstantNodeListHalf1.GetUpperBound(0) Then
                             If Not NeedToWriteTimes Then
                                 If BinDataCode = 0 Then
-                                    bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Single)) 'Node Value
+                                    bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Single)) 'Node Value
                                 End If
                                 If BinDataCode = 1 Then
-                                    bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Double)) 'Node Value
+                                    bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Double)) 'Node Value
                                 End If
                                 If BinDataCode = 2 Then
-                                    bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Single)) 'Node Value
+                                    bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Single)) 'Node Value
                                 End If
                                 If BinDataCode = 3 Then
-                                    bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Double)) 'Node Value
+                                    bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Double)) 'Node Value
                                 End If
                             End If
                             m += 1
                         Else
-                            If m > TempVaryingStringList2.GetUpperBound(0) Then
+                            If m > ConstantNodeListHalf2.GetUpperBound(0) Then
                                 If Not NeedToWriteTimes Then
                                     If BinDataCode = 0 Then
-                                        bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Single)) 'Node Value
+                                        bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Single)) 'Node Value
                                     End If
                                     If BinDataCode = 1 Then
-                                        bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Double)) 'Node Value
+                                        bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Double)) 'Node Value
                                     End If
                                     If BinDataCode = 2 Then
-                                        bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Single)) 'Node Value
+                                        bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Single)) 'Node Value
                                     End If
                                     If BinDataCode = 3 Then
-                                        bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Double)) 'Node Value
+                                        bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Double)) 'Node Value
                                     End If
                                 End If
                                 l += 1
                             Else
-                                If CompareValues(TempVaryingStringList(l), TempVaryingStringList2(m), ">", CompareOptions.LongThenString) Then
+                                If CompareValues(ConstantNodeListHalf1(l), ConstantNodeListHalf2(m), ">", CompareOptions.LongThenString) Then
                                     If Not NeedToWriteTimes Then
                                         If BinDataCode = 0 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Single)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Single)) 'Node Value
                                         End If
                                         If BinDataCode = 1 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Double)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Double)) 'Node Value
                                         End If
                                         If BinDataCode = 2 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Single)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Single)) 'Node Value
                                         End If
                                         If BinDataCode = 3 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes2(m)), Double)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf2(m)), Double)) 'Node Value
                                         End If
                                     End If
                                     m += 1
                                 Else
                                     If Not NeedToWriteTimes Then
                                         If BinDataCode = 0 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Single)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Single)) 'Node Value
                                         End If
                                         If BinDataCode = 1 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Double)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Double)) 'Node Value
                                         End If
                                         If BinDataCode = 2 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Single)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Single)) 'Node Value
                                         End If
                                         If BinDataCode = 3 Then
-                                            bw.Write(CType(ConstantData(TempVaryingIndexes(l)), Double)) 'Node Value
+                                            bw.Write(CType(ConstantData(ConstantNodeIndexesHalf1(l)), Double)) 'Node Value
                                         End If
                                     End If
                                     l += 1
@@ -514,32 +514,32 @@ Partial Public Class tarpDataSet
                             Dim mv As Integer
                             lv = 0
                             mv = 0
-                            Do Until lv > Tempers.GetUpperBound(0) And mv > Temper2.GetUpperBound(0) 'Print out the output values in the correct order from the node arrangements and data indexes
-                                If lv > Tempers.GetUpperBound(0) Then
-                                    If BinDataCode = 0 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Single)) 'Node Value
-                                    If BinDataCode = 1 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Double)) 'Node Value
-                                    If BinDataCode = 2 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Single)) 'Node Value
-                                    If BinDataCode = 3 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Double)) 'Node Value
+                            Do Until lv > VaryingNodeListHalf1.GetUpperBound(0) And mv > VaryingNodeListHalf2.GetUpperBound(0) 'Print out the output values in the correct order from the node arrangements and data indexes
+                                If lv > VaryingNodeListHalf1.GetUpperBound(0) Then
+                                    If BinDataCode = 0 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Single)) 'Node Value
+                                    If BinDataCode = 1 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Double)) 'Node Value
+                                    If BinDataCode = 2 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Single)) 'Node Value
+                                    If BinDataCode = 3 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Double)) 'Node Value
                                     mv += 1
                                 Else
-                                    If mv > Temper2.GetUpperBound(0) Then
-                                        If BinDataCode = 0 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Single)) 'Node Value
-                                        If BinDataCode = 1 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Double)) 'Node Value
-                                        If BinDataCode = 2 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Single)) 'Node Value
-                                        If BinDataCode = 3 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Double)) 'Node Value
+                                    If mv > VaryingNodeListHalf2.GetUpperBound(0) Then
+                                        If BinDataCode = 0 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Single)) 'Node Value
+                                        If BinDataCode = 1 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Double)) 'Node Value
+                                        If BinDataCode = 2 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Single)) 'Node Value
+                                        If BinDataCode = 3 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Double)) 'Node Value
                                         lv += 1
                                     Else
-                                        If CompareValues(Tempers(lv), Temper2(mv), ">", CompareOptions.LongThenString) Then
-                                            If BinDataCode = 0 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Single)) 'Node Value
-                                            If BinDataCode = 1 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Double)) 'Node Value
-                                            If BinDataCode = 2 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Single)) 'Node Value
-                                            If BinDataCode = 3 Then bw.Write(CType(VaryingData(TemperX2(mv), k - 1), Double)) 'Node Value
+                                        If CompareValues(VaryingNodeListHalf1(lv), VaryingNodeListHalf2(mv), ">", CompareOptions.LongThenString) Then
+                                            If BinDataCode = 0 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Single)) 'Node Value
+                                            If BinDataCode = 1 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Double)) 'Node Value
+                                            If BinDataCode = 2 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Single)) 'Node Value
+                                            If BinDataCode = 3 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf2(mv), k - 1), Double)) 'Node Value
                                             mv += 1
                                         Else
-                                            If BinDataCode = 0 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Single)) 'Node Value
-                                            If BinDataCode = 1 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Double)) 'Node Value
-                                            If BinDataCode = 2 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Single)) 'Node Value
-                                            If BinDataCode = 3 Then bw.Write(CType(VaryingData(TempersX(lv), k - 1), Double)) 'Node Value
+                                            If BinDataCode = 0 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Single)) 'Node Value
+                                            If BinDataCode = 1 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Double)) 'Node Value
+                                            If BinDataCode = 2 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Single)) 'Node Value
+                                            If BinDataCode = 3 Then bw.Write(CType(VaryingData(VaryingNodeIndexesHalf1(lv), k - 1), Double)) 'Node Value
                                             lv += 1
                                         End If
                                     End If
