@@ -7,17 +7,17 @@ Partial Public Class tarpSession
 	
 	''' <summary>
 	''' Formats the sheets of one user dataset, which are laid out transposed. Cells(row, col) is
-	''' called with DataColIndex as the row and MaxRow as the column, so timesteps run across
+	''' called with HeaderRow as the row and LastColumn as the column, so timesteps run across
 	''' columns and nodes run down rows. Statistic columns go to the right of the last timestep
 	''' column and are then filled down.
 	''' </summary>
 	Public Sub CreateGroupsOnUserDataSetSheets(ByRef xlbook As Microsoft.Office.Interop.Excel.Workbook, ByRef DataSetIndex As Integer, Optional ByVal ColumnNumberHeadersIncluded As Boolean = False, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As System.Windows.Forms.StatusBar = Nothing, Optional ByVal Progress As System.Windows.Forms.ProgressBar = Nothing, Optional ByVal LeftColumnCount As Integer = 3)
 		Dim MinIndex, RowIndex As Integer
-		Dim DataColIndex, SheetIndex, SheetColumn, SheetMod, NumColsToAdd As Integer
+		Dim HeaderRow, SheetIndex, SheetColumn, SheetMod, NumColsToAdd As Integer
 		Dim MinExtent, MaxExtent As Integer
 		Dim Msg As String
 		Dim SheetCount, OffsetRow, MaxAddOn As Integer
-		Dim MaxRow, MaxCol, LastCol As Integer
+		Dim LastColumn, MaxCol, LastCol As Integer
 		Dim FSO As New Common.FSO2
 		Dim SheetMaxExtent, LayoutType As Integer
 		
@@ -43,7 +43,7 @@ Partial Public Class tarpSession
 		
 		' The row that holds timestep labels is row 2 when a column-number header row is present
 		' (row 1 is hidden later), otherwise row 1.
-		DataColIndex = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
+		HeaderRow = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
 		
 		LayoutType = 1
 		NumColsToAdd = 5
@@ -112,44 +112,43 @@ Partial Public Class tarpSession
                 Msg = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
                 tarpGlobals.LogStream.WriteLine(Msg)
                 If tarpPreference.DebugDataset Then MsgBox(Msg)
-                ' Despite its name, this is a column index. It advances before each output
-                ' timestep is written, so with LeftColumnCount 3 the first output timestep is
-                ' column 5.
-                MaxRow = LeftColumnCount + 1
+                ' LastColumn advances before each output timestep is written, so with
+                ' LeftColumnCount 3 the first output timestep is column 5.
+                LastColumn = LeftColumnCount + 1
                 MaxCol = -1
                 LastCol = -1
                 For RowIndex = 0 To tarpUserDataSets(DataSetIndex).NoTimesteps - 1
-                    If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(RowIndex) Then MaxRow = MaxRow + 1
+                    If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(RowIndex) Then LastColumn = LastColumn + 1
                     ' The steady-state step is bolded but kept out of MaxCol and LastCol. Those
                     ' two bound only the last cycle, and all statistics use that range.
                     If RowIndex = tarpUserDataSets(DataSetIndex).SSIndex OrElse (RowIndex >= tarpUserDataSets(DataSetIndex).LastCycleStart AndAlso RowIndex <= tarpUserDataSets(DataSetIndex).LastCycleEnd) Then
-                        .cells(DataColIndex, MaxRow).font.italic = True
-                        .cells(DataColIndex, MaxRow).font.bold = True
+                        .cells(HeaderRow, LastColumn).font.italic = True
+                        .cells(HeaderRow, LastColumn).font.bold = True
                         If MaxCol = -1 Then
-                            If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then MaxCol = MaxRow
+                            If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then MaxCol = LastColumn
                         End If
-                        If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then LastCol = MaxRow
+                        If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then LastCol = LastColumn
                     End If
                 Next
 
                 ' SheetMod is reused here as the sheet's column limit.
                 If CSng(xlbook.Application.Version.ToString.Trim) >= 12 Then SheetMod = 16384 Else SheetMod = 256
 				' If the enabled statistic columns would pass the column limit, the data end is
-				' pulled back so they fit. For example, with a limit of 256, MaxRow 254 and six
-				' statistics, 260 > 256, so MaxRow becomes 250 and LastCol is clamped to it.
-				If MaxRow + IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0) > SheetMod Then
-                    MaxRow = SheetMod - (IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0))
-                    If LastCol > MaxRow Then LastCol = MaxRow
+				' pulled back so they fit. For example, with a limit of 256, LastColumn 254 and six
+				' statistics, 260 > 256, so LastColumn becomes 250 and LastCol is clamped to it.
+				If LastColumn + IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0) > SheetMod Then
+                    LastColumn = SheetMod - (IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0))
+                    If LastCol > LastColumn Then LastCol = LastColumn
                 End If
 
                 ' With no last cycle found, the statistics cover only the last output column.
                 If MaxCol = -1 And LastCol = -1 Then
                     If tarpUserDataSets(DataSetIndex).SourceParameter <> "G" Then
-                        MaxCol = MaxRow
-                        LastCol = MaxRow
+                        MaxCol = LastColumn
+                        LastCol = LastColumn
                     Else
-                        MaxCol = MaxRow
-                        LastCol = MaxRow
+                        MaxCol = LastColumn
+                        LastCol = LastColumn
                     End If
                 End If
 
@@ -168,79 +167,79 @@ Partial Public Class tarpSession
                 If NumColsToAdd = 0 Then FallbackColumn = CByte(FallbackColumn + 1)
                 If Not (LastCol = -1 Or MaxCol = -1) Then
                     ' OffsetRow counts the statistic columns written so far. Each enabled
-                    ' statistic takes the next column after MaxRow, in the fixed order Min, Avg,
+                    ' statistic takes the next column after LastColumn, in the fixed order Min, Avg,
                     ' Max, TimeMin, TimeMax, Delta.
                     OffsetRow = 0
 
                     If tarpUserDataSets(DataSetIndex).IncludeMin Then
                         OffsetRow = OffsetRow + 1
                         ' These limit checks only log. The cell is still written.
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Min"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Min"
+                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Min"
+                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Min"
                         ' The row part of each reference has no number, so after FillDown every
                         ' formula reads its own node row.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Min Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeAvg Then
                         OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Avg"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Avg"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Avg"
+                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Avg"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeMax Then
                         OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Max"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Max"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Max"
+                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Max"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMin Then
                         OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMin"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMin"
+                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") TimeMin"
+                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "TimeMin"
                         ' INDEX looks up the label row over the last cycle. MATCH with 0 is an
                         ' exact match, so ties report the first column that reaches the minimum.
                         ' The fallback reads a fixed row 2.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMin Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMax Then
                         OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMax"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMax"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") TimeMax"
+                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "TimeMax"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeDelta Then
                         OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Delta"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Delta"
+                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Delta"
+                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Delta"
                         ' Delta is the last-cycle maximum minus the minimum, each with the same
                         ' blank-cell fallback.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
                     ' Assign Total Max/Min Formulas Here
                     If OffsetRow <> 0 Then
                         If MaxAddOn <> 1 Then
-                            ' Copies the formulas written in row DataColIndex + 1 down across all
-                            ' statistic columns through row MaxAddOn + DataColIndex. It is skipped
+                            ' Copies the formulas written in row HeaderRow + 1 down across all
+                            ' statistic columns through row MaxAddOn + HeaderRow. It is skipped
                             ' when the sheet has a single node row.
-                            .range(.cells(DataColIndex + 1, MaxRow + 1).address & ":" & .cells(MaxAddOn + DataColIndex, MaxRow + OffsetRow).address).filldown()
+                            .range(.cells(HeaderRow + 1, LastColumn + 1).address & ":" & .cells(MaxAddOn + HeaderRow, LastColumn + OffsetRow).address).filldown()
                         End If
                     End If
                 End If
