@@ -17,7 +17,7 @@ Partial Public Class tarpSession
 		Dim MinExtent, MaxExtent As Integer
 		Dim Msg As String
 		Dim SheetCount, OffsetRow, MaxAddOn As Integer
-		Dim LastColumn, MaxCol, LastCol As Integer
+		Dim LastColumn, ColStart, ColEnd As Integer
 		Dim FSO As New Common.FSO2
 		Dim SheetMaxExtent, LayoutType As Integer
 		
@@ -115,19 +115,19 @@ Partial Public Class tarpSession
                 ' LastColumn advances before each output timestep is written, so with
                 ' LeftColumnCount 3 the first output timestep is column 5.
                 LastColumn = LeftColumnCount + 1
-                MaxCol = -1
-                LastCol = -1
+                ColStart = -1
+                ColEnd = -1
                 For RowIndex = 0 To tarpUserDataSets(DataSetIndex).NoTimesteps - 1
                     If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(RowIndex) Then LastColumn = LastColumn + 1
-                    ' The steady-state step is bolded but kept out of MaxCol and LastCol. Those
+                    ' The steady-state step is bolded but kept out of ColStart and ColEnd. Those
                     ' two bound only the last cycle, and all statistics use that range.
                     If RowIndex = tarpUserDataSets(DataSetIndex).SSIndex OrElse (RowIndex >= tarpUserDataSets(DataSetIndex).LastCycleStart AndAlso RowIndex <= tarpUserDataSets(DataSetIndex).LastCycleEnd) Then
                         .cells(HeaderRow, LastColumn).font.italic = True
                         .cells(HeaderRow, LastColumn).font.bold = True
-                        If MaxCol = -1 Then
-                            If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then MaxCol = LastColumn
+                        If ColStart = -1 Then
+                            If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColStart = LastColumn
                         End If
-                        If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then LastCol = LastColumn
+                        If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColEnd = LastColumn
                     End If
                 Next
 
@@ -135,20 +135,20 @@ Partial Public Class tarpSession
                 If CSng(xlbook.Application.Version.ToString.Trim) >= 12 Then SheetMod = 16384 Else SheetMod = 256
 				' If the enabled statistic columns would pass the column limit, the data end is
 				' pulled back so they fit. For example, with a limit of 256, LastColumn 254 and six
-				' statistics, 260 > 256, so LastColumn becomes 250 and LastCol is clamped to it.
+				' statistics, 260 > 256, so LastColumn becomes 250 and ColEnd is clamped to it.
 				If LastColumn + IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0) > SheetMod Then
                     LastColumn = SheetMod - (IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0))
-                    If LastCol > LastColumn Then LastCol = LastColumn
+                    If ColEnd > LastColumn Then ColEnd = LastColumn
                 End If
 
                 ' With no last cycle found, the statistics cover only the last output column.
-                If MaxCol = -1 And LastCol = -1 Then
+                If ColStart = -1 And ColEnd = -1 Then
                     If tarpUserDataSets(DataSetIndex).SourceParameter <> "G" Then
-                        MaxCol = LastColumn
-                        LastCol = LastColumn
+                        ColStart = LastColumn
+                        ColEnd = LastColumn
                     Else
-                        MaxCol = LastColumn
-                        LastCol = LastColumn
+                        ColStart = LastColumn
+                        ColEnd = LastColumn
                     End If
                 End If
 
@@ -165,7 +165,7 @@ Partial Public Class tarpSession
                 FallbackColumn = CByte(NumColsToAdd + 2)
                 FallbackColumn = CByte(FallbackColumn + 1)
                 If NumColsToAdd = 0 Then FallbackColumn = CByte(FallbackColumn + 1)
-                If Not (LastCol = -1 Or MaxCol = -1) Then
+                If Not (ColEnd = -1 Or ColStart = -1) Then
                     ' OffsetRow counts the statistic columns written so far. Each enabled
                     ' statistic takes the next column after LastColumn, in the fixed order Min, Avg,
                     ' Max, TimeMin, TimeMax, Delta.
@@ -180,7 +180,7 @@ Partial Public Class tarpSession
                         .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Min"
                         ' The row part of each reference has no number, so after FillDown every
                         ' formula reads its own node row.
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Min Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeAvg Then
@@ -189,7 +189,7 @@ Partial Public Class tarpSession
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Avg"
                         .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Avg"
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeMax Then
@@ -198,7 +198,7 @@ Partial Public Class tarpSession
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Max"
                         .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Max"
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMin Then
@@ -210,7 +210,7 @@ Partial Public Class tarpSession
                         ' INDEX looks up the label row over the last cycle. MATCH with 0 is an
                         ' exact match, so ties report the first column that reaches the minimum.
                         ' The fallback reads a fixed row 2.
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMin Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMax Then
@@ -219,7 +219,7 @@ Partial Public Class tarpSession
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
                         If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") TimeMax"
                         .cells(HeaderRow, LastColumn + OffsetRow).value2 = "TimeMax"
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeDelta Then
@@ -230,7 +230,7 @@ Partial Public Class tarpSession
                         .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Delta"
                         ' Delta is the last-cycle maximum minus the minimum, each with the same
                         ' blank-cell fallback.
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
                     ' Assign Total Max/Min Formulas Here
