@@ -16,7 +16,7 @@ Partial Public Class tarpSession
 		Dim HeaderRow, SheetIndex, SheetColumn, SheetMod, NumColsToAdd As Integer
 		Dim MinExtent, MaxExtent As Integer
 		Dim Msg As String
-		Dim SheetCount, OffsetRow, MaxAddOn As Integer
+		Dim SheetCount, IncludeCount, MaxAddOn As Integer
 		Dim LastColumn, ColStart, ColEnd As Integer
 		Dim FSO As New Common.FSO2
 		Dim SheetMaxExtent, LayoutType As Integer
@@ -166,80 +166,80 @@ Partial Public Class tarpSession
                 FallbackColumn = CByte(FallbackColumn + 1)
                 If NumColsToAdd = 0 Then FallbackColumn = CByte(FallbackColumn + 1)
                 If Not (ColEnd = -1 Or ColStart = -1) Then
-                    ' OffsetRow counts the statistic columns written so far. Each enabled
+                    ' IncludeCount counts the statistic columns written so far. Each enabled
                     ' statistic takes the next column after LastColumn, in the fixed order Min, Avg,
                     ' Max, TimeMin, TimeMax, Delta.
-                    OffsetRow = 0
+                    IncludeCount = 0
 
                     If tarpUserDataSets(DataSetIndex).IncludeMin Then
-                        OffsetRow = OffsetRow + 1
+                        IncludeCount = IncludeCount + 1
                         ' These limit checks only log. The cell is still written.
-                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Min"
-                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Min"
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Min"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Min"
                         ' The row part of each reference has no number, so after FillDown every
                         ' formula reads its own node row.
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Min Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeAvg Then
-                        OffsetRow = OffsetRow + 1
-                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Avg"
-                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Avg"
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Avg"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeMax Then
-                        OffsetRow = OffsetRow + 1
-                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Max"
-                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Max"
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Max"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMin Then
-                        OffsetRow = OffsetRow + 1
-                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") TimeMin"
-                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "TimeMin"
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMin"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMin"
                         ' INDEX looks up the label row over the last cycle. MATCH with 0 is an
                         ' exact match, so ties report the first column that reaches the minimum.
                         ' The fallback reads a fixed row 2.
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMin Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMax Then
-                        OffsetRow = OffsetRow + 1
-                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") TimeMax"
-                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "TimeMax"
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMax"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeDelta Then
-                        OffsetRow = OffsetRow + 1
-                        If (LastColumn + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                         If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + OffsetRow).value2 = "(" & LastColumn + OffsetRow & ") Delta"
-                        .cells(HeaderRow, LastColumn + OffsetRow).value2 = "Delta"
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Delta"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Delta"
                         ' Delta is the last-cycle maximum minus the minimum, each with the same
                         ' blank-cell fallback.
-                        .cells(HeaderRow + 1, LastColumn + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
                     ' Assign Total Max/Min Formulas Here
-                    If OffsetRow <> 0 Then
+                    If IncludeCount <> 0 Then
                         If MaxAddOn <> 1 Then
                             ' Copies the formulas written in row HeaderRow + 1 down across all
                             ' statistic columns through row MaxAddOn + HeaderRow. It is skipped
                             ' when the sheet has a single node row.
-                            .range(.cells(HeaderRow + 1, LastColumn + 1).address & ":" & .cells(MaxAddOn + HeaderRow, LastColumn + OffsetRow).address).filldown()
+                            .range(.cells(HeaderRow + 1, LastColumn + 1).address & ":" & .cells(MaxAddOn + HeaderRow, LastColumn + IncludeCount).address).filldown()
                         End If
                     End If
                 End If
