@@ -12,8 +12,8 @@ Partial Public Class tarpSession
 	''' column and are then filled down.
 	''' </summary>
 	Public Sub CreateGroupsOnUserDataSetSheets(ByRef xlbook As Microsoft.Office.Interop.Excel.Workbook, ByRef DataSetIndex As Integer, Optional ByVal ColumnNumberHeadersIncluded As Boolean = False, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As System.Windows.Forms.StatusBar = Nothing, Optional ByVal Progress As System.Windows.Forms.ProgressBar = Nothing, Optional ByVal LeftColumnCount As Integer = 3)
-		Dim MinIndex, RowIndex As Integer
-		Dim HeaderRow, SheetIndex, SheetColumn, SheetMod, NumColsToAdd As Integer
+		Dim NodeIndex, TimestepIndex As Integer
+		Dim HeaderRow, SheetIndex, SheetLoopIndex, SheetMod, NumColsToAdd As Integer
 		Dim MinExtent, MaxExtent As Integer
 		Dim Msg As String
 		Dim SheetCount, IncludeCount, MaxAddOn As Integer
@@ -58,15 +58,15 @@ Partial Public Class tarpSession
 		' Each output node maps to its own position (identity mapping).
 		ReDim tarpUserDataSets(i).OutputNodeIndexes(tarpUserDataSets(i).OutputNodeList.GetUpperBound(0))
 		
-		For MinIndex = 0 To tarpUserDataSets(i).OutputNodeIndexes.GetUpperBound(0)
-			tarpUserDataSets(DataSetIndex).OutputNodeIndexes(MinIndex) = MinIndex
+		For NodeIndex = 0 To tarpUserDataSets(i).OutputNodeIndexes.GetUpperBound(0)
+			tarpUserDataSets(DataSetIndex).OutputNodeIndexes(NodeIndex) = NodeIndex
 		Next 
 		
-		For MinIndex = 0 To tarpUserDataSets(DataSetIndex).OutputNodeList.GetUpperBound(0)
+		For NodeIndex = 0 To tarpUserDataSets(DataSetIndex).OutputNodeList.GetUpperBound(0)
 			' A leading "-" is stripped in place. An empty entry makes Substring throw, which goes
 			' to errh.
-			If tarpUserDataSets(DataSetIndex).OutputNodeList(MinIndex).Substring(0, 1) = "-" Then _
-				tarpUserDataSets(DataSetIndex).OutputNodeList(MinIndex) = tarpUserDataSets(DataSetIndex).OutputNodeList(MinIndex).Substring(1)
+			If tarpUserDataSets(DataSetIndex).OutputNodeList(NodeIndex).Substring(0, 1) = "-" Then _
+				tarpUserDataSets(DataSetIndex).OutputNodeList(NodeIndex) = tarpUserDataSets(DataSetIndex).OutputNodeList(NodeIndex).Substring(1)
 		Next 
         Msg = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Groups to DataSets " & tarpUserDataSets(DataSetIndex).SheetName
         tarpGlobals.LogStream.WriteLine(Msg)
@@ -88,7 +88,7 @@ Partial Public Class tarpSession
         If AdditionalFiles.NoNodes > MinExtent Then MinExtent = AdditionalFiles.NoNodes + 1
 
         SheetMod = ((tarpUserDataSets(DataSetIndex).NoOutputNodes + 1) Mod SheetMaxExtent)
-        SheetColumn = 0
+        SheetLoopIndex = 0
 
         SheetIndex = 0
         ' Ceiling division gives the number of sheets. For example, MinExtent 70000 with a limit
@@ -96,7 +96,7 @@ Partial Public Class tarpSession
         MaxExtent = MinExtent \ SheetMaxExtent + CInt(IIf(MinExtent Mod SheetMaxExtent <> 0, 1, 0))
 
 
-        For SheetColumn = 0 To MaxExtent - 1
+        For SheetLoopIndex = 0 To MaxExtent - 1
             SheetIndex = SheetIndex + 1
             ' The first sheet is named SheetName, and later ones are SheetName2, SheetName3 and so
             ' on.
@@ -117,17 +117,17 @@ Partial Public Class tarpSession
                 LastColumn = LeftColumnCount + 1
                 ColStart = -1
                 ColEnd = -1
-                For RowIndex = 0 To tarpUserDataSets(DataSetIndex).NoTimesteps - 1
-                    If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(RowIndex) Then LastColumn = LastColumn + 1
+                For TimestepIndex = 0 To tarpUserDataSets(DataSetIndex).NoTimesteps - 1
+                    If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(TimestepIndex) Then LastColumn = LastColumn + 1
                     ' The steady-state step is bolded but kept out of ColStart and ColEnd. Those
                     ' two bound only the last cycle, and all statistics use that range.
-                    If RowIndex = tarpUserDataSets(DataSetIndex).SSIndex OrElse (RowIndex >= tarpUserDataSets(DataSetIndex).LastCycleStart AndAlso RowIndex <= tarpUserDataSets(DataSetIndex).LastCycleEnd) Then
+                    If TimestepIndex = tarpUserDataSets(DataSetIndex).SSIndex OrElse (TimestepIndex >= tarpUserDataSets(DataSetIndex).LastCycleStart AndAlso TimestepIndex <= tarpUserDataSets(DataSetIndex).LastCycleEnd) Then
                         .cells(HeaderRow, LastColumn).font.italic = True
                         .cells(HeaderRow, LastColumn).font.bold = True
                         If ColStart = -1 Then
-                            If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColStart = LastColumn
+                            If TimestepIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColStart = LastColumn
                         End If
-                        If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColEnd = LastColumn
+                        If TimestepIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColEnd = LastColumn
                     End If
                 Next
 
