@@ -14,9 +14,9 @@ Partial Public Class tarpSession
 	Public Sub CreateGroupsOnUserDataSetSheets(ByRef xlbook As Microsoft.Office.Interop.Excel.Workbook, ByRef DataSetIndex As Integer, Optional ByVal ColumnNumberHeadersIncluded As Boolean = False, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As System.Windows.Forms.StatusBar = Nothing, Optional ByVal Progress As System.Windows.Forms.ProgressBar = Nothing, Optional ByVal LeftColumnCount As Integer = 3)
 		Dim NodeIndex, TimestepIndex As Integer
 		Dim HeaderRow, SheetIndex, SheetLoopIndex, SheetMod, NumColsToAdd As Integer
-		Dim MinExtent, MaxExtent As Integer
+		Dim NodeRowCount, NoSheets As Integer
 		Dim Msg As String
-		Dim SheetCount, IncludeCount, MaxAddOn As Integer
+		Dim SheetCount, IncludeCount, SheetRowCount As Integer
 		Dim LastColumn, ColStart, ColEnd As Integer
 		Dim FSO As New Common.FSO2
 		Dim SheetMaxExtent, LayoutType As Integer
@@ -25,7 +25,7 @@ Partial Public Class tarpSession
 		' instead of rethrowing. Callers have to check that flag.
 		On Error GoTo errh
 		
-		MaxExtent = 2
+		NoSheets = 2
 		If tarpUserDataSets(DataSetIndex).NoOutputNodes = 0 Then Exit Sub
 		SheetCount = 0
 		Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Beginning Add of Groups to DataSets"
@@ -77,36 +77,36 @@ Partial Public Class tarpSession
         End If
 
         ' Upper bound + 2 is the node count plus one.
-        MinExtent = tarpUserDataSets(DataSetIndex).NodeList.GetUpperBound(0) + 2
+        NodeRowCount = tarpUserDataSets(DataSetIndex).NodeList.GetUpperBound(0) + 2
 
-        If CSng(xlbook.Application.Version.ToString.Trim) >= 12 And MinExtent > 65534 Then
+        If CSng(xlbook.Application.Version.ToString.Trim) >= 12 And NodeRowCount > 65534 Then
             SheetMaxExtent = 655358
         Else
             SheetMaxExtent = 65534
         End If
 
-        If AdditionalFiles.NoNodes > MinExtent Then MinExtent = AdditionalFiles.NoNodes + 1
+        If AdditionalFiles.NoNodes > NodeRowCount Then NodeRowCount = AdditionalFiles.NoNodes + 1
 
         SheetMod = ((tarpUserDataSets(DataSetIndex).NoOutputNodes + 1) Mod SheetMaxExtent)
         SheetLoopIndex = 0
 
         SheetIndex = 0
-        ' Ceiling division gives the number of sheets. For example, MinExtent 70000 with a limit
+        ' Ceiling division gives the number of sheets. For example, NodeRowCount 70000 with a limit
         ' of 65534 gives 1 + 1 = 2 sheets.
-        MaxExtent = MinExtent \ SheetMaxExtent + CInt(IIf(MinExtent Mod SheetMaxExtent <> 0, 1, 0))
+        NoSheets = NodeRowCount \ SheetMaxExtent + CInt(IIf(NodeRowCount Mod SheetMaxExtent <> 0, 1, 0))
 
 
-        For SheetLoopIndex = 0 To MaxExtent - 1
+        For SheetLoopIndex = 0 To NoSheets - 1
             SheetIndex = SheetIndex + 1
             ' The first sheet is named SheetName, and later ones are SheetName2, SheetName3 and so
             ' on.
             With xlbook.Worksheets(tarpUserDataSets(DataSetIndex).SheetName & IIf(SheetIndex = 1, "", SheetIndex).ToString)
                 .select()
                 ' The last sheet gets the remainder of nodes, and every earlier sheet is full.
-                MaxAddOn = (tarpUserDataSets(DataSetIndex).NoOutputNodes Mod SheetMaxExtent)
+                SheetRowCount = (tarpUserDataSets(DataSetIndex).NoOutputNodes Mod SheetMaxExtent)
 
-                If MaxExtent > 1 And SheetIndex <> MaxExtent Then
-                    MaxAddOn = SheetMaxExtent
+                If NoSheets > 1 And SheetIndex <> NoSheets Then
+                    SheetRowCount = SheetMaxExtent
                 End If
 
                 Msg = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
@@ -235,11 +235,11 @@ Partial Public Class tarpSession
                     End If
                     ' Assign Total Max/Min Formulas Here
                     If IncludeCount <> 0 Then
-                        If MaxAddOn <> 1 Then
+                        If SheetRowCount <> 1 Then
                             ' Copies the formulas written in row HeaderRow + 1 down across all
-                            ' statistic columns through row MaxAddOn + HeaderRow. It is skipped
+                            ' statistic columns through row SheetRowCount + HeaderRow. It is skipped
                             ' when the sheet has a single node row.
-                            .range(.cells(HeaderRow + 1, LastColumn + 1).address & ":" & .cells(MaxAddOn + HeaderRow, LastColumn + IncludeCount).address).filldown()
+                            .range(.cells(HeaderRow + 1, LastColumn + 1).address & ":" & .cells(SheetRowCount + HeaderRow, LastColumn + IncludeCount).address).filldown()
                         End If
                     End If
                 End If
