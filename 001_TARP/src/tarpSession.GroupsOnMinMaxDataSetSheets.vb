@@ -16,7 +16,7 @@ Partial Public Class tarpSession
         Dim i As Integer, j As Integer, k As Integer, l As Integer, AdditionalOffset As Integer, m As Integer, r As Integer
         Dim m1 As Integer, m2 As Integer
         Dim FallbackColumn As Byte
-        Dim strHierarchy As String
+        Dim Msg As String
         Dim ColumnCount As Integer
         Dim RowEnd As Integer
         Dim FSO As New FSO2
@@ -61,14 +61,14 @@ Partial Public Class tarpSession
 
         LimitCount = 0
 
-        ' strHierarchy doubles as the last checkpoint that ErrHandler reports, so it is updated
+        ' Msg is the last checkpoint that ErrHandler reports, so it is updated
         ' before each stage.
-        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ":Beginning Add of Groups to DataSets"
-        LogStream.WriteLine(strHierarchy)
+        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ":Beginning Add of Groups to DataSets"
+        LogStream.WriteLine(Msg)
 
         ' With DebugDataset on, each checkpoint stops in a modal message box until it is
         ' dismissed.
-        If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+        If tarpPreference.DebugDataset Then MsgBox(Msg)
 
         ' Status and Progress are used whenever FormOutput is True, and Status needs at least
         ' three panels.
@@ -121,10 +121,10 @@ Partial Public Class tarpSession
                     If .OutputNodeList(j).Substring(0, 1) = "-" Then .OutputNodeList(j) = .OutputNodeList(j).Substring(1)
                 Next
 
-                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Groups to DataSets " & .SheetName
-                LogStream.WriteLine(strHierarchy)
+                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Groups to DataSets " & .SheetName
+                LogStream.WriteLine(Msg)
 
-                If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                 If FormOutput Then
                     Status.Panels(0).Text = .SheetName & ":Formatting DataSets"
@@ -176,10 +176,10 @@ Partial Public Class tarpSession
                     ' Sheets before the last one are full, so their node rows reach LastRow.
                     If UpperInt > 1 And LowerInt <> UpperInt Then GroupPos = LastRow
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     ' DataCol is advanced before it is used, so the first output step lands in
                     ' column LeftColumnCount + 2. Column LeftColumnCount + 1 is left for the node
@@ -249,10 +249,10 @@ Partial Public Class tarpSession
                         Status.Panels(2).Text = ""
                     End If
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Min, Max, Avg Formulas"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Min, Max, Avg Formulas"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     ' With ColumnCount at 5, FallbackColumn becomes 8. It is the column part of the
                     ' fallback reference that the summary formulas use when the first range cell
@@ -388,10 +388,10 @@ Partial Public Class tarpSession
 
                     End If
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Headers"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Headers"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     'Add headers, then add formulas
                     Sheet.Cells(AdditionalOffset, 1) = "MajorGroup"
@@ -416,8 +416,8 @@ Partial Public Class tarpSession
 
                     Sheet.cells(AdditionalOffset, LeftColumnCount) = "Weighting"
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Setting Status Panel"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Setting Status Panel"
+                    LogStream.WriteLine(Msg)
 
                     If FormOutput Then
                         Status.Panels(0).Text = .SheetName & ":Formatting DataSets:Group Lookups"
@@ -429,8 +429,8 @@ Partial Public Class tarpSession
                     'Does run, issue was because of attempting to output stuff in rows of 65536 while having a group count higher than this
                     'Just be sensitive to this with weighting
                     If tarpGroups.Count >= 0 And .SourceParameter <> "G" Then 'Check of Group Navigation Pane
-                        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated"
-                        LogStream.WriteLine(strHierarchy)
+                        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated"
+                        LogStream.WriteLine(Msg)
 
                         ' Aoff keeps the first row after the node rows. The group value and
                         ' parameter imports below push RowEnd forward, and RowEnd is set back to
@@ -452,8 +452,8 @@ Partial Public Class tarpSession
                                 Dim Sub2s(.NodeList.GetUpperBound(0)) As String
                                 Dim Sub3s(.NodeList.GetUpperBound(0)) As String
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Adding Group Definition File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Adding Group Definition File"
+                                LogStream.WriteLine(Msg)
 
                                 ' Finds an unused scratch name: first GroupParamData followed by
                                 ' the log file's base name, then GroupParamData_1, _2 and so on.
@@ -488,8 +488,8 @@ Partial Public Class tarpSession
                                         TextStream.WriteLine("MajorGroup")
                                 End Select
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
+                                LogStream.WriteLine(Msg)
 
                                 ' The hierarchy list is built from the groups tarpGroups holds for this call.
                                 MakeNodeGroupHierarchyList(False, Nothing, Nothing)
@@ -540,8 +540,8 @@ Partial Public Class tarpSession
                                 'These properly formats the TABLE
                                 TextStream.Close()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
+                                LogStream.WriteLine(Msg)
 
                                 qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, 1))
 
@@ -583,11 +583,11 @@ Partial Public Class tarpSession
                                 'This line deletes the querytable from the active worksheet
                                 Sheet.QueryTables(1).Delete()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
+                                LogStream.WriteLine(Msg)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Replacing Illegal #NAME?s"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Replacing Illegal #NAME?s"
+                                LogStream.WriteLine(Msg)
 
                                 With xlbook.Worksheets(.SheetName)
                                     If Not Check Then GoTo Nextstep
@@ -614,8 +614,8 @@ Nextstep:
                                 ' deleted, so the scratch file is no longer needed.
                                 Kill(strFileName)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Node Weighting File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Node Weighting File"
+                                LogStream.WriteLine(Msg)
 
                                 strFileName = tarpGlobals.TARPScratchDirectory & "\GroupParamData" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                                 sbyFN = 0
@@ -631,8 +631,8 @@ Nextstep:
                                 'sort ouput nodes to select the proper weighting
                                 QuickSort(.OutputNodeList, 0, .OutputNodeList.GetUpperBound(0), True, CompareOptions.LongThenString, .OutputNodeIndexes, Nothing, Nothing, Nothing, -1, False, "tarpObjects.CreateGroupsOnDataSetSheets", False)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Weightings"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Weightings"
+                                LogStream.WriteLine(Msg)
 
                                 ' Writes one weight per NodeList entry found in OutputNodeList,
                                 ' either as is or without its first character, in NodeList order.
@@ -662,8 +662,8 @@ Nextstep:
                                 Next
                                 TextStream.Close()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
+                                LogStream.WriteLine(Msg)
 
                                 'Below here no longer pertains to GMS Interop
 
@@ -698,13 +698,13 @@ Nextstep:
                                 'This line deletes the querytable from the active worksheet
                                 Sheet.QueryTables(1).Delete()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
+                                LogStream.WriteLine(Msg)
 
                                 Kill(strFileName)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Group Names/Values File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Group Names/Values File"
+                                LogStream.WriteLine(Msg)
 
                                 strFileName = tarpGlobals.TARPScratchDirectory & "\GroupParamData" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                                 sbyFN = 0
@@ -718,8 +718,8 @@ Nextstep:
                                 If IsNothing(TextStream) Then MsgBox("Error opening TextStream for:" & vbCrLf & strFileName)
                                 v = 0
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Group Names/Values File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Group Names/Values File"
+                                LogStream.WriteLine(Msg)
 
                                 ' Writes one line per local group: level word, name indented two
                                 ' spaces per level, then values. Example: level 2 gives "Sub|
@@ -761,8 +761,8 @@ Nextgrp:
                                 ' the scratch file is still deleted.
                                 If v Then
 
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Names/Values Query"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Names/Values Query"
+                                    LogStream.WriteLine(Msg)
 
                                     ' The import starts at column LeftColumnCount, so the level
                                     ' word goes there, the indented name goes into the next column
@@ -807,8 +807,8 @@ Nextgrp:
                                     ' Fits the first 256 columns to their new content.
                                     xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
 
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
+                                    LogStream.WriteLine(Msg)
                                 End If
                                 Kill(strFileName)
 
@@ -822,8 +822,8 @@ Nextgrp:
                             Not IsNothing(.LocalParameterList(0)) Then
 
                             'Parameters
-                            strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Parameter Value File"
-                            LogStream.WriteLine(strHierarchy)
+                            Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Parameter Value File"
+                            LogStream.WriteLine(Msg)
 
                             strFileName = tarpGlobals.TARPScratchDirectory & "\GroupParamData" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                             sbyFN = 0
@@ -838,8 +838,8 @@ Nextgrp:
                             If IsNothing(TextStream) Then MsgBox("Error opening TextStream for:" & vbCrLf & strFileName)
                             v = 0
 
-                            strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Parameter Value File"
-                            LogStream.WriteLine(strHierarchy)
+                            Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Parameter Value File"
+                            LogStream.WriteLine(Msg)
 
                             Dim x As Integer
 
@@ -929,8 +929,8 @@ Nextgrp:
 
                             If v Then
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
+                                LogStream.WriteLine(Msg)
 
                                 qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
 
@@ -965,8 +965,8 @@ Nextgrp:
 
                                 RowEnd += v
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Parameter Value Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Parameter Value Query"
+                                LogStream.WriteLine(Msg)
 
                             End If
                             Kill(strFileName)
@@ -977,10 +977,10 @@ Nextgrp:
 
                         If .SourceParameter = "T" Or .SourceParameter Like "Q*" Or .SourceParameter = "C" Then
 
-                            strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Calculation Formulas (Not Transposed)"
-                            LogStream.WriteLine(strHierarchy)
+                            Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Calculation Formulas (Not Transposed)"
+                            LogStream.WriteLine(Msg)
 
-                            If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                            If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                             If ColumnNumberHeadersIncluded Then
                                 MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "1"
@@ -1063,7 +1063,7 @@ Nextgrp:
                                 ' ParentGroup name, so output is depth-first: a Major, then each
                                 ' Minor with its Subs, and so on.
                                 If tarpGroups(i - 1).GroupLevel = 1 And tarpGroups(i - 1).HasNodes Then
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group " & tarpGroups(i - 1).GroupName.ToUpper
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group " & tarpGroups(i - 1).GroupName.ToUpper
                                     If IsNothing(.LocalGroupList) Then
                                         ReDim Preserve .LocalGroupList(.LocalGroupList.GetUpperBound(0) + 100)
                                     End If
@@ -1334,10 +1334,10 @@ Nextgrp:
 
                         End If
 
-                        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Lookup Formulas"
-                        LogStream.WriteLine(strHierarchy)
+                        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Lookup Formulas"
+                        LogStream.WriteLine(Msg)
 
-                        If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                        If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                         ' ParameterStartRow is the first row after the group hierarchy rows, where
                         ' the parameter lookup rows start. It is fixed here because RowEnd advances
@@ -1361,8 +1361,8 @@ Nextgrp:
 
                             For i = 0 To tarpParameters.Count - 1
                                 If i = 0 Then
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Making Parameter Node Lookup List"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Making Parameter Node Lookup List"
+                                    LogStream.WriteLine(Msg)
 
                                 End If
                                 ' Only names are kept in LocalParameterList, because
@@ -1395,8 +1395,8 @@ Nextgrp:
                                 TextStream.WriteLine(strLineOut & "|" & tarpParameters(i).ParameterName)
 
                                 If i = 0 Then
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Parameter Lookup Formulas (Not Transposed)"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Parameter Lookup Formulas (Not Transposed)"
+                                    LogStream.WriteLine(Msg)
 
                                 End If
                                 ' One row per parameter, so RowEnd ends one past the last lookup
@@ -1463,8 +1463,8 @@ Nextgrp:
                     End If
 
                     If tarpParameters.Count + tarpGroups.Count <> 0 And m <> 0 Then
-                        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Extending Min/Avg/Max Formulas for Groups/Parameters"
-                        LogStream.WriteLine(strHierarchy)
+                        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Extending Min/Avg/Max Formulas for Groups/Parameters"
+                        LogStream.WriteLine(Msg)
 
                         ' Extends the summary formulas from the last node row, which already holds
                         ' them, down over the group and parameter rows. Example: 100 nodes,
@@ -1476,10 +1476,10 @@ Nextgrp:
                         End If
                     End If
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Hiding Time Row/Column"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Hiding Time Row/Column"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     ' Row 1 holds only the column number labels, so it is hidden when they are
                     ' included.
@@ -1510,18 +1510,18 @@ Nextgrp:
 ' This point is reached both on normal completion and on cancellation.
 FinishedProcessTimeSteps:
 
-        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": All Sheets Updated for Groups and Formulas"
-        LogStream.WriteLine(strHierarchy)
+        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": All Sheets Updated for Groups and Formulas"
+        LogStream.WriteLine(Msg)
 
-        If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+        If tarpPreference.DebugDataset Then MsgBox(Msg)
 
         Exit Sub
 
 ErrHandler:
         ' The handler shows and logs the last checkpoint and sets ErrorEncountered. The sub then
         ' returns normally, so callers must check ErrorEncountered to detect a failure.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         ErrorEncountered = True
 
     End Sub
