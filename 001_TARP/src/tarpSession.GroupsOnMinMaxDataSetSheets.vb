@@ -13,7 +13,7 @@ Partial Public Class tarpSession
                                                     Optional ByVal Progress As ProgressBar = Nothing, Optional ByVal LeftColumnCount As Integer = 3)
 
         Dim q As Integer
-        Dim i As Integer, j As Integer, k As Integer, l As Integer, AdditionalOffset As Integer, m As Integer, r As Integer
+        Dim i As Integer, j As Integer, k As Integer, l As Integer, HeaderRow As Integer, m As Integer, r As Integer
         Dim m1 As Integer, m2 As Integer
         Dim FallbackColumn As Byte
         Dim Msg As String
@@ -81,7 +81,7 @@ Partial Public Class tarpSession
 
         ' The header row holding the step times is row 2 when column number headers are included,
         ' with their labels in row 1; otherwise it is row 1.
-        AdditionalOffset = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
+        HeaderRow = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
 
         ' Level thresholds below compare LeftColumnCount - iLowerGroupLeft with 1 to 4. With the
         ' default LeftColumnCount of 3 this gives 2, so Major and Minor rows are written and Sub,
@@ -198,8 +198,8 @@ Partial Public Class tarpSession
                         ' advance DataCol, so they share the column of the previous output step.
                         If k = .SSIndex Or (k >= .LastCycleStart And k <= .LastCycleEnd) Then
 
-                            Sheet.cells(AdditionalOffset, DataCol).Font.Italic = True
-                            Sheet.cells(AdditionalOffset, DataCol).Font.Bold = True
+                            Sheet.cells(HeaderRow, DataCol).Font.Italic = True
+                            Sheet.cells(HeaderRow, DataCol).Font.Bold = True
                             If ColStart = -1 AndAlso k <> .SSIndex Then ColStart = DataCol
                             If k <> .SSIndex Then ColEnd = DataCol
                         End If
@@ -277,20 +277,20 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
 
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            ' Row AdditionalOffset - 1 gets the column number label, e.g. "(251)
+                            ' Row HeaderRow - 1 gets the column number label, e.g. "(251)
                             ' Min", because the addition is done before the concatenation. Row
-                            ' AdditionalOffset gets the plain name, and the formula goes into the
+                            ' HeaderRow gets the plain name, and the formula goes into the
                             ' first node row only.
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Min"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Min"
                             ' The row part has no number, so the formula stays on its own row when
                             ' filled down. A blank first cell returns the fallback reference
                             ' instead of the MIN.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Min Data")
                         End If
 
@@ -299,13 +299,13 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Avg"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Avg"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Avg Data")
                         End If
 
@@ -314,13 +314,13 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Max"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Max"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Max Data")
                         End If
 
@@ -329,17 +329,17 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMin"
-                            ' INDEX reads the header row AdditionalOffset, which holds the time of
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "TimeMin"
+                            ' INDEX reads HeaderRow, which holds the time of
                             ' each column. MATCH with 0 returns the first exact match, so a tied
                             ' minimum reports the earliest column. Its blank fallback carries a
                             ' row part of 2, unlike the Min, Avg and Max fallbacks.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & ColStart & ":" & RowChar & HeaderRow & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMin Data")
                         End If
 
@@ -348,15 +348,15 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMax"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "TimeMax"
                             ' Same layout as TimeMin; a tied maximum also reports the earliest
                             ' column.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & ColStart & ":" & RowChar & HeaderRow & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMax Data")
                         End If
 
@@ -366,24 +366,24 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
 
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Delta"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Delta"
                             ' Max minus Min over the same range. When the first range cell is
                             ' blank, both sides take the same fallback reference, so a numeric
                             ' fallback yields 0.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Delta Data")
                         End If
 
                         ' Copies the first-row formulas down to the last node row on this sheet.
-                        ' Example: 100 nodes with AdditionalOffset 1 fill rows 2 to 101. A single
+                        ' Example: 100 nodes with HeaderRow 1 fill rows 2 to 101. A single
                         ' node row already holds its formulas.
                         If m <> 0 And GroupPos <> 1 Then
-                            Sheet.range(Sheet.cells(AdditionalOffset + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + AdditionalOffset, DataCol + m).address).filldown()
+                            Sheet.range(Sheet.cells(HeaderRow + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + HeaderRow, DataCol + m).address).filldown()
                         End If
 
                     End If
@@ -394,27 +394,27 @@ Partial Public Class tarpSession
                     If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     'Add headers, then add formulas
-                    Sheet.Cells(AdditionalOffset, 1) = "MajorGroup"
+                    Sheet.Cells(HeaderRow, 1) = "MajorGroup"
 
                     ' Headers go in the left columns, and "Weighting" then takes column
                     ' LeftColumnCount. Example: with the default of 3, MajorGroup is in A,
                     ' MinorGroup in B and Weighting in C.
                     If LeftColumnCount > 2 Then
-                        Sheet.Cells(AdditionalOffset, 2) = "MinorGroup"
+                        Sheet.Cells(HeaderRow, 2) = "MinorGroup"
                     End If
 
                     If LeftColumnCount > 3 Then
-                        Sheet.Cells(AdditionalOffset, 3) = "SubGroup"
+                        Sheet.Cells(HeaderRow, 3) = "SubGroup"
                     End If
 
                     If LeftColumnCount > 4 Then
-                        Sheet.Cells(AdditionalOffset, 4) = "Sub2Group"
+                        Sheet.Cells(HeaderRow, 4) = "Sub2Group"
                     End If
                     If LeftColumnCount > 5 Then
-                        Sheet.Cells(AdditionalOffset, 5) = "Sub3Group"
+                        Sheet.Cells(HeaderRow, 5) = "Sub3Group"
                     End If
 
-                    Sheet.cells(AdditionalOffset, LeftColumnCount) = "Weighting"
+                    Sheet.cells(HeaderRow, LeftColumnCount) = "Weighting"
 
                     Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Setting Status Panel"
                     LogStream.WriteLine(Msg)
@@ -770,7 +770,7 @@ Nextgrp:
                                     ' the data columns. Example: LeftColumnCount 3 gives level in
                                     ' C, name in D and values from E. Both sides skip steps whose
                                     ' OutputTimeStepsBool is False.
-                                    qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                    qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + HeaderRow, LeftColumnCount))
 
                                     With qt
                                         .Name = "Data1"
@@ -932,7 +932,7 @@ Nextgrp:
                                 Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
                                 LogStream.WriteLine(Msg)
 
-                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + HeaderRow, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -983,13 +983,13 @@ Nextgrp:
                             If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                             If ColumnNumberHeadersIncluded Then
-                                MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "1"
-                                MinorRange = RowChar & "3" & ColChar & "2:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "2"
-                                SubRange = RowChar & "3" & ColChar & "3:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "3"
-                                Sub2Range = RowChar & "3" & ColChar & "4:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "4"
-                                Sub3Range = RowChar & "3" & ColChar & "5:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "5"
-                                WeightRange = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & (GroupPos + AdditionalOffset) & ColChar & LeftColumnCount
-                                ValueRange = RowChar & "3" & ColChar & ":" & RowChar & (GroupPos + AdditionalOffset) & ColChar
+                                MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (GroupPos + HeaderRow) & ColChar & "1"
+                                MinorRange = RowChar & "3" & ColChar & "2:" & RowChar & (GroupPos + HeaderRow) & ColChar & "2"
+                                SubRange = RowChar & "3" & ColChar & "3:" & RowChar & (GroupPos + HeaderRow) & ColChar & "3"
+                                Sub2Range = RowChar & "3" & ColChar & "4:" & RowChar & (GroupPos + HeaderRow) & ColChar & "4"
+                                Sub3Range = RowChar & "3" & ColChar & "5:" & RowChar & (GroupPos + HeaderRow) & ColChar & "5"
+                                WeightRange = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & (GroupPos + HeaderRow) & ColChar & LeftColumnCount
+                                ValueRange = RowChar & "3" & ColChar & ":" & RowChar & (GroupPos + HeaderRow) & ColChar
 
                                 'This formula includes checks to make sure only nodes that are YES are added
                                 GroupKey = "TRIM(" & RowChar & ColChar & LeftColumnCount + 1 & ")"
@@ -1283,7 +1283,7 @@ Nextgrp:
 
                                 ' Level words go in column LeftColumnCount and names in the next
                                 ' column, over the same rows the group value import used.
-                                qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + HeaderRow, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -1342,7 +1342,7 @@ Nextgrp:
                         ' ParameterStartRow is the first row after the group hierarchy rows, where
                         ' the parameter lookup rows start. It is fixed here because RowEnd advances
                         ' per parameter.
-                        ParameterStartRow = RowEnd + AdditionalOffset
+                        ParameterStartRow = RowEnd + HeaderRow
 
                         strFileName = tarpGlobals.TARPScratchDirectory & "\GroupInfo" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                         sbyFN = 0
@@ -1468,11 +1468,11 @@ Nextgrp:
 
                         ' Extends the summary formulas from the last node row, which already holds
                         ' them, down over the group and parameter rows. Example: 100 nodes,
-                        ' AdditionalOffset 1 and 12 added rows give RowEnd 113, so rows 101 to 113
+                        ' HeaderRow 1 and 12 added rows give RowEnd 113, so rows 101 to 113
                         ' are filled. When no rows were added, GroupPos equals RowEnd - 1 and
                         ' nothing is filled.
                         If GroupPos <> RowEnd - 1 Then
-                            Sheet.range(Sheet.cells(GroupPos + AdditionalOffset, DataCol + 1).address & ":" & Sheet.cells(RowEnd - 1 + AdditionalOffset, DataCol + m).address).filldown()
+                            Sheet.range(Sheet.cells(GroupPos + HeaderRow, DataCol + 1).address & ":" & Sheet.cells(RowEnd - 1 + HeaderRow, DataCol + m).address).filldown()
                         End If
                     End If
 
@@ -1494,7 +1494,7 @@ Nextgrp:
                         ' group and parameter rows up. Example: 100 nodes under header row 2
                         ' remove rows 3 to 102.
                         With xlbook.Worksheets(.SheetName)
-                            .Range(.Rows(AdditionalOffset + 1), .Rows(AdditionalOffset + 1 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                            .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                         End With
                     End If
 
