@@ -22,9 +22,9 @@ Partial Public Class tarpSession
         Dim FSO As New FSO2
         Dim TextStream As StreamWriterPlus
         Dim PercentComplete As Integer
-        Dim UpperInt As Integer, LowerInt As Integer
+        Dim NoSheets As Integer, SheetNumber As Integer
         Dim MaxColumn As Integer
-        Dim LastRow As Integer
+        Dim RowLimit As Integer
 
         Dim Check As Boolean
         Dim Sheet As Object
@@ -33,7 +33,7 @@ Partial Public Class tarpSession
         Dim DataCol As Integer
 
         Dim ParameterStartRow As Integer
-        Dim GroupPos As Integer
+        Dim SheetRowCount As Integer
 
         Dim intGroups As Integer
 
@@ -138,9 +138,9 @@ Partial Public Class tarpSession
                 ' data needs more than 65534 rows; otherwise the limit stays 65534.
                 If CSng(xlbook.Application.Version.ToString.Trim) >= 12 And k > 65534 Then
                     'Excel 2007 output format
-                    LastRow = 655358
+                    RowLimit = 655358
                 Else
-                    LastRow = 65534
+                    RowLimit = 65534
                 End If
 
                 ' A larger AdditionalFiles.NoNodes only raises the sheet count computed next; it
@@ -150,31 +150,31 @@ Partial Public Class tarpSession
                     k = AdditionalFiles.NoNodes + 1
                 End If
                 ' RowEnd is the row count of nodes plus the header, within one sheet. Example: 100
-                ' output nodes give 101; 70000 output nodes with LastRow 65534 give 4467. It is
+                ' output nodes give 101; 70000 output nodes with RowLimit 65534 give 4467. It is
                 ' computed once per dataset, not per sheet.
-                RowEnd = (.NoOutputNodes + 1) Mod (LastRow)
+                RowEnd = (.NoOutputNodes + 1) Mod (RowLimit)
 
                 intGroups = 0
-                LowerInt = 0
+                SheetNumber = 0
 
                 ' Ceiling division for the number of sheets this dataset spans. Example: k 70000
-                ' with LastRow 65534 gives 2, and k 101 gives 1. The loop bound is taken here,
+                ' with RowLimit 65534 gives 2, and k 101 gives 1. The loop bound is taken here,
                 ' before k is reused below as the time-step counter.
-                UpperInt = (k \ LastRow) + CInt(IIf(k Mod LastRow <> 0, 1, 0))
-                For q = 0 To UpperInt - 1
-                    LowerInt += 1
+                NoSheets = (k \ RowLimit) + CInt(IIf(k Mod RowLimit <> 0, 1, 0))
+                For q = 0 To NoSheets - 1
+                    SheetNumber += 1
 
                     ' The first sheet uses SheetName as is and later sheets add the number, e.g.
                     ' SheetName2. Each sheet must already exist, or the error goes to ErrHandler.
-                    Sheet = xlbook.Worksheets(.SheetName & IIf(LowerInt = 1, "", LowerInt).ToString)
+                    Sheet = xlbook.Worksheets(.SheetName & IIf(SheetNumber = 1, "", SheetNumber).ToString)
                     Sheet.select()
 
                     ' Node rows on this sheet: the last sheet holds the remainder and earlier ones
-                    ' hold a full LastRow. Example: 70000 nodes give 65534 on the first sheet and
+                    ' hold a full RowLimit. Example: 70000 nodes give 65534 on the first sheet and
                     ' 4466 on the second.
-                    GroupPos = .NoOutputNodes Mod LastRow
-                    ' Sheets before the last one are full, so their node rows reach LastRow.
-                    If UpperInt > 1 And LowerInt <> UpperInt Then GroupPos = LastRow
+                    SheetRowCount = .NoOutputNodes Mod RowLimit
+                    ' Sheets before the last one are full, so their node rows reach RowLimit.
+                    If NoSheets > 1 And SheetNumber <> NoSheets Then SheetRowCount = RowLimit
 
                     Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
                     LogStream.WriteLine(Msg)
@@ -382,8 +382,8 @@ Partial Public Class tarpSession
                         ' Copies the first-row formulas down to the last node row on this sheet.
                         ' Example: 100 nodes with HeaderRow 1 fill rows 2 to 101. A single
                         ' node row already holds its formulas.
-                        If m <> 0 And GroupPos <> 1 Then
-                            Sheet.range(Sheet.cells(HeaderRow + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + HeaderRow, DataCol + m).address).filldown()
+                        If m <> 0 And SheetRowCount <> 1 Then
+                            Sheet.range(Sheet.cells(HeaderRow + 1, DataCol + 1).address & ":" & Sheet.cells(SheetRowCount + HeaderRow, DataCol + m).address).filldown()
                         End If
 
                     End If
@@ -983,13 +983,13 @@ Nextgrp:
                             If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                             If ColumnNumberHeadersIncluded Then
-                                MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (GroupPos + HeaderRow) & ColChar & "1"
-                                MinorRange = RowChar & "3" & ColChar & "2:" & RowChar & (GroupPos + HeaderRow) & ColChar & "2"
-                                SubRange = RowChar & "3" & ColChar & "3:" & RowChar & (GroupPos + HeaderRow) & ColChar & "3"
-                                Sub2Range = RowChar & "3" & ColChar & "4:" & RowChar & (GroupPos + HeaderRow) & ColChar & "4"
-                                Sub3Range = RowChar & "3" & ColChar & "5:" & RowChar & (GroupPos + HeaderRow) & ColChar & "5"
-                                WeightRange = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & (GroupPos + HeaderRow) & ColChar & LeftColumnCount
-                                ValueRange = RowChar & "3" & ColChar & ":" & RowChar & (GroupPos + HeaderRow) & ColChar
+                                MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "1"
+                                MinorRange = RowChar & "3" & ColChar & "2:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "2"
+                                SubRange = RowChar & "3" & ColChar & "3:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "3"
+                                Sub2Range = RowChar & "3" & ColChar & "4:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "4"
+                                Sub3Range = RowChar & "3" & ColChar & "5:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "5"
+                                WeightRange = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & (SheetRowCount + HeaderRow) & ColChar & LeftColumnCount
+                                ValueRange = RowChar & "3" & ColChar & ":" & RowChar & (SheetRowCount + HeaderRow) & ColChar
 
                                 'This formula includes checks to make sure only nodes that are YES are added
                                 GroupKey = "TRIM(" & RowChar & ColChar & LeftColumnCount + 1 & ")"
@@ -1469,10 +1469,10 @@ Nextgrp:
                         ' Extends the summary formulas from the last node row, which already holds
                         ' them, down over the group and parameter rows. Example: 100 nodes,
                         ' HeaderRow 1 and 12 added rows give RowEnd 113, so rows 101 to 113
-                        ' are filled. When no rows were added, GroupPos equals RowEnd - 1 and
+                        ' are filled. When no rows were added, SheetRowCount equals RowEnd - 1 and
                         ' nothing is filled.
-                        If GroupPos <> RowEnd - 1 Then
-                            Sheet.range(Sheet.cells(GroupPos + HeaderRow, DataCol + 1).address & ":" & Sheet.cells(RowEnd - 1 + HeaderRow, DataCol + m).address).filldown()
+                        If SheetRowCount <> RowEnd - 1 Then
+                            Sheet.range(Sheet.cells(SheetRowCount + HeaderRow, DataCol + 1).address & ":" & Sheet.cells(RowEnd - 1 + HeaderRow, DataCol + m).address).filldown()
                         End If
                     End If
 
