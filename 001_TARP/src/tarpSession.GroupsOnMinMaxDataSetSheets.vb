@@ -49,7 +49,7 @@ Partial Public Class tarpSession
         Dim MajorRange As String, MinorRange As String, SubRange As String, Sub2Range As String, Sub3Range As String
         Dim WeightRange As String, ValueRange As String, GroupKey As String, GroupFormula As String
 
-        Dim MinDSheet As tarpDataSetCollection.tarpDataSet
+        Dim CurrentDataSet As tarpDataSetCollection.tarpDataSet
         Dim MinMaxIndex As Byte
         Dim v As Integer
 
@@ -93,11 +93,11 @@ Partial Public Class tarpSession
         ' Pass 0 handles the min dataset and pass 1 the max dataset, with the same steps.
         For MinMaxIndex = 0 To 1
             If MinMaxIndex = 0 Then
-                MinDSheet = tarpMinMaxDataSets(l).MinDataSet
+                CurrentDataSet = tarpMinMaxDataSets(l).MinDataSet
             Else
-                MinDSheet = tarpMinMaxDataSets(l).MaxDataSet
+                CurrentDataSet = tarpMinMaxDataSets(l).MaxDataSet
             End If
-            With MinDSheet     'Current DataSet Being Processed
+            With CurrentDataSet     'Current DataSet Being Processed
                 ' An empty LocalGroupList is replaced by one entry holding Nothing, so the bound
                 ' checks and indexing below work. The check below treats that single Nothing
                 ' entry as empty. LocalGroupList must already be an array; a Nothing reference
@@ -874,12 +874,12 @@ Nextgrp:
                                         Mid(strLineOut, strLineOut.Length, 1) = ")"
                                         strLineOut += "|" & .ParameterName
 
-                                        ' MinDSheet is named in full because inside this With
+                                        ' CurrentDataSet is named in full because inside this With
                                         ' block the leading dot refers to the parameter. Only
                                         ' steps whose OutputTimeStepsBool is True get a value, so
                                         ' the columns line up with the data columns.
-                                        For x = 0 To MinDSheet.LocalParameterData.GetUpperBound(1) - 1
-                                            If MinDSheet.OutputTimeStepsBool(x) Then strLineOut += "|" & MinDSheet.LocalParameterData(j, x)
+                                        For x = 0 To CurrentDataSet.LocalParameterData.GetUpperBound(1) - 1
+                                            If CurrentDataSet.OutputTimeStepsBool(x) Then strLineOut += "|" & CurrentDataSet.LocalParameterData(j, x)
                                         Next
                                     End With
 
@@ -913,8 +913,8 @@ Nextgrp:
                                         Next
                                         Mid(strLineOut, strLineOut.Length, 1) = ")"
                                         strLineOut += "|" & .ParameterName
-                                        For x = 0 To MinDSheet.LocalParameterData.GetUpperBound(1) - 1
-                                            If MinDSheet.OutputTimeStepsBool(x) Then strLineOut += "|" & MinDSheet.LocalParameterData(j, x)
+                                        For x = 0 To CurrentDataSet.LocalParameterData.GetUpperBound(1) - 1
+                                            If CurrentDataSet.OutputTimeStepsBool(x) Then strLineOut += "|" & CurrentDataSet.LocalParameterData(j, x)
                                         Next
                                     End With
 
@@ -1494,7 +1494,7 @@ Nextgrp:
                         ' group and parameter rows up. Example: 100 nodes under header row 2
                         ' remove rows 3 to 102.
                         With xlbook.Worksheets(.SheetName)
-                            .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                            .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                         End With
                     End If
 
@@ -1520,8 +1520,8 @@ FinishedProcessTimeSteps:
 ErrHandler:
         ' The handler shows and logs the last checkpoint and sets ErrorEncountered. The sub then
         ' returns normally, so callers must check ErrorEncountered to detect a failure.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         ErrorEncountered = True
 
     End Sub
