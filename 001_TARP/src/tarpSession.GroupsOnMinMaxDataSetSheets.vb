@@ -13,18 +13,18 @@ Partial Public Class tarpSession
                                                     Optional ByVal Progress As ProgressBar = Nothing, Optional ByVal LeftColumnCount As Integer = 3)
 
         Dim q As Integer
-        Dim i As Integer, j As Integer, k As Integer, l As Integer, AdditionalOffset As Integer, m As Integer, r As Integer
+        Dim i As Integer, j As Integer, k As Integer, l As Integer, HeaderRow As Integer, m As Integer, r As Integer
         Dim m1 As Integer, m2 As Integer
         Dim FallbackColumn As Byte
-        Dim strHierarchy As String
+        Dim Msg As String
         Dim ColumnCount As Integer
         Dim RowEnd As Integer
         Dim FSO As New FSO2
         Dim TextStream As StreamWriterPlus
         Dim PercentComplete As Integer
-        Dim UpperInt As Integer, LowerInt As Integer
+        Dim NoSheets As Integer, SheetNumber As Integer
         Dim MaxColumn As Integer
-        Dim LastRow As Integer
+        Dim RowLimit As Integer
 
         Dim Check As Boolean
         Dim Sheet As Object
@@ -33,7 +33,7 @@ Partial Public Class tarpSession
         Dim DataCol As Integer
 
         Dim ParameterStartRow As Integer
-        Dim GroupPos As Integer
+        Dim SheetRowCount As Integer
 
         Dim intGroups As Integer
 
@@ -49,7 +49,7 @@ Partial Public Class tarpSession
         Dim MajorRange As String, MinorRange As String, SubRange As String, Sub2Range As String, Sub3Range As String
         Dim WeightRange As String, ValueRange As String, GroupKey As String, GroupFormula As String
 
-        Dim MinDSheet As tarpDataSetCollection.tarpDataSet
+        Dim CurrentDataSet As tarpDataSetCollection.tarpDataSet
         Dim MinMaxIndex As Byte
         Dim v As Integer
 
@@ -61,14 +61,14 @@ Partial Public Class tarpSession
 
         LimitCount = 0
 
-        ' strHierarchy doubles as the last checkpoint that ErrHandler reports, so it is updated
+        ' Msg is the last checkpoint that ErrHandler reports, so it is updated
         ' before each stage.
-        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ":Beginning Add of Groups to DataSets"
-        LogStream.WriteLine(strHierarchy)
+        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ":Beginning Add of Groups to DataSets"
+        LogStream.WriteLine(Msg)
 
         ' With DebugDataset on, each checkpoint stops in a modal message box until it is
         ' dismissed.
-        If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+        If tarpPreference.DebugDataset Then MsgBox(Msg)
 
         ' Status and Progress are used whenever FormOutput is True, and Status needs at least
         ' three panels.
@@ -81,7 +81,7 @@ Partial Public Class tarpSession
 
         ' The header row holding the step times is row 2 when column number headers are included,
         ' with their labels in row 1; otherwise it is row 1.
-        AdditionalOffset = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
+        HeaderRow = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
 
         ' Level thresholds below compare LeftColumnCount - iLowerGroupLeft with 1 to 4. With the
         ' default LeftColumnCount of 3 this gives 2, so Major and Minor rows are written and Sub,
@@ -93,11 +93,11 @@ Partial Public Class tarpSession
         ' Pass 0 handles the min dataset and pass 1 the max dataset, with the same steps.
         For MinMaxIndex = 0 To 1
             If MinMaxIndex = 0 Then
-                MinDSheet = tarpMinMaxDataSets(l).MinDataSet
+                CurrentDataSet = tarpMinMaxDataSets(l).MinDataSet
             Else
-                MinDSheet = tarpMinMaxDataSets(l).MaxDataSet
+                CurrentDataSet = tarpMinMaxDataSets(l).MaxDataSet
             End If
-            With MinDSheet     'Current DataSet Being Processed
+            With CurrentDataSet     'Current DataSet Being Processed
                 ' An empty LocalGroupList is replaced by one entry holding Nothing, so the bound
                 ' checks and indexing below work. The check below treats that single Nothing
                 ' entry as empty. LocalGroupList must already be an array; a Nothing reference
@@ -121,10 +121,10 @@ Partial Public Class tarpSession
                     If .OutputNodeList(j).Substring(0, 1) = "-" Then .OutputNodeList(j) = .OutputNodeList(j).Substring(1)
                 Next
 
-                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Groups to DataSets " & .SheetName
-                LogStream.WriteLine(strHierarchy)
+                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Groups to DataSets " & .SheetName
+                LogStream.WriteLine(Msg)
 
-                If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                 If FormOutput Then
                     Status.Panels(0).Text = .SheetName & ":Formatting DataSets"
@@ -138,9 +138,9 @@ Partial Public Class tarpSession
                 ' data needs more than 65534 rows; otherwise the limit stays 65534.
                 If CSng(xlbook.Application.Version.ToString.Trim) >= 12 And k > 65534 Then
                     'Excel 2007 output format
-                    LastRow = 655358
+                    RowLimit = 655358
                 Else
-                    LastRow = 65534
+                    RowLimit = 65534
                 End If
 
                 ' A larger AdditionalFiles.NoNodes only raises the sheet count computed next; it
@@ -150,36 +150,36 @@ Partial Public Class tarpSession
                     k = AdditionalFiles.NoNodes + 1
                 End If
                 ' RowEnd is the row count of nodes plus the header, within one sheet. Example: 100
-                ' output nodes give 101; 70000 output nodes with LastRow 65534 give 4467. It is
+                ' output nodes give 101; 70000 output nodes with RowLimit 65534 give 4467. It is
                 ' computed once per dataset, not per sheet.
-                RowEnd = (.NoOutputNodes + 1) Mod (LastRow)
+                RowEnd = (.NoOutputNodes + 1) Mod (RowLimit)
 
                 intGroups = 0
-                LowerInt = 0
+                SheetNumber = 0
 
                 ' Ceiling division for the number of sheets this dataset spans. Example: k 70000
-                ' with LastRow 65534 gives 2, and k 101 gives 1. The loop bound is taken here,
+                ' with RowLimit 65534 gives 2, and k 101 gives 1. The loop bound is taken here,
                 ' before k is reused below as the time-step counter.
-                UpperInt = (k \ LastRow) + CInt(IIf(k Mod LastRow <> 0, 1, 0))
-                For q = 0 To UpperInt - 1
-                    LowerInt += 1
+                NoSheets = (k \ RowLimit) + CInt(IIf(k Mod RowLimit <> 0, 1, 0))
+                For q = 0 To NoSheets - 1
+                    SheetNumber += 1
 
                     ' The first sheet uses SheetName as is and later sheets add the number, e.g.
                     ' SheetName2. Each sheet must already exist, or the error goes to ErrHandler.
-                    Sheet = xlbook.Worksheets(.SheetName & IIf(LowerInt = 1, "", LowerInt).ToString)
+                    Sheet = xlbook.Worksheets(.SheetName & IIf(SheetNumber = 1, "", SheetNumber).ToString)
                     Sheet.select()
 
                     ' Node rows on this sheet: the last sheet holds the remainder and earlier ones
-                    ' hold a full LastRow. Example: 70000 nodes give 65534 on the first sheet and
+                    ' hold a full RowLimit. Example: 70000 nodes give 65534 on the first sheet and
                     ' 4466 on the second.
-                    GroupPos = .NoOutputNodes Mod LastRow
-                    ' Sheets before the last one are full, so their node rows reach LastRow.
-                    If UpperInt > 1 And LowerInt <> UpperInt Then GroupPos = LastRow
+                    SheetRowCount = .NoOutputNodes Mod RowLimit
+                    ' Sheets before the last one are full, so their node rows reach RowLimit.
+                    If NoSheets > 1 And SheetNumber <> NoSheets Then SheetRowCount = RowLimit
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     ' DataCol is advanced before it is used, so the first output step lands in
                     ' column LeftColumnCount + 2. Column LeftColumnCount + 1 is left for the node
@@ -198,8 +198,8 @@ Partial Public Class tarpSession
                         ' advance DataCol, so they share the column of the previous output step.
                         If k = .SSIndex Or (k >= .LastCycleStart And k <= .LastCycleEnd) Then
 
-                            Sheet.cells(AdditionalOffset, DataCol).Font.Italic = True
-                            Sheet.cells(AdditionalOffset, DataCol).Font.Bold = True
+                            Sheet.cells(HeaderRow, DataCol).Font.Italic = True
+                            Sheet.cells(HeaderRow, DataCol).Font.Bold = True
                             If ColStart = -1 AndAlso k <> .SSIndex Then ColStart = DataCol
                             If k <> .SSIndex Then ColEnd = DataCol
                         End If
@@ -249,10 +249,10 @@ Partial Public Class tarpSession
                         Status.Panels(2).Text = ""
                     End If
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Min, Max, Avg Formulas"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Min, Max, Avg Formulas"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     ' With ColumnCount at 5, FallbackColumn becomes 8. It is the column part of the
                     ' fallback reference that the summary formulas use when the first range cell
@@ -277,20 +277,20 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
 
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            ' Row AdditionalOffset - 1 gets the column number label, e.g. "(251)
+                            ' Row HeaderRow - 1 gets the column number label, e.g. "(251)
                             ' Min", because the addition is done before the concatenation. Row
-                            ' AdditionalOffset gets the plain name, and the formula goes into the
+                            ' HeaderRow gets the plain name, and the formula goes into the
                             ' first node row only.
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Min"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Min"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Min"
                             ' The row part has no number, so the formula stays on its own row when
                             ' filled down. A blank first cell returns the fallback reference
                             ' instead of the MIN.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Min Data")
                         End If
 
@@ -299,13 +299,13 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Avg"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Avg"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Avg"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",AVERAGE(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Avg Data")
                         End If
 
@@ -314,13 +314,13 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Max"
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Max"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Max"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Max Data")
                         End If
 
@@ -329,17 +329,17 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMin"
-                            ' INDEX reads the header row AdditionalOffset, which holds the time of
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMin"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "TimeMin"
+                            ' INDEX reads HeaderRow, which holds the time of
                             ' each column. MATCH with 0 returns the first exact match, so a tied
                             ' minimum reports the earliest column. Its blank fallback carries a
                             ' row part of 2, unlike the Min, Avg and Max fallbacks.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & ColStart & ":" & RowChar & HeaderRow & ColChar & ColEnd & ",MATCH(MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMin Data")
                         End If
 
@@ -348,15 +348,15 @@ Partial Public Class tarpSession
                             If DataCol + m > 65536 Then
                                 LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "TimeMax"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") TimeMax"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "TimeMax"
                             ' Same layout as TimeMin; a tied maximum also reports the earliest
                             ' column.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & AdditionalOffset & ColChar & ColStart & ":" & RowChar & AdditionalOffset & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & "2" & ColChar & FallbackColumn.ToString & ",INDEX(" & RowChar & HeaderRow & ColChar & ColStart & ":" & RowChar & HeaderRow & ColChar & ColEnd & ",MATCH(MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")," & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ",0)))"
                             LogStream.WriteLine("Added TimeMax Data")
                         End If
 
@@ -366,58 +366,58 @@ Partial Public Class tarpSession
                                 LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
                             End If
 
-                            If AdditionalOffset + 1 > MaxColumn Then
+                            If HeaderRow + 1 > MaxColumn Then
                                 LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & MaxColumn & " For Non-Transposed Data")
                             End If
 
-                            If ColumnNumberHeadersIncluded Then Sheet.cells(AdditionalOffset - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
-                            Sheet.cells(AdditionalOffset, DataCol + m).value2 = "Delta"
+                            If ColumnNumberHeadersIncluded Then Sheet.cells(HeaderRow - 1, DataCol + m).value2 = "(" & DataCol + m & ") Delta"
+                            Sheet.cells(HeaderRow, DataCol + m).value2 = "Delta"
                             ' Max minus Min over the same range. When the first range cell is
                             ' blank, both sides take the same fallback reference, so a numeric
                             ' fallback yields 0.
-                            Sheet.cells(AdditionalOffset + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
+                            Sheet.cells(HeaderRow + 1, DataCol + m).formular1c1 = "=IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MAX(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & ")) - IF(ISBLANK(" & RowChar & ColChar & ColStart & ")," & RowChar & ColChar & FallbackColumn.ToString & ",MIN(" & RowChar & ColChar & ColStart & ":" & RowChar & ColChar & ColEnd & "))"
                             LogStream.WriteLine("Added Delta Data")
                         End If
 
                         ' Copies the first-row formulas down to the last node row on this sheet.
-                        ' Example: 100 nodes with AdditionalOffset 1 fill rows 2 to 101. A single
+                        ' Example: 100 nodes with HeaderRow 1 fill rows 2 to 101. A single
                         ' node row already holds its formulas.
-                        If m <> 0 And GroupPos <> 1 Then
-                            Sheet.range(Sheet.cells(AdditionalOffset + 1, DataCol + 1).address & ":" & Sheet.cells(GroupPos + AdditionalOffset, DataCol + m).address).filldown()
+                        If m <> 0 And SheetRowCount <> 1 Then
+                            Sheet.range(Sheet.cells(HeaderRow + 1, DataCol + 1).address & ":" & Sheet.cells(SheetRowCount + HeaderRow, DataCol + m).address).filldown()
                         End If
 
                     End If
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Headers"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Headers"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     'Add headers, then add formulas
-                    Sheet.Cells(AdditionalOffset, 1) = "MajorGroup"
+                    Sheet.Cells(HeaderRow, 1) = "MajorGroup"
 
                     ' Headers go in the left columns, and "Weighting" then takes column
                     ' LeftColumnCount. Example: with the default of 3, MajorGroup is in A,
                     ' MinorGroup in B and Weighting in C.
                     If LeftColumnCount > 2 Then
-                        Sheet.Cells(AdditionalOffset, 2) = "MinorGroup"
+                        Sheet.Cells(HeaderRow, 2) = "MinorGroup"
                     End If
 
                     If LeftColumnCount > 3 Then
-                        Sheet.Cells(AdditionalOffset, 3) = "SubGroup"
+                        Sheet.Cells(HeaderRow, 3) = "SubGroup"
                     End If
 
                     If LeftColumnCount > 4 Then
-                        Sheet.Cells(AdditionalOffset, 4) = "Sub2Group"
+                        Sheet.Cells(HeaderRow, 4) = "Sub2Group"
                     End If
                     If LeftColumnCount > 5 Then
-                        Sheet.Cells(AdditionalOffset, 5) = "Sub3Group"
+                        Sheet.Cells(HeaderRow, 5) = "Sub3Group"
                     End If
 
-                    Sheet.cells(AdditionalOffset, LeftColumnCount) = "Weighting"
+                    Sheet.cells(HeaderRow, LeftColumnCount) = "Weighting"
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Setting Status Panel"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Setting Status Panel"
+                    LogStream.WriteLine(Msg)
 
                     If FormOutput Then
                         Status.Panels(0).Text = .SheetName & ":Formatting DataSets:Group Lookups"
@@ -429,8 +429,8 @@ Partial Public Class tarpSession
                     'Does run, issue was because of attempting to output stuff in rows of 65536 while having a group count higher than this
                     'Just be sensitive to this with weighting
                     If tarpGroups.Count >= 0 And .SourceParameter <> "G" Then 'Check of Group Navigation Pane
-                        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated"
-                        LogStream.WriteLine(strHierarchy)
+                        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated"
+                        LogStream.WriteLine(Msg)
 
                         ' Aoff keeps the first row after the node rows. The group value and
                         ' parameter imports below push RowEnd forward, and RowEnd is set back to
@@ -452,8 +452,8 @@ Partial Public Class tarpSession
                                 Dim Sub2s(.NodeList.GetUpperBound(0)) As String
                                 Dim Sub3s(.NodeList.GetUpperBound(0)) As String
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Adding Group Definition File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Adding Group Definition File"
+                                LogStream.WriteLine(Msg)
 
                                 ' Finds an unused scratch name: first GroupParamData followed by
                                 ' the log file's base name, then GroupParamData_1, _2 and so on.
@@ -488,8 +488,8 @@ Partial Public Class tarpSession
                                         TextStream.WriteLine("MajorGroup")
                                 End Select
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Group Definitions"
+                                LogStream.WriteLine(Msg)
 
                                 ' The hierarchy list is built from the groups tarpGroups holds for this call.
                                 MakeNodeGroupHierarchyList(False, Nothing, Nothing)
@@ -540,8 +540,8 @@ Partial Public Class tarpSession
                                 'These properly formats the TABLE
                                 TextStream.Close()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Definitions Query"
+                                LogStream.WriteLine(Msg)
 
                                 qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(2, 1))
 
@@ -583,11 +583,11 @@ Partial Public Class tarpSession
                                 'This line deletes the querytable from the active worksheet
                                 Sheet.QueryTables(1).Delete()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Group Definitions Query"
+                                LogStream.WriteLine(Msg)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Replacing Illegal #NAME?s"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Replacing Illegal #NAME?s"
+                                LogStream.WriteLine(Msg)
 
                                 With xlbook.Worksheets(.SheetName)
                                     If Not Check Then GoTo Nextstep
@@ -614,8 +614,8 @@ Nextstep:
                                 ' deleted, so the scratch file is no longer needed.
                                 Kill(strFileName)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Node Weighting File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Node Weighting File"
+                                LogStream.WriteLine(Msg)
 
                                 strFileName = tarpGlobals.TARPScratchDirectory & "\GroupParamData" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                                 sbyFN = 0
@@ -631,8 +631,8 @@ Nextstep:
                                 'sort ouput nodes to select the proper weighting
                                 QuickSort(.OutputNodeList, 0, .OutputNodeList.GetUpperBound(0), True, CompareOptions.LongThenString, .OutputNodeIndexes, Nothing, Nothing, Nothing, -1, False, "tarpObjects.CreateGroupsOnDataSetSheets", False)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Weightings"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping through Weightings"
+                                LogStream.WriteLine(Msg)
 
                                 ' Writes one weight per NodeList entry found in OutputNodeList,
                                 ' either as is or without its first character, in NodeList order.
@@ -662,8 +662,8 @@ Nextstep:
                                 Next
                                 TextStream.Close()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Weighting Query"
+                                LogStream.WriteLine(Msg)
 
                                 'Below here no longer pertains to GMS Interop
 
@@ -698,13 +698,13 @@ Nextstep:
                                 'This line deletes the querytable from the active worksheet
                                 Sheet.QueryTables(1).Delete()
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Weighting Query"
+                                LogStream.WriteLine(Msg)
 
                                 Kill(strFileName)
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Group Names/Values File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Group Names/Values File"
+                                LogStream.WriteLine(Msg)
 
                                 strFileName = tarpGlobals.TARPScratchDirectory & "\GroupParamData" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                                 sbyFN = 0
@@ -718,8 +718,8 @@ Nextstep:
                                 If IsNothing(TextStream) Then MsgBox("Error opening TextStream for:" & vbCrLf & strFileName)
                                 v = 0
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Group Names/Values File"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Group Names/Values File"
+                                LogStream.WriteLine(Msg)
 
                                 ' Writes one line per local group: level word, name indented two
                                 ' spaces per level, then values. Example: level 2 gives "Sub|
@@ -761,8 +761,8 @@ Nextgrp:
                                 ' the scratch file is still deleted.
                                 If v Then
 
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Names/Values Query"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Group Names/Values Query"
+                                    LogStream.WriteLine(Msg)
 
                                     ' The import starts at column LeftColumnCount, so the level
                                     ' word goes there, the indented name goes into the next column
@@ -770,7 +770,7 @@ Nextgrp:
                                     ' the data columns. Example: LeftColumnCount 3 gives level in
                                     ' C, name in D and values from E. Both sides skip steps whose
                                     ' OutputTimeStepsBool is False.
-                                    qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                    qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + HeaderRow, LeftColumnCount))
 
                                     With qt
                                         .Name = "Data1"
@@ -807,8 +807,8 @@ Nextgrp:
                                     ' Fits the first 256 columns to their new content.
                                     xlbook.Worksheets(.SheetName).Columns("A:IV").EntireColumn.Autofit()
 
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleting Group Names/Values Query"
+                                    LogStream.WriteLine(Msg)
                                 End If
                                 Kill(strFileName)
 
@@ -822,8 +822,8 @@ Nextgrp:
                             Not IsNothing(.LocalParameterList(0)) Then
 
                             'Parameters
-                            strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Parameter Value File"
-                            LogStream.WriteLine(strHierarchy)
+                            Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Defining Parameter Value File"
+                            LogStream.WriteLine(Msg)
 
                             strFileName = tarpGlobals.TARPScratchDirectory & "\GroupParamData" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                             sbyFN = 0
@@ -838,8 +838,8 @@ Nextgrp:
                             If IsNothing(TextStream) Then MsgBox("Error opening TextStream for:" & vbCrLf & strFileName)
                             v = 0
 
-                            strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Parameter Value File"
-                            LogStream.WriteLine(strHierarchy)
+                            Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Looping for Parameter Value File"
+                            LogStream.WriteLine(Msg)
 
                             Dim x As Integer
 
@@ -874,12 +874,12 @@ Nextgrp:
                                         Mid(strLineOut, strLineOut.Length, 1) = ")"
                                         strLineOut += "|" & .ParameterName
 
-                                        ' MinDSheet is named in full because inside this With
+                                        ' CurrentDataSet is named in full because inside this With
                                         ' block the leading dot refers to the parameter. Only
                                         ' steps whose OutputTimeStepsBool is True get a value, so
                                         ' the columns line up with the data columns.
-                                        For x = 0 To MinDSheet.LocalParameterData.GetUpperBound(1) - 1
-                                            If MinDSheet.OutputTimeStepsBool(x) Then strLineOut += "|" & MinDSheet.LocalParameterData(j, x)
+                                        For x = 0 To CurrentDataSet.LocalParameterData.GetUpperBound(1) - 1
+                                            If CurrentDataSet.OutputTimeStepsBool(x) Then strLineOut += "|" & CurrentDataSet.LocalParameterData(j, x)
                                         Next
                                     End With
 
@@ -913,8 +913,8 @@ Nextgrp:
                                         Next
                                         Mid(strLineOut, strLineOut.Length, 1) = ")"
                                         strLineOut += "|" & .ParameterName
-                                        For x = 0 To MinDSheet.LocalParameterData.GetUpperBound(1) - 1
-                                            If MinDSheet.OutputTimeStepsBool(x) Then strLineOut += "|" & MinDSheet.LocalParameterData(j, x)
+                                        For x = 0 To CurrentDataSet.LocalParameterData.GetUpperBound(1) - 1
+                                            If CurrentDataSet.OutputTimeStepsBool(x) Then strLineOut += "|" & CurrentDataSet.LocalParameterData(j, x)
                                         Next
                                     End With
 
@@ -929,10 +929,10 @@ Nextgrp:
 
                             If v Then
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Importing Parameter Value Query"
+                                LogStream.WriteLine(Msg)
 
-                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & strFileName, Destination:=Sheet.cells(RowEnd + HeaderRow, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -965,8 +965,8 @@ Nextgrp:
 
                                 RowEnd += v
 
-                                strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Parameter Value Query"
-                                LogStream.WriteLine(strHierarchy)
+                                Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Outputting Groups: Normal Output, TARP Calculated: Deleted Parameter Value Query"
+                                LogStream.WriteLine(Msg)
 
                             End If
                             Kill(strFileName)
@@ -977,19 +977,19 @@ Nextgrp:
 
                         If .SourceParameter = "T" Or .SourceParameter Like "Q*" Or .SourceParameter = "C" Then
 
-                            strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Calculation Formulas (Not Transposed)"
-                            LogStream.WriteLine(strHierarchy)
+                            Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Calculation Formulas (Not Transposed)"
+                            LogStream.WriteLine(Msg)
 
-                            If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                            If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                             If ColumnNumberHeadersIncluded Then
-                                MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "1"
-                                MinorRange = RowChar & "3" & ColChar & "2:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "2"
-                                SubRange = RowChar & "3" & ColChar & "3:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "3"
-                                Sub2Range = RowChar & "3" & ColChar & "4:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "4"
-                                Sub3Range = RowChar & "3" & ColChar & "5:" & RowChar & (GroupPos + AdditionalOffset) & ColChar & "5"
-                                WeightRange = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & (GroupPos + AdditionalOffset) & ColChar & LeftColumnCount
-                                ValueRange = RowChar & "3" & ColChar & ":" & RowChar & (GroupPos + AdditionalOffset) & ColChar
+                                MajorRange = RowChar & "3" & ColChar & "1:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "1"
+                                MinorRange = RowChar & "3" & ColChar & "2:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "2"
+                                SubRange = RowChar & "3" & ColChar & "3:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "3"
+                                Sub2Range = RowChar & "3" & ColChar & "4:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "4"
+                                Sub3Range = RowChar & "3" & ColChar & "5:" & RowChar & (SheetRowCount + HeaderRow) & ColChar & "5"
+                                WeightRange = RowChar & "3" & ColChar & LeftColumnCount & ":" & RowChar & (SheetRowCount + HeaderRow) & ColChar & LeftColumnCount
+                                ValueRange = RowChar & "3" & ColChar & ":" & RowChar & (SheetRowCount + HeaderRow) & ColChar
 
                                 'This formula includes checks to make sure only nodes that are YES are added
                                 GroupKey = "TRIM(" & RowChar & ColChar & LeftColumnCount + 1 & ")"
@@ -1063,7 +1063,7 @@ Nextgrp:
                                 ' ParentGroup name, so output is depth-first: a Major, then each
                                 ' Minor with its Subs, and so on.
                                 If tarpGroups(i - 1).GroupLevel = 1 And tarpGroups(i - 1).HasNodes Then
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group " & tarpGroups(i - 1).GroupName.ToUpper
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group " & tarpGroups(i - 1).GroupName.ToUpper
                                     If IsNothing(.LocalGroupList) Then
                                         ReDim Preserve .LocalGroupList(.LocalGroupList.GetUpperBound(0) + 100)
                                     End If
@@ -1283,7 +1283,7 @@ Nextgrp:
 
                                 ' Level words go in column LeftColumnCount and names in the next
                                 ' column, over the same rows the group value import used.
-                                qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + AdditionalOffset, LeftColumnCount))
+                                qt = Sheet.querytables.Add(Connection:="TEXT;" & TextStream.Filename, Destination:=Sheet.cells(r + HeaderRow, LeftColumnCount))
 
                                 With qt
                                     .Name = "Data1"
@@ -1334,15 +1334,15 @@ Nextgrp:
 
                         End If
 
-                        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Lookup Formulas"
-                        LogStream.WriteLine(strHierarchy)
+                        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Group Lookup Formulas"
+                        LogStream.WriteLine(Msg)
 
-                        If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                        If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                         ' ParameterStartRow is the first row after the group hierarchy rows, where
                         ' the parameter lookup rows start. It is fixed here because RowEnd advances
                         ' per parameter.
-                        ParameterStartRow = RowEnd + AdditionalOffset
+                        ParameterStartRow = RowEnd + HeaderRow
 
                         strFileName = tarpGlobals.TARPScratchDirectory & "\GroupInfo" & FSO.GetBaseName(LogFile) & ".csv_TARP"
                         sbyFN = 0
@@ -1361,8 +1361,8 @@ Nextgrp:
 
                             For i = 0 To tarpParameters.Count - 1
                                 If i = 0 Then
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Making Parameter Node Lookup List"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Making Parameter Node Lookup List"
+                                    LogStream.WriteLine(Msg)
 
                                 End If
                                 ' Only names are kept in LocalParameterList, because
@@ -1395,8 +1395,8 @@ Nextgrp:
                                 TextStream.WriteLine(strLineOut & "|" & tarpParameters(i).ParameterName)
 
                                 If i = 0 Then
-                                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Parameter Lookup Formulas (Not Transposed)"
-                                    LogStream.WriteLine(strHierarchy)
+                                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Parameter Lookup Formulas (Not Transposed)"
+                                    LogStream.WriteLine(Msg)
 
                                 End If
                                 ' One row per parameter, so RowEnd ends one past the last lookup
@@ -1463,23 +1463,23 @@ Nextgrp:
                     End If
 
                     If tarpParameters.Count + tarpGroups.Count <> 0 And m <> 0 Then
-                        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Extending Min/Avg/Max Formulas for Groups/Parameters"
-                        LogStream.WriteLine(strHierarchy)
+                        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Extending Min/Avg/Max Formulas for Groups/Parameters"
+                        LogStream.WriteLine(Msg)
 
                         ' Extends the summary formulas from the last node row, which already holds
                         ' them, down over the group and parameter rows. Example: 100 nodes,
-                        ' AdditionalOffset 1 and 12 added rows give RowEnd 113, so rows 101 to 113
-                        ' are filled. When no rows were added, GroupPos equals RowEnd - 1 and
+                        ' HeaderRow 1 and 12 added rows give RowEnd 113, so rows 101 to 113
+                        ' are filled. When no rows were added, SheetRowCount equals RowEnd - 1 and
                         ' nothing is filled.
-                        If GroupPos <> RowEnd - 1 Then
-                            Sheet.range(Sheet.cells(GroupPos + AdditionalOffset, DataCol + 1).address & ":" & Sheet.cells(RowEnd - 1 + AdditionalOffset, DataCol + m).address).filldown()
+                        If SheetRowCount <> RowEnd - 1 Then
+                            Sheet.range(Sheet.cells(SheetRowCount + HeaderRow, DataCol + 1).address & ":" & Sheet.cells(RowEnd - 1 + HeaderRow, DataCol + m).address).filldown()
                         End If
                     End If
 
-                    strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Hiding Time Row/Column"
-                    LogStream.WriteLine(strHierarchy)
+                    Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Hiding Time Row/Column"
+                    LogStream.WriteLine(Msg)
 
-                    If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+                    If tarpPreference.DebugDataset Then MsgBox(Msg)
 
                     ' Row 1 holds only the column number labels, so it is hidden when they are
                     ' included.
@@ -1494,7 +1494,7 @@ Nextgrp:
                         ' group and parameter rows up. Example: 100 nodes under header row 2
                         ' remove rows 3 to 102.
                         With xlbook.Worksheets(.SheetName)
-                            .Range(.Rows(AdditionalOffset + 1), .Rows(AdditionalOffset + 1 + MinDSheet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
+                            .Range(.Rows(HeaderRow + 1), .Rows(HeaderRow + 1 + CurrentDataSet.NoOutputNodes - 1)).Delete(Excel.XlDeleteShiftDirection.xlShiftUp)
                         End With
                     End If
 
@@ -1510,18 +1510,18 @@ Nextgrp:
 ' This point is reached both on normal completion and on cancellation.
 FinishedProcessTimeSteps:
 
-        strHierarchy = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": All Sheets Updated for Groups and Formulas"
-        LogStream.WriteLine(strHierarchy)
+        Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": All Sheets Updated for Groups and Formulas"
+        LogStream.WriteLine(Msg)
 
-        If tarpPreference.DebugDataset Then MsgBox(strHierarchy)
+        If tarpPreference.DebugDataset Then MsgBox(Msg)
 
         Exit Sub
 
 ErrHandler:
         ' The handler shows and logs the last checkpoint and sets ErrorEncountered. The sub then
         ' returns normally, so callers must check ErrorEncountered to detect a failure.
-        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
-        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & strHierarchy & vbCrLf & " on sheet " & If(MinDSheet Is Nothing, "", MinDSheet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        MsgBox("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
+        LogStream.WriteLine("Error occurred in tarpSession.CreateGroupsOnMinMaxDataSheets" & vbCrLf & "Last known checkpoint was " & Msg & vbCrLf & " on sheet " & If(CurrentDataSet Is Nothing, "", CurrentDataSet.SheetName) & vbCrLf & Err.Description & vbCrLf & "at line number " & Err.Erl)
         ErrorEncountered = True
 
     End Sub

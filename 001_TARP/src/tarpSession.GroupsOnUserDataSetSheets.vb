@@ -7,17 +7,17 @@ Partial Public Class tarpSession
 	
 	''' <summary>
 	''' Formats the sheets of one user dataset, which are laid out transposed. Cells(row, col) is
-	''' called with DataColIndex as the row and MaxRow as the column, so timesteps run across
+	''' called with HeaderRow as the row and LastColumn as the column, so timesteps run across
 	''' columns and nodes run down rows. Statistic columns go to the right of the last timestep
 	''' column and are then filled down.
 	''' </summary>
 	Public Sub CreateGroupsOnUserDataSetSheets(ByRef xlbook As Microsoft.Office.Interop.Excel.Workbook, ByRef DataSetIndex As Integer, Optional ByVal ColumnNumberHeadersIncluded As Boolean = False, Optional ByVal FormOutput As Boolean = False, Optional ByVal Status As System.Windows.Forms.StatusBar = Nothing, Optional ByVal Progress As System.Windows.Forms.ProgressBar = Nothing, Optional ByVal LeftColumnCount As Integer = 3)
-		Dim MinIndex, RowIndex As Integer
-		Dim DataColIndex, SheetIndex, SheetColumn, SheetMod, NumColsToAdd As Integer
-		Dim MinExtent, MaxExtent As Integer
+		Dim NodeIndex, TimestepIndex As Integer
+		Dim HeaderRow, SheetIndex, SheetLoopIndex, SheetMod, NumColsToAdd As Integer
+		Dim NodeRowCount, NoSheets As Integer
 		Dim Msg As String
-		Dim SheetCount, OffsetRow, MaxAddOn As Integer
-		Dim MaxRow, MaxCol, LastCol As Integer
+		Dim SheetCount, IncludeCount, SheetRowCount As Integer
+		Dim LastColumn, ColStart, ColEnd As Integer
 		Dim FSO As New Common.FSO2
 		Dim SheetMaxExtent, LayoutType As Integer
 		
@@ -25,7 +25,7 @@ Partial Public Class tarpSession
 		' instead of rethrowing. Callers have to check that flag.
 		On Error GoTo errh
 		
-		MaxExtent = 2
+		NoSheets = 2
 		If tarpUserDataSets(DataSetIndex).NoOutputNodes = 0 Then Exit Sub
 		SheetCount = 0
 		Msg = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Beginning Add of Groups to DataSets"
@@ -43,7 +43,7 @@ Partial Public Class tarpSession
 		
 		' The row that holds timestep labels is row 2 when a column-number header row is present
 		' (row 1 is hidden later), otherwise row 1.
-		DataColIndex = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
+		HeaderRow = CInt(IIf(ColumnNumberHeadersIncluded, 2, 1))
 		
 		LayoutType = 1
 		NumColsToAdd = 5
@@ -58,15 +58,15 @@ Partial Public Class tarpSession
 		' Each output node maps to its own position (identity mapping).
 		ReDim tarpUserDataSets(i).OutputNodeIndexes(tarpUserDataSets(i).OutputNodeList.GetUpperBound(0))
 		
-		For MinIndex = 0 To tarpUserDataSets(i).OutputNodeIndexes.GetUpperBound(0)
-			tarpUserDataSets(DataSetIndex).OutputNodeIndexes(MinIndex) = MinIndex
+		For NodeIndex = 0 To tarpUserDataSets(i).OutputNodeIndexes.GetUpperBound(0)
+			tarpUserDataSets(DataSetIndex).OutputNodeIndexes(NodeIndex) = NodeIndex
 		Next 
 		
-		For MinIndex = 0 To tarpUserDataSets(DataSetIndex).OutputNodeList.GetUpperBound(0)
+		For NodeIndex = 0 To tarpUserDataSets(DataSetIndex).OutputNodeList.GetUpperBound(0)
 			' A leading "-" is stripped in place. An empty entry makes Substring throw, which goes
 			' to errh.
-			If tarpUserDataSets(DataSetIndex).OutputNodeList(MinIndex).Substring(0, 1) = "-" Then _
-				tarpUserDataSets(DataSetIndex).OutputNodeList(MinIndex) = tarpUserDataSets(DataSetIndex).OutputNodeList(MinIndex).Substring(1)
+			If tarpUserDataSets(DataSetIndex).OutputNodeList(NodeIndex).Substring(0, 1) = "-" Then _
+				tarpUserDataSets(DataSetIndex).OutputNodeList(NodeIndex) = tarpUserDataSets(DataSetIndex).OutputNodeList(NodeIndex).Substring(1)
 		Next 
         Msg = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Groups to DataSets " & tarpUserDataSets(DataSetIndex).SheetName
         tarpGlobals.LogStream.WriteLine(Msg)
@@ -77,79 +77,78 @@ Partial Public Class tarpSession
         End If
 
         ' Upper bound + 2 is the node count plus one.
-        MinExtent = tarpUserDataSets(DataSetIndex).NodeList.GetUpperBound(0) + 2
+        NodeRowCount = tarpUserDataSets(DataSetIndex).NodeList.GetUpperBound(0) + 2
 
-        If CSng(xlbook.Application.Version.ToString.Trim) >= 12 And MinExtent > 65534 Then
+        If CSng(xlbook.Application.Version.ToString.Trim) >= 12 And NodeRowCount > 65534 Then
             SheetMaxExtent = 655358
         Else
             SheetMaxExtent = 65534
         End If
 
-        If AdditionalFiles.NoNodes > MinExtent Then MinExtent = AdditionalFiles.NoNodes + 1
+        If AdditionalFiles.NoNodes > NodeRowCount Then NodeRowCount = AdditionalFiles.NoNodes + 1
 
         SheetMod = ((tarpUserDataSets(DataSetIndex).NoOutputNodes + 1) Mod SheetMaxExtent)
-        SheetColumn = 0
+        SheetLoopIndex = 0
 
         SheetIndex = 0
-        ' Ceiling division gives the number of sheets. For example, MinExtent 70000 with a limit
+        ' Ceiling division gives the number of sheets. For example, NodeRowCount 70000 with a limit
         ' of 65534 gives 1 + 1 = 2 sheets.
-        MaxExtent = MinExtent \ SheetMaxExtent + CInt(IIf(MinExtent Mod SheetMaxExtent <> 0, 1, 0))
+        NoSheets = NodeRowCount \ SheetMaxExtent + CInt(IIf(NodeRowCount Mod SheetMaxExtent <> 0, 1, 0))
 
 
-        For SheetColumn = 0 To MaxExtent - 1
+        For SheetLoopIndex = 0 To NoSheets - 1
             SheetIndex = SheetIndex + 1
             ' The first sheet is named SheetName, and later ones are SheetName2, SheetName3 and so
             ' on.
             With xlbook.Worksheets(tarpUserDataSets(DataSetIndex).SheetName & IIf(SheetIndex = 1, "", SheetIndex).ToString)
                 .select()
                 ' The last sheet gets the remainder of nodes, and every earlier sheet is full.
-                MaxAddOn = (tarpUserDataSets(DataSetIndex).NoOutputNodes Mod SheetMaxExtent)
+                SheetRowCount = (tarpUserDataSets(DataSetIndex).NoOutputNodes Mod SheetMaxExtent)
 
-                If MaxExtent > 1 And SheetIndex <> MaxExtent Then
-                    MaxAddOn = SheetMaxExtent
+                If NoSheets > 1 And SheetIndex <> NoSheets Then
+                    SheetRowCount = SheetMaxExtent
                 End If
 
                 Msg = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Highlighting Steady-State and Last Orbit"
                 tarpGlobals.LogStream.WriteLine(Msg)
                 If tarpPreference.DebugDataset Then MsgBox(Msg)
-                ' Despite its name, this is a column index. It advances before each output
-                ' timestep is written, so with LeftColumnCount 3 the first output timestep is
-                ' column 5.
-                MaxRow = LeftColumnCount + 1
-                MaxCol = -1
-                LastCol = -1
-                For RowIndex = 0 To tarpUserDataSets(DataSetIndex).NoTimesteps - 1
-                    If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(RowIndex) Then MaxRow = MaxRow + 1
-                    ' The steady-state step is bolded but kept out of MaxCol and LastCol. Those
+                ' LastColumn advances before each output timestep is written, so with
+                ' LeftColumnCount 3 the first output timestep is column 5.
+                LastColumn = LeftColumnCount + 1
+                ColStart = -1
+                ColEnd = -1
+                For TimestepIndex = 0 To tarpUserDataSets(DataSetIndex).NoTimesteps - 1
+                    If tarpUserDataSets(DataSetIndex).OutputTimeStepsBool(TimestepIndex) Then LastColumn = LastColumn + 1
+                    ' The steady-state step is bolded but kept out of ColStart and ColEnd. Those
                     ' two bound only the last cycle, and all statistics use that range.
-                    If RowIndex = tarpUserDataSets(DataSetIndex).SSIndex OrElse (RowIndex >= tarpUserDataSets(DataSetIndex).LastCycleStart AndAlso RowIndex <= tarpUserDataSets(DataSetIndex).LastCycleEnd) Then
-                        .cells(DataColIndex, MaxRow).font.italic = True
-                        .cells(DataColIndex, MaxRow).font.bold = True
-                        If MaxCol = -1 Then
-                            If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then MaxCol = MaxRow
+                    If TimestepIndex = tarpUserDataSets(DataSetIndex).SSIndex OrElse (TimestepIndex >= tarpUserDataSets(DataSetIndex).LastCycleStart AndAlso TimestepIndex <= tarpUserDataSets(DataSetIndex).LastCycleEnd) Then
+                        .cells(HeaderRow, LastColumn).font.italic = True
+                        .cells(HeaderRow, LastColumn).font.bold = True
+                        If ColStart = -1 Then
+                            If TimestepIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColStart = LastColumn
                         End If
-                        If RowIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then LastCol = MaxRow
+                        If TimestepIndex <> tarpUserDataSets(DataSetIndex).SSIndex Then ColEnd = LastColumn
                     End If
                 Next
 
                 ' SheetMod is reused here as the sheet's column limit.
                 If CSng(xlbook.Application.Version.ToString.Trim) >= 12 Then SheetMod = 16384 Else SheetMod = 256
 				' If the enabled statistic columns would pass the column limit, the data end is
-				' pulled back so they fit. For example, with a limit of 256, MaxRow 254 and six
-				' statistics, 260 > 256, so MaxRow becomes 250 and LastCol is clamped to it.
-				If MaxRow + IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0) > SheetMod Then
-                    MaxRow = SheetMod - (IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0))
-                    If LastCol > MaxRow Then LastCol = MaxRow
+				' pulled back so they fit. For example, with a limit of 256, LastColumn 254 and six
+				' statistics, 260 > 256, so LastColumn becomes 250 and ColEnd is clamped to it.
+				If LastColumn + IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0) > SheetMod Then
+                    LastColumn = SheetMod - (IIf(tarpUserDataSets(DataSetIndex).IncludeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeAvg, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMin, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeTimeMax, 1, 0) + IIf(tarpUserDataSets(DataSetIndex).IncludeDelta, 1, 0))
+                    If ColEnd > LastColumn Then ColEnd = LastColumn
                 End If
 
                 ' With no last cycle found, the statistics cover only the last output column.
-                If MaxCol = -1 And LastCol = -1 Then
+                If ColStart = -1 And ColEnd = -1 Then
                     If tarpUserDataSets(DataSetIndex).SourceParameter <> "G" Then
-                        MaxCol = MaxRow
-                        LastCol = MaxRow
+                        ColStart = LastColumn
+                        ColEnd = LastColumn
                     Else
-                        MaxCol = MaxRow
-                        LastCol = MaxRow
+                        ColStart = LastColumn
+                        ColEnd = LastColumn
                     End If
                 End If
 
@@ -166,81 +165,81 @@ Partial Public Class tarpSession
                 FallbackColumn = CByte(NumColsToAdd + 2)
                 FallbackColumn = CByte(FallbackColumn + 1)
                 If NumColsToAdd = 0 Then FallbackColumn = CByte(FallbackColumn + 1)
-                If Not (LastCol = -1 Or MaxCol = -1) Then
-                    ' OffsetRow counts the statistic columns written so far. Each enabled
-                    ' statistic takes the next column after MaxRow, in the fixed order Min, Avg,
+                If Not (ColEnd = -1 Or ColStart = -1) Then
+                    ' IncludeCount counts the statistic columns written so far. Each enabled
+                    ' statistic takes the next column after LastColumn, in the fixed order Min, Avg,
                     ' Max, TimeMin, TimeMax, Delta.
-                    OffsetRow = 0
+                    IncludeCount = 0
 
                     If tarpUserDataSets(DataSetIndex).IncludeMin Then
-                        OffsetRow = OffsetRow + 1
+                        IncludeCount = IncludeCount + 1
                         ' These limit checks only log. The cell is still written.
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Min"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Min"
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Min"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Min"
                         ' The row part of each reference has no number, so after FillDown every
                         ' formula reads its own node row.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Min Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeAvg Then
-                        OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Avg"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Avg"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeAvg Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Avg"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Avg"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",AVERAGE(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Avg Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeMax Then
-                        OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Max"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Max"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Max"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Max"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Max Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMin Then
-                        OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMin"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMin"
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMin Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMin"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMin"
                         ' INDEX looks up the label row over the last cycle. MATCH with 0 is an
                         ' exact match, so ties report the first column that reaches the minimum.
                         ' The fallback reads a fixed row 2.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMin Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeTimeMax Then
-                        OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") TimeMax"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "TimeMax"
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & CStr(DataColIndex) & tarpGlobals.ColChar & CStr(LastCol) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ",0)))"
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeTimeMax Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") TimeMax"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "TimeMax"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & "2" & tarpGlobals.ColChar & FallbackColumn.ToString & ",INDEX(" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & CStr(HeaderRow) & tarpGlobals.ColChar & CStr(ColEnd) & ",MATCH(MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ",0)))"
                         tarpGlobals.LogStream.WriteLine("Added TimeMax Data")
                     End If
                     If tarpUserDataSets(DataSetIndex).IncludeDelta Then
-                        OffsetRow = OffsetRow + 1
-                        If (MaxRow + OffsetRow > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
-                        If (DataColIndex + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
-                        If ColumnNumberHeadersIncluded Then .cells(DataColIndex - 1, MaxRow + OffsetRow).value2 = "(" & MaxRow + OffsetRow & ") Delta"
-                        .cells(DataColIndex, MaxRow + OffsetRow).value2 = "Delta"
+                        IncludeCount = IncludeCount + 1
+                        If (LastColumn + IncludeCount > 65536) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: NoTimesteps + IncludeIndex > 65536 For Non-Transposed Data")
+                        If (HeaderRow + 1 > SheetMod) Then tarpGlobals.LogStream.WriteLine("IncludeDelta Error:: AdditionalOffset+1 > " & SheetMod & " For Non-Transposed Data")
+                        If ColumnNumberHeadersIncluded Then .cells(HeaderRow - 1, LastColumn + IncludeCount).value2 = "(" & LastColumn + IncludeCount & ") Delta"
+                        .cells(HeaderRow, LastColumn + IncludeCount).value2 = "Delta"
                         ' Delta is the last-cycle maximum minus the minimum, each with the same
                         ' blank-cell fallback.
-                        .cells(DataColIndex + 1, MaxRow + OffsetRow).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(MaxCol) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(LastCol) & "))"
+                        .cells(HeaderRow + 1, LastColumn + IncludeCount).formular1c1 = "=IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MAX(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & ")) - IF(ISBLANK(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ")," & tarpGlobals.RowChar & tarpGlobals.ColChar & FallbackColumn.ToString & ",MIN(" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColStart) & ":" & tarpGlobals.RowChar & tarpGlobals.ColChar & CStr(ColEnd) & "))"
                         tarpGlobals.LogStream.WriteLine("Added Delta Data")
                     End If
                     ' Assign Total Max/Min Formulas Here
-                    If OffsetRow <> 0 Then
-                        If MaxAddOn <> 1 Then
-                            ' Copies the formulas written in row DataColIndex + 1 down across all
-                            ' statistic columns through row MaxAddOn + DataColIndex. It is skipped
+                    If IncludeCount <> 0 Then
+                        If SheetRowCount <> 1 Then
+                            ' Copies the formulas written in row HeaderRow + 1 down across all
+                            ' statistic columns through row SheetRowCount + HeaderRow. It is skipped
                             ' when the sheet has a single node row.
-                            .range(.cells(DataColIndex + 1, MaxRow + 1).address & ":" & .cells(MaxAddOn + DataColIndex, MaxRow + OffsetRow).address).filldown()
+                            .range(.cells(HeaderRow + 1, LastColumn + 1).address & ":" & .cells(SheetRowCount + HeaderRow, LastColumn + IncludeCount).address).filldown()
                         End If
                     End If
                 End If
