@@ -20,7 +20,7 @@ Namespace TARP
 
                     Dim i%, j%
                     Dim NodeTypeI As Byte
-                    Dim SubmodelHeaderName$, SubmodelHeaderNameCopy$, LastNodeName$
+                    Dim SubmodelHeaderName$, SubmodelHeaderNameCopy$, LastSubmodelName$
                     Dim GlobalNodeCounter&
                     Dim NonConvergedSolutions$
                     Dim ParsedString$()
@@ -232,13 +232,13 @@ NotANewDataSet:
                                     LastSolutionType = SolutionType
                                     ' The submodel that follows starts a new block even when it is
                                     ' the one the last timestep ended with.
-                                    LastNodeName = ""
+                                    LastSubmodelName = ""
                                 End If
 
                                 ' The switch to a new submodel slot waits for the first matching
                                 ' data line after a SUBMODEL NAME header or a new timestep. A
                                 ' submodel with no matching data lines therefore gets no slot.
-                                If LastNodeName <> SubmodelHeaderNameCopy And DataState = CurrentSearchCharacter Then
+                                If LastSubmodelName <> SubmodelHeaderNameCopy And DataState = CurrentSearchCharacter Then
                                     ' During the first block, shrink the previous submodel's
                                     ' arrays to the IDs actually read. For example, 250 IDs read
                                     ' into 1001 slots leaves an upper bound of 249.
@@ -248,7 +248,7 @@ NotANewDataSet:
                                         TimerEnd = Now.Ticks
                                         RedimTime += (TimerEnd - TimerStart)
                                     End If
-                                    LastNodeName = SubmodelHeaderNameCopy
+                                    LastSubmodelName = SubmodelHeaderNameCopy
                                     ' A header with the first submodel's name marks the start of
                                     ' the next output block. NextSubmodelSlot goes back to 2 so slot 1
                                     ' takes the data. After that each new submodel only advances
