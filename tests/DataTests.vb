@@ -330,6 +330,20 @@ Public Class DataRuleTests
     End Sub
 
     ''' <summary>
+    ''' The 2D searches given no column look in the first one, and a tree search passes a sibling
+    ''' that shares the first sibling's text: each ends and gives what it looks for.
+    ''' </summary>
+    <Fact>
+    Public Sub SearchesWithoutAColumnAndTreesWithRepeatedNamesEnd()
+        Dim Names(,) As String = {{"A", "x"}, {"B", "y"}, {"C", "z"}}, Numbers(,) As Integer = {{1, 9}, {2, 8}, {3, 7}}, Tree As New System.Windows.Forms.TreeView
+        Tree.Nodes.Add("A") : Tree.Nodes.Add("B") : Tree.Nodes.Add("A").Nodes.Add("C")
+        Dim Searches = System.Threading.Tasks.Task.Run(Function() Common.BinarySearch("C", Names) & " " & Common.BinarySearch(2, Numbers) & " " &
+                                    Common.GetNodeFromName("C", Tree).FullPath & " " & IsNothing(Common.GetNodeFromName("D", Tree)))
+        Assert.True(Searches.Wait(10000))
+        Assert.Equal("2 1 A\C True", Searches.Result)
+    End Sub
+
+    ''' <summary>
     ''' A node list longer than 2,000,000 names is sorted by QuickSortMT, which sorts the left part
     ''' on a second thread: the list is whole and sorted when it returns. Here the largest name
     ''' sits at the pivot, so the second thread gets all but one name.

@@ -229,7 +229,7 @@ WayBad:     MsgBox("Error in CompareValues (String)" & vbCrLf & Value1 & vbCrLf 
     End Function
     Public Function BinarySearch(ByRef TestValue As Integer, ByRef LookupedArray(,) As Integer,
                                  Optional ByVal CompareMethod As CompareOptions = CompareOptions.LongThenString,
-                                 Optional ByRef LookupIndexFor2D As Int16 = -1,
+                                 Optional ByRef LookupIndexFor2D As Int16 = 0,
                                  Optional ByRef IndexLocation As Integer = -1) As Integer
 
         On Error GoTo WayBadError

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 Namespace TARP
 Partial Module Common
-    Public Function BinarySearch(ByRef TestValue As String, ByRef LookupedArray(,) As String, Optional ByVal CompareMethod As CompareOptions = CompareOptions.LongThenString, Optional ByRef LookupIndexFor2D As Short = -1, Optional ByRef IndexLocation As Integer = -1) As Integer
+    Public Function BinarySearch(ByRef TestValue As String, ByRef LookupedArray(,) As String, Optional ByVal CompareMethod As CompareOptions = CompareOptions.LongThenString, Optional ByRef LookupIndexFor2D As Short = 0, Optional ByRef IndexLocation As Integer = -1) As Integer
         'Performs a binary search on the 2D array
         'Returns the index number N for LookupedArray(N, LookupIndexFor2D) = TestValue
         'Returns -1 if no values found for TestValue
@@ -515,7 +515,7 @@ ExitFunction:
                 Exit Function
             End If
 
-            If CurNode.Text = StartNode.Text Then
+            If CurNode Is StartNode Then
                 Do
                     If CurNode.Text = NodeName And Not FullPath Then
                         GetNodeFromName = CurNode
@@ -585,7 +585,7 @@ ExitFunction:
                 Exit Function
             End If
 
-            If CurNode.Text = StartNode.Text Then
+            If CurNode Is StartNode Then
                 Do
                     If CurNode.Text = NodeName And Not FullPath Then
                         GetNodeFromName = CurNode
