@@ -101,6 +101,8 @@ Partial Public Class tarpDataSet
             ' OpenOrCreate keeps the existing content, and with Append each call adds a whole
             ' header, name list, node list and data after it.
             s.Position = s.Length
+        Else
+            s.SetLength(0)
         End If
 
         ' This records the stream offset at each section boundary. Starting at 0, the header ends
