@@ -93,6 +93,35 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' An INSERT with a line range splices only those lines: BOX's conductors 1 and 2 of the
+    ''' three in box.inc, so the network keeps its 8 conductors.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_InsertWithALineRange_TakesOnlyThoseLines()
+        Dim Folder As String = Inputs(), Inp As String = Path.Combine(Folder, "model.inp")
+        File.WriteAllText(Path.Combine(Folder, "box.inc"), "        1, 10, 20, 1.0" & vbLf & "        2, 10, PANEL.10, 0.25" & vbLf & "        3, 20, PANEL.20, 0.5" & vbLf)
+        File.WriteAllText(Inp, File.ReadAllText(Inp).Replace("        1, 10, 20, 1.0" & vbLf & "        2, 10, PANEL.10, 0.25" & vbLf, "INSERT ./box.inc, 1:2" & vbLf))
+        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap
+        Map.LoadBHFData(Converted(Folder))
+        Assert.Equal(8, Map.TMMNetwork.tmmConductors.Count)
+    End Sub
+
+    ''' <summary>
+    ''' A data set written, not appended, over a longer file leaves only its own block there.
+    ''' </summary>
+    <Fact>
+    Public Sub WriteDataToBINFile_OverALongerFile_LeavesOnlyTheNewBlock()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar, Temps As New ToCVR.tarpDataSet With {.SourceFile = Folder & "one.out", .SourceFormat = "SINDA85", .SourceParameter = "T"}
+        ToCVR.ToCVR.IsRunning = True
+        Temps.GetCSVData()
+        ToCVR.ToCVR.IsRunning = False
+        Temps.WriteDataToBINFile(Folder & "new.cvr")
+        File.WriteAllBytes(Folder & "old.cvr", New Byte(99999) {})
+        Temps.WriteDataToBINFile(Folder & "old.cvr")
+        Assert.Equal(File.ReadAllBytes(Folder & "new.cvr"), File.ReadAllBytes(Folder & "old.cvr"))
+    End Sub
+
+    ''' <summary>
     ''' A heat rate output whose records start at time 0 with no steady record (rack.hrt: RACK.5's
     ''' Q 10, 12, 14 at 0, 100, 200) counts from its first record: RACK.5 sees WALL.1 (rack.rdk,
     ''' 0.005) at 15, 16, 17 C, so its sink at 0 is ((Rad(0.005, 15) + 10) / 0.005 / sigma)^1/4
