@@ -321,6 +321,25 @@ Public Class RadkTests
     End Sub
 
     ''' <summary>
+    ''' An INSERT with a line range splices only those lines: ", 2:3" takes BOX.10 and BOX.20 of
+    ''' box.inc's four node lines, and ", 2" PANEL's first two lines of three.
+    ''' </summary>
+    <Fact>
+    Public Sub ModelInput_InsertWithALineRangeTakesOnlyThoseLines()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork(""), Inp As String = Path.Combine(Work, "model.inp")
+        File.WriteAllText(Path.Combine(Work, "box.inc"), String.Join(vbLf, {5, 10, 20, 30}.Select(Function(n) "       " & n & ", 30.0, 2.0")) & vbLf)
+        File.WriteAllText(Path.Combine(Work, "panel.inc"), String.Join(vbLf, {10, 20, 30}.Select(Function(n) "       " & n & ", 20.0, 1.5")) & vbLf)
+        File.WriteAllText(Inp, File.ReadAllText(Inp).Replace("       10, 30.0, 2.0" & vbLf & "       20, 35.0, 2.0", "INSERT ./box.inc, 2:3") _
+                          .Replace("       10, 20.0, 1.5" & vbLf & "       20, 25.0, 1.5", "INSERT ./panel.inc, 2"))
+        Dim Model As New ThermalModel With {.FileName = Inp, .FileType = "C&R_OUT"}
+        tarpGlobals.IsRunning = True
+        Model.ReadModel(True, True)
+        tarpGlobals.IsRunning = False
+        Main.Dispose()
+        Assert.Equal({"BOX.10", "BOX.20", "PANEL.10", "PANEL.20", "SPACE.1"}, tarpGlobals.tmmNodeList)
+    End Sub
+
+    ''' <summary>
     ''' A conductor that follows a one-way conductor (node J written -20) gets its own nodes.
     ''' </summary>
     <Fact>

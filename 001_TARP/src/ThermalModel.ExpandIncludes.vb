@@ -13,6 +13,9 @@ Partial Public Class ThermalModel
         Dim fso As New Common.FSO2
         Dim StartLine As Long
         Dim StopLine As Long
+        Dim LineNumbers(10) As Long
+        Dim StartLines(10) As Long
+        Dim StopLines(10) As Long
         Dim StartString As String
         Dim StopString As String
         Dim InRadk As Boolean = False
@@ -49,9 +52,12 @@ Partial Public Class ThermalModel
 
             Do While 1 = 1
                 OldLine = Inputs(InputsIndex).ReadLine
+                LineNumbers(InputsIndex) += 1
+                If Not IsNothing(OldLine) And LineNumbers(InputsIndex) < StartLines(InputsIndex) Then Continue Do
+                If StopLines(InputsIndex) > 0 And LineNumbers(InputsIndex) > StopLines(InputsIndex) Then OldLine = Nothing
 
-                ' Nothing marks the end of the current file. Control returns to the including
-                ' file, and the loop ends only when the top-level file runs out.
+                ' Nothing marks the end of the current file or of its line range. Control returns
+                ' to the including file, and the loop ends only when the top-level file runs out.
                 If IsNothing(OldLine) Then
 
                     If InputsIndex = 0 Then
@@ -80,6 +86,7 @@ Partial Public Class ThermalModel
                         OldLine = OldLine.TrimEnd
                         If Not IsNothing(OldLine) Then
                             OldLine = OldLine.Substring(0, Len(OldLine) - 1) & Inputs(InputsIndex).ReadLine
+                            LineNumbers(InputsIndex) += 1
                         Else
                             MsgBox("Error in ThermalModel.ExpandIncludes.  Unable to process line " & vbNewLine & OldLine)
                             Stop
@@ -157,6 +164,11 @@ Partial Public Class ThermalModel
                         End If
 
                     End If
+                    ' The included file is read from line StartLine through StopLine; 0 leaves
+                    ' that end open.
+                    StartLines(InputsIndex + 1) = StartLine
+                    StopLines(InputsIndex + 1) = StopLine
+                    LineNumbers(InputsIndex + 1) = 0
                     'check to see if requested new NEWFILE exists
                     If fso.FileExists(NewFile) Then
                         ' When a file with the same name minus "_in" exists, that file is spliced

@@ -754,6 +754,9 @@ ErrHandler:
         Dim TextStream(0 To 10) As StreamReaderPlus
         Dim j As Long
         Dim TextStreamOut(0 To 10) As StreamWriterPlus
+        Dim LineNumbers(0 To 10) As Long
+        Dim StartLines(0 To 10) As Long
+        Dim StopLines(0 To 10) As Long
         Dim i As Long
         Dim k As Integer
         Dim StreamInputs(-1) As String
@@ -769,8 +772,11 @@ ErrHandler:
         TextStreamOut(j) = OpenStreamWriter(OutputFile, True, True)
         Do
             InputStr = TextStream(i).ReadLine()
-            ' The end of an include file pops back to the file that included it. Only the end of
-            ' the top-level file stops the loop.
+            LineNumbers(i) += 1
+            If Not IsNothing(InputStr) And LineNumbers(i) < StartLines(i) Then Continue Do
+            If StopLines(i) > 0 And LineNumbers(i) > StopLines(i) Then InputStr = Nothing
+            ' The end of an include file or of its line range pops back to the file that included
+            ' it. Only the end of the top-level file stops the loop.
             If IsNothing(InputStr) Then
                 If i = 0 Then
                     Exit Do
@@ -789,6 +795,7 @@ ErrHandler:
                     InputStr = InputStr.TrimEnd()
                     If Not IsNothing(InputStr) Then
                         InputStr = InputStr.Substring(0, Len(InputStr) - 1) & TextStream(i).ReadLine()
+                        LineNumbers(i) += 1
                     Else
                         MsgBox("Error in ThermalModel.ExpandIncludes.  Unable to process line " & vbCrLf & InputStr)
                         Stop
@@ -859,6 +866,11 @@ ErrHandler:
                             k = WorkStr2.Substring(WorkStr2.IndexOf(" ") + 1)
                         End If
                     End If
+                    ' The included file is read from line Station through line k; 0 leaves that
+                    ' end open.
+                    StartLines(i + 1) = Station
+                    StopLines(i + 1) = k
+                    LineNumbers(i + 1) = 0
                     ' Lookup order: first the name as given, relative to the current directory
                     ' that ReadModel sets to the session folder. Next the name appended directly
                     ' to the top-level file's folder, then appended with a separating backslash.
