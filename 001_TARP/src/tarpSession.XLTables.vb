@@ -152,7 +152,7 @@ Partial Public Class tarpSession
                 ' the first run is never stored, so this test also reverts the layout.
                 If NodeSheetRowDelimitSecondPos <> NodeSheetRowArray And NodeSheetRow Then
                     MsgBox("Sheet+Row Table Format currently only allows repeating parameters to be output...reverting to normal layout")
-                    NodeSheetRow = False : Exit For
+                    NodeSheetRow = False
                 End If
             End If
 
