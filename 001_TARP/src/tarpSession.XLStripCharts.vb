@@ -296,6 +296,18 @@ Partial Public Class tarpSession
                 Next
 
 
+                MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Deleting Existing Series"
+                LogStream.WriteLine(MSG)
+                If tarpPreference.DebugPlot Then MsgBox(MSG)
+
+                ' Deleting item 1 Count times empties the collection, because the
+                ' remaining series shift down after each delete. This clears any
+                ' series Excel placed on the new chart before the series of this
+                ' location are added below.
+                For cnt = 1 To ChartSht.SeriesCollection.count
+                    ChartSht.SeriesCollection(1).delete()
+                Next cnt
+
                 For tplot = 1 To tarpStripCharts(StripChartNo).SeriesData.GetUpperBound(0)
 
                     If tarpStripCharts(StripChartNo).SeriesData(tplot).ChartLocation = PlotNo Then
@@ -305,18 +317,6 @@ Partial Public Class tarpSession
                             ' A scatter type plots series against numeric time values rather than
                             ' evenly spaced categories.
                             .ChartType = Excel.XlChartType.xlXYScatterLinesNoMarkers
-
-                            MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Deleting Existing Series"
-                            LogStream.WriteLine(MSG)
-                            If tarpPreference.DebugPlot Then MsgBox(MSG)
-
-                            ' Deleting item 1 Count times empties the collection, because the
-                            ' remaining series shift down after each delete. This clears any
-                            ' series Excel placed on the new chart, so SeriesNo can index the
-                            ' series added below.
-                            For cnt = 1 To ChartSht.SeriesCollection.count
-                                ChartSht.SeriesCollection(1).delete()
-                            Next cnt
 
                             SeriesNo = 0
                             SeriesFound = False
@@ -457,7 +457,7 @@ Partial Public Class tarpSession
                                             ' Y title.
                                             If InStr(1, YUnitsStr, TempString1) = 0 Then YUnitsStr = YUnitsStr & IIf(YUnitsStr <> "", " or ", "").ToString & TempString1
 
-                                            SeriesNo += 1
+                                            SeriesNo = .SeriesCollection.Count + 1
 
                                             MSG = DateAndTime.Now.ToString("MM/dd/yyyy HH:mm:ss") & ": " & "Adding Series " & tplot
                                             LogStream.WriteLine(MSG)
@@ -473,8 +473,8 @@ Partial Public Class tarpSession
                                             If tarpPreference.DebugPlot Then MsgBox(MSG)
 
 
-                                            ' The collection was emptied above, so the series just
-                                            ' added sits at index SeriesNo.
+                                            ' The series just added is the last in the
+                                            ' collection, at index SeriesNo.
                                             Dim ChartGroupSeries = .SeriesCollection(SeriesNo)
 
                                             ' Labels are chosen in this order: LabelText if given;
@@ -645,10 +645,10 @@ Partial Public Class tarpSession
                             End If
 
 
-                            ' The second pass repeats the dataset search in the same order.
-                            ' SeriesNo therefore counts series as they were added and indexes the
-                            ' matching legend entry and series.
-                            SeriesNo = 0
+                            ' The second pass repeats the dataset search for this series, so
+                            ' SeriesNo again ends on the series just added, the last in the
+                            ' collection, and on its legend entry.
+                            SeriesNo = .SeriesCollection.Count - 1
                             SeriesFound = False
 
                             For datasetno = 0 To tarpDataSets.Count - 1
