@@ -46,12 +46,12 @@ Partial Public Class tarpSession
                 If WhichParameter > (Count - 1) Or WhichParameter < 0 Then
                     MessageBox.Show("Invalid Index")
                 Else
-                    ' The list entry is removed only inside this branch, after its tree node has
-                    ' been removed.
+                    ' The tree node, when the tree has a Parameters node, is removed before the
+                    ' list entry.
                     If tarpSession.NameExists("Parameters") Then
                         tarpSession.TreeViewControl.Nodes.Remove(tarpSession.GetNodeFromName(sNode))
-                        List.RemoveAt(WhichParameter)
                     End If
+                    List.RemoveAt(WhichParameter)
                 End If
             End If
         End Sub
