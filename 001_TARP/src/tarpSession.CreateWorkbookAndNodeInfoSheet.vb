@@ -1365,7 +1365,7 @@ LASTCOLUMN:
                 tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ":Calculating Groups and Parameters for DerivedDataSet " & i & "," & tarpDerivedDataSets(i).SourceFileA)
                 tarpDerivedDataSets(i).LocalGroups = tarpGroups.Clone
                 tarpDerivedDataSets(i).LocalParameters = tarpParameters
-                If tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "T" Or tarpDerivedDataSets(i).SourceParameter = "DT" Or tarpDerivedDataSets(i).SourceParameter = "DT/DT" Or tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "Q" Or tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "DQ" Or tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "DQ/DT" Or tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "C" Then
+                If tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "T" Or tarpDerivedDataSets(i).SourceParameter = "DT" Or tarpDerivedDataSets(i).SourceParameter = "DT/DT" Or tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "Q" Or tarpDerivedDataSets(i).SourceParameter = "DQ" Or tarpDerivedDataSets(i).SourceParameter = "DQ/DT" Or tarpDerivedDataSets(i).SourceParameter.Substring(0, 1) = "C" Then
                     tarpDerivedDataSets(i).CalculateMaxMinOverLastCycle(FormOutput, Status, Progress)
                 End If
                 GC.Collect()
