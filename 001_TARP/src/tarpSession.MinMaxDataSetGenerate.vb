@@ -179,6 +179,10 @@ Partial Public Class tarpSession
                                             k = k + 1
                                         Else
                                             If IsNumericPlus(EndTime) = True AndAlso CDbl(.TimeSteps(i)) <= CDbl(EndTime) Then
+                                                If .LastCycleStart = -1 Then
+                                                    .LastCycleStart = i
+                                                    .LastCycleStartFiltered = k
+                                                End If
                                                 .LastCycleEnd = i
                                                 .LastCycleEndFiltered = k
                                                 .OutputTimeStepsBool(i) = True

@@ -109,6 +109,10 @@ Partial Public Class tarpSession
 
                                         Else
                                             If IsNumericPlus(EndTime) AndAlso CDbl(.TimeSteps(I)) <= CDbl(EndTime) Then
+                                                If .LastCycleStart = -1 Then
+                                                    .LastCycleStart = I
+                                                    .LastCycleStartFiltered = Z
+                                                End If
                                                 .LastCycleEnd = I
                                                 .LastCycleEndFiltered = Z
                                                 .OutputTimeStepsBool(I) = True
