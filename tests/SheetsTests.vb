@@ -148,14 +148,18 @@ Public Class SheetJobTests
         AddTemps(Folder)
         tarpSession.tarpStripCharts.Add("Strips")
         tarpSession.tarpStripCharts("Strips").Title = "Panel over box"
-        tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Temps", "PANEL.3", 1), Series("Temps", "BOX.10", 2)}
+        tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Temps", "PANEL.3", 1), Series("Temps", "BOX.10", 2), Series("Temps", "BOX.11", 2)}
         Dim Book = MakeWorkbook(Folder), Temps = Book("Temps")
         Dim T0 As Integer = ColOf(Temps, "0"), T1 As Integer = ColOf(Temps, "10")
         Assert.Equal("Panel over box", Cell(Book("Strips"), 1, 1))
         Dim Charts = Book.Keys.Where(Function(Name) Name.StartsWith("ChartObject: ") AndAlso Name.EndsWith(" on Strips")).ToArray
         Assert.Equal(2, Charts.Length)
         Assert.Equal({"Temps:PANEL.3", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "PANEL.3"), T0, T1)}, ChartSeries(Book(Charts(0))).Single)
-        Assert.Equal({"Temps:BOX.10", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.10"), T0, T1)}, ChartSeries(Book(Charts(1))).Single)
+        ' Both series of the second location stay on its chart.
+        Dim Boxes = ChartSeries(Book(Charts(1)))
+        Assert.Equal(2, Boxes.Length)
+        Assert.Equal({"Temps:BOX.10", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.10"), T0, T1)}, Boxes(0))
+        Assert.Equal({"Temps:BOX.11", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.11"), T0, T1)}, Boxes(1))
     End Sub
 
     <Fact>
@@ -287,6 +291,70 @@ Public Class SheetRuleTests
         Assert.StartsWith("=(SUMIF('Temps'!", DiffOf)
         Assert.Contains("'Temps" & Max & "-SUMIF('Temps2'!", DiffOf)
         Assert.EndsWith("'Temps2" & Max & ")", DiffOf)
+    End Sub
+
+    ''' <summary>
+    ''' A Sheet+Row table over one data sheet is told it falls back to the normal layout; it and
+    ''' the tables after it are made.
+    ''' </summary>
+    <Fact>
+    Public Sub ASheetRowTableThatFallsBackIsStillMade()
+        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        AddTemps(Folder)
+        For Each Name As String In {"Table1", "Table2"}
+            tarpSession.tarpTables.Add(Name)
+            With tarpSession.tarpTables(Name)
+                .UseNodeSheetRowFormat = (Name = "Table1")
+                .NodeNos = {"", "PANEL.1"} : .Parameters = {"", "Max", "Min"} : .SourceSheets = {"", "Temps", "Temps"}
+                .Conditional1 = {"", "", ""} : .Conditional2 = {"", "", ""} : .Conditional3 = {"", "", ""}
+            End With
+        Next
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Contains("reverting to normal layout", Messages.Single)
+        Assert.Equal({"Max", "Min", "Max", "Min"}, Book("Table1")(1).Skip(1).Take(2).Concat(Book("Table2")(1).Skip(1).Take(2)))
+    End Sub
+
+    ''' <summary>
+    ''' A parameter is removed from the session also when the tree has no Parameters node to show
+    ''' it under.
+    ''' </summary>
+    <Fact>
+    Public Sub AParameterOutsideTheTreeIsRemoved()
+        NewRun()
+        Dim Tree As Windows.Forms.TreeView = tarpSession.TreeView
+        Try
+            tarpSession.TreeView = New tarpSession.SessionTreeView
+            tarpSession.TreeView.Nodes.Add("DataSets")
+            tarpSession.tarpParameters.Add("Top", tarpSession.ParameterTypes.MaxGroup, True)
+            tarpSession.tarpParameters.Remove("Top")
+            Assert.Equal(0, tarpSession.tarpParameters.Count)
+        Finally
+            tarpSession.TreeView = Tree
+            tarpSession.tarpParameters.Clear()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A derived rate of heats (dQ/dt) gets its max and min over the last cycle like the others:
+    ''' PANEL.2 goes from 6 to 8 in 10 s, and the first step keeps its value.
+    ''' </summary>
+    <Fact>
+    Public Sub DerivedHeatRatesGetTheirMaxAndMinOverTheLastCycle()
+        Dim Folder As String = NewRun()
+        tarpSession.tarpDerivedDataSets.Add("Rate")
+        With tarpSession.tarpDerivedDataSets("Rate")
+            .DerivedType = "dT/dt" : .SourceFileA = Path.Combine(Folder, "twosub.out") : .SourceParameterA = "Q" : .SourceParameterB = "Q"
+        End With
+        MakeWorkbook(Folder)
+        With tarpSession.tarpDerivedDataSets("Rate")
+            Assert.Equal("DQ/DT", .SourceParameter)
+            Assert.Equal({6, 0.2}, {Math.Round(.MaxOverLastCycle(.GetNodeIndex("PANEL.2")), 5), Math.Round(.MinOverLastCycle(.GetNodeIndex("PANEL.2")), 5)})
+        End With
     End Sub
 
     ''' <summary>
