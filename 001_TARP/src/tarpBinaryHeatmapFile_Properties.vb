@@ -362,11 +362,13 @@ Public Class tarpBinaryHeatmapFile_Properties
 						FilterByTimesteps.Items.Clear()
 						Dim TimeStepIndex As Integer
 						For TimeStepIndex = 0 To .TimeSteps.GetUpperBound(0)
-							FilterByTimesteps.Items.Add(.TimeSteps(TimeStepIndex))
-							' All timesteps start selected after a reload. Once Load has finished,
-							' each call rebuilds OutputTimeStepsBool through the
-							' SelectedIndexChanged handler.
-							FilterByTimesteps.SetSelected(TimeStepIndex, True)
+							If Not IsNothing(.TimeSteps(TimeStepIndex)) Then
+								FilterByTimesteps.Items.Add(.TimeSteps(TimeStepIndex))
+								' All timesteps start selected after a reload. Once Load has finished,
+								' each call rebuilds OutputTimeStepsBool through the
+								' SelectedIndexChanged handler.
+								FilterByTimesteps.SetSelected(TimeStepIndex, True)
+							End If
 						Next
 						AvailableNodesAndGroups.Items.Clear()
 						Dim GroupIndex As Integer
