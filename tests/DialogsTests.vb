@@ -432,6 +432,28 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Reopened on an output file that exists, the dialog shows and keeps the boundaries and the
+    ''' format chosen before, not those the file's scan gives.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatMapDialog_KeepsItsBoundariesAndFormatWhenReopened()
+        Dim Main As tarpMain = StartMain()
+        Dim HeatMap = tarpSession.tarpBinaryHeatmaps(Main.AddItem("BinaryHeatMaps"))
+        HeatMap.TMMOutputFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover", "model.out")
+        HeatMap.TMMFormat = "C&R_SAV"
+        HeatMap.NodeSubNetwork = {Nothing, "PANEL.10"}
+        HeatMap.BoundaryNodes = {Nothing, "BOX.20"}
+        Dim Dialog As New tarpBinaryHeatmapFile_Properties(HeatMap)
+        Dialog.Show()
+        Assert.Equal({"BOX.20"}, Ctl(Of ListBox)(Dialog, "Boundaries").Items.Cast(Of String).ToArray)
+        Dialog.Close()
+
+        Assert.Equal({"BOX.20"}, HeatMap.BoundaryNodes.Skip(1).ToArray)
+        Assert.Equal("C&R_SAV", HeatMap.TMMFormat)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub EULADialog_RecordsAgreement()
         Dim OldEULA As Byte = tarpSession.tarpPreference.EULA

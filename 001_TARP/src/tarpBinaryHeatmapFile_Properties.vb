@@ -91,8 +91,12 @@ Public Class tarpBinaryHeatmapFile_Properties
 		InputFile.Text = CurrentBHF.TMMInputFile
 		' Assigning OutputFile.Text raises OutputFile_TextChanged. If the stored path names an
 		' existing file, this reruns format detection and reloads the data before the saved lists
-		' below are applied.
+		' below are applied. The stored boundaries and format are put back after that rescan.
+		Dim StoredBoundaries() As String = CurrentBHF.BoundaryNodes
+		Dim StoredFormat As String = CurrentBHF.TMMFormat
 		OutputFile.Text = CurrentBHF.TMMOutputFile
+		CurrentBHF.BoundaryNodes = StoredBoundaries
+		CurrentBHF.TMMFormat = StoredFormat
 		' On a DropDownList this selects a matching item only if that format was added above.
 		UserFormat.Text = CurrentBHF.TMMFormat
 
