@@ -348,6 +348,32 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' With conditional formatting shown, deleting a column shows the rules of the column that
+    ''' moves into its place.
+    ''' </summary>
+    <Fact>
+    Public Sub TableDialog_ShowsTheNextColumnsRulesAfterADelete()
+        Dim Main As tarpMain = StartMain()
+        Dim Orbit As String = Main.AddItem("DataSets")
+        Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
+        Table.SourceSheets = {"", "NodeInfo", Orbit, Orbit}
+        Table.Parameters = {"", "Hot", "Max", "Min"}
+        Table.Conditional1 = {"", "", "", ">=Hot+5=1;2"}
+        Table.Conditional2 = {"", "", "", ""}
+        Table.Conditional3 = {"", "", "", ""}
+        Dim Dialog As Form = Open("tarpTable_Properties", Table)
+        Dim Grid As DataGridView = Ctl(Of DataGridView)(Dialog, "Table_Preview")
+        Grid.CurrentCell = Grid.Rows(0).Cells(2)
+        Raise(Grid, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+
+        Assert.Equal({"", "NodeInfo", Orbit}, Table.SourceSheets)
+        Assert.Equal(2, Ctl(Of ComboBox)(Dialog, "Condition1_Compare").SelectedIndex)
+        Assert.Equal("5", Ctl(Of TextBox)(Dialog, "Condition1_Margin").Text)
+        Ctl(Of Button)(Dialog, "Cancel").PerformClick()
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub GraphicalTableDialog_StoresAUserPointByOutputTimestep()
         Dim Main As tarpMain = StartMain()

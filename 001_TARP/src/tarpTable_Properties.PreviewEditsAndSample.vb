@@ -110,7 +110,7 @@ Partial Friend Class tarpTable_Properties
 
                 TableChanged = True
                 If Table_Preview.Rows.Count > 2 Then
-                    If CInt(Table_Preview.Rows(2).Frozen) = 5 Then
+                    If Table_Preview.Rows(2).Frozen Then
                         Call DisplayConditionalFormatting(Table_Preview, New System.EventArgs)
                     End If
                 End If
