@@ -751,4 +751,23 @@ Public Class DialogsTests
         Assert.Equal(500.0F, Second.XAxis.MajorDivision)
         Main.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' A properties dialog's default instance is a new form before any is made and again once the
+    ''' last one is disposed.
+    ''' </summary>
+    <Fact>
+    Public Sub PropertiesDialogs_GiveANewDefaultInstanceWhenNoneIsOpen()
+        Dim Main As tarpMain = StartMain()
+        For Each Name As String In {"tarpUserDataSet_Properties"}
+            Dim DefInstance As PropertyInfo = GetType(tarpMain).Assembly.GetType("TARP." & Name).GetProperty("DefInstance")
+            Dim First As Form = DefInstance.GetValue(Nothing)
+            Assert.False(First.IsDisposed)
+            First.Dispose()
+            Dim Second As Form = DefInstance.GetValue(Nothing)
+            Assert.False(Second.IsDisposed)
+            Second.Dispose()
+        Next
+        Main.Dispose()
+    End Sub
 End Class

@@ -13,6 +13,7 @@ Partial Friend Class tarpUserDataSet_Properties
         Get
             If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
                 m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New tarpUserDataSet_Properties(New tarpSession.tarpUserDataSetCollection.tarpUserDataSet, tarpSession.tarpPreferences)
                 m_InitializingDefInstance = False
             End If
             DefInstance = m_vb6FormDefInstance
