@@ -759,7 +759,8 @@ Public Class DialogsTests
     <Fact>
     Public Sub PropertiesDialogs_GiveANewDefaultInstanceWhenNoneIsOpen()
         Dim Main As tarpMain = StartMain()
-        For Each Name As String In {"tarpUserDataSet_Properties"}
+        For Each Name As String In {"tarpDataSet_Properties", "tarpDerivedDataSet_Properties", "tarpMinMaxDataSet_Properties_New", "tarpUserDataSet_Properties",
+                                     "tarpPlot_Properties", "tarpDynamicPlot_Properties", "tarpStripChart_Properties", "tarpTable_Properties"}
             Dim DefInstance As PropertyInfo = GetType(tarpMain).Assembly.GetType("TARP." & Name).GetProperty("DefInstance")
             Dim First As Form = DefInstance.GetValue(Nothing)
             Assert.False(First.IsDisposed)

@@ -69,10 +69,9 @@ Partial Friend Class tarpDataSet_Properties
     Private Shared m_InitializingDefInstance As Boolean
     Public Shared Property DefInstance() As tarpDataSet_Properties
         Get
-            ' No form is created here. The value returned is whatever instance was last
-            ' registered.
             If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
                 m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New tarpDataSet_Properties(New tarpSession.tarpDataSetCollection.tarpDataSet, tarpSession.tarpPreferences)
                 m_InitializingDefInstance = False
             End If
             DefInstance = m_vb6FormDefInstance

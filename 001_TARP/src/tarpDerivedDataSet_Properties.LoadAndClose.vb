@@ -11,6 +11,7 @@ Partial Friend Class tarpDerivedDataSet_Properties
 		Get
 			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
 				m_InitializingDefInstance = True
+				m_vb6FormDefInstance = New tarpDerivedDataSet_Properties(New tarpSession.tarpDerivedDataSetCollection.tarpDerivedDataSet, tarpSession.tarpPreferences)
 				m_InitializingDefInstance = False
 			End If
 			DefInstance = m_vb6FormDefInstance

@@ -910,6 +910,7 @@ EventExitSub:
         Get
             If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
                 m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New tarpDynamicPlot_Properties(New tarpSession.tarpDynamicPlotCollection.tarpDynamicPlot)
                 m_InitializingDefInstance = False
             End If
             DefInstance = m_vb6FormDefInstance

@@ -72,6 +72,7 @@ Friend Class tarpMinMaxDataSet_Properties_New
         Get
             If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
                 m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New tarpMinMaxDataSet_Properties_New(New tarpSession.tarpMinMaxDataSetCollection.tarpMinMaxDataSet, tarpSession.tarpPreferences)
                 m_InitializingDefInstance = False
             End If
             DefInstance = m_vb6FormDefInstance

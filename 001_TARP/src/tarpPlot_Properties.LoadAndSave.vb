@@ -10,6 +10,7 @@ Partial Friend Class tarpPlot_Properties
 		Get
 			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
 				m_InitializingDefInstance = True
+				m_vb6FormDefInstance = New tarpPlot_Properties(New tarpSession.tarpPlotCollection.tarpPlot)
 				m_InitializingDefInstance = False
 			End If
 			DefInstance = m_vb6FormDefInstance

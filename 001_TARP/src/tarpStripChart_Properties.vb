@@ -50,6 +50,7 @@ Friend Class tarpStripChart_Properties
 		Get
 			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
 				m_InitializingDefInstance = True
+				m_vb6FormDefInstance = New tarpStripChart_Properties(New tarpSession.tarpStripChartCollection.tarpStripChart)
 				m_InitializingDefInstance = False
 			End If
 			DefInstance = m_vb6FormDefInstance

@@ -9,6 +9,7 @@ Partial Friend Class tarpTable_Properties
         Get
             If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
                 m_InitializingDefInstance = True
+                m_vb6FormDefInstance = New tarpTable_Properties(New tarpSession.tarpTableCollection.tarpTable)
                 m_InitializingDefInstance = False
             End If
             DefInstance = m_vb6FormDefInstance
