@@ -350,10 +350,11 @@ Public Class DialogsTests
 
     ''' <summary>
     ''' With conditional formatting shown, deleting a column shows the rules of the column that
-    ''' moves into its place.
+    ''' moves into its place; deleting the only NodeInfo column of a table with no nodes, confirmed,
+    ''' leaves the two header rows and the placeholder row.
     ''' </summary>
     <Fact>
-    Public Sub TableDialog_ShowsTheNextColumnsRulesAfterADelete()
+    Public Sub TableDialog_DeletesColumnsWhileConditionalFormattingIsShown()
         Dim Main As tarpMain = StartMain()
         Dim Orbit As String = Main.AddItem("DataSets")
         Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
@@ -370,6 +371,19 @@ Public Class DialogsTests
         Assert.Equal({"", "NodeInfo", Orbit}, Table.SourceSheets)
         Assert.Equal(2, Ctl(Of ComboBox)(Dialog, "Condition1_Compare").SelectedIndex)
         Assert.Equal("5", Ctl(Of TextBox)(Dialog, "Condition1_Margin").Text)
+        ' Deleting the only NodeInfo column, confirmed, leaves the two-row layout.
+        Dim Yes As New Timer With {.Interval = 100}
+        AddHandler Yes.Tick, Sub()
+                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                     If F.GetType.Name = "MessageBoxForm" Then F.Controls.OfType(Of Button).First(Function(B) B.Text.Replace("&", "") = "Yes").PerformClick()
+                                 Next
+                             End Sub
+        Yes.Start()
+        Grid.CurrentCell = Grid.Rows(0).Cells(1)
+        Raise(Grid, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Yes.Stop()
+        Assert.Equal({"", Orbit}, Table.SourceSheets)
+        Assert.Equal(3, Grid.Rows.Count)
         Ctl(Of Button)(Dialog, "Cancel").PerformClick()
         Main.Dispose()
     End Sub

@@ -49,21 +49,21 @@ Partial Friend Class tarpTable_Properties
                         Next c
                         Table_Preview.Rows(0).Frozen = True
                         Table_Preview.Rows(1).Frozen = True
-                        If Table_Preview.Rows.Count > 1 Then
+                        If Table_Preview.Rows.Count > 2 Then
                             Table_Preview.Rows(2).Frozen = False
                             For c = 1 To Table_Preview.Columns.Count - 1
                                 Table_Preview.Rows(2).Cells(c).Style.BackColor = Color.White
                                 Table_Preview.Rows(2).Cells(c).Value = ""
                             Next c
                         End If
-                        If Table_Preview.Rows.Count > 2 Then
+                        If Table_Preview.Rows.Count > 3 Then
                             Table_Preview.Rows(3).Frozen = False
                             For c = 1 To Table_Preview.Columns.Count - 1
                                 Table_Preview.Rows(3).Cells(c).Style.BackColor = Color.White
                                 Table_Preview.Rows(3).Cells(c).Value = ""
                             Next c
                         End If
-                        If Table_Preview.Rows.Count > 3 Then
+                        If Table_Preview.Rows.Count > 4 Then
                             Table_Preview.Rows(4).Frozen = False
                             For c = 1 To Table_Preview.Columns.Count - 1
                                 Table_Preview.Rows(4).Cells(c).Style.BackColor = Color.White
