@@ -348,6 +348,46 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' With conditional formatting shown, deleting a column shows the rules of the column that
+    ''' moves into its place; deleting the only NodeInfo column of a table with no nodes, confirmed,
+    ''' leaves the two header rows and the placeholder row.
+    ''' </summary>
+    <Fact>
+    Public Sub TableDialog_DeletesColumnsWhileConditionalFormattingIsShown()
+        Dim Main As tarpMain = StartMain()
+        Dim Orbit As String = Main.AddItem("DataSets")
+        Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
+        Table.SourceSheets = {"", "NodeInfo", Orbit, Orbit}
+        Table.Parameters = {"", "Hot", "Max", "Min"}
+        Table.Conditional1 = {"", "", "", ">=Hot+5=1;2"}
+        Table.Conditional2 = {"", "", "", ""}
+        Table.Conditional3 = {"", "", "", ""}
+        Dim Dialog As Form = Open("tarpTable_Properties", Table)
+        Dim Grid As DataGridView = Ctl(Of DataGridView)(Dialog, "Table_Preview")
+        Grid.CurrentCell = Grid.Rows(0).Cells(2)
+        Raise(Grid, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+
+        Assert.Equal({"", "NodeInfo", Orbit}, Table.SourceSheets)
+        Assert.Equal(2, Ctl(Of ComboBox)(Dialog, "Condition1_Compare").SelectedIndex)
+        Assert.Equal("5", Ctl(Of TextBox)(Dialog, "Condition1_Margin").Text)
+        ' Deleting the only NodeInfo column, confirmed, leaves the two-row layout.
+        Dim Yes As New Timer With {.Interval = 100}
+        AddHandler Yes.Tick, Sub()
+                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                     If F.GetType.Name = "MessageBoxForm" Then F.Controls.OfType(Of Button).First(Function(B) B.Text.Replace("&", "") = "Yes").PerformClick()
+                                 Next
+                             End Sub
+        Yes.Start()
+        Grid.CurrentCell = Grid.Rows(0).Cells(1)
+        Raise(Grid, "OnKeyUp", New KeyEventArgs(Keys.Delete))
+        Yes.Stop()
+        Assert.Equal({"", Orbit}, Table.SourceSheets)
+        Assert.Equal(3, Grid.Rows.Count)
+        Ctl(Of Button)(Dialog, "Cancel").PerformClick()
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub GraphicalTableDialog_StoresAUserPointByOutputTimestep()
         Dim Main As tarpMain = StartMain()
@@ -429,6 +469,28 @@ Public Class DialogsTests
 
         Assert.Equal(273.15F, HeatMap.LocalToffset)
         Assert.Equal({"SPACE.9999"}, HeatMap.BoundaryNodes.Skip(1).ToArray)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Reopened on an output file that exists, the dialog shows and keeps the boundaries and the
+    ''' format chosen before, not those the file's scan gives.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatMapDialog_KeepsItsBoundariesAndFormatWhenReopened()
+        Dim Main As tarpMain = StartMain()
+        Dim HeatMap = tarpSession.tarpBinaryHeatmaps(Main.AddItem("BinaryHeatMaps"))
+        HeatMap.TMMOutputFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover", "model.out")
+        HeatMap.TMMFormat = "C&R_SAV"
+        HeatMap.NodeSubNetwork = {Nothing, "PANEL.10"}
+        HeatMap.BoundaryNodes = {Nothing, "BOX.20"}
+        Dim Dialog As New tarpBinaryHeatmapFile_Properties(HeatMap)
+        Dialog.Show()
+        Assert.Equal({"BOX.20"}, Ctl(Of ListBox)(Dialog, "Boundaries").Items.Cast(Of String).ToArray)
+        Dialog.Close()
+
+        Assert.Equal({"BOX.20"}, HeatMap.BoundaryNodes.Skip(1).ToArray)
+        Assert.Equal("C&R_SAV", HeatMap.TMMFormat)
         Main.Dispose()
     End Sub
 
@@ -701,6 +763,26 @@ Public Class DialogsTests
         Ctl(Of Button)(Dialog, "Apply_Axes_to_All").PerformClick()
         Ctl(Of Button)(Dialog, "OK").PerformClick()
         Assert.Equal(500.0F, Second.XAxis.MajorDivision)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A properties dialog's default instance is a new form before any is made and again once the
+    ''' last one is disposed.
+    ''' </summary>
+    <Fact>
+    Public Sub PropertiesDialogs_GiveANewDefaultInstanceWhenNoneIsOpen()
+        Dim Main As tarpMain = StartMain()
+        For Each Name As String In {"tarpDataSet_Properties", "tarpDerivedDataSet_Properties", "tarpMinMaxDataSet_Properties_New", "tarpUserDataSet_Properties",
+                                     "tarpPlot_Properties", "tarpDynamicPlot_Properties", "tarpStripChart_Properties", "tarpTable_Properties"}
+            Dim DefInstance As PropertyInfo = GetType(tarpMain).Assembly.GetType("TARP." & Name).GetProperty("DefInstance")
+            Dim First As Form = DefInstance.GetValue(Nothing)
+            Assert.False(First.IsDisposed)
+            First.Dispose()
+            Dim Second As Form = DefInstance.GetValue(Nothing)
+            Assert.False(Second.IsDisposed)
+            Second.Dispose()
+        Next
         Main.Dispose()
     End Sub
 End Class

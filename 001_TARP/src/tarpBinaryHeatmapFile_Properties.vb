@@ -91,8 +91,12 @@ Public Class tarpBinaryHeatmapFile_Properties
 		InputFile.Text = CurrentBHF.TMMInputFile
 		' Assigning OutputFile.Text raises OutputFile_TextChanged. If the stored path names an
 		' existing file, this reruns format detection and reloads the data before the saved lists
-		' below are applied.
+		' below are applied. The stored boundaries and format are put back after that rescan.
+		Dim StoredBoundaries() As String = CurrentBHF.BoundaryNodes
+		Dim StoredFormat As String = CurrentBHF.TMMFormat
 		OutputFile.Text = CurrentBHF.TMMOutputFile
+		CurrentBHF.BoundaryNodes = StoredBoundaries
+		CurrentBHF.TMMFormat = StoredFormat
 		' On a DropDownList this selects a matching item only if that format was added above.
 		UserFormat.Text = CurrentBHF.TMMFormat
 
@@ -362,11 +366,13 @@ Public Class tarpBinaryHeatmapFile_Properties
 						FilterByTimesteps.Items.Clear()
 						Dim TimeStepIndex As Integer
 						For TimeStepIndex = 0 To .TimeSteps.GetUpperBound(0)
-							FilterByTimesteps.Items.Add(.TimeSteps(TimeStepIndex))
-							' All timesteps start selected after a reload. Once Load has finished,
-							' each call rebuilds OutputTimeStepsBool through the
-							' SelectedIndexChanged handler.
-							FilterByTimesteps.SetSelected(TimeStepIndex, True)
+							If Not IsNothing(.TimeSteps(TimeStepIndex)) Then
+								FilterByTimesteps.Items.Add(.TimeSteps(TimeStepIndex))
+								' All timesteps start selected after a reload. Once Load has finished,
+								' each call rebuilds OutputTimeStepsBool through the
+								' SelectedIndexChanged handler.
+								FilterByTimesteps.SetSelected(TimeStepIndex, True)
+							End If
 						Next
 						AvailableNodesAndGroups.Items.Clear()
 						Dim GroupIndex As Integer
