@@ -52,6 +52,27 @@ Public Class SpreadTests
         Return DirectCast(w.Controls.Find(name, True)(0), T)
     End Function
 
+    ''' <summary>
+    ''' Notes the choices and text of the named combo boxes of the next modal dialog
+    ''' ("Item,Item|Text"), then names the element and closes it.
+    ''' </summary>
+    Private Shared Sub Peek(name As String, shown As List(Of String), ParamArray boxes() As String)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal)
+                If f Is Nothing Then Exit Sub
+                t.Stop()
+                For Each b In boxes
+                    Dim c = Ctl(Of ComboBox)(f, b)
+                    shown.Add(String.Join(",", c.Items.Cast(Of Object)) & "|" & c.Text)
+                Next
+                Ctl(Of TextBox)(f, "ComponentName").Text = name
+                f.Close()
+            End Sub
+        t.Start()
+    End Sub
+
     Private Shared Sub Press(w As Form, bar As String, button As String)
         Ctl(Of ToolStrip)(w, bar).Items(button).PerformClick()
     End Sub
@@ -126,6 +147,20 @@ Public Class SpreadTests
         Assert.Equal(SpreadObjects.HeaterControlMethod.SoftwarePID, heater.ControlMethod.Single)
         Assert.Equal(SpreadObjects.HeaterType.WireWound, heater.HeaterType.Single)
         Assert.True(SpreadGlobals.SpreadData.Designs.Single(Function(d) d.DesignElementType = "Radiator").ToRadiator.HasEmbeddedHeatPipes)
+        w.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CoatingAndAreaBoxesOfferCoatingsAndAreaUnits()
+        Dim w = OpenSpread(), shown As New List(Of String)
+        Answer("ComponentName=WhitePaint") : Press(w, "Tree_Toolbar", "AddCoating")
+        Peek("Rad1", shown, "Coating", "RadAreaUnits") : Press(w, "Tree_Toolbar", "AddRadiator")
+        Peek("MLI1", shown, "Coating", "AreaUnits") : Press(w, "Tree_Toolbar", "AddInsulation")
+
+        ' The session's coatings are offered, none chosen; an area takes area units.
+        Assert.Equal({"WhitePaint|", "m^2,cm^2,ft^2,in^2|m^2", "WhitePaint|", "m^2,cm^2,ft^2,in^2|m^2"}, shown)
+        Assert.Equal("", SpreadGlobals.SpreadData.Designs.Single(Function(d) d.DesignElementType = "Radiator").ToRadiator.Coating.Single)
+        Assert.Equal("", SpreadGlobals.SpreadData.Designs.Single(Function(d) d.DesignElementType = "Insulation").ToInsulation.OuterLayer.Single)
         w.Close()
     End Sub
 

@@ -174,12 +174,12 @@ Partial Class spreadInsulationForm
         '
         Me.Coating.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Coating.FormattingEnabled = True
-        Me.Coating.Items.AddRange(New Object() {"C", "K", "F", "R"})
+        Me.Coating.Items.AddRange((From d In SpreadGlobals.SpreadData.Designs Where d.DesignElementType = "Coating" Select CObj(d.DesignElementName)).ToArray)
         Me.Coating.Location = New System.Drawing.Point(200, 22)
         Me.Coating.Name = "Coating"
         Me.Coating.Size = New System.Drawing.Size(188, 24)
         Me.Coating.TabIndex = 33
-        Me.Coating.Text = "C"
+        Me.Coating.Text = ""
         '
         'lblCBE_Dissipation
         '
