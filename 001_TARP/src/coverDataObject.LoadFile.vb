@@ -143,11 +143,8 @@ Partial Public Class coverDataObject
                         .SheetName = "Temp"
                         .SourceParameter = "T"
                         ' Bfilepos moves on by the count the header read returns, so the next pass
-                        ' reads the following block's type byte. It moves only when a node was
-                        ' loaded.
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        ' reads the following block's type byte.
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Temps")
@@ -162,9 +159,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Heat"
                         .SourceParameter = "Q"
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Heats")
@@ -179,9 +174,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Cond"
                         .SourceParameter = "G"
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Conds")
@@ -196,9 +189,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Cap"
                         .SourceParameter = "C"
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Caps")
@@ -213,10 +204,7 @@ Partial Public Class coverDataObject
                     Else
                         BHF.TMMNetwork.ReadFromBinaryFile(CoverFilename, Bfilepos, True, LoadForm.Status, LoadForm.Progress, True, CoverData.StatusListBox)
                     End If
-                    ' Here the advance is gated on the conductor count rather than a node count.
-                    If BHF.TMMNetwork.tmmConductors.Count > 1 Then
-                        Bfilepos = Bfilepos + BHF.TMMNetwork.ReadHeaderFromBinaryFile(CoverFilename, Bfilepos, False, Nothing, Nothing)
-                    End If
+                    Bfilepos = Bfilepos + BHF.TMMNetwork.ReadHeaderFromBinaryFile(CoverFilename, Bfilepos, False, Nothing, Nothing)
                     IsRunning = False
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Network")
@@ -234,9 +222,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "EnvHeat"
                         .SourceParameter = "Env"
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded EnvHeats")
@@ -251,9 +237,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "Backload"
                         .SourceParameter = "BL"
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Backloads")
@@ -268,9 +252,7 @@ Partial Public Class coverDataObject
                         End If
                         .SheetName = "EqSinks"
                         .SourceParameter = "Sink"
-                        If .NoNodes > 0 Then
-                            Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
-                        End If
+                        Bfilepos = Bfilepos + .ReadHeaderFromBINFile(CoverFilename, Bfilepos, True)
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadBHFData: Loaded Eqsinks")
@@ -286,9 +268,7 @@ Partial Public Class coverDataObject
                         Else
                             Radks.ReadRadksFromBinaryFile(CoverFilename, Bfilepos, True, LoadForm.Status, LoadForm.Progress)
                         End If
-                        If Radks.tmmConductors.Count > 1 Then
-                            Bfilepos = Bfilepos + .ReadRadksHeaderFromBinaryFile(CoverFilename, Bfilepos, True, Nothing, Nothing)
-                        End If
+                        Bfilepos = Bfilepos + .ReadRadksHeaderFromBinaryFile(CoverFilename, Bfilepos, True, Nothing, Nothing)
                         IsRunning = False
                     End With
                     If Not IsNothing(coverGlobals.CoverLogStream) Then
@@ -486,9 +466,9 @@ Partial Public Class coverDataObject
                         coverGlobals.CoverLogStream.WriteLine(Now.ToString("MM/dd/yyyy hh:mm:ss") & ":LoadFile: Loaded Radkfile Info")
                         CoverLogStream.Flush()
                     End If
-                    ' The record is stepped over by this fixed count, whatever the lengths of the
-                    ' strings read above.
-                    Bfilepos += 8313
+                    ' The record ends where the reads above stopped, as its paths may take more
+                    ' bytes than characters.
+                    Bfilepos = fs.Position
                     bw.Close()
                     fs.Close()
                 Case Else
