@@ -35,6 +35,7 @@ Partial Public Class coverDataObject
 
         OptimizeForMemory = False
         FilterOnlySelectedNodes = False
+        calcRadkBool = (RadkFile <> "")
 
         th = Nothing
 
@@ -894,7 +895,7 @@ Partial Public Class coverDataObject
                                 ID1 = Radks.tmmConductors(i).SubmodelI.Trim & Radks.tmmConductors(i).NodeI
                                 ID2 = Radks.tmmConductors(i).SubmodelJ.Trim & Radks.tmmConductors(i).NodeJ
                                 index1 = Common.BinarySearch(ID1, IndexI, Common.CompareOptions.String)
-                                If index1 = -1 Then Stop
+                                If index1 = -1 Then Continue For
                                 If index1 > 0 Then
                                     While IndexI(index1 - 1) = IndexI(index1)
                                         index1 = index1 - 1
@@ -905,7 +906,7 @@ Partial Public Class coverDataObject
                                     CInt(IndexC(index1)) = Radks.tmmConductors(i).CondNo)
                                     If IndexI(index1) <> ID1 Then Exit While
                                     index1 = index1 + 1
-                                    If index1 > th.tmmConductors.Count Then Exit While
+                                    If index1 > IndexI.GetUpperBound(0) Then Continue For
                                 End While
                                 If IndexI(index1) = ID1 AndAlso IndexJ(index1) = ID2 And _
                                     CInt(IndexC(index1)) = Radks.tmmConductors(i).CondNo Then
