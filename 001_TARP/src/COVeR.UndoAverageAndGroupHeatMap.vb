@@ -472,7 +472,7 @@ makeGHMfgp_Err:
         NewY = 0
 
         Dim NewSelectedGroup As Byte
-        NewSelectedGroup = CurSelectionType
+        NewSelectedGroup = CurSelectionType - 2
 
         ' Uses five decimals regardless of the NumericFormat menu.
         CurrentGHM.NumericFormat = "0.00000"
