@@ -791,4 +791,80 @@ Public Class CoverTests
             CloseCover(Cover)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A .cvr whose radk block holds a single conductor, and whose file record names a folder with
+    ''' an accented letter, loads to its end.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadsRadkBlockOfOneConductorFromAccentedFolder()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Dim Accented As String = Directory.CreateDirectory(Path.Combine(Folder, "Donn" & ChrW(233) & "es")).FullName
+            File.WriteAllText(Path.Combine(Accented, "one.rdk"), "HEADER CONDUCTOR DATA, RADK" & vbLf & "     -1001, PANEL.10, BOX.10, 0.0020" & vbLf)
+            Dim Data As New coverDataObject With {.OutputFile = Path.Combine(Folder, "model.out"), .RadkFile = Path.Combine(Accented, "one.rdk"), .CoverFilename = Path.Combine(Accented, "one.cvr"),
+                                                  .ProcessTemps = True, .ProcessHeats = True, .ProcessRadks = True}
+            Data.CreateFile(Nothing)
+            Dim Loaded As New coverDataObject
+            Loaded.LoadFile(Data.CoverFilename, False)
+            Assert.Empty(Messages)
+            Assert.Equal(5, Loaded.Temps.NoNodes)
+            Assert.Equal(1, Loaded.Radks.tmmConductors.Count)
+            Assert.Equal(Path.Combine(Accented, "one.rdk"), Loaded.RadkFile)
+        Finally
+            Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' With a radk file given, the input's conductors that it lists are stored as radks even when
+    ''' the input holds them itself rather than through an INSERT; radks the input lacks are passed
+    ''' over.
+    ''' </summary>
+    <Fact>
+    Public Sub TagsInputConductorsListedInRadkFile()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Dim Input As String = File.ReadAllText(Path.Combine(Folder, "model.inp"))
+            File.WriteAllText(Path.Combine(Folder, "inline.inp"), Input.Replace("INSERT ./model.rdk", File.ReadAllText(Path.Combine(Folder, "model.rdk"))))
+            File.WriteAllText(Path.Combine(Folder, "noradk.inp"), Input.Replace("INSERT ./model.rdk", ""))
+            For Each Name As String In {"inline", "noradk"}
+                Dim Data As New coverDataObject With {.OutputFile = Path.Combine(Folder, "model.out"), .InputFile = Path.Combine(Folder, Name & ".inp"), .RadkFile = Path.Combine(Folder, "model.rdk"),
+                                                      .CoverFilename = Path.Combine(Folder, Name & ".cvr"), .ProcessTemps = True, .ProcessHeats = True, .ProcessConds = True, .ProcessHeatFlows = True, .ProcessRadks = True}
+                Data.CreateFile(Nothing)
+                Assert.Empty(Messages)
+                Data.LoadFile(Data.CoverFilename, False)
+                Messages.Clear()
+                Assert.Equal(If(Name = "inline", 5, 0), Data.BHF.TMMNetwork.tmmConductors.Cast(Of Object).Count(Function(c) c.CondType = "Rk"))
+                Assert.Equal(If(Name = "inline", 8, 3), Data.BHF.TMMNetwork.tmmConductors.Count)
+            Next
+        Finally
+            Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Assigning the heat flows of the group selected on the major group canvas takes the major
+    ''' group level: STRUCTURE's box shows its heat at the time step picked in the plot grid.
+    ''' </summary>
+    <Fact>
+    Public Sub AssignBijForSelectedGroupUsesCanvasLevel()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            CType(CoverControl(Cover, "AddAllMajorGroups"), MenuItem).PerformClick()
+            SelectEntry(Cover, "Groups\STRUCTURE")
+            Assert.Equal(2, coverGlobals.CurSelectionType)
+            Dim Plot As DataGridView = CoverControl(Cover, "PlotDataGrid")
+            Plot.CurrentCell = Plot.Rows(7).Cells(1)
+            GetType(COVeR).GetMethod("AssignBijforSelectedGroup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Cover, {CoverControl(Cover, "MajorGroupHM"), EventArgs.Empty})
+            Assert.Empty(Messages)
+            ' The heats of STRUCTURE's nodes at time 50: 6 + 4 + 1 + 2.
+            Assert.Equal(13.0!, coverGlobals.MajorGHM.HMBoxes.Item("STRUCTURE").HeatApplied)
+        Finally
+            Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
 End Class
