@@ -794,7 +794,7 @@ Public Class CoverTests
 
     ''' <summary>
     ''' A .cvr whose radk block holds a single conductor, and whose file record names a folder with
-    ''' an accented letter, loads to its end.
+    ''' an accented letter, loads to its end; a file of no blocks loads nothing.
     ''' </summary>
     <Fact>
     Public Sub LoadsRadkBlockOfOneConductorFromAccentedFolder()
@@ -811,6 +811,9 @@ Public Class CoverTests
             Assert.Equal(5, Loaded.Temps.NoNodes)
             Assert.Equal(1, Loaded.Radks.tmmConductors.Count)
             Assert.Equal(Path.Combine(Accented, "one.rdk"), Loaded.RadkFile)
+            ' A file that holds no blocks, picked as the .cvr, loads nothing.
+            Loaded.LoadFile(Path.Combine(Folder, "model.out"), False)
+            Assert.Equal(0, Loaded.Temps.NoNodes)
         Finally
             Answer.Stop()
             CloseCover(Cover)

@@ -473,6 +473,8 @@ Partial Public Class coverDataObject
                     fs.Close()
                 Case Else
                     Stop
+                    ' A type byte of no known block ends the read with what was loaded so far.
+                    Exit While
             End Select
         End While
 
