@@ -963,9 +963,10 @@ Partial Public Class tarpSession
                                 '  major groups are id'ed from the minor groups up to their correct correspondants in the group. So, in essence, the "deepest"
                                 '  minor group will be id'ed as the major group, and the next "deepest" minor group will be the minor group, etc... as all minor
                                 '  groups are ided to the major group, and then the broken down groups beneath will be ided...
-                                If (tarpPreference.ReturnUnweightedForZeroWeightingSum And (SourceParameter = "T" Or SourceParameter = "Sink")) Then    ' do not allow for divide by zero errors, even when weightings = 0...
+                                If (tarpPreference.ReturnUnweightedForZeroWeightingSum And (SourceParameter = "T" Or SourceParameter = "Sink") And BLSObj.UseT4Average) Then    ' do not allow for divide by zero errors, even when weightings = 0...
 
-                                    ' Weighted branch. If the group's weighting sum is nonzero,
+                                    ' T4 weighted branch, for a backload that uses the T^4
+                                    ' average. If the group's weighting sum is nonzero,
                                     ' the SUMPRODUCTT4IF result is divided by that sum, raised to
                                     ' 0.25, and TempOffset is subtracted. If the sum is 0, it
                                     ' falls back to SUMIF/COUNTIF, the plain mean of the group's
