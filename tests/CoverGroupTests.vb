@@ -262,6 +262,29 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' A backload that does not use the T^4 average gives its sink sheet's groups the plain
+    ''' weighted mean of their nodes' sinks, and the run leaves the radk file free.
+    ''' </summary>
+    <Fact>
+    Public Sub BackloadWithoutT4Average()
+        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
+        For Each Name In {"model.rdk", "model.out", "heat.csv"}
+            File.Copy(Path.Combine(Radk, Name), Path.Combine(Folder, Name))
+        Next
+        File.WriteAllText(Path.Combine(Folder, "backload.trp"), File.ReadAllText(Path.Combine(Radk, "backload.trp")).Replace("%DIR%", Folder).Replace("%WORK%", Folder).Replace("UseT^4Average=True", "UseT^4Average=False"))
+        tarpSession.tarpPreference.DebugDataset = 0
+        tarpGlobals.MainForm.Show()
+        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "backload.trp"))
+        tarpSession.tarpBackloads(0).Calculate()
+        Using Again As New FileStream(Path.Combine(Folder, "model.rdk"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+        Dim Book = MakeWorkbook(Folder)
+        tarpGlobals.MainForm.NewSession()
+        tarpGlobals.MainForm.Hide()
+        Assert.Contains("<>0,(SUMPRODUCTIF(", Book("Panel_Snk").SelectMany(Function(r) r).First(Function(c) c.Contains("SUMPRODUCT")))
+    End Sub
+
+    ''' <summary>
     ''' A .chf file cut short fails to read back, and is then free to be written again.
     ''' </summary>
     <Fact>

@@ -618,11 +618,12 @@ Partial Public Class tarpSession
                     Next CondOrNodeIndex
                 End If
                 If NodeNotFound <> "" Then MsgBox("The following nodes were not found in the output...please verify their existence" & NodeNotFound)
-' Reached at normal completion and on cancel: closes the validation file and resets the status
-' bar.
+' Reached at normal completion and on cancel: closes the validation and radk files and resets
+' the status bar.
 garbage_collection_and_exit:
 
                 If Not IsNothing(aOutStream) Then aOutStream.Close()
+                If Not IsNothing(aRadkFile) Then aRadkFile.Close()
                 If FormOutput Then
                     Status.Panels(0).Text = "" : Status.Panels(2).Text = ""
                     Progress.Visible = False
@@ -630,9 +631,11 @@ garbage_collection_and_exit:
                 End If
                 Exit Sub
 
-' This path shows only a message and skips the cleanup block above.
+' This path shows a message and closes the files, skipping the rest of the cleanup block above.
 sub_exit:
                 MsgBox("Error encountered in Backload.Calculate")
+                If Not IsNothing(aOutStream) Then aOutStream.Close()
+                If Not IsNothing(aRadkFile) Then aRadkFile.Close()
             End Sub
 
         End Class
