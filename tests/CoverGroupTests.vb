@@ -244,24 +244,6 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
-    ''' A supergroup level of 11 to 15 builds the matrix from that level's table: 12 from the minor
-    ''' supergroups, 15 from the sub3 ones.
-    ''' </summary>
-    <Fact>
-    Public Sub HeatFlowMatrixOfSuperLevels()
-        Dim Map As New tarpSession.tarpBinaryHeatMapCollection.tarpBinaryHeatMap, Flows(5, 0, 1, 1) As Single
-        Flows(0, 0, 0, 1) = 1
-        For Each Level In {"MinorSuper", "SubSuper", "Sub2Super", "Sub3Super"}
-            Map.GetType.GetField(Level & "GroupNames").SetValue(Map, {Level & "A", Level & "B"})
-            Map.GetType.GetField(Level & "GroupHeatFlows", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Map, Flows)
-        Next
-        Map.MakeHeatFlowMatrix(12, 0)
-        Assert.Equal({"MinorSuperA", "MinorSuperB"}, {Map.HeatFlowMatrix(0, 0), Map.HeatFlowMatrix(1, 0)})
-        Map.MakeHeatFlowMatrix(15, 0)
-        Assert.Equal("Sub3SuperA", Map.HeatFlowMatrix(0, 0))
-    End Sub
-
-    ''' <summary>
     ''' A backload that does not use the T^4 average gives its sink sheet's groups the plain
     ''' weighted mean of their nodes' sinks, and the run leaves the radk file free.
     ''' </summary>

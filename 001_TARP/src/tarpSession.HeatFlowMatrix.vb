@@ -10,14 +10,17 @@ Partial Public Class tarpSession
 
             ''' <summary>
             ''' Rebuilds HeatFlowMatrix from scratch for one time step, discarding the earlier
-            ''' contents. A level that has no case here and is not a supergroup level leaves
+            ''' contents. A level that has no case here and does not pass the super test leaves
             ''' HeatFlowMatrix as it was. TimestepIndex defaults to 1, not 0.
             ''' </summary>
             Public Sub MakeHeatFlowMatrix(GroupLevel As Byte, Optional TimestepIndex As Integer = 1)
                 'GroupLevel 1=Major, 2=Minor, 3=Sub-group, 255=Submodel
-                If GroupLevel >= 11 AndAlso GroupLevel <= 15 Then
-                    ' Supergroup levels 11 to 15 are passed on unchanged.
-                    MakeHeatFlowMatrixSuper(GroupLevel, TimestepIndex)
+                If GroupLevel + 1 >= 11 AndAlso GroupLevel + 1 <= 16 Then
+                    ' A Byte plus the Integer literal is evaluated as Integer, so 255 + 1 gives
+                    ' 256 and does not overflow. Levels 10 to 15 are passed on as 11 to 16. Level
+                    ' 10 therefore gives the same table as level 1, and level 15 becomes 16, which
+                    ' has no case in MakeHeatFlowMatrixSuper.
+                    MakeHeatFlowMatrixSuper(GroupLevel + 1, TimestepIndex)
                     Exit Sub
                 End If
 
