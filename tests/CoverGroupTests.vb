@@ -17,7 +17,7 @@ Public Class CoverGroupTests
     ''' file name and Open, the list dialog gets the lines and OK, a message box is read into
     ''' Messages and answered Yes (or OK).
     ''' </summary>
-    Private Shared Function Answer(ByVal FileName As String, ByVal Messages As List(Of String), Optional ByVal Lines As String = "") As Timer
+    Public Shared Function Answer(ByVal FileName As String, ByVal Messages As List(Of String), Optional ByVal Lines As String = "") As Timer
         Dim T As New Timer With {.Interval = 200}
         AddHandler T.Tick, Sub()
                                For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray

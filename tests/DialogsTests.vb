@@ -372,13 +372,7 @@ Public Class DialogsTests
         Assert.Equal(2, Ctl(Of ComboBox)(Dialog, "Condition1_Compare").SelectedIndex)
         Assert.Equal("5", Ctl(Of TextBox)(Dialog, "Condition1_Margin").Text)
         ' Deleting the only NodeInfo column, confirmed, leaves the two-row layout.
-        Dim Yes As New Timer With {.Interval = 100}
-        AddHandler Yes.Tick, Sub()
-                                 For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                     If F.GetType.Name = "MessageBoxForm" Then F.Controls.OfType(Of Button).First(Function(B) B.Text.Replace("&", "") = "Yes").PerformClick()
-                                 Next
-                             End Sub
-        Yes.Start()
+        Dim Yes As Timer = CoverGroupTests.Answer("", New List(Of String))
         Grid.CurrentCell = Grid.Rows(0).Cells(1)
         Raise(Grid, "OnKeyUp", New KeyEventArgs(Keys.Delete))
         Yes.Stop()
