@@ -41,13 +41,15 @@ Public Class DialogsTests
     End Sub
 
     ''' <summary>
-    ''' Closes each message box that opens while the returned timer runs, as a user presses OK.
+    ''' Closes each message box that opens while the returned timer runs, as a user presses OK, or
+    ''' presses the button given, e.g. "No".
     ''' </summary>
-    Private Shared Function CloseMessages() As Timer
+    Private Shared Function CloseMessages(Optional Press As String = "") As Timer
         Dim T As New Timer With {.Interval = 100}
         AddHandler T.Tick, Sub()
                                For Each F As Form In Application.OpenForms.Cast(Of Form).ToArray
-                                   If F.GetType.Name = "MessageBoxForm" Then F.Close()
+                                   If F.GetType.Name <> "MessageBoxForm" Then Continue For
+                                   If Press = "" Then F.Close() Else F.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = Press).PerformClick()
                                Next
                            End Sub
         T.Start()
@@ -165,6 +167,26 @@ Public Class DialogsTests
 
         Assert.Equal("MAIN.1-10", tarpSession.tarpGroups(First).Filter)
         Assert.Equal("MAIN.11-20", tarpSession.tarpGroups(Second).Filter)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Resolve answered No to deleting the groups' nodes first still resolves the filters.
+    ''' </summary>
+    <Fact>
+    Public Sub GroupDialog_ResolvesWithoutDeletingNodes()
+        Dim Main As tarpMain = StartMain()
+        tarpSession.tarpDataSets(Main.AddItem("DataSets")).NodeList = {"MAIN.5", "MAIN.50"}
+        Dim Group As String = Main.AddItem("Groups")
+        Dim Dialog As New tarpGroup_Properties(tarpSession.tarpGroups)
+        Dialog.Show()
+        Ctl(Of DataGridView)(Dialog, "GroupFilters").Rows(0).Cells(0).Value = "MAIN.1-10"
+        Dim No As Timer = CloseMessages("No")
+        Ctl(Of Button)(Dialog, "Resolve").PerformClick()
+        No.Stop()
+
+        Assert.Contains("MAIN.5", tarpSession.tarpGroups(Group).NodesInGroup)
+        Assert.DoesNotContain("MAIN.50", tarpSession.tarpGroups(Group).NodesInGroup)
         Main.Dispose()
     End Sub
 
@@ -488,6 +510,49 @@ Public Class DialogsTests
         Main.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' With the output file changed after the dialog opened, the boundaries it shows are stored.
+    ''' </summary>
+    <Fact>
+    Public Sub HeatMapDialog_StoresTheBoundariesItShowsWhenTheOutputFileChanges()
+        Dim Main As tarpMain = StartMain()
+        Dim HeatMap = tarpSession.tarpBinaryHeatmaps(Main.AddItem("BinaryHeatMaps"))
+        HeatMap.TMMOutputFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover", "model.out")
+        HeatMap.NodeSubNetwork = {Nothing, "PANEL.10"}
+        HeatMap.BoundaryNodes = {Nothing, "BOX.20"}
+        Dim Dialog As New tarpBinaryHeatmapFile_Properties(HeatMap)
+        Dialog.Show()
+        Dim Other As String = TempFile("model.out")
+        IO.File.Copy(HeatMap.TMMOutputFile, Other, True)
+        Ctl(Of TextBox)(Dialog, "OutputFile").Text = Other
+        Dim Shown() As String = Ctl(Of ListBox)(Dialog, "Boundaries").Items.Cast(Of String).ToArray
+        Dialog.Close()
+
+        Assert.Contains("BOX.20", Shown)
+        Assert.Equal(Shown, HeatMap.BoundaryNodes.Skip(1).ToArray)
+        IO.File.Delete(Other)
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' A second weighting file read replaces the grid's rows.
+    ''' </summary>
+    <Fact>
+    Public Sub WeightingDialog_ShowsOnlyTheLastFileRead()
+        Dim Main As tarpMain = StartMain()
+        Dim File As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk", "weights.csv")
+        Dim Other As String = TempFile("weights.csv")
+        IO.File.Copy(File, Other, True)
+        Dim Dialog As New tarpWeightingFunction(File)
+        Dialog.Show()
+        Ctl(Of TextBox)(Dialog, "UserFilename").Text = Other
+        Dim Grid As DataGridView = Ctl(Of DataGridView)(Dialog, "WeightingFactors")
+        Assert.Equal({"BOX.10=0.5", "PANEL.10=1.5", "PANEL.20=2.0"}, Grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value & "=" & r.Cells(1).Value))
+        Dialog.Close()
+        IO.File.Delete(Other)
+        Main.Dispose()
+    End Sub
+
     <Fact>
     Public Sub EULADialog_RecordsAgreement()
         Dim OldEULA As Byte = tarpSession.tarpPreference.EULA
@@ -589,6 +654,28 @@ Public Class DialogsTests
             Dialog.Close()
             Assert.Equal(1, DataSet.LastCycleStart)
             Assert.Equal(2, DataSet.LastCycleEnd)
+        Next
+        Main.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Each data set dialog closed with no last cycle row chosen stores no last cycle.
+    ''' </summary>
+    <Fact>
+    Public Sub DataSetDialogs_StoreNoLastCycleWhenNoRowIsChosen()
+        Dim Main As tarpMain = StartMain()
+        Dim DataSets As New Dictionary(Of String, tarpSession.tarpDataSetCollection.tarpDataSet) From {
+            {"tarpDataSet_Properties", tarpSession.tarpDataSets(Main.AddItem("DataSets"))},
+            {"tarpDerivedDataSet_Properties", tarpSession.tarpDerivedDataSets(Main.AddItem("DerivedDataSets"))},
+            {"tarpMinMaxDataSet_Properties_New", tarpSession.tarpMinMaxDataSets(Main.AddItem("MinMaxDataSets"))},
+            {"tarpUserDataSet_Properties", tarpSession.tarpUserDataSets(Main.AddItem("UserDataSets"))}}
+        For Each Pair In DataSets
+            GiveTimesteps(Pair.Value, 5)
+            Pair.Value.LastCycleStart = 1 : Pair.Value.LastCycleEnd = 2
+            Dim Dialog As Form = Open(Pair.Key, Pair.Value, tarpSession.tarpPreferences)
+            Ctl(Of ListBox)(Dialog, "Last_Orbit_Definition").ClearSelected()
+            Dialog.Close()
+            Assert.Equal({-1, -1}, {Pair.Value.LastCycleStart, Pair.Value.LastCycleEnd})
         Next
         Main.Dispose()
     End Sub

@@ -417,8 +417,13 @@ Public Class tarpBinaryHeatmapFile_Properties
 						Next NodeIndex
 
 						'Re-Add Boundaries from scan
-						ReDim CurrentBHF.BoundaryNodes(200)
+						' The boundaries the list already shows are stored first, as the list keeps them.
+						ReDim CurrentBHF.BoundaryNodes(Boundaries.Items.Count + 200)
 						Dim tIndex As Integer = 1
+						For Each Shown As String In Boundaries.Items
+							CurrentBHF.BoundaryNodes(tIndex) = Shown
+							tIndex += 1
+						Next
 						For NodeIndex = 0 To .NodeList.GetUpperBound(0)
 							If Not IsNothing(.NodeList(NodeIndex)) Then
 								If .NodeList(NodeIndex).Substring(0, 1) = "-" Then

@@ -539,8 +539,9 @@ Partial Friend Class tarpDataSet_Properties
             ReDim Preserve .OutputTimeSteps(m - 1)
 
             ' LastCycleStart and LastCycleEnd become the first and last index selected in both
-            ' lists. Any unselected rows between them still fall inside the range. If nothing is
-            ' selected, the previous values stay.
+            ' lists. Any unselected rows between them still fall inside the range. If rows are
+            ' listed and none is selected, both become -1; with no rows the previous values stay.
+            If Last_Orbit_Definition.Items.Count > 0 Then .LastCycleStart = -1 : .LastCycleEnd = -1
             For i = 0 To Last_Orbit_Definition.Items.Count - 1
                 If (Last_Orbit_Definition.GetSelected(i) = True And Timestep_List.GetSelected(i) = True) Then
                     If selecting = False Then

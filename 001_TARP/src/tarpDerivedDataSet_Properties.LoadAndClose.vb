@@ -490,6 +490,8 @@ Partial Friend Class tarpDerivedDataSet_Properties
             ReDim Preserve .OutputTimeSteps(k - 1)
 
             'Finally, determine this derived dataset's last valid cycle
+            ' With rows listed and none chosen, no last cycle is stored.
+            If Last_Orbit_Definition.Items.Count > 0 Then .LastCycleStart = -1 : .LastCycleEnd = -1
             For I = 0 To Last_Orbit_Definition.Items.Count - 1
                 If Last_Orbit_Definition.GetSelected(I) And Timestep_List.GetSelected(I) Then
                     If Not FirstValidCycle Then

@@ -345,11 +345,11 @@ Public Class tarpGroup_Properties
         If MsgBox("Do you wish to delete all nodes in groups before resolving the Group Filters?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             For i = 0 To tarpSession.tarpGroups.Count - 1
                 ' Each group's node list becomes a one-element array before resolving. With No,
-                ' nothing is cleared and nothing is resolved.
+                ' nothing is cleared and the filters are resolved onto the nodes already held.
                 tarpSession.tarpGroups(i).NodesInGroup = New String(0) {}
             Next
-            tarpGlobals.CurSession.ResolveGroupFilterDefinitions()
         End If
+        tarpGlobals.CurSession.ResolveGroupFilterDefinitions()
         Exit Sub
     End Sub
 

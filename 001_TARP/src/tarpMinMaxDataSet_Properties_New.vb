@@ -521,7 +521,9 @@ Friend Class tarpMinMaxDataSet_Properties_New
             ReDim Preserve .OutputTimeSteps(OutPutTimeStepCounter - 1)
             ' The range is stored as 0-based list indices: the first and last positions selected
             ' in both lists. Gaps inside the range still count, so selecting 5, 6 and 9 gives 5 to
-            ' 9. If nothing is selected, the previous LastCycleStart and LastCycleEnd are kept.
+            ' 9. If rows are listed and none is selected, both become -1; with no rows the previous
+            ' LastCycleStart and LastCycleEnd are kept.
+            If Me.Last_Orbit_Definition.Items.Count > 0 Then .LastCycleStart = -1 : .LastCycleEnd = -1
             For i = 0 To Me.Last_Orbit_Definition.Items.Count - 1
                 If Me.Last_Orbit_Definition.GetSelected(i) And Me.Timestep_List.GetSelected(i) Then
                     If Not Cycle_Start_Found Then

@@ -495,9 +495,10 @@ ErrorHandler:
             ReDim Preserve .OutputTimeSteps(TimeStepCounter - 1)
 
             'Set Last Cycle Start and End
+            If Last_Orbit_Definition.Items.Count > 0 Then CurrentDataSet.LastCycleStart = -1 : CurrentDataSet.LastCycleEnd = -1
             For Counter = 0 To Last_Orbit_Definition.Items.Count - 1
                 ' Start is the first index and End the last index that are selected in both lists.
-                ' If no step qualifies, both keep their earlier values.
+                ' If rows are listed and no step qualifies, both stay -1 as set above.
                 If Last_Orbit_Definition.GetSelected(Counter) And Timestep_List.GetSelected(Counter) Then
                     If Not IncludeCycle Then
                         CurrentDataSet.LastCycleStart = Counter

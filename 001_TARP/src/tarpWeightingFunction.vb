@@ -409,7 +409,8 @@ ErrorHandler:
                 ' Sort the array
                 Common.QuickSort(NodeName, 0, NoNodes, True, Common.CompareOptions.Ordinal, Weighting, Nothing, Nothing, Nothing, -1, False, "Unknown", False)
 
-                ' Load the data grid
+                ' Load the data grid, in place of the rows of a file read before
+                WeightingFactors.Rows.Clear()
                 For i = 0 To NoNodes
                     WeightingFactors.Rows.Add()
                     ' The leading "-" is stripped for display only. The weighting for such a node
