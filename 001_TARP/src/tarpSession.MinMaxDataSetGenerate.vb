@@ -234,7 +234,7 @@ Partial Public Class tarpSession
                                             If .LastCycleEnd = -1 Then
                                                 ' If the last timestep is not numeric there is no
                                                 ' cycle: both bounds stay -1 and SSIndex is set to
-                                                ' FileCNT.
+                                                ' that step.
                                                 If IsNumericPlus(.TimeSteps(i)) = True Then
                                                     .LastCycleEnd = i
                                                     .LastCycleEndFiltered = i
@@ -245,8 +245,8 @@ Partial Public Class tarpSession
                                                     .LastCycleEndFiltered = -1
                                                     .LastCycleStartFiltered = -1
 
-                                                    .SSIndex = FileCNT
-                                                    .SSIndexFiltered = FileCNT
+                                                    .SSIndex = i
+                                                    .SSIndexFiltered = i
                                                     Exit For
 
                                                 End If

@@ -181,8 +181,8 @@ Partial Public Class tarpSession
                                                 .LastCycleStart = -1
                                                 .LastCycleEndFiltered = -1
                                                 .LastCycleStartFiltered = -1
-                                                .SSIndex = X
-                                                .SSIndexFiltered = X    'Since converted to NoOutputTimeSteps, Index filtered & Index of .Timesteps match
+                                                .SSIndex = I
+                                                .SSIndexFiltered = I    'Since converted to NoOutputTimeSteps, Index filtered & Index of .Timesteps match
                                                 Exit For
                                             End If
                                         Else
