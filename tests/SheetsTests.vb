@@ -162,6 +162,24 @@ Public Class SheetJobTests
         Assert.Equal({"Temps:BOX.11", Ref("Temps", 2, T0, T1), Ref("Temps", RowOf(Temps, "BOX.11"), T0, T1)}, Boxes(1))
     End Sub
 
+    ''' <summary>A strip chart series on a node the data set lacks is reported and left out.</summary>
+    <Fact>
+    Public Sub StripChartReportsASeriesWhoseNodeIsMissing()
+        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        AddTemps(Folder)
+        tarpSession.tarpStripCharts.Add("Strips")
+        tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Temps", "PANEL.9", 1), Series("Temps", "PANEL.3", 1)}
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Equal({"DataSet was found, but specified node (PANEL.9) was not found in DataSet (Temps)"}, Messages)
+        Dim Chart = Book.Keys.First(Function(Name) Name.StartsWith("ChartObject: ") AndAlso Name.EndsWith(" on Strips"))
+        Assert.Equal({"Temps:PANEL.3"}, ChartSeries(Book(Chart)).Select(Function(Row) Row(0)))
+    End Sub
+
     <Fact>
     Public Sub DynamicPlotDrawsWhatItsDataSheetLooksUp()
         Dim Folder As String = NewRun()

@@ -189,7 +189,7 @@ Partial Public Class tarpSession
                             ' bound, so this test means the name was not among the local groups.
                             If cnt = .LocalGroupList.GetUpperBound(0) + 1 Then 'if not found in local group list then find min and max values for the plotted local parameter
                                 For cnt = 0 To .LocalParameterList.GetUpperBound(0)
-                                    If .LocalParameterList(cnt).ToUpper = tarpStripCharts(StripChartNo).SeriesData(SrsNo).NodeNo.ToUpper Then
+                                    If Not IsNothing(.LocalParameterList(cnt)) AndAlso .LocalParameterList(cnt).ToUpper = tarpStripCharts(StripChartNo).SeriesData(SrsNo).NodeNo.ToUpper Then
                                         If .LocalParamMinOverLastCycle(cnt) < MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MinimumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .LocalParamMinOverLastCycle(cnt)
                                         If .LocalParamMaxOverLastCycle(cnt) > MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) Then MaximumYValues(tarpStripCharts(StripChartNo).SeriesData(SrsNo).ChartLocation) = .LocalParamMaxOverLastCycle(cnt)
                                         Exit For
@@ -632,7 +632,7 @@ Partial Public Class tarpSession
                                     Next 'Nodal Search
                                     If SeriesFound Then Exit For
 
-                                    If arrayvalue = tarpDataSets(datasetno).OutputNodeList.GetUpperBound(0) + tarpDataSets(datasetno).LocalGroupList.GetUpperBound(0) + tarpDataSets(datasetno).LocalParameterList.GetUpperBound(0) + 1 Then
+                                    If arrayvalue = tarpDataSets(datasetno).OutputNodeList.GetUpperBound(0) + tarpDataSets(datasetno).LocalGroupList.GetUpperBound(0) + tarpDataSets(datasetno).LocalParameterList.GetUpperBound(0) + 3 Then
                                         MsgBox("DataSet was found, but specified node (" & tarpStripCharts(StripChartNo).SeriesData(tplot).NodeNo & ") was not found in DataSet (" & tarpDataSets(datasetno).SheetName & ")")
                                     End If
 
