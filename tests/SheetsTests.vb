@@ -455,4 +455,80 @@ Public Class SheetRuleTests
         Dim Sheet = MakeWorkbook(Folder)("Diff")
         Assert.Equal(New Double() {10, 10, 20}, {"N.1", "N.2", "M.1"}.Select(Function(Node) RowValues(Sheet, Node, 1)(0)))
     End Sub
+
+    ''' <summary>
+    ''' A limit or time-to-limit column one of whose limits the limit file lacks stays blank; the
+    ''' table and its other columns are still made.
+    ''' </summary>
+    <Fact>
+    Public Sub ColumnsWhoseLimitTheLimitFileLacksStayBlank()
+        Dim Folder As String = NewRun(), Table As List(Of String())
+        AddTemps(Folder)
+        File.WriteAllLines(Path.Combine(Folder, "limits.csv"), {"Node,Hot,Cold", "PANEL.1,100,-20"})
+        tarpSession.AdditionalFiles.LimitFile = Path.Combine(Folder, "limits.csv")
+        tarpSession.tarpTables.Add("Table1")
+        With tarpSession.tarpTables("Table1")
+            .NodeNos = {"", "PANEL.1"}
+            .Parameters = {"", "TimeToHigh Warm", "TimeTo Hot|Warm", "Warm", "TimeToHigh Hot"} : .SourceSheets = {"", "Temps", "Temps", "NodeInfo", "Temps"}
+            .Conditional1 = {"", "", "", "", ""} : .Conditional2 = {"", "", "", "", ""} : .Conditional3 = {"", "", "", "", ""}
+        End With
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Table = MakeWorkbook(Folder)("Table1")
+        Finally
+            Answer.Stop()
+            tarpSession.AdditionalFiles.LimitFile = ""
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal({"", "", ""}, {Cell(Table, 4, 2), Cell(Table, 4, 3), Cell(Table, 4, 4)})
+        Assert.StartsWith("=FINDTIMETOHIGHLIMIT(", Cell(Table, 4, 5))
+    End Sub
+
+    ''' <summary>
+    ''' The lower end segment (column X) of a node with no limits (Case 0) reaches the rounded
+    ''' axis minimum like the upper one (column Y); each table's formulas read their own rows.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphicalTableEndSegmentsReadTheirOwnCase()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        For Each Name As String In {"Panels", "Boxes"}
+            tarpSession.tarpGraphicalTables.Add(Name)
+            With tarpSession.tarpGraphicalTables(Name)
+                .NodeNos = If(Name = "Panels", {"", "PANEL.1", "PANEL.3"}, {"", "BOX.10", "BOX.11"})
+                .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
+            End With
+        Next
+        Dim Data = MakeWorkbook(Folder)("GraphicalTableData")
+        For Each Row As Integer In {2, 4}
+            Dim X As String = Cell(Data, Row, 24)
+            Assert.StartsWith("=IF(K" & Row & "=0,IF(MIN($C$" & Row & ":", X)
+            Assert.Contains("- IF(AND(K" & Row & "=0,P" & Row & "<0),P" & Row & ",0)", X)
+            Assert.StartsWith("=IF(K" & Row & "=0,IF(MAX($C$" & Row & ":", Cell(Data, Row, 25))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Global conditional formats with a blank one between them (1 and 3 set) are all added; the
+    ''' table is made without an error.
+    ''' </summary>
+    <Fact>
+    Public Sub GlobalConditionalsWithAGapAreAdded()
+        Dim Folder As String = NewRun(), Table As List(Of String())
+        AddTemps(Folder)
+        tarpSession.tarpTables.Add("Table1")
+        With tarpSession.tarpTables("Table1")
+            .NodeNos = {"", "PANEL.1"} : .Parameters = {"", "Max"} : .SourceSheets = {"", "Temps"}
+            .Conditional1 = {"", ""} : .Conditional2 = {"", ""} : .Conditional3 = {"", ""}
+            .GlobalConditional1 = ">=Hot+0=3;6" : .GlobalConditional3 = "<=Cold+0=5;4"
+        End With
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Table = MakeWorkbook(Folder)("Table1")
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+        Assert.StartsWith("=(SUMIF('Temps'!", Cell(Table, 4, 2))
+    End Sub
 End Class

@@ -187,9 +187,9 @@ Partial Public Class tarpSession
                         End If
                     End If
                 Next
-                ' After this, SheetCount is the upper index of SheetArray rather than its count.
-                ' For example, sheets A,A,B,B give SheetArray(0)=A, SheetArray(1)=B and SheetCount
-                ' 1.
+                ' Slot 0, unused and empty, is collected first, so after this SheetArray(1) to
+                ' SheetArray(SheetCount) are the data sheets. For example, sheets A,A,B,B give
+                ' SheetArray(1)=A, SheetArray(2)=B and SheetCount 2.
                 SheetCount += -1
             End If
 
@@ -661,7 +661,7 @@ Partial Public Class tarpSession
                                     ParamString = (4 + LeftColumnCount + c).ToString : Exit For
                                 End If
                             Next
-                            If ParamString = "-1" Then
+                            If ParamString = "-2" Then
                                 FuncText = ""
                             Else
                                 If CInt(XLBook.Application.Version) >= 12 Then
@@ -672,12 +672,13 @@ Partial Public Class tarpSession
                                     SheetString = SheetString
                                 End If
                             End If
+                            ParamString = "-2"
                             For c = 1 To UBound(LimitArray)
                                 If TempString = LimitArray(c) Then
                                     ParamString = (4 + LeftColumnCount + c).ToString : Exit For
                                 End If
                             Next
-                            If ParamString = "-1" Then
+                            If ParamString = "-2" Or FuncText = "" Then
                                 FuncText = ""
                             Else
                                 If CInt(XLBook.Application.Version) >= 12 Then
@@ -709,7 +710,7 @@ Partial Public Class tarpSession
                                     ParamString = (4 + LeftColumnCount + c).ToString : Exit For
                                 End If
                             Next
-                            If ParamString = "-1" Then
+                            If ParamString = FuzzyMatch2 Then
                                 FuncText = ""
                             Else
                                 If CInt(XLBook.Application.Version) >= 12 Then
@@ -728,8 +729,9 @@ Partial Public Class tarpSession
                             End Select
                         End If
                     Next
-                    ' Replaces the last separator with ")" to close =MIN(, =MAX( or =(.
-                    Mid(FuncText, FuncText.Length, 1) = ")"
+                    ' Replaces the last separator with ")" to close =MIN(, =MAX( or =(. A formula
+                    ' emptied for a missing limit leaves the column blank.
+                    If FuncText <> "" Then Mid(FuncText, FuncText.Length, 1) = ")"
                     d = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Adding Simple Lookup Formula"
                     LogStream.WriteLine(d)
                     If tarpPreference.DebugTable Then MsgBox(d)
@@ -771,8 +773,9 @@ Partial Public Class tarpSession
                     End If
 
 
-                    ' Clearing first means the conditions added below are numbered from 1.
-                    ' FormatConditions(ConditionalNumber) relies on that order.
+                    ' Clearing first means the conditions added below are numbered from 1. Each
+                    ' is formatted as the last one added, so a blank condition between two set
+                    ' ones is skipped.
                     .Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions.Delete()
 
                     CheckSheet = False
@@ -860,7 +863,7 @@ Partial Public Class tarpSession
                             d = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Assigning Conditional Formatting Formats"
                             LogStream.WriteLine(d)
                             If tarpPreference.DebugTable Then MsgBox(d)
-                            With .Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions(ConditionalNumber)
+                            With .Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions(.Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions.Count)
                                 ' Colors are Excel palette indexes, read from the format text
                                 ' through Int.
                                 .interior.colorindex = Int(ConditionalBackColor)
@@ -963,7 +966,7 @@ Partial Public Class tarpSession
                                             Case Microsoft.Office.Interop.Excel.XlFormatConditionOperator.xlLessEqual : ConditionalEqualsText = ConditionalEqualsText & "+IF(ISERROR(FIND(""(~Htr)"",INDIRECT(""RC1"",FALSE))),0,-10000)"
                                             Case Microsoft.Office.Interop.Excel.XlFormatConditionOperator.xlLess : ConditionalEqualsText = ConditionalEqualsText & "+IF(ISERROR(FIND(""(~Htr)"",INDIRECT(""RC1"",FALSE))),0,-10000)"
                                         End Select
-                                        ConditionalFormatting = ConditionalFormatting & ConditionalEqualsText
+                                        ConditionalFormatting = ConditionalFormatting & "+" & ConditionalEqualsText
 
                                     End If
                                     If tarpTables(SheetIdx).IgnoreGlobalConditionalForRedundant > 0 AndAlso (tarpTables(SheetIdx).IgnoreGlobalConditionalForRedundant And Math.Pow(2, ConditionalNumber - 1)) = Math.Pow(2, ConditionalNumber - 1) Then
@@ -982,7 +985,7 @@ Partial Public Class tarpSession
                                 d = Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Assigning Conditional Formatting Formats"
                                 LogStream.WriteLine(d)
                                 If tarpPreference.DebugTable Then MsgBox(d)
-                                With .Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions(ConditionalNumber)
+                                With .Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions(.Cells(4 + NewSheetOffset, CheckValue + j + 1 + NodesheetrowOffset).FormatConditions.Count)
                                     .interior.colorindex = Int(ConditionalBackColor)
                                     .font.bold = tarpTables(SheetIdx).ConditionalsAreBold
                                     .font.colorindex = Int(ConditionalTextColor)
