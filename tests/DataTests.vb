@@ -330,17 +330,57 @@ Public Class DataRuleTests
     End Sub
 
     ''' <summary>
-    ''' The 2D searches given no column look in the first one, and a tree search passes a sibling
-    ''' that shares the first sibling's text: each ends and gives what it looks for.
+    ''' The 2D searches given no column look in the first one, a tree search (in a TreeView and in
+    ''' an MSTreeView) passes a sibling that shares the first sibling's text, and a search among
+    ''' names that share a prefix and end in words takes them in text order: each ends and gives
+    ''' what it looks for.
     ''' </summary>
     <Fact>
     Public Sub SearchesWithoutAColumnAndTreesWithRepeatedNamesEnd()
-        Dim Names(,) As String = {{"A", "x"}, {"B", "y"}, {"C", "z"}}, Numbers(,) As Integer = {{1, 9}, {2, 8}, {3, 7}}, Tree As New System.Windows.Forms.TreeView
+        Dim Names(,) As String = {{"A", "x"}, {"B", "y"}, {"C", "z"}}, Numbers(,) As Integer = {{1, 9}, {2, 8}, {3, 7}}, Tree As New System.Windows.Forms.TreeView, MSTree As New MSTreeView
         Tree.Nodes.Add("A") : Tree.Nodes.Add("B") : Tree.Nodes.Add("A").Nodes.Add("C")
+        MSTree.Nodes.Add("A") : MSTree.Nodes.Add("B") : MSTree.Nodes.Add("A").Nodes.Add("C")
         Dim Searches = System.Threading.Tasks.Task.Run(Function() Common.BinarySearch("C", Names) & " " & Common.BinarySearch(2, Numbers) & " " &
-                                    Common.GetNodeFromName("C", Tree).FullPath & " " & IsNothing(Common.GetNodeFromName("D", Tree)))
+                                    Common.GetNodeFromName("C", Tree).FullPath & " " & IsNothing(Common.GetNodeFromName("D", Tree)) & " " &
+                                    Common.GetNodeFromName("C", MSTree).FullPath & " " & IsNothing(Common.GetNodeFromName("D", MSTree)) & " " &
+                                    Common.BinarySearch("N.B", {"N.A", "N.B", "N.C"}))
         Assert.True(Searches.Wait(10000))
-        Assert.Equal("2 1 A\C True", Searches.Result)
+        Assert.Equal("2 1 A\C True A\C True 1", Searches.Result)
+    End Sub
+
+    ''' <summary>
+    ''' A user data set's TMIN rows on the small model in data/cover give each group's lowest
+    ''' temperature, the last group's too (its MinBOXES is the last parameter): PANELS 20 and 22,
+    ''' BOXES 30 and 31, with no message.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetMinimaReachTheLastGroup()
+        Dim Folder As String = NewRun(), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover"), Book As Dictionary(Of String, List(Of String()))
+        tarpSession.SessionFilename = Path.Combine(Folder, "minima.trp")
+        tarpSession.tarpGroups.Add("PANELS") : tarpSession.tarpGroups("PANELS").NodesInGroup = New String() {"", "PANEL.10", "PANEL.20"}
+        tarpSession.tarpGroups.Add("BOXES") : tarpSession.tarpGroups("BOXES").NodesInGroup = New String() {"", "BOX.10", "BOX.20"}
+        Dim DataSet = tarpSession.tarpUserDataSets(tarpGlobals.MainForm.AddItem("UserDataSets"))
+        Dim Dialog As System.Windows.Forms.Form = Activator.CreateInstance(GetType(tarpMain).Assembly.GetType("TARP.tarpUserDataSet_Properties"), DataSet, tarpSession.tarpPreferences)
+        Dim Ctl = Function(Name As String) Dialog.Controls.Find(Name, True)(0)
+        Dialog.Show()
+        Ctl("OutputFile").Text = Path.Combine(Model, "model.out")
+        Ctl("InputFile").Text = Path.Combine(Model, "model.inp")
+        For Each Row As String In {"GRP:TMIN(PANELS)", "GRP:TMIN(BOXES)"}
+            Ctl("UserInput").Text = Row
+            CType(Ctl("AddToListUser"), System.Windows.Forms.Button).PerformClick()
+        Next
+        Dialog.Close()
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Form) False)
+        tarpGlobals.ValidLicense = True
+        Try
+            Book = MakeWorkbook(Folder)
+        Finally
+            tarpGlobals.ValidLicense = False
+            Answer.Stop()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {20, 22}, RowValues(Book(DataSet.SheetName), "GRP:TMIN(PANELS)", 2))
+        Assert.Equal(New Double() {30, 31}, RowValues(Book(DataSet.SheetName), "GRP:TMIN(BOXES)", 2))
     End Sub
 
     ''' <summary>

@@ -368,7 +368,8 @@ Partial Public Class ThermalModel
                 With tmmConductors(tmmConductors.Count - 1)
                     .NodeIIndex = BinarySearch(NodeIname, tmmNodeList, CompareOptions.LongThenString)
                 End With
-                If tmmConductors(tmmConductors.Count - 1).NodeIIndex = -1 Then Stop
+                ' A node I missing from the node list keeps -1, the unknown node, and the read
+                ' goes on, as for a missing node J below.
                 LastNodei = NodeIname
                 LastNodeIIndex = tmmConductors(tmmConductors.Count - 1).NodeIIndex
             End If

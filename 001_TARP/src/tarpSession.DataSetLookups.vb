@@ -174,7 +174,7 @@ ExitFunction:
                 Dim i As Integer
                 GetGroupIndex = -1
                 'This is not very fast & should only be used when setting up
-                For i = 0 To LocalGroupList.GetUpperBound(0) - 1
+                For i = 0 To LocalGroupList.GetUpperBound(0)
                     If CaseSensitive Then
                         ' Stored levels are one less than the argument: GroupLevel 1 matches
                         ' stored level 0, and GroupLevel 0 matches nothing.
@@ -197,7 +197,7 @@ ExitFunction:
                 Dim i As Integer
                 GetSubmodelIndex = -1
                 'This is not very fast & should only be used when setting up
-                For i = 0 To LocalSubmodelList.GetUpperBound(0) - 1
+                For i = 0 To LocalSubmodelList.GetUpperBound(0)
                     If CaseSensitive Then
                         If LocalSubmodelList(i) = SubmodelStr And LocalSubmodelLevel(i) = SubmodelLevel - 1 Then
                             GetSubmodelIndex = i
@@ -217,7 +217,7 @@ ExitFunction:
                 Dim i As Integer
                 GetParameterIndex = -1
                 'This is not very fast & should only be used when setting up
-                For i = 0 To LocalParameterList.GetUpperBound(0) - 1
+                For i = 0 To LocalParameterList.GetUpperBound(0)
                     If CaseSensitive Then
                         If LocalParameterList(i) = ParamStr Then
                             GetParameterIndex = i
@@ -235,7 +235,7 @@ ExitFunction:
                 Dim i As Integer
                 GetSubmodelParameterIndex = -1
                 'This is not very fast & should only be used when setting up
-                For i = 0 To LocalSubmodelParameterList.GetUpperBound(0) - 1
+                For i = 0 To LocalSubmodelParameterList.GetUpperBound(0)
                     If CaseSensitive Then
                         If LocalSubmodelParameterList(i) = ParamStr Then
                             GetSubmodelParameterIndex = i
