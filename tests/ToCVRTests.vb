@@ -122,6 +122,36 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' A blank line and a line of only a $ comment among model.rdk's conductors are passed
+    ''' over: PANEL.10's backload still sums BOX.10 and SPACE.1.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_BlankRadkLines_KeepTheBackloads()
+        Dim Folder As String = Inputs(), Rdk As String = Path.Combine(Folder, "model.rdk")
+        File.WriteAllText(Rdk, File.ReadAllText(Rdk).Replace("HEADER CONDUCTOR DATA, RADK" & vbLf, "HEADER CONDUCTOR DATA, RADK" & vbLf & vbLf & "$ panel conductors" & vbLf))
+        Dim Back = ReadBack(Converted(Folder), "BL")
+        Assert.Equal(Rad(0.002, 30) + Rad(0.031, -270), Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 5)
+    End Sub
+
+    ''' <summary>
+    ''' A data set written with no file name goes to the default c:\data.bin, which the call
+    ''' hands back. Under Mono that name is c:/data.bin in the current folder, so the test
+    ''' works in a folder that holds c:.
+    ''' </summary>
+    <Fact>
+    Public Sub WriteDataToBINFile_NoFileName_WritesTheDefaultFile()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar, Temps As New ToCVR.tarpDataSet With {.SourceFile = Folder & "one.out", .SourceFormat = "SINDA85", .SourceParameter = "T"}, Name As String = ""
+        ToCVR.ToCVR.IsRunning = True
+        Temps.GetCSVData()
+        ToCVR.ToCVR.IsRunning = False
+        Directory.SetCurrentDirectory(Folder)
+        Directory.CreateDirectory("c:")
+        Temps.WriteDataToBINFile(Name)
+        Assert.Equal("c:\data.bin", Name)
+        Assert.True(File.Exists(Folder & "c:/data.bin"))
+    End Sub
+
+    ''' <summary>
     ''' A heat rate output whose records start at time 0 with no steady record (rack.hrt: RACK.5's
     ''' Q 10, 12, 14 at 0, 100, 200) counts from its first record: RACK.5 sees WALL.1 (rack.rdk,
     ''' 0.005) at 15, 16, 17 C, so its sink at 0 is ((Rad(0.005, 15) + 10) / 0.005 / sigma)^1/4

@@ -548,8 +548,8 @@ ErrorHandler:
 
             ' "$" starts an inline comment in the Radk file.
             If Line.IndexOf("$") <> -1 Then Line = Line.Substring(0, Line.IndexOf("$"))
-            ' Lines starting with C are comment lines.
-            If Line.Substring(0, 1).ToUpper = "C" Then Continue Do
+            ' Empty lines are skipped, and lines starting with C are comment lines.
+            If Line.Length = 0 OrElse Line.Substring(0, 1).ToUpper = "C" Then Continue Do
             ' Only lines with exactly three commas are parsed as conductors.
             If Not Common.SubstringCount(Line, ",") = 3 Then Continue Do
             'Parse Line for Node names. Check for Subs

@@ -32,6 +32,8 @@ Partial Public Class tarpDataSet
         Dim bw As System.IO.BinaryWriter
 
         'Open a binary file for writing to
+        ' Filename is ByRef, so the caller's variable also receives this default path.
+        If Filename = "" Then Filename = "c:\data.bin"
         s = New FileStream(Filename, FileMode.OpenOrCreate)
         bw = New BinaryWriter(s)
 
@@ -75,10 +77,6 @@ Partial Public Class tarpDataSet
         ' TempSubmodelListX moves with the names during the sort, so each entry still holds that
         ' name's index in SubmodelList afterwards.
         QuickSort(TempSubmodelList, 0, SubmodelList.GetUpperBound(0), True, CompareOptions.LongThenString, TempSubmodelListX, Nothing, Nothing, Nothing, -1, False)
-
-        ' This runs after the stream is opened, so it only changes the value handed back through
-        ' the ByRef parameter.
-        If Filename = "" Then Filename = "c:\data.bin"
 
         '=======================================================
         'Determine ID Code for Parameter To write to CVR.
