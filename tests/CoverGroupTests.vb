@@ -267,6 +267,97 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' Without column-number headers (node rows from row 2) and the six left columns of the
+    ''' workbook run, the sink and backload sheets' group lookups match the node name in column 7
+    ''' at every level, and the sink sheet's group formula sums the node rows 2 to 3 only, not its
+    ''' own group row 4.
+    ''' </summary>
+    <Fact>
+    Public Sub SinkAndBackloadGroupsWithoutColumnNumberHeaders()
+        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
+        For Each Name In {"model.rdk", "model.out", "heat.csv"}
+            File.Copy(Path.Combine(Radk, Name), Path.Combine(Folder, Name))
+        Next
+        File.WriteAllText(Path.Combine(Folder, "backload.trp"), File.ReadAllText(Path.Combine(Radk, "backload.trp")).Replace("%DIR%", Folder).Replace("%WORK%", Folder))
+        tarpSession.tarpPreference.DebugDataset = 0
+        tarpGlobals.MainForm.Show()
+        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "backload.trp"))
+        tarpSession.tarpBackloads(0).Calculate()
+        tarpSession.tarpBackloads(0).OutputBackload()
+        tarpSession.tarpBackloads(0).OutputEqSinks()
+        Dim Book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Add()
+        tarpGlobals.LogFile = Path.Combine(Folder, "run.log")
+        tarpGlobals.LogStream = New Common.StreamWriterPlus(tarpGlobals.LogFile)
+        Dim Formula As String, Answering As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            For Each Kind In {"Snk", "BL"}
+                tarpSession.tarpDataSets.Add("Panel_" & Kind)
+                With tarpSession.tarpDataSets("Panel_" & Kind)
+                    .SourceFile = Path.Combine(Folder, "case." & Kind.ToLower) : .SourceParameter = If(Kind = "BL", "BL", "Sink") : .SourceFormat = "TARP"
+                    .GetCSVData()
+                    .WriteDataToExcel(Book, 0, 6, True, False)
+                    .LocalGroups = tarpSession.tarpGroups.Clone
+                    If Kind = "BL" Then .CreateGroupsOnBLSinkDataSetSheetsBL(Book, tarpSession.tarpDataSets.Count - 1, False, False, Nothing, Nothing, 6)
+                    If Kind = "Snk" Then .CreateGroupsOnBLSinkDataSetSheetsSinks(Book, tarpSession.tarpDataSets.Count - 1, False, False, Nothing, Nothing, 6)
+                End With
+                For Column As Integer = 1 To 5
+                    Assert.DoesNotContain("MATCH($D2,", CStr(Book.Worksheets("Panel_" & Kind).Cells(2, Column).FormulaR1C1))
+                Next
+            Next
+            Formula = CStr(Book.Worksheets("Panel_Snk").Cells(4, 8).FormulaR1C1)
+        Finally
+            Answering.Stop()
+            tarpGlobals.LogStream.Close()
+            tarpGlobals.LogStream = Nothing
+            tarpGlobals.MainForm.NewSession()
+            tarpGlobals.MainForm.Hide()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Contains("SUMIF($B$2:$B$3,", Formula)
+        Assert.DoesNotContain("$4", Formula)
+    End Sub
+
+    ''' <summary>
+    ''' Appending a group file whose top-level group has the name of a group under another parent
+    ''' (PANELS, under STRUCTURE) adds no second group of that name.
+    ''' </summary>
+    <Fact>
+    Public Sub AppendedGroupOfAnExistingName()
+        Dim Folder As String = NewRun(), Answering As Timer = AnswerDialogs(Function(Dialog) False)
+        File.WriteAllLines(Path.Combine(Folder, "more.grp"), {"[Group]", "  GroupName=PANELS", "  ParentName=Root", "  Nodes=SPACE.1", ""})
+        Try
+            tarpSession.tarpGroups.LoadGroupsFromFile(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover", "groups.grp"))
+            tarpSession.tarpGroups.LoadGroupsFromFile(Path.Combine(Folder, "more.grp"))
+            Assert.Equal({"Do you wish to remove existing groups prior to import?  No will append"}, Messages)
+            Assert.Equal({"STRUCTURE", "SPACE", "PANELS", "BOXES"}, tarpSession.tarpGroups.Cast(Of tarpSession.tarpGroupCollection.tarpGroup).Select(Function(g) g.GroupName).ToArray)
+        Finally
+            Answering.Stop()
+            tarpGlobals.MainForm.NewSession()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A clone of a group album, named as the album dialog names it, makes the album with the
+    ''' views of the one it was cloned from.
+    ''' </summary>
+    <Fact>
+    Public Sub AlbumFromAClone()
+        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
+        File.Copy(Path.Combine(Radk, "model.dwg"), Path.Combine(Folder, "model.dwg"))
+        File.WriteAllText(Path.Combine(Folder, "album.trp"), File.ReadAllText(Path.Combine(Radk, "album.trp")).Replace("%DIR%", Radk).Replace("%WORK%", Folder))
+        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "album.trp"))
+        Dim Copy = tarpSession.tarpGroupAlbums(0).Clone
+        Copy.AlbumName = "Copy"
+        Try
+            Copy.MakeAlbum(Folder)
+        Finally
+            tarpGlobals.MainForm.NewSession()
+        End Try
+        Dim Slides() As String = File.ReadAllLines(Path.Combine(Folder, "Copy.pptx"))
+        Assert.Equal({"Text" & vbTab & "PanelOnly", "Text" & vbTab & "Both"}, Slides.Where(Function(l) l.StartsWith("Text" & vbTab)))
+    End Sub
+
+    ''' <summary>
     ''' A .chf file cut short fails to read back, and is then free to be written again.
     ''' </summary>
     <Fact>

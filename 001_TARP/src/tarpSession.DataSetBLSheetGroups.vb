@@ -380,18 +380,18 @@ Partial Public Class tarpSession
                             End If
                             If LeftColumnCount > 2 Then
                                 xlsheet.Cells(2, 3).Formular1c1 = "=IF(ISERROR(MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0)),""""," & _
-                                "IF(ISBLANK(INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "6:" & RowChar & lw & ColChar & "6,MATCH(" & RowChar & ColChar & "4,'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))),""""," & _
-                                "INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "6:" & RowChar & lw & ColChar & "6,MATCH(" & RowChar & ColChar & "4,'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))))"
+                                "IF(ISBLANK(INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "6:" & RowChar & lw & ColChar & "6,MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))),""""," & _
+                                "INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "6:" & RowChar & lw & ColChar & "6,MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))))"
                             End If
                             If LeftColumnCount > 3 Then
                                 xlsheet.Cells(2, 4).Formular1c1 = "=IF(ISERROR(MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0)),""""," & _
-                                "IF(ISBLANK(INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "7:" & RowChar & lw & ColChar & "7,MATCH(" & RowChar & ColChar & "4,'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))),""""," & _
-                                "INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "7:" & RowChar & lw & ColChar & "7,MATCH(" & RowChar & ColChar & "4,'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))))"
+                                "IF(ISBLANK(INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "7:" & RowChar & lw & ColChar & "7,MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))),""""," & _
+                                "INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "7:" & RowChar & lw & ColChar & "7,MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))))"
                             End If
                             If LeftColumnCount > 4 Then
                                 xlsheet.Cells(2, 5).Formular1c1 = "=IF(ISERROR(MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0)),""""," & _
-                                "IF(ISBLANK(INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "8:" & RowChar & lw & ColChar & "8,MATCH(" & RowChar & ColChar & "4,'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))),""""," & _
-                                "INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "8:" & RowChar & lw & ColChar & "8,MATCH(" & RowChar & ColChar & "4,'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))))"
+                                "IF(ISBLANK(INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "8:" & RowChar & lw & ColChar & "8,MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))),""""," & _
+                                "INDEX('NodeInfo'!" & RowChar & "2" & ColChar & "8:" & RowChar & lw & ColChar & "8,MATCH(" & RowChar & ColChar & LeftColumnCount + 1 & ",'NodeInfo'!" & RowChar & "2" & ColChar & "3:" & RowChar & lw & ColChar & "3,0))))"
                             End If
                             'ON OUTPUT ROW:
                             'Note:  The Weighting Sum column is If(node Then has NodeInfo, provide sum of node weights, "")

@@ -126,9 +126,10 @@ Problem:
 
 
 			Public Function Clone() As tarpGroupAlbum
-				' Create a new set of instances for each part of this album
+				' Create a new set of instances for each part of this album; the clone shows its
+				' views with the same group collection
 				Dim q As Integer
-				Dim CloneGroupAlbum = New tarpGroupAlbum
+				Dim CloneGroupAlbum = New tarpGroupAlbum(tarpGroups)
 				Dim p As Integer
 
 				With CloneGroupAlbum
@@ -138,9 +139,10 @@ Problem:
 					.OutputToPNGs = OutputToPNGs
 
 					ReDim .GroupViews(GroupViews.GetUpperBound(0))
-					' Starts at 1 to match ReadFromSession, which leaves slot 0 empty. Each
-					' GroupList is copied into a new array, so the clone never shares arrays with
-					' this album.
+					' Slot 0 gets the blank placeholder view a new album starts with, as
+					' ReadFromSession leaves slot 0 so; the copy starts at 1. Each GroupList is
+					' copied into a new array, so the clone never shares arrays with this album.
+					.GroupViews(0) = New tarpGroupView
 					For q = 1 To GroupViews.GetUpperBound(0)
 						.GroupViews(q) = New tarpGroupView
 						With .GroupViews(q)

@@ -118,11 +118,12 @@ A:
                                         Me(a).Filter += "," + ParseArray1(b)
                                     End If
                                 Next b
+                                Exit For
                             End If
                         Next a
                         ' A For loop left without Exit For ends with its counter one past the last
-                        ' index. So a equals Me.Count only when no group with this name and parent
-                        ' was found. An empty collection also gives a = 0 = Count, so the group is
+                        ' index. So a equals Me.Count only when no group with this name was
+                        ' found. An empty collection also gives a = 0 = Count, so the group is
                         ' added.
                         If a = Me.Count Then
                             Me.Add(tarpGroup.GroupName, tarpGroup.ParentGroup, DoNotAddToTree)
