@@ -244,20 +244,30 @@ Public Class CoverGroupTests
     End Sub
 
     ''' <summary>
+    ''' Opens data/radk's backload session, with or without the T^4 average, in the shown main
+    ''' window, from a new run folder that holds its files; calculates the backload and returns
+    ''' the folder.
+    ''' </summary>
+    Private Shared Function OpenBackload(ByVal UseT4Average As Boolean) As String
+        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
+        For Each Name In {"model.rdk", "model.out", "heat.csv"}
+            File.Copy(Path.Combine(Radk, Name), Path.Combine(Folder, Name))
+        Next
+        File.WriteAllText(Path.Combine(Folder, "backload.trp"), File.ReadAllText(Path.Combine(Radk, "backload.trp")).Replace("%DIR%", Folder).Replace("%WORK%", Folder).Replace("UseT^4Average=True", "UseT^4Average=" & UseT4Average))
+        tarpSession.tarpPreference.DebugDataset = 0
+        tarpGlobals.MainForm.Show()
+        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "backload.trp"))
+        tarpSession.tarpBackloads(0).Calculate()
+        Return Folder
+    End Function
+
+    ''' <summary>
     ''' A backload that does not use the T^4 average gives its sink sheet's groups the plain
     ''' weighted mean of their nodes' sinks, and the run leaves the radk file free.
     ''' </summary>
     <Fact>
     Public Sub BackloadWithoutT4Average()
-        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
-        For Each Name In {"model.rdk", "model.out", "heat.csv"}
-            File.Copy(Path.Combine(Radk, Name), Path.Combine(Folder, Name))
-        Next
-        File.WriteAllText(Path.Combine(Folder, "backload.trp"), File.ReadAllText(Path.Combine(Radk, "backload.trp")).Replace("%DIR%", Folder).Replace("%WORK%", Folder).Replace("UseT^4Average=True", "UseT^4Average=False"))
-        tarpSession.tarpPreference.DebugDataset = 0
-        tarpGlobals.MainForm.Show()
-        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "backload.trp"))
-        tarpSession.tarpBackloads(0).Calculate()
+        Dim Folder As String = OpenBackload(False)
         Using Again As New FileStream(Path.Combine(Folder, "model.rdk"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
         End Using
         Dim Book = MakeWorkbook(Folder)
@@ -274,15 +284,7 @@ Public Class CoverGroupTests
     ''' </summary>
     <Fact>
     Public Sub SinkAndBackloadGroupsWithoutColumnNumberHeaders()
-        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk")
-        For Each Name In {"model.rdk", "model.out", "heat.csv"}
-            File.Copy(Path.Combine(Radk, Name), Path.Combine(Folder, Name))
-        Next
-        File.WriteAllText(Path.Combine(Folder, "backload.trp"), File.ReadAllText(Path.Combine(Radk, "backload.trp")).Replace("%DIR%", Folder).Replace("%WORK%", Folder))
-        tarpSession.tarpPreference.DebugDataset = 0
-        tarpGlobals.MainForm.Show()
-        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "backload.trp"))
-        tarpSession.tarpBackloads(0).Calculate()
+        Dim Folder As String = OpenBackload(True)
         tarpSession.tarpBackloads(0).OutputBackload()
         tarpSession.tarpBackloads(0).OutputEqSinks()
         Dim Book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Add()

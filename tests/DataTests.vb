@@ -349,41 +349,6 @@ Public Class DataRuleTests
     End Sub
 
     ''' <summary>
-    ''' A user data set's TMIN rows on the small model in data/cover give each group's lowest
-    ''' temperature, the last group's too (its MinBOXES is the last parameter): PANELS 20 and 22,
-    ''' BOXES 30 and 31, with no message.
-    ''' </summary>
-    <Fact>
-    Public Sub UserDataSetMinimaReachTheLastGroup()
-        Dim Folder As String = NewRun(), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover"), Book As Dictionary(Of String, List(Of String()))
-        tarpSession.SessionFilename = Path.Combine(Folder, "minima.trp")
-        tarpSession.tarpGroups.Add("PANELS") : tarpSession.tarpGroups("PANELS").NodesInGroup = New String() {"", "PANEL.10", "PANEL.20"}
-        tarpSession.tarpGroups.Add("BOXES") : tarpSession.tarpGroups("BOXES").NodesInGroup = New String() {"", "BOX.10", "BOX.20"}
-        Dim DataSet = tarpSession.tarpUserDataSets(tarpGlobals.MainForm.AddItem("UserDataSets"))
-        Dim Dialog As System.Windows.Forms.Form = Activator.CreateInstance(GetType(tarpMain).Assembly.GetType("TARP.tarpUserDataSet_Properties"), DataSet, tarpSession.tarpPreferences)
-        Dim Ctl = Function(Name As String) Dialog.Controls.Find(Name, True)(0)
-        Dialog.Show()
-        Ctl("OutputFile").Text = Path.Combine(Model, "model.out")
-        Ctl("InputFile").Text = Path.Combine(Model, "model.inp")
-        For Each Row As String In {"GRP:TMIN(PANELS)", "GRP:TMIN(BOXES)"}
-            Ctl("UserInput").Text = Row
-            CType(Ctl("AddToListUser"), System.Windows.Forms.Button).PerformClick()
-        Next
-        Dialog.Close()
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Form) False)
-        tarpGlobals.ValidLicense = True
-        Try
-            Book = MakeWorkbook(Folder)
-        Finally
-            tarpGlobals.ValidLicense = False
-            Answer.Stop()
-        End Try
-        Assert.Empty(Messages)
-        Assert.Equal(New Double() {20, 22}, RowValues(Book(DataSet.SheetName), "GRP:TMIN(PANELS)", 2))
-        Assert.Equal(New Double() {30, 31}, RowValues(Book(DataSet.SheetName), "GRP:TMIN(BOXES)", 2))
-    End Sub
-
-    ''' <summary>
     ''' A node list longer than 2,000,000 names is sorted by QuickSortMT, which sorts the left part
     ''' on a second thread: the list is whole and sorted when it returns. Here the largest name
     ''' sits at the pivot, so the second thread gets all but one name.
@@ -615,8 +580,11 @@ Public Class UserDataSetTests
         Return 0.0000000567 * G * ((Ta + 273.15) ^ 4 - (Tb + 273.15) ^ 4)
     End Function
 
-    <Fact>
-    Public Sub UserDataSetSheetHoldsTheHeatFlowsBetweenNodesSubmodelsAndGroups()
+    ''' <summary>
+    ''' The sheet of a user data set whose dialog was given the model and these rows, in a session
+    ''' whose groups PANELS and BOXES hold the panel and box nodes; the messages are in Messages.
+    ''' </summary>
+    Private Shared Function UserDataSetSheet(ByVal Rows() As String) As List(Of String())
         Dim Folder As String = NewRun(), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover")
         tarpSession.SessionFilename = Path.Combine(Folder, "flows.trp")
         tarpSession.tarpGroups.Add("PANELS")
@@ -629,23 +597,31 @@ Public Class UserDataSetTests
         Dialog.Show()
         Ctl("OutputFile").Text = Path.Combine(Model, "model.out")
         Ctl("InputFile").Text = Path.Combine(Model, "model.inp")
-        For Each Row As String In {"NOD:HFL(BOX.10|PANEL.10)", "NOD:HFR(BOX.10|PANEL.10)", "SUB:HFL(PANEL|BOX)", "GRP:HF(PANELS|BOXES)"}
+        For Each Row As String In Rows
             Ctl("UserInput").Text = Row
             CType(Ctl("AddToListUser"), System.Windows.Forms.Button).PerformClick()
         Next
         Dialog.Close()
         Dim Book As Dictionary(Of String, List(Of String()))
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Form) False)
         tarpGlobals.ValidLicense = True
         Try
             Book = MakeWorkbook(Folder)
         Finally
             tarpGlobals.ValidLicense = False
+            Answer.Stop()
         End Try
+        Return Book(DataSet.SheetName)
+    End Function
+
+    <Fact>
+    Public Sub UserDataSetSheetHoldsTheHeatFlowsBetweenNodesSubmodelsAndGroups()
+        Dim Sheet = UserDataSetSheet({"NOD:HFL(BOX.10|PANEL.10)", "NOD:HFR(BOX.10|PANEL.10)", "SUB:HFL(PANEL|BOX)", "GRP:HF(PANELS|BOXES)"})
+        Assert.Empty(Messages)
 
         ' Node and group flows are into I from J: G(Tj - Ti) over BOX.2 (G 0.25), Rad over the radk
         ' conductors 1001 (PANEL.10-BOX.10, 0.002) and 1003 (PANEL.20-BOX.20, 0.001). Submodel
         ' flows are written out of I.
-        Dim Sheet = Book(DataSet.SheetName)
         Dim Expected As New Dictionary(Of String, Double()) From {
             {"NOD:HFL(BOX.10|PANEL.10)", {0.25 * (20 - 30), 0.25 * (22 - 31)}},
             {"NOD:HFR(BOX.10|PANEL.10)", {Rad(0.002, 20, 30), Rad(0.002, 22, 31)}},
@@ -658,6 +634,18 @@ Public Class UserDataSetTests
         Next
         ' The session's tree is joined again after the calculation.
         Assert.NotNull(tarpSession.TreeView)
+    End Sub
+
+    ''' <summary>
+    ''' TMIN rows give each group's lowest temperature, the last group's too (its MinBOXES is the
+    ''' last parameter): PANELS 20 and 22, BOXES 30 and 31, with no message.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetMinimaReachTheLastGroup()
+        Dim Sheet = UserDataSetSheet({"GRP:TMIN(PANELS)", "GRP:TMIN(BOXES)"})
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {20, 22}, RowValues(Sheet, "GRP:TMIN(PANELS)", 2))
+        Assert.Equal(New Double() {30, 31}, RowValues(Sheet, "GRP:TMIN(BOXES)", 2))
     End Sub
 
     ''' <summary>
