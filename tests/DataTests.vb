@@ -333,7 +333,8 @@ Public Class DataRuleTests
     ''' The 2D searches given no column look in the first one, a tree search (in a TreeView and in
     ''' an MSTreeView) passes a sibling that shares the first sibling's text, and a search among
     ''' names that share a prefix and end in words takes them in text order: each ends and gives
-    ''' what it looks for.
+    ''' what it looks for. A search of a tree without nodes finds nothing, and a group level list
+    ''' is not equal to a longer one it starts.
     ''' </summary>
     <Fact>
     Public Sub SearchesWithoutAColumnAndTreesWithRepeatedNamesEnd()
@@ -343,9 +344,11 @@ Public Class DataRuleTests
         Dim Searches = System.Threading.Tasks.Task.Run(Function() Common.BinarySearch("C", Names) & " " & Common.BinarySearch(2, Numbers) & " " &
                                     Common.GetNodeFromName("C", Tree).FullPath & " " & IsNothing(Common.GetNodeFromName("D", Tree)) & " " &
                                     Common.GetNodeFromName("C", MSTree).FullPath & " " & IsNothing(Common.GetNodeFromName("D", MSTree)) & " " &
-                                    Common.BinarySearch("N.B", {"N.A", "N.B", "N.C"}))
+                                    Common.BinarySearch("N.B", {"N.A", "N.B", "N.C"}) & " " & IsNothing(Common.GetNodeFromName("C", New System.Windows.Forms.TreeView)) & " " &
+                                    IsNothing(Common.GetNodeFromName("C", New MSTreeView)) & " " &
+                                    Common.CompareValues("1,2", "1,2,3", "=", CompareOptions.CommaSeparatedHeirarchy) & " " & Common.CompareValues("1,2", "1,2,3", "<>", CompareOptions.CommaSeparatedHeirarchy))
         Assert.True(Searches.Wait(10000))
-        Assert.Equal("2 1 A\C True A\C True 1", Searches.Result)
+        Assert.Equal("2 1 A\C True A\C True 1 True True False True", Searches.Result)
     End Sub
 
     ''' <summary>

@@ -174,10 +174,13 @@ Partial Module Common
                     Return CompareValues
                 End If
             Next
-            ' Every shared level is equal here. The result is True when the first list has no more
-            ' levels than the second, and operators containing "<" get the inverse. For example,
-            ' "1,2" against "1,2,3" gives True for ">" and "=", and False for "<", "<=" and "<>".
+            ' Every shared level is equal here, so the lists are equal only when they have as many
+            ' levels. Otherwise the result is True when the first list has no more levels than the
+            ' second, and operators containing "<" get the inverse. For example, "1,2" against
+            ' "1,2,3" gives True for ">" and "<>", and False for "<", "<=" and "=".
             CompareValues = IIf(StrLength1 > StrLength2, False, True)
+            If CompareType = "=" OrElse CompareType = "EQ" Then Return StrLength1 = StrLength2
+            If CompareType = "<>" OrElse CompareType = "NE" OrElse CompareType = "!=" Then Return StrLength1 <> StrLength2
             If CompareType Like "*<*" Then Return Not CompareValues
         ElseIf CompareMethod = CompareOptions.NodePair Then
             ' *********************************

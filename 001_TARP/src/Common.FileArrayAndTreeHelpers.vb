@@ -500,7 +500,7 @@ ExitFunction:
         If NodeName.IndexOf("\") <> -1 Then FullPath = True
 
         GetNodeFromName = Nothing
-        If IsNothing(CurNode) Then CurNode = TreeViewControl.Nodes.Item(0)
+        If IsNothing(CurNode) AndAlso TreeViewControl.Nodes.Count > 0 Then CurNode = TreeViewControl.Nodes.Item(0)
         If IsNothing(CurNode) Then Exit Function
         StartNode = CurNode
 
@@ -570,7 +570,7 @@ ExitFunction:
         If NodeName.IndexOf("\") <> -1 Then FullPath = True
 
         GetNodeFromName = Nothing
-        If IsNothing(CurNode) Then CurNode = TreeViewControl.Nodes.Item(0)
+        If IsNothing(CurNode) AndAlso TreeViewControl.Nodes.Count > 0 Then CurNode = TreeViewControl.Nodes.Item(0)
         If IsNothing(CurNode) Then Exit Function
         StartNode = CurNode
 
