@@ -152,6 +152,21 @@ Public Class RadkTests
         Assert.Contains("RADKCOMPARE Compare: RadkFileA " & Work & "\missing.rdk not found" & vbCrLf, Result)
     End Sub
 
+    ''' <summary>
+    ''' Run without a workbook, a compare with conductors only in the second file and differing
+    ''' ones reports no error and leaves no text file behind.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkCompare_WithoutAWorkbookLeavesNoTextFiles()
+        Dim Work As String = NewWork("compare"), Main As tarpMain = StartMain(Work, "compare"), Messages As New List(Of String)
+        Dim Answering As Timer = CoverGroupTests.Answer("", Messages)
+        tarpSession.tarpRadkCompares(0).OutputRadkCompare()
+        Answering.Stop()
+        Main.Dispose()
+        Assert.Empty(Messages)
+        Assert.Empty(Directory.GetFiles(Work, "*.txt"))
+    End Sub
+
     <Fact>
     Public Sub Backload_WritesBackloadAndSinkFilesAndTheBackloadSheet()
         Dim Work As String = NewWork("backload"), Main As tarpMain = StartMain(Work, "backload")

@@ -527,6 +527,30 @@ Public Class SheetRuleTests
     End Sub
 
     ''' <summary>
+    ''' A second graphical table with other limits keeps its own limit formulas from its first
+    ''' row on, and its row formulas read their own row.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondGraphicalTableKeepsItsOwnLimits()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        For Each Name As String In {"Panels", "Boxes"}
+            tarpSession.tarpGraphicalTables.Add(Name)
+            With tarpSession.tarpGraphicalTables(Name)
+                .NodeNos = If(Name = "Panels", {"", "PANEL.1", "PANEL.3"}, {"", "BOX.10", "BOX.11"})
+                .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
+                .LowerOuterLimit = Name & "Low" : .UpperOuterLimit = Name & "High"
+            End With
+        Next
+        Dim Data = MakeWorkbook(Folder)("GraphicalTableData")
+        For Each Row As Integer In {4, 5}
+            Assert.Contains("MATCH(""BoxesLow""", Cell(Data, Row, 3))
+            Assert.Contains("MATCH(""BoxesHigh""", Cell(Data, Row, 8))
+            Assert.StartsWith("=IF(AND(C" & Row & "="""",D" & Row & "=""""", Cell(Data, Row, 10))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Global conditional formats with a blank one between them (1 and 3 set) are all added; the
     ''' table is made without an error.
     ''' </summary>

@@ -600,7 +600,7 @@ NextLine2:
 
                     End If
                 End If
-
+                If IsNothing(XLBook) Then Exit Sub
 
                 If OutputSubset > 0 Then
                     TextFile = fso.GetParentFolderName(AdditionalFiles.ExcelOutputFile.ToString) & "\" & SheetName & "_RadkB.txt"

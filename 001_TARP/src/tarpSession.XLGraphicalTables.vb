@@ -432,14 +432,16 @@ Partial Public Class tarpSession
                 XLNewSheet.Range(XLNewSheet.Cells(StartRow + 1, 31).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 31).address).FillDown()
                 XLNewSheet.Range(XLNewSheet.Cells(StartRow, 32).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 37).address).FillDown()
             Else
-                ' For every table after the first, the fill starts at the previous table's last
-                ' row. The row written above is therefore replaced by that row's formulas, shifted
-                ' down one row, which refer to their own row rather than to row 2.
+                ' For every table after the first, the columns whose formulas refer to row 2 (A, J
+                ' to W, Z and AA) are filled from the previous table's last row, whose formulas
+                ' are the same for every table and refer to their own row. The limits, MIN, MAX
+                ' and user points belong to this table and are filled from its own first row.
                 XLNewSheet.Range(XLNewSheet.Cells(StartRow - 1, 1).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 1).address).FillDown()
-                XLNewSheet.Range(XLNewSheet.Cells(StartRow - 1, 3).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 23).address).FillDown()
+                XLNewSheet.Range(XLNewSheet.Cells(StartRow, 3).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 8).address).FillDown()
+                XLNewSheet.Range(XLNewSheet.Cells(StartRow - 1, 10).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 23).address).FillDown()
                 XLNewSheet.Range(XLNewSheet.Cells(StartRow - 1, 26).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 27).address).FillDown()
                 XLNewSheet.Range(XLNewSheet.Cells(StartRow + 1, 31).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 31).address).FillDown()
-                XLNewSheet.Range(XLNewSheet.Cells(StartRow - 1, 32).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 37).address).FillDown()
+                XLNewSheet.Range(XLNewSheet.Cells(StartRow, 32).address & ":" & XLNewSheet.Cells(StartRow + TotalNoNodes, 37).address).FillDown()
             End If
 
             TempStr = Now.ToString("MM/dd/yyyy HH:mm:ss") + ": Finding Axis Min/Max"
