@@ -127,6 +127,56 @@ Public Class DataJobTests
         Assert.Contains("SheetName = Temps", Log)
     End Sub
 
+    ''' <summary>
+    ''' With opening on, a finished run opens the saved workbook once in the Excel program set in
+    ''' the preferences (here a script that notes each call).
+    ''' </summary>
+    <Fact>
+    Public Sub AFinishedRunOpensTheWorkbookOnce()
+        Dim Folder As String = NewRun(), ExcelPath As String = tarpSession.tarpPreference.ExcelPath
+        Dim Opened As String = Path.Combine(Folder, "opened")
+        File.WriteAllText(Path.Combine(Folder, "excel.sh"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$1"" >> " & Opened & vbLf)
+        Diagnostics.Process.Start("chmod", "+x " & Path.Combine(Folder, "excel.sh")).WaitForExit()
+        AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+        tarpSession.tarpPreference.ExcelPath = Path.Combine(Folder, "excel.sh")
+        tarpSession.NoOpen = False
+        Try
+            MakeWorkbook(Folder)
+        Finally
+            tarpSession.tarpPreference.ExcelPath = ExcelPath
+            tarpSession.NoOpen = True
+        End Try
+        ' The program runs on its own, so a second call is given time to arrive.
+        Threading.Thread.Sleep(2000)
+        Assert.EndsWith("run.xlsx", Assert.Single(File.ReadAllLines(Opened)))
+    End Sub
+
+    ''' <summary>
+    ''' A run that meets an error (here a plot name longer than the 31 characters Excel allows a
+    ''' sheet) ends, once its log is closed, by pointing the user to the log.
+    ''' </summary>
+    <Fact>
+    Public Sub ARunWithAnErrorPointsToItsLog()
+        Dim Folder As String = NewRun()
+        AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+        tarpSession.tarpPlots.Add("Panel temperatures over the whole orbit")
+        tarpSession.tarpPlots(0).SeriesData = {Nothing, Series("Temps", "PANEL.3")}
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            MakeWorkbook(Folder)
+            ' The last message comes from its own thread, so it is waited for.
+            Dim Start As Date = Now
+            Do While Messages.Count < 2 AndAlso (Now - Start).TotalSeconds < 5
+                Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+        Finally
+            Answer.Stop()
+        End Try
+        Assert.StartsWith("Error in tarpSession.CreateXLPlots", Messages(0))
+        Assert.Equal({"Error encountered during processing." & vbCrLf & "Please check log file: " & tarpGlobals.LogFile}, Messages.Skip(1))
+    End Sub
+
     <Fact>
     Public Sub DerivedDataSetsSubtractAndDifferentiate()
         Dim Folder As String = NewRun()

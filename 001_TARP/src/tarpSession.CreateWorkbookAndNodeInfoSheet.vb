@@ -1970,9 +1970,6 @@ LASTTable:
                     If Not IsNothing(Filename) And FSO.FileExists(Filename) Then
                         Kill(Filename)
                     End If
-                    If FSO.FileExists(SWriteLine) And Not NoOpen Then ' changed to screen for empty directories
-                        Common.OpenInProgram(SWriteLine, tarpPreference.ExcelPath, "")
-                    End If
                     Exit While
                 Catch ex As Exception
                     ' An Interop null-reference error during the save ends the loop with a version
@@ -2066,11 +2063,12 @@ LASTTable:
 ' Reached after normal completion, after a handled error, and by GoTo when a template fails to
 ' open. It shows any warning, tears down Excel and opens the output.
 CleanUpErrorHandler:
-        ' send warning if any occurred
+        ' send warning if any occurred. After a normal run the log is already closed, so the log
+        ' file, not the stream, shows there is a log to point to.
         MsgThread = New Common.MsgBoxThread("")
-        If (tarpGlobals.WarningsEncountered Or tarpGlobals.ErrorEncountered) And Not IsNothing(tarpGlobals.LogStream) Then
+        If (tarpGlobals.WarningsEncountered Or tarpGlobals.ErrorEncountered) And FSO.FileExists(tarpGlobals.LogFile) Then
             If tarpGlobals.WarningsEncountered Then
-                MsgThread = New Common.MsgBoxThread("Warnings encountered in output files during processing." & vbCrLf & "Please check log file: " & tarpGlobals.LogStream.Filename)
+                MsgThread = New Common.MsgBoxThread("Warnings encountered in output files during processing." & vbCrLf & "Please check log file: " & tarpGlobals.LogFile)
             End If
             If tarpGlobals.ErrorEncountered Then
                 MsgThread = New Common.MsgBoxThread("Error encountered during processing." & vbCrLf & "Please check log file: " & tarpGlobals.LogFile)
