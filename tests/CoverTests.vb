@@ -330,6 +330,11 @@ Public Class CoverTests
             Cover.UpdateUndoList()
             Cover.RestoreUndo()
             Assert.Equal(Left + 40, coverGlobals.MinorGHM.HMBoxes.Item("PANELS").Left)
+
+            ' A layout file cut short raises its read error to the caller.
+            Dim Layout() As Byte = File.ReadAllBytes(Path.Combine(Folder, "model.clo"))
+            File.WriteAllBytes(Path.Combine(Folder, "cut.clo"), Layout.Take(Layout.Length \ 2).ToArray)
+            Assert.Throws(Of EndOfStreamException)(Sub() coverGlobals.CurrentGHM.LoadLayout(Path.Combine(Folder, "cut.clo"), True))
         Finally
             CloseCover(Cover)
         End Try
@@ -395,6 +400,29 @@ Public Class CoverTests
             Assert.Equal(Not Shown, coverGlobals.MinorGHM.ShowSummary)
         Finally
             If Answer IsNot Nothing Then Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A font size chosen while only some canvases are made reaches the boxes of those made,
+    ''' without an error box.
+    ''' </summary>
+    <Fact>
+    Public Sub FontSizeReachesTheCanvasesMade()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Dim Size As ComboBox = CoverControl(Cover, "TextFontSize")
+        Try
+            CType(CoverControl(Cover, "AddAllMinorGroups"), MenuItem).PerformClick()
+            Size.Text = "12"
+            Assert.Equal(12.0!, coverGlobals.MinorGHM.HMBoxes.Item("PANELS").TextFont.Size)
+            CType(CoverControl(Cover, "AddAllMajorGroups"), MenuItem).PerformClick()
+            Size.Text = "11"
+            Assert.Empty(Messages)
+            Assert.Equal(11.0!, coverGlobals.MinorGHM.HMBoxes.Item("PANELS").TextFont.Size)
+        Finally
+            Size.Text = "10"
+            Answer.Stop()
             CloseCover(Cover)
         End Try
     End Sub
@@ -786,6 +814,12 @@ Public Class CoverTests
             Dim Row As Integer = FlowRow(Flows, "STRUCTURE", "L")
             Assert.Equal({"0", "50"}, {GridCell(Flows, 0, 5), GridCell(Flows, 0, 8)})
             Assert.Equal({"2.5", "2.3"}, {GridCell(Flows, Row, 7), GridCell(Flows, Row, 10)})
+            ' A selection down to the first data row (step 0) averages from there: PANELS' 22.5 and 24.5.
+            Plot.ClearSelection()
+            Plot.Rows(6).Cells(1).Selected = True
+            Plot.Rows(7).Cells(1).Selected = True
+            CType(CoverControl(Cover, "SetAverage"), Button).PerformClick()
+            Assert.Equal({"Avg", "23.5", "9.5"}, {GridCell(Plot, 8, 1), GridCell(Plot, 8, 2), GridCell(Plot, 8, 5)})
         Finally
             If Answer IsNot Nothing Then Answer.Stop()
             CloseCover(Cover)
@@ -842,6 +876,32 @@ Public Class CoverTests
                 Assert.Equal(If(Name = "inline", 5, 0), Data.BHF.TMMNetwork.tmmConductors.Cast(Of Object).Count(Function(c) c.CondType = "Rk"))
                 Assert.Equal(If(Name = "inline", 8, 3), Data.BHF.TMMNetwork.tmmConductors.Count)
             Next
+        Finally
+            Answer.Stop()
+            CloseCover(Cover)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Filtered for the network on the one node PANEL.10 at one level, the .cvr keeps that node's
+    ''' neighbours and not BOX.20, two conductors away. The filter lists hold their entries below
+    ''' their upper bound.
+    ''' </summary>
+    <Fact>
+    Public Sub CoverFileFilteredOnOneNodeKeepsItsSubnetwork()
+        Dim Folder As String = Nothing, Cover As COVeR = OpenCover(Folder), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Dim Data As New coverDataObject With {.OutputFile = Path.Combine(Folder, "model.out"), .InputFile = Path.Combine(Folder, "model.inp"), .CoverFilename = Path.Combine(Folder, "sub.cvr"),
+                                                  .ProcessTemps = True, .ProcessHeats = True, .ProcessCaps = True, .ProcessConds = True, .ProcessHeatFlows = True,
+                                                  .TurnOnFilter = True, .FilterOnlyForTMM = True, .SubNetworkLevels = 1,
+                                                  .FilterByNodes = {"PANEL.10", ""}, .Boundaries = {"SPACE.1", ""}, .FilterByTimesteps = {True, True, False}}
+            Data.CreateFile(Nothing)
+            Assert.Empty(Messages)
+            Data.LoadFile(Data.CoverFilename, False)
+            Assert.Equal(2, Data.Temps.NoTimesteps)
+            Assert.NotEqual(-1, Data.Temps.GetNodeIndex("PANEL.20"))
+            Assert.Equal(-1, Data.Temps.GetNodeIndex("BOX.20"))
+            Assert.Equal(-1, Data.Heats.GetNodeIndex("BOX.20"))
         Finally
             Answer.Stop()
             CloseCover(Cover)

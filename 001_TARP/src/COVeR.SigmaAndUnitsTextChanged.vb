@@ -445,14 +445,16 @@ EndOfLoop:
                         tarpPreference.GraphicsFontSize = TextFontSize.Text
                     End If
 
-                    ' A new Font is built for every box and connector, and all five diagrams get
-                    ' the same face and size.
+                    ' A new Font is built for every box and connector, and each of the five
+                    ' diagrams that exists gets the same face and size.
                     If Not IsNothing(MajorGHM) Then
                         With MajorGHM
                             For Counter = 0 To .HMBoxes.Count - 1
                                 .HMBoxes.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
-                                ' Box height and width are halved on every font or size change. An
-                                ' 80-wide box is 40 after one change and 20 after two.
+                                ' Box height and width are halved so that a smaller font can shrink
+                                ' the box, as drawing only grows a box to fit its labels (110 % of
+                                ' their width). For labels now 50 wide, a box 80 wide becomes 55 at
+                                ' the next draw, and a box 300 wide stays at 150.
                                 .HMBoxes.Item(Counter).Height = .HMBoxes.Item(Counter).Height / 2
                                 .HMBoxes.Item(Counter).Width = .HMBoxes.Item(Counter).Width / 2
                             Next
@@ -460,6 +462,8 @@ EndOfLoop:
                                 .HMConnectors.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
                             Next
                         End With
+                    End If
+                    If Not IsNothing(MinorGHM) Then
                         With MinorGHM
                             For Counter = 0 To .HMBoxes.Count - 1
                                 .HMBoxes.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
@@ -470,6 +474,8 @@ EndOfLoop:
                                 .HMConnectors.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
                             Next
                         End With
+                    End If
+                    If Not IsNothing(SubGHM) Then
                         With SubGHM
                             For Counter = 0 To .HMBoxes.Count - 1
                                 .HMBoxes.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
@@ -480,6 +486,8 @@ EndOfLoop:
                                 .HMConnectors.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
                             Next
                         End With
+                    End If
+                    If Not IsNothing(Sub2GHM) Then
                         With Sub2GHM
                             For Counter = 0 To .HMBoxes.Count - 1
                                 .HMBoxes.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
@@ -490,6 +498,8 @@ EndOfLoop:
                                 .HMConnectors.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)
                             Next
                         End With
+                    End If
+                    If Not IsNothing(Sub3GHM) Then
                         With Sub3GHM
                             For Counter = 0 To .HMBoxes.Count - 1
                                 .HMBoxes.Item(Counter).TextFont = New Font(tarpPreference.GraphicsFont, tarpPreference.GraphicsFontSize)

@@ -159,9 +159,14 @@ Partial Public Class COVeR
                 Exit For
             End If
         Next
+        ' A selection that reaches row 6 has no unselected row above it, so it starts at the first
+        ' data row.
+        If lastrowselected Then
+            CoverData.Temps.LastCycleStart = 0
+            CoverData.Heats.LastCycleStart = 0
+        End If
         Dim StartOfAveraging As Integer, EndOfAveraging As Integer
-        ' The automatic search runs only when no selection was found. A selection that reaches row
-        ' 6 leaves the start at -1 with the end set, so this is skipped and no cycle is averaged.
+        ' The automatic search runs only when no selection was found.
         If CoverData.Temps.LastCycleStart = -1 And CoverData.Temps.LastCycleEnd = -1 Then
             'Nothing selected, so assume the average data runs from the end of the data set
             'back to the last SS or the beginning of the data set.

@@ -180,8 +180,8 @@ ErrorExit:
         aStreamReader = New System.IO.BinaryReader(aFileStream)
 
         ' The file is opened before this line, so a missing file raises to the caller. After this,
-        ' any read error jumps to ErrorExit, which only closes the streams and leaves the boxes
-        ' and connectors partly updated.
+        ' any read error jumps to ErrorExit, which closes the streams and raises the error on to
+        ' the caller. Boxes and connectors read before the error keep their new values.
         On Error GoTo ErrorExit
 
         ' A file starting with -1 has a header of version, then title (from version 2 on), then
@@ -411,9 +411,11 @@ ErrorExit:
         Next
 
 ' The normal path also falls through to here, so the streams are closed on both success and error.
+' Only an error has set Err.Number.
 ErrorExit:
         aStreamReader.Close()
         aFileStream.Close()
+        If Err.Number <> 0 Then Throw Err.GetException()
 
     End Sub
 

@@ -41,8 +41,10 @@ Partial Public Class coverDataObject
 
         TimeNow = Now()
 
-        If Not IsNothing(TMMNodes) Then
-            If TMMNodes.GetUpperBound(0) <> 0 Then
+        ' The sub-network is found before the data are read when the filter names nodes. Like the
+        ' lists below, FilterByNodes holds its entries below its upper bound.
+        If TurnOnFilter = True Then
+            If FilterByNodes.GetUpperBound(0) <> 0 Then
                 If FilterOnlyForTMM = True Then
                     FilterOnlySelectedNodes = True
                 End If
@@ -774,9 +776,9 @@ Partial Public Class coverDataObject
                         StatusListBox.SelectedIndex = StatusListBox.Items.Count - 1
                         StatusListBox.Refresh()
                     End If
-                    ' TMMNodes and NodeSets are assigned nowhere else in this method. The later
-                    ' node subsets and the compression step read whatever FindSubNetwork leaves in
-                    ' them.
+                    ' Besides here, TMMNodes and NodeSets are assigned only by the sub-network step
+                    ' before the temperatures. The later node subsets and the compression step
+                    ' read whatever FindSubNetwork leaves in them.
                     th.FindSubNetwork(BHF.NodeSubNetwork, BHF.SubNetworkLevels, _
                                       BHF.BoundaryNodes, TMMNodes, NodeSets, Groups)
                     If IsNothing(StatusListBox) = False Then
