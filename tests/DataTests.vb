@@ -582,7 +582,8 @@ Public Class UserDataSetTests
 
     ''' <summary>
     ''' The sheet of a user data set whose dialog was given the model and these rows, in a session
-    ''' whose groups PANELS and BOXES hold the panel and box nodes; the messages are in Messages.
+    ''' whose groups PANELS and BOXES hold the panel and box nodes (PANELS' subgroup HOT holds
+    ''' PANEL.20); the messages are in Messages.
     ''' </summary>
     Private Shared Function UserDataSetSheet(ByVal Rows() As String) As List(Of String())
         Dim Folder As String = NewRun(), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover")
@@ -591,6 +592,8 @@ Public Class UserDataSetTests
         tarpSession.tarpGroups("PANELS").NodesInGroup = New String() {"", "PANEL.10", "PANEL.20"}
         tarpSession.tarpGroups.Add("BOXES")
         tarpSession.tarpGroups("BOXES").NodesInGroup = New String() {"", "BOX.10", "BOX.20"}
+        tarpSession.tarpGroups.Add("HOT", "PANELS")
+        tarpSession.tarpGroups("HOT").NodesInGroup = New String() {"", "PANEL.20"}
         Dim DataSet = tarpSession.tarpUserDataSets(tarpGlobals.MainForm.AddItem("UserDataSets"))
         Dim Dialog As System.Windows.Forms.Form = Activator.CreateInstance(GetType(tarpMain).Assembly.GetType("TARP.tarpUserDataSet_Properties"), DataSet, tarpSession.tarpPreferences)
         Dim Ctl = Function(Name As String) Dialog.Controls.Find(Name, True)(0)
@@ -646,6 +649,20 @@ Public Class UserDataSetTests
         Assert.Empty(Messages)
         Assert.Equal(New Double() {20, 22}, RowValues(Sheet, "GRP:TMIN(PANELS)", 2))
         Assert.Equal(New Double() {30, 31}, RowValues(Sheet, "GRP:TMIN(BOXES)", 2))
+    End Sub
+
+    ''' <summary>
+    ''' Each row is read at its own group level: PANELS after a row on its subgroup HOT (which
+    ''' holds PANEL.20), and after a row whose "|" named HOT, gives the whole group, not the part
+    ''' outside HOT (PANEL.10 alone), with no message.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetRowsTakeTheirOwnGroupLevel()
+        Dim Sheet = UserDataSetSheet({"GRP:TEMP(HOT)", "GRP:TEMP(PANELS)", "GRP:HF(BOXES|HOT)", "GRP:HEAT(PANELS)"})
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {25, 27}, RowValues(Sheet, "GRP:TEMP(HOT)", 2))
+        Assert.Equal(New Double() {22.5, 24.5}, RowValues(Sheet, "GRP:TEMP(PANELS)", 2))
+        Assert.Equal(New Double() {9, 10}, RowValues(Sheet, "GRP:HEAT(PANELS)", 2))
     End Sub
 
     ''' <summary>

@@ -279,6 +279,28 @@ Public Class SpreadTests
         w.Close()
     End Sub
 
+    ''' <summary>
+    ''' Choosing the second analysis after the first connects the second to its drawing, so a
+    ''' double-click on the requirement's Handles cell links the selected entities to the second
+    ''' analysis and leaves the first alone.
+    ''' </summary>
+    <Fact>
+    Public Sub SecondAnalysisChosenIsTheOneLinked()
+        Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree"), links = Ctl(Of DataGridView)(w, "ComponentLinks")
+        Dim dwg = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "spread", "model.dwg")
+        Answer("ComponentName=CDH") : Press(w, "Tree_Toolbar", "AddRequirement")
+        Answer("ComponentName=Orbit1", "ModelFile=" & dwg) : Press(w, "Tree_Toolbar", "AddAnalysis")
+        Answer("ComponentName=Orbit2", "ModelFile=" & dwg) : Press(w, "Tree_Toolbar", "AddAnalysis")
+
+        tree.SelectedNode = tree.Nodes(2).Nodes(0)
+        tree.SelectedNode = tree.Nodes(2).Nodes(1)
+        Raise(links, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 0))
+        Assert.Equal("1A2,1B0", links.Rows(0).Cells(2).Value)
+        Assert.Equal({"1A2", "1B0"}, SpreadGlobals.SpreadData.Analysis(1).RequirementsHandles(0))
+        Assert.Empty(SpreadGlobals.SpreadData.Analysis(0).RequirementsHandles(0))
+        w.Close()
+    End Sub
+
     <Fact>
     Public Sub HeatpipeAddedWithDefaultsHasFluidAndLengthUnits()
         Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree"), props = Ctl(Of ListView)(w, "PropertyData")

@@ -134,6 +134,22 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' Radk conductors from and to PANEL.10 whose far node the output lacks (BOX.99, BOX.98) are
+    ''' left out, as TARP's backload leaves them: PANEL.10's backload and sink are those of
+    ''' BOX.10 and SPACE.1 alone.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_RadkToANodeWithoutTemperatures_IsLeftOut()
+        Dim Folder As String = Inputs(), Rdk As String = Path.Combine(Folder, "model.rdk")
+        File.AppendAllLines(Rdk, {"     -1006, PANEL.10, BOX.99, 0.0100", "     -1007, BOX.98, PANEL.10, 0.0100"})
+        Dim Cvr As String = Converted(Folder), BL As Double = Rad(0.002, 30) + Rad(0.031, -270)
+        Dim Back = ReadBack(Cvr, "BL")
+        Assert.Equal(BL, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 5)
+        Back = ReadBack(Cvr, "Sink")
+        Assert.Equal(((BL + 2) / 0.033 / 0.0000000567) ^ 0.25 - 273.15, Back.GetDataPoint(Back.GetNodeIndex("PANEL.10"), 0), 2)
+    End Sub
+
+    ''' <summary>
     ''' A data set written with no file name goes to the default c:\data.bin, which the call
     ''' hands back. Under Mono that name is c:/data.bin in the current folder, so the test
     ''' works in a folder that holds c:.

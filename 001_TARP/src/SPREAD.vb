@@ -202,13 +202,13 @@ Public Class SPREAD
                     PropertyData.Items.Add("BOL Optics").SubItems.Add(curAn.BOLCoatingsFile.ToString)
                     PropertyData.Items.Add("EOL Optics").SubItems.Add(curAn.EOLCoatingsFile.ToString)
                     PropertyData.Items.Add("Materials").SubItems.Add(curAn.MaterialsFile.ToString)
+                    curAn.ConnectToTD()
+                    curAn.AssignRequirementsAndDesignElements(SpreadGlobals.SpreadData.Requirements, SpreadGlobals.SpreadData.Designs)
                     Exit For
                 End If
 
             Next curAn
 
-            SpreadGlobals.SpreadData.Analysis(0).ConnectToTD()
-            SpreadGlobals.SpreadData.Analysis(0).AssignRequirementsAndDesignElements(SpreadGlobals.SpreadData.Requirements, SpreadGlobals.SpreadData.Designs)
             'Else if the user selected an item in the Design sub-branch then display it's properties
         Else
             'Clear existing data from the list view

@@ -300,15 +300,13 @@ L0:
                         ReDim VaryingData(UserRows.GetUpperBound(0) - 1, HeatFlowData.Temps.NoTimesteps - 1)
                         ReDim VaryingNodeList(UserRows.GetUpperBound(0) - 1)
                         ReDim VaryingNodeIndexes(UserRows.GetUpperBound(0) - 1)
-                        ' TempLevel is set once here, not per row: -2 marks a node, -1 a submodel
-                        ' and 0 or more a group level. A GRP row only ever raises it, starting
-                        ' from whatever the previous row left.
-                        TempLevel = -1
-                        ' Declared outside the loop, so a row without "|" keeps the SubNominalName
-                        ' of the last row that had one.
-                        Dim SubNominalName As String
                         For j = 1 To UserRows.GetUpperBound(0)
                             Dim differentiator As Integer
+                            ' Each row starts from the submodel level with no second name: -2 marks
+                            ' a node, -1 a submodel and 0 or more a group level, which a GRP row
+                            ' raises to its groups' level.
+                            TempLevel = -1
+                            Dim SubNominalName As String = Nothing
                             '1.  Remove the variable stuff
                             NodeName = UserRows(j).Substring(UserRows(j).IndexOf("(") + 1)
                             If NodeName.IndexOf("|") = -1 Then
@@ -324,10 +322,9 @@ L0:
                                 For k = 0 To HeatFlowData.Groups.Count - 1
                                     If NodeName = HeatFlowData.Groups.Item(k).GroupName Then
                                         ' The level taken is the highest GroupLevel among groups
-                                        ' named NodeName or SubNominalName, and never below the
-                                        ' current TempLevel. Example: G1 at level 2 and G2 at
-                                        ' level 3 give 3. With no matching group, TempLevel keeps
-                                        ' its earlier value.
+                                        ' named NodeName or SubNominalName of this row. Example:
+                                        ' G1 at level 2 and G2 at level 3 give 3. With no matching
+                                        ' group, TempLevel stays -1.
                                         If HeatFlowData.Groups.Item(k).GroupLevel > TempLevel Then TempLevel = HeatFlowData.Groups.Item(k).GroupLevel
                                     End If
                                     If SubNominalName = HeatFlowData.Groups.Item(k).GroupName Then

@@ -762,6 +762,10 @@ ErrorHandler:
                 If SearchI <> -1 Then InclusiveI = True
                 If SearchJ <> -1 Then InclusiveJ = True
             End If
+            ' An end whose far node has no temperature in the output is left out, as TARP's
+            ' conductor reader leaves such a conductor out.
+            If InclusiveI And TempDataSet.GetNodeIndex(CondStr) = -1 Then InclusiveI = False
+            If InclusiveJ And TempDataSet.GetNodeIndex(NodeStr) = -1 Then InclusiveJ = False
 
             'handle I node
             If InclusiveI Then
