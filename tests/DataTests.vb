@@ -38,6 +38,16 @@ Public Module DataTestRun
         Return ReadBook(Path.Combine(Folder, tarpSession.AdditionalFiles.ExcelOutputFile))
     End Function
 
+    ''' <summary>MakeWorkbook with the message boxes of the run answered and kept in Messages.</summary>
+    Public Function MakeWorkbookAnswered(ByVal Folder As String) As Dictionary(Of String, List(Of String()))
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            Return MakeWorkbook(Folder)
+        Finally
+            Answer.Stop()
+        End Try
+    End Function
+
     ''' <summary>The text the Excel stand-in saved: sheet name to rows of tab-separated cells.</summary>
     Public Function ReadBook(ByVal Saved As String) As Dictionary(Of String, List(Of String()))
         Dim Book As New Dictionary(Of String, List(Of String())), Sheet As List(Of String()) = Nothing
@@ -277,12 +287,7 @@ Public Class DataJobTests
             .SourceFile = .SourceFiles(0)
             .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
         End With
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
-        Try
-            Book = MakeWorkbook(Folder)
-        Finally
-            Answer.Stop()
-        End Try
+        Book = MakeWorkbookAnswered(Folder)
         Assert.Equal(New Double() {22}, RowValues(Book("MaxTemps"), "PANEL.1", 1))
         Assert.Equal(New Double() {20}, RowValues(Book("MinTemps"), "PANEL.1", 1))
     End Sub
@@ -334,12 +339,7 @@ Public Class DataJobTests
         tarpSession.tarpPlots.Add("Plot1")
         tarpSession.tarpPlots("Plot1").SeriesData = {Nothing, Series("Temps", "PANEL.9"), Series("Temps", "PANEL.3"), Series("Temps", "BOX.10")}
         tarpSession.tarpPlots("Plot1").SeriesData(3).DontShowInLegend = 1
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
-        Try
-            Book = MakeWorkbook(Folder)
-        Finally
-            Answer.Stop()
-        End Try
+        Book = MakeWorkbookAnswered(Folder)
         Assert.Equal({"DataSet was found, but specified node (PANEL.9) was not found in DataSet (Temps)"}, Messages)
         Assert.Equal({"Temps:PANEL.3", "Temps:BOX.10"}, ChartSeries(Book("Chart: Plot1")).Select(Function(Row) Row(0)))
     End Sub

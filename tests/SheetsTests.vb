@@ -169,12 +169,7 @@ Public Class SheetJobTests
         AddTemps(Folder)
         tarpSession.tarpStripCharts.Add("Strips")
         tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Temps", "PANEL.9", 1), Series("Temps", "PANEL.3", 1)}
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
-        Try
-            Book = MakeWorkbook(Folder)
-        Finally
-            Answer.Stop()
-        End Try
+        Book = MakeWorkbookAnswered(Folder)
         Assert.Equal({"DataSet was found, but specified node (PANEL.9) was not found in DataSet (Temps)"}, Messages)
         Dim Chart = Book.Keys.First(Function(Name) Name.StartsWith("ChartObject: ") AndAlso Name.EndsWith(" on Strips"))
         Assert.Equal({"Temps:PANEL.3"}, ChartSeries(Book(Chart)).Select(Function(Row) Row(0)))
@@ -327,12 +322,7 @@ Public Class SheetRuleTests
                 .Conditional1 = {"", "", ""} : .Conditional2 = {"", "", ""} : .Conditional3 = {"", "", ""}
             End With
         Next
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
-        Try
-            Book = MakeWorkbook(Folder)
-        Finally
-            Answer.Stop()
-        End Try
+        Book = MakeWorkbookAnswered(Folder)
         Assert.Contains("reverting to normal layout", Messages.Single)
         Assert.Equal({"Max", "Min", "Max", "Min"}, Book("Table1")(1).Skip(1).Take(2).Concat(Book("Table2")(1).Skip(1).Take(2)))
     End Sub
@@ -503,35 +493,13 @@ Public Class SheetRuleTests
     End Sub
 
     ''' <summary>
-    ''' The lower end segment (column X) of a node with no limits (Case 0) reaches the rounded
-    ''' axis minimum like the upper one (column Y); each table's formulas read their own rows.
+    ''' Two graphical tables with their own limits: the lower end segment (column X) of a node with
+    ''' no limits (Case 0) reaches the rounded axis minimum like the upper one (column Y), and each
+    ''' table's formulas read their own rows; the second table keeps its own limit formulas from its
+    ''' first row on.
     ''' </summary>
     <Fact>
-    Public Sub GraphicalTableEndSegmentsReadTheirOwnCase()
-        Dim Folder As String = NewRun()
-        AddTemps(Folder)
-        For Each Name As String In {"Panels", "Boxes"}
-            tarpSession.tarpGraphicalTables.Add(Name)
-            With tarpSession.tarpGraphicalTables(Name)
-                .NodeNos = If(Name = "Panels", {"", "PANEL.1", "PANEL.3"}, {"", "BOX.10", "BOX.11"})
-                .MinSheets = {"", "Temps"} : .MaxSheets = {"", "Temps"}
-            End With
-        Next
-        Dim Data = MakeWorkbook(Folder)("GraphicalTableData")
-        For Each Row As Integer In {2, 4}
-            Dim X As String = Cell(Data, Row, 24)
-            Assert.StartsWith("=IF(K" & Row & "=0,IF(MIN($C$" & Row & ":", X)
-            Assert.Contains("- IF(AND(K" & Row & "=0,P" & Row & "<0),P" & Row & ",0)", X)
-            Assert.StartsWith("=IF(K" & Row & "=0,IF(MAX($C$" & Row & ":", Cell(Data, Row, 25))
-        Next
-    End Sub
-
-    ''' <summary>
-    ''' A second graphical table with other limits keeps its own limit formulas from its first
-    ''' row on, and its row formulas read their own row.
-    ''' </summary>
-    <Fact>
-    Public Sub SecondGraphicalTableKeepsItsOwnLimits()
+    Public Sub EachGraphicalTableReadsItsOwnCaseAndLimits()
         Dim Folder As String = NewRun()
         AddTemps(Folder)
         For Each Name As String In {"Panels", "Boxes"}
@@ -543,6 +511,12 @@ Public Class SheetRuleTests
             End With
         Next
         Dim Data = MakeWorkbook(Folder)("GraphicalTableData")
+        For Each Row As Integer In {2, 4}
+            Dim X As String = Cell(Data, Row, 24)
+            Assert.StartsWith("=IF(K" & Row & "=0,IF(MIN($C$" & Row & ":", X)
+            Assert.Contains("- IF(AND(K" & Row & "=0,P" & Row & "<0),P" & Row & ",0)", X)
+            Assert.StartsWith("=IF(K" & Row & "=0,IF(MAX($C$" & Row & ":", Cell(Data, Row, 25))
+        Next
         For Each Row As Integer In {4, 5}
             Assert.Contains("MATCH(""BoxesLow""", Cell(Data, Row, 3))
             Assert.Contains("MATCH(""BoxesHigh""", Cell(Data, Row, 8))
@@ -564,12 +538,7 @@ Public Class SheetRuleTests
             .Conditional1 = {"", ""} : .Conditional2 = {"", ""} : .Conditional3 = {"", ""}
             .GlobalConditional1 = ">=Hot+0=3;6" : .GlobalConditional3 = "<=Cold+0=5;4"
         End With
-        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
-        Try
-            Table = MakeWorkbook(Folder)("Table1")
-        Finally
-            Answer.Stop()
-        End Try
+        Table = MakeWorkbookAnswered(Folder)("Table1")
         Assert.Empty(Messages)
         Assert.StartsWith("=(SUMIF('Temps'!", Cell(Table, 4, 2))
     End Sub
