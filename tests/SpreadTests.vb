@@ -132,6 +132,10 @@ Public Class SpreadTests
 
         Dim file1 = Path.Combine(Path.GetTempPath(), "SpreadTests1.spd"), file2 = Path.Combine(Path.GetTempPath(), "SpreadTests2.spd")
         Save(file1)
+        ' Cancelling the load dialog keeps the session as it is.
+        AnswerFile(Nothing) : Press(w, "MainToolStrip", "LoadSession")
+        Assert.Equal(shown, TreeText(tree.Nodes))
+        Assert.Equal(9, SpreadGlobals.SpreadData.Designs.Count)
         Press(w, "MainToolStrip", "NewSession")
         Assert.Empty(SpreadGlobals.SpreadData.Designs)
         Assert.Empty(tree.Nodes(1).Nodes(3).Nodes)
@@ -212,7 +216,7 @@ Public Class SpreadTests
     Public Sub TreeSelectionShowsProperties()
         Dim w = OpenSpread(), tree = Ctl(Of TreeView)(w, "SPREAD_Tree"), props = Ctl(Of ListView)(w, "PropertyData")
         Answer("ComponentName=CDH", "CBE_Dissipation=12", "SurvLow=-30") : Press(w, "Tree_Toolbar", "AddRequirement")
-        Answer("ComponentName=WhitePaint", "BOL_Solar_SpecReflPercent=3", "BOL_Solar_SpecTransPercent=7") : Press(w, "Tree_Toolbar", "AddCoating")
+        Answer("ComponentName=WhitePaint", "BOL_Solar_SpecReflPercent=3", "BOL_Solar_SpecTransPercent=7", "BOL_IR_SpecTransPercent=9") : Press(w, "Tree_Toolbar", "AddCoating")
         Answer("ComponentName=Rad1", "RadArea=1.5", "RadAreaUnits=m2") : Press(w, "Tree_Toolbar", "AddRadiator")
         Answer("ComponentName=Heater Bus A", "Max_Voltage=34") : Press(w, "Tree_Toolbar", "AddHeaterBus")
 
@@ -222,6 +226,7 @@ Public Class SpreadTests
         tree.SelectedNode = tree.Nodes(1).Nodes(0).Nodes(0)
         Assert.Contains("BOL Sol % Specular Reflectance|3", Rows(props))
         Assert.Contains("BOL Sol % Specular Transmittance|7", Rows(props))
+        Assert.Contains("BOL IR % Specular Transmittance|9", Rows(props))
         tree.SelectedNode = tree.Nodes(1).Nodes(1).Nodes(0)
         Assert.Contains("Area|1.5|m2", Rows(props))
         tree.SelectedNode = tree.Nodes(1).Nodes(3).Nodes(0)
@@ -276,6 +281,20 @@ Public Class SpreadTests
         Raise(links, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 0))
         Assert.Equal("1A2,1B0", links.Rows(0).Cells(2).Value)
         Assert.Equal({"1A2", "1B0"}, SpreadGlobals.SpreadData.Analysis(0).RequirementsHandles(0))
+        ' Remove Handles unlinks them from the selected row and empties its cell.
+        Raise(bar, "OnItemClicked", New ToolStripItemClickedEventArgs(bar.Items("tbRemoveHandles")))
+        Assert.Equal("", links.Rows(1).Cells(2).Value)
+        ' With no row selected, the buttons act on the first row, a requirement.
+        links.ClearSelection()
+        Raise(bar, "OnItemClicked", New ToolStripItemClickedEventArgs(bar.Items("tbAddHandles")))
+        Assert.Equal("1A2,1B0", links.Rows(0).Cells(2).Value)
+        Raise(bar, "OnItemClicked", New ToolStripItemClickedEventArgs(bar.Items("tbRemoveHandles")))
+        Assert.Equal("", links.Rows(0).Cells(2).Value)
+        ' With nothing selected in the drawing, a double-click links nothing.
+        SpreadGlobals.SpreadData.Analysis(0).TD.SetSelection(New List(Of String))
+        Raise(links, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 0))
+        Raise(links, "OnCellDoubleClick", New DataGridViewCellEventArgs(2, 1))
+        Assert.Equal({"", ""}, {links.Rows(0).Cells(2).Value, links.Rows(1).Cells(2).Value})
         w.Close()
     End Sub
 

@@ -73,9 +73,6 @@ Public Class SPREAD
     End Sub
     Private Sub LoadSession_Click(sender As System.Object, e As System.EventArgs) Handles LoadSession.Click
         'Initialize varibales
-
-        SpreadGlobals.SpreadData = New SpreadObjects(SPREAD_Tree)
-
         With OpenFileDialog1
             'Show the Open File Dialog Window
             .Title = "Please Select SPREAD File..."
@@ -89,6 +86,9 @@ Public Class SPREAD
 
             'If a file is selected then read it
             If System.IO.File.Exists(.FileName) Then
+                ' The current data is replaced only once a file has been chosen, so a cancel
+                ' keeps it.
+                SpreadGlobals.SpreadData = New SpreadObjects(SPREAD_Tree)
                 Dim sr As New IO.StreamReader(.FileName)
                 Try
                     SpreadGlobals.SpreadData.ReadFromSession(sr)
@@ -703,7 +703,7 @@ Public Class SPREAD
                         For Each myhandle In analysis.RequirementsHandles(analysis.RequirementsName.IndexOf(curcomp))
                             curhandle = curhandle + "," + myhandle
                         Next
-                        ComponentLinks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = curhandle.Substring(1)
+                        ComponentLinks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Mid(curhandle, 2)
 
                         analysis = Nothing
                     Else
@@ -712,7 +712,7 @@ Public Class SPREAD
                         For Each myhandle In analysis.DesignElementsHandles(analysis.DesignElementsName.IndexOf(curcomp))
                             curhandle = curhandle + "," + myhandle
                         Next
-                        ComponentLinks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = curhandle.Substring(1)
+                        ComponentLinks.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = Mid(curhandle, 2)
                         analysis = Nothing
                     End If
                 End If
@@ -760,13 +760,14 @@ Public Class SPREAD
                                 ' drops the first one: handles A and B give ",A,B" and then "A,B".
                                 curhandle = curhandle + "," + myhandle
                             Next
-                            ' No handles leaves an empty string; returning here skips
-                            ' Substring(1), which would fail on it, and leaves the cell and any
-                            ' later models untouched.
+                            ' No handles leaves an empty string; the cell is emptied and returning
+                            ' here skips Substring(1), which would fail on it, and leaves any later
+                            ' models untouched.
                             If curhandle.Length < 1 Then
+                                ComponentLinks.Rows(myrow).Cells(2).Value = ""
                                 Exit Sub
                             End If
-                            ComponentLinks.Rows(ComponentLinks.SelectedRows(0).Index).Cells(2).Value = curhandle.Substring(1)
+                            ComponentLinks.Rows(myrow).Cells(2).Value = curhandle.Substring(1)
                             analysis = Nothing
                         Else
                             Dim analysis As SpreadObjects.SpreadModel = SpreadGlobals.SpreadData.Analysis(i)
@@ -779,6 +780,7 @@ Public Class SPREAD
                                 curhandle = curhandle + "," + myhandle
                             Next
                             If curhandle.Length < 1 Then
+                                ComponentLinks.Rows(myrow).Cells(2).Value = ""
                                 Exit Sub
                             End If
                             ComponentLinks.Rows(myrow).Cells(2).Value = curhandle.Substring(1)
