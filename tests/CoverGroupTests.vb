@@ -130,7 +130,8 @@ Public Class CoverGroupTests
 
     ''' <summary>
     ''' A sweep with the left button and Ctrl held over a group's node list selects the swept
-    ''' nodes without an error box.
+    ''' nodes without an error box; Enter in the filter box then, with no group selected, leaves
+    ''' the list as it is.
     ''' </summary>
     <Fact>
     Public Sub CtrlSweepSelectsGroupNodes()
@@ -149,6 +150,9 @@ Public Class CoverGroupTests
             Mouse("OnMouseUp", 2)
             Assert.Empty(Messages)
             Assert.Equal({0, 1, 2}, Nodes.SelectedIndices.Cast(Of Integer).ToArray)
+            List.SelectedNode = Nothing
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(CoverControl(Cover, "txtFilter"), {New KeyEventArgs(Keys.Enter)})
+            Assert.Equal(4, Nodes.Items.Count)
         Finally
             Answering.Stop()
             CloseCover(Cover)
@@ -433,6 +437,16 @@ Public Class CoverGroupTests
             CType(CoverControl(Cover, "ShowT"), CheckBox).Checked = False
             Assert.Equal({"Cond j", "Heat j", "Cond j", "Heat j"}, Header())
             Assert.Equal("2.5", GridCell(CoverControl(Cover, "HeatFlowGrid"), FlowRow(CoverControl(Cover, "HeatFlowGrid"), "STRUCTURE", "L"), 6))
+            ' With the heat flows hidden too, a node still gets a row for each of its conductors.
+            SelectEntry(Cover, "Nodes\BOX")
+            CType(CoverControl(Cover, "AddNodesToTree"), MenuItem).PerformClick()
+            SelectEntry(Cover, "Nodes\BOX\10")
+            CType(CoverControl(Cover, "ShowQ"), CheckBox).Checked = False
+            Dim Grid As DataGridView = CoverControl(Cover, "HeatFlowGrid")
+            Dim Far = Enumerable.Range(7, Grid.Rows.Count - 7).Select(Function(r) GridCell(Grid, r, 3) & " " & GridCell(Grid, r, 4)).ToArray
+            Assert.Equal({"Cond j", "Cond j"}, Header())
+            Assert.Contains("BOX.20 L", Far)
+            Assert.Contains("PANEL.10 L", Far)
         Finally
             CloseCover(Cover)
         End Try

@@ -104,8 +104,9 @@ Partial Public Class COVeR
 
     Private Sub txtFilter_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtFilter.KeyDown
         If e.KeyCode = System.Windows.Forms.Keys.Enter Then
-            ' Only the "Not In Group" list is filtered, and only when Enter is pressed.
-            If GroupList.SelectedNode.Text = "Not In Group" Then
+            ' Only the "Not In Group" list is filtered, and only when Enter is pressed. With no
+            ' group selected nothing is filtered.
+            If Not IsNothing(GroupList.SelectedNode) AndAlso GroupList.SelectedNode.Text = "Not In Group" Then
                 NodesInGroup.Items.Clear()
                 ' The Node column is added only while at most one column exists, so repeated
                 ' filtering does not stack columns.

@@ -1335,10 +1335,9 @@ Namespace TARP
                                 End If
                             End If
                         Next SubLoopI
-                        ' The output row advances only when the row had at least one "Heat j"
-                        ' column. With heat flows hidden, every conductor is written to the same
-                        ' grid row, each one overwriting the last.
-                        If HeatFlowDataValue Then TextMatrixMinRowI = TextMatrixMinRowI + 1
+                        ' The output row advances after each conductor, whether or not heat
+                        ' flows are shown.
+                        If HeatFlowDataValue Or Not ShowHeatFlows Then TextMatrixMinRowI = TextMatrixMinRowI + 1
 
                     Next TopLoopJ
 
