@@ -751,7 +751,7 @@ Public Class DialogsTests
 
     ''' <summary>
     ''' Add to Table and a double-click in the lists write each column in the form the workbook
-    ''' reads; an incomplete choice adds nothing.
+    ''' reads, a derived data set's timesteps too; an incomplete choice adds nothing.
     ''' </summary>
     <Fact>
     Public Sub TableDialog_WritesColumnsInTheWorkbooksForms()
@@ -764,6 +764,8 @@ Public Class DialogsTests
         A.IncludeMax = True : B.IncludeMin = True
         GiveTimesteps(A, 3)
         Dim MinMax As String = Main.AddItem("MinMaxDataSets")
+        Dim Derived As tarpSession.tarpDerivedDataSetCollection.tarpDerivedDataSet = tarpSession.tarpDerivedDataSets(Main.AddItem("DerivedDataSets"))
+        GiveTimesteps(Derived, 3)
         Dim Table = tarpSession.tarpTables(Main.AddItem("Tables"))
         Dim Dialog As Form = Open("tarpTable_Properties", Table)
         Dim Operation As ListBox = Ctl(Of ListBox)(Dialog, "Operation_List")
@@ -792,14 +794,17 @@ Public Class DialogsTests
         Add.PerformClick()
         Sheets1.SelectedItem = MinMax : Params1.SelectedItem = "MaxCase"
         Add.PerformClick()
+        Sheets1.SelectedItem = Derived.SheetName : Params1.SelectedItem = "Timestep"
+        Ctl(Of ListBox)(Dialog, "Timesteps1").SelectedIndex = 2
+        Add.PerformClick()
         Operation.SelectedItem = "Min of Sheets"
         Ctl(Of ListBox)(Dialog, "Sheets_Multi1").SelectedItems.Add(A.SheetName)
         Ctl(Of ListBox)(Dialog, "Sheets_Multi1").SelectedItems.Add(B.SheetName)
         Params1.SelectedItem = "Max"
         Add.PerformClick()
 
-        Assert.Equal({A.SheetName & " - " & B.SheetName, A.SheetName, "NodeInfo", A.SheetName, A.SheetName, "Max" & MinMax, "Min(" & A.SheetName & ";" & B.SheetName & ")"}, Table.SourceSheets.Skip(1).ToArray)
-        Assert.Equal({"Max - Min", "TS(1)", "Hot", "Time>High Hot", "TimeTo Hot|Cold", "MaxCase", "Max"}, Table.Parameters.Skip(1).ToArray)
+        Assert.Equal({A.SheetName & " - " & B.SheetName, A.SheetName, "NodeInfo", A.SheetName, A.SheetName, "Max" & MinMax, Derived.SheetName, "Min(" & A.SheetName & ";" & B.SheetName & ")"}, Table.SourceSheets.Skip(1).ToArray)
+        Assert.Equal({"Max - Min", "TS(1)", "Hot", "Time>High Hot", "TimeTo Hot|Cold", "MaxCase", "TS(2)", "Max"}, Table.Parameters.Skip(1).ToArray)
         Assert.Equal({"Hot"}, Ctl(Of ComboBox)(Dialog, "Condition1_Limit").Items.Cast(Of String).ToArray)
         Ctl(Of Button)(Dialog, "Cancel").PerformClick()
         tarpSession.AdditionalFiles.LimitFile = ""

@@ -116,6 +116,9 @@ Public Class SheetJobTests
         Assert.StartsWith("=(SUMIF(" & Column("Temps", NodeCol, 3, 431072) & ",", Cell(Table, 4, 2))
         Assert.EndsWith("," & Column("Temps", MaxCol, 3, 431072) & "))", Cell(Table, 4, 2))
         Assert.EndsWith("," & Column("Temps", MinCol, 3, 431072) & "))", Cell(Table, 4, 3))
+        ' The Max column takes a node's "Max" key where the sheet holds one, as the Min column its "Min" key.
+        Assert.Contains("""Max"" & TRIM($A4))<>0),""Max"" & TRIM($A4)", Cell(Table, 4, 2))
+        Assert.Contains("""Min"" & TRIM($A4))<>0),""Min"" & TRIM($A4)", Cell(Table, 4, 3))
     End Sub
 
     <Fact>
@@ -173,6 +176,44 @@ Public Class SheetJobTests
         Assert.Equal({"DataSet was found, but specified node (PANEL.9) was not found in DataSet (Temps)"}, Messages)
         Dim Chart = Book.Keys.First(Function(Name) Name.StartsWith("ChartObject: ") AndAlso Name.EndsWith(" on Strips"))
         Assert.Equal({"Temps:PANEL.3"}, ChartSeries(Book(Chart)).Select(Function(Row) Row(0)))
+    End Sub
+
+    ''' <summary>
+    ''' Two data sets in seconds shown in minutes: the time axis runs one step past the longer
+    ''' one's 10 min, though the shorter one's 300 s exceeds 10 before it is converted.
+    ''' </summary>
+    <Fact>
+    Public Sub StripChartTimeAxisSpansEveryDataSetInShownUnits()
+        Dim Folder As String = NewRun()
+        For Each Name As String In {"Long", "Short"}
+            File.WriteAllLines(Path.Combine(Folder, Name & ".csv"), {"Node,0," & If(Name = "Long", "600", "300"), "N.1,20,22"})
+            tarpSession.tarpDataSets.Add(Name)
+            With tarpSession.tarpDataSets(Name)
+                .SourceFile = Path.Combine(Folder, Name & ".csv") : .SourceFormat = "CSV" : .SourceParameter = "T" : .ConvertTimeTo = 1
+                .GetCSVData(tarpSession.tarpDataSetCollection.tarpDataSet.ValidData.NodesAndTimestepsOnly)
+                .LastCycleStart = 0 : .LastCycleEnd = 1
+            End With
+        Next
+        tarpSession.tarpStripCharts.Add("Strips")
+        tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Long", "N.1", 1), Series("Short", "N.1", 1)}
+        MakeWorkbook(Folder)
+        ' The axis limits are not in the saved text, so the sheet is made once more in a new book.
+        tarpSession.xlApp = New Microsoft.Office.Interop.Excel.Application
+        Dim Book = tarpSession.xlApp.Workbooks.Add()
+        tarpGlobals.LogStream = New Common.StreamWriterPlus(Path.Combine(Folder, "strips.log"))
+        Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
+        Try
+            tarpGlobals.CurSession.CreateXLStripCharts(Book)
+        Finally
+            Answer.Stop()
+            tarpGlobals.LogStream.Close()
+            tarpGlobals.LogStream = Nothing
+            tarpSession.xlApp = Nothing
+        End Try
+        ' The stand-in keeps a sheet's embedded charts out of its public members.
+        Dim Axis = Member(Member(Book.Worksheets("Strips"), "ChartObjects"), "Items")(0).Chart.Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory)
+        Assert.Empty(Messages)
+        Assert.Equal("11.00000", CStr(Axis.MaximumScale))
     End Sub
 
     <Fact>
@@ -304,6 +345,28 @@ Public Class SheetRuleTests
         Assert.StartsWith("=(SUMIF('Temps'!", DiffOf)
         Assert.Contains("'Temps" & Max & "-SUMIF('Temps2'!", DiffOf)
         Assert.EndsWith("'Temps2" & Max & ")", DiffOf)
+    End Sub
+
+    ''' <summary>
+    ''' "Min(A;B)" and "A - B" columns after a derived data set's column read their data sets' Max
+    ''' column, with no message.
+    ''' </summary>
+    <Fact>
+    Public Sub ColumnsAfterADerivedColumnReadTheirDataSets()
+        Dim Folder As String = NewRun()
+        AddTemps(Folder)
+        AddDerivedDifference(Folder)
+        tarpSession.tarpDerivedDataSets("Diff").LastCycleStart = 0 : tarpSession.tarpDerivedDataSets("Diff").LastCycleEnd = 1
+        tarpSession.tarpTables.Add("Table1")
+        With tarpSession.tarpTables("Table1")
+            .NodeNos = {"", "PANEL.1"}
+            .Parameters = {"", "Max", "Max", "Max - Max"} : .SourceSheets = {"", "Diff", "Min(Temps;Temps)", "Temps - Temps"}
+            .Conditional1 = {"", "", "", ""} : .Conditional2 = {"", "", "", ""} : .Conditional3 = {"", "", "", ""}
+        End With
+        Dim Book = MakeWorkbookAnswered(Folder), Max As String = Column("Temps", ColOf(Book("Temps"), "Max"), 3, 431072) & "))"
+        Assert.Empty(Messages)
+        Assert.EndsWith(Max, Cell(Book("Table1"), 4, 3))
+        Assert.EndsWith(Max, Cell(Book("Table1"), 4, 4))
     End Sub
 
     ''' <summary>

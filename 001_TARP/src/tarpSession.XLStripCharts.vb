@@ -153,14 +153,16 @@ Partial Public Class tarpSession
                     With tarpDataSets(tarpStripCharts(StripChartNo).SeriesData(SrsNo).SourceSheetName)
 
                         'Get Minimum and Maximum X (Time) values
-                        If .TimeSteps(.LastCycleStart) < MinimumXValue Then
+                        ' The extremes are kept in display units, so each time is compared in
+                        ' them (the factor is 1 for equal units).
+                        If .TimeSteps(.LastCycleStart) * .ConversionArray(0, .ConvertTimeFrom, .ConvertTimeTo, 0) < MinimumXValue Then
                             MinimumXValue = .TimeSteps(.LastCycleStart)
                             ' When source and target units differ, times are converted to display
                             ' units by the ConversionArray factor.
                             If .ConvertTimeFrom <> .ConvertTimeTo Then MinimumXValue = MinimumXValue * .ConversionArray(0, .ConvertTimeFrom, .ConvertTimeTo, 0)
                         End If
 
-                        If .TimeSteps(.LastCycleEnd) > MaximumXValue Then
+                        If .TimeSteps(.LastCycleEnd) * .ConversionArray(0, .ConvertTimeFrom, .ConvertTimeTo, 0) > MaximumXValue Then
                             MaximumXValue = .TimeSteps(.LastCycleEnd)
                             If .ConvertTimeFrom <> .ConvertTimeTo Then MaximumXValue = MaximumXValue * .ConversionArray(0, .ConvertTimeFrom, .ConvertTimeTo, 0)
                         End If

@@ -353,9 +353,10 @@ Partial Public Class tarpSession
                 If NodeSheetRow Then NodesheetrowOffset = 1 Else NodesheetrowOffset = 0
 
                 ' Each loop may overwrite SheetType, so a later collection wins on a name clash. A
-                ' sheet found in no collection, such as NodeInfo or a Min(...) list, keeps the
-                ' SheetType left by the previous column (0 on the first).
+                ' sheet found in no collection, such as NodeInfo, a Min(...) list or an "A - B"
+                ' difference, takes 0: lists and differences name regular data sets only.
                 For j = 1 To tarpTables(SheetIdx).Parameters.GetUpperBound(0)
+                    SheetType = 0
                     For k = 0 To tarpDataSets.Count - 1
                         If tarpTables(SheetIdx).SourceSheets(j) = tarpDataSets(k).SheetName Then SheetType = 0 : Exit For
                     Next
@@ -415,14 +416,14 @@ Partial Public Class tarpSession
                     CompareString = "MID(RC" & IIf(CheckValue = 0, "1", "2") & ",1,LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-(LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-LEN(TRIM(RC" & IIf(CheckValue = 0, "1", "2") & ")))/2)"
                     If CSng(l.Application.Version.ToString.Trim) >= 12 Then
                         ' If the header in row 2 is Min/MinCase (or Max/MaxCase), the node appears
-                        ' in NodeInfo columns D–I, and the source key column holds "Min"+node,
-                        ' then the key becomes "Min"+node (or "Max"+node). Otherwise the key is
+                        ' in NodeInfo columns D–I, and the source key column holds "Min"+node (or
+                        ' "Max"+node), then the key becomes that prefixed name. Otherwise the key is
                         ' the node cell with its trailing half of padding removed. For example, "
                         ' G1  " (LEN 6, TRIM 2) gives MID(x,1,6-2) = "  G1". Ranges end at row
                         ' 65536 below version 12 and at 431072 otherwise.
-                        SearchForLimit = "IF(AND(OR(R2C=""Min"",R2C=""MinCase""),COUNTIF('NodeInfo'!R2C4:R431072C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R431072C" & LeftColumnCount + 1 & ",""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),IF(AND(OR(R2C=""Max"",R2C=""MaxCase""),COUNTIF('NodeInfo'!R2C4:R431072C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R431072C" & LeftColumnCount + 1 & ",""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Max"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),MID(RC" & IIf(CheckValue = 0, "1", "2") & ",1,LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-(LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-LEN(TRIM(RC" & IIf(CheckValue = 0, "1", "2") & ")))/2)))"
+                        SearchForLimit = "IF(AND(OR(R2C=""Min"",R2C=""MinCase""),COUNTIF('NodeInfo'!R2C4:R431072C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R431072C" & LeftColumnCount + 1 & ",""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),IF(AND(OR(R2C=""Max"",R2C=""MaxCase""),COUNTIF('NodeInfo'!R2C4:R431072C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R431072C" & LeftColumnCount + 1 & ",""Max"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Max"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),MID(RC" & IIf(CheckValue = 0, "1", "2") & ",1,LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-(LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-LEN(TRIM(RC" & IIf(CheckValue = 0, "1", "2") & ")))/2)))"
                     Else
-                        SearchForLimit = "IF(AND(OR(R2C=""Min"",R2C=""MinCase""),COUNTIF('NodeInfo'!R2C4:R65536C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R65536C" & LeftColumnCount + 1 & ",""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),IF(AND(OR(R2C=""Max"",R2C=""MaxCase""),COUNTIF('NodeInfo'!R2C4:R65536C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R65536C" & LeftColumnCount + 1 & ",""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Max"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),MID(RC" & IIf(CheckValue = 0, "1", "2") & ",1,LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-(LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-LEN(TRIM(RC" & IIf(CheckValue = 0, "1", "2") & ")))/2)))"
+                        SearchForLimit = "IF(AND(OR(R2C=""Min"",R2C=""MinCase""),COUNTIF('NodeInfo'!R2C4:R65536C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R65536C" & LeftColumnCount + 1 & ",""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Min"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),IF(AND(OR(R2C=""Max"",R2C=""MaxCase""),COUNTIF('NodeInfo'!R2C4:R65536C9,TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0,COUNTIF('" & tarpTables(SheetIdx).SourceSheets(j) & "'!R2C" & LeftColumnCount + 1 & ":R65536C" & LeftColumnCount + 1 & ",""Max"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "))<>0),""Max"" & TRIM(RC" & IIf(CheckValue = 0, "1", "2") & "),MID(RC" & IIf(CheckValue = 0, "1", "2") & ",1,LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-(LEN(RC" & IIf(CheckValue = 0, "1", "2") & ")-LEN(TRIM(RC" & IIf(CheckValue = 0, "1", "2") & ")))/2)))"
                     End If
                     ' Markers remain in the cell text of group names, so they are removed from the
                     ' key before it is matched against source sheets.

@@ -210,7 +210,13 @@ Partial Class tarpTable_Properties
                 ' is picked.
                 If Not (Sheets_NonMulti1.SelectedIndex = -1) Then
                     Timesteps1.Items.Clear()
-                    Dim tdset As tarpSession.tarpDataSetCollection.tarpDataSet = tarpSession.tarpDataSets(Sheets_NonMulti1.SelectedItem.ToString)
+                    ' A derived data set sheet, which also offers "Timestep", lists its own
+                    ' timesteps.
+                    Dim tdset As tarpSession.tarpDataSetCollection.tarpDataSet = Nothing
+                    For i = 0 To tarpSession.tarpDerivedDataSets.Count - 1
+                        If Sheets_NonMulti1.SelectedItem.ToString = tarpSession.tarpDerivedDataSets(i).SheetName Then tdset = tarpSession.tarpDerivedDataSets(i)
+                    Next
+                    If IsNothing(tdset) Then tdset = tarpSession.tarpDataSets(Sheets_NonMulti1.SelectedItem.ToString)
                     For i = 0 To tdset.NoTimesteps - 1
                         ' Only timesteps flagged for output are listed, so a position in
                         ' Timesteps1 does not match the timestep index i.
