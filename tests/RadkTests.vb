@@ -406,6 +406,25 @@ Public Class RadkTests
         Assert.Equal(0.03F, Radks.tmmNodes("PANEL.10").CapValue, 5)
         Assert.Equal(0.04F, Radks.tmmNodes("SPACE.1").CapValue, 5)
     End Sub
+
+    ''' <summary>
+    ''' A SINDA/G radk file starts its conductors with a BCD 3 header, which is read as its header:
+    ''' SPACE.1 sums both conductors.
+    ''' </summary>
+    <Fact>
+    Public Sub RadkFile_SindaGHeaderIsReadAsHeader()
+        Dim Main As tarpMain = StartMain(), Work As String = NewWork(""), Answer As Timer = AnswerDialogs(Function(Dialog) False)
+        File.WriteAllLines(Path.Combine(Work, "sindag.rdk"), {"       BCD 3CONDUCTOR DATA, RADK", "     -1, PANEL.10, SPACE.1, 0.0300", "     -2, BOX.10, SPACE.1, 0.0100"})
+        Dim Radks As New ThermalModel With {.FileName = Path.Combine(Work, "sindag.rdk"), .FileType = "SINDA/G"}
+        Try
+            Radks.ReadRadkFile()
+        Finally
+            Answer.Stop()
+            Main.Dispose()
+        End Try
+        Assert.Empty(Messages)
+        Assert.Equal(0.04F, Radks.tmmNodes("SPACE.1").CapValue, 5)
+    End Sub
 #End Region
 
 #Region "Rules"

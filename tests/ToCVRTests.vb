@@ -183,6 +183,25 @@ Public Class ToCVRTests
     End Sub
 
     ''' <summary>
+    ''' A radk file whose one conductor (RACK.5 to SPACE.9) reaches no node with temperatures stops
+    ''' the backload calculation: ToCVR says so and writes no backloads or sinks.
+    ''' </summary>
+    <Fact>
+    Public Sub ConvertFiles_BackloadCalculationFails_SaysSo()
+        Dim Folder As String = Inputs() & Path.DirectorySeparatorChar, Out As TextWriter = Console.Out, Written As New StringWriter
+        File.WriteAllText(Folder & "rack.rdk", File.ReadAllText(Folder & "rack.rdk").Replace("WALL.1", "SPACE.9"))
+        ToCVR.ToCVR.COVeRScratchDirectory = Folder
+        Console.SetOut(Written)
+        Try
+            ToCVR.ToCVR.ConvertFiles(String.Format("-T {0}rack.out -H {0}rack.hrt -R {0}rack.rdk -BS", Folder))
+        Finally
+            Console.SetOut(Out)
+        End Try
+        Assert.Contains("ERROR: Backloads and sinks could not be calculated", Written.ToString)
+        Assert.DoesNotContain("Sinks written to", Written.ToString)
+    End Sub
+
+    ''' <summary>
     ''' A file name that is last on the command line and does not exist is left out: the run
     ''' goes on with the other files (rack.out's temperatures still make rack.cvr).
     ''' </summary>

@@ -25,7 +25,7 @@ Partial Public Class ThermalModel
         ' Progress must be given whenever FormOutput is True.
         Dim L As Integer
         Dim InputStr As String
-        Dim RadkHeaderChr As String
+        Dim RadkHeaderChr As String = "HEADER"
         Dim RadkNoteChr As String
         Dim RadkContinuationChr As String
         Dim RadkComments As String
@@ -151,13 +151,14 @@ Partial Public Class ThermalModel
             Else
                 'Parse data into appropriate fields
                 If InputStr.ToUpper.Trim Like "$*" Then
-                    ' "$" and HEADER lines fall through to the reset of RadkComments below. FAC,
+                    ' "$" and header lines fall through to the reset of RadkComments below. FAC,
                     ' PSTART and PSTOP lines jump past it and keep pending notes.
                     InputStr = ""
-                ElseIf InputStr.ToUpper.Trim Like ("HEADER" & "*") Then
-                    ' The submodel is the text after the first comma ("HEADER CONDUCTOR DATA,
-                    ' WALL" gives "WALL"). With no comma, IndexOf returns -1 and the whole trimmed
-                    ' line is kept.
+                ElseIf InputStr.ToUpper.Trim Like (RadkHeaderChr.Trim & "*") Then
+                    ' A header line starts with the format's marker, trimmed ("BCD 3" for
+                    ' SINDA/G, else "HEADER"). The submodel is the text after the first comma
+                    ' ("HEADER CONDUCTOR DATA, WALL" gives "WALL"). With no comma, IndexOf returns
+                    ' -1 and the whole trimmed line is kept.
                     Submodel = InputStr.Substring(InputStr.IndexOf(",") + 1).Trim()
                 ElseIf InputStr.Trim.ToUpper Like ("FAC" & "*") Then
                     GoTo Label0
@@ -312,7 +313,7 @@ Label0:
         X1 = 0
         ' This allows up to 1001 distinct submodels.
         ReDim tarpGlobals.tmmRadkSubmodels(1000)
-        ' Submodel is Nothing when the file has no HEADER line. Otherwise it holds the last HEADER
+        ' Submodel is Nothing when the file has no header line. Otherwise it holds the last header
         ' seen and is placed first in the list.
         If IsNothing(Submodel) Then Submodel = ""
         If Submodel = "" Then
@@ -373,7 +374,7 @@ Label0:
                 'Parse data into appropriate fields
                 If InputStr.ToUpper.Trim Like "$*" Then
                     InputStr = ""
-                ElseIf InputStr.ToUpper.Trim Like ("HEADER" & "*") Then
+                ElseIf InputStr.ToUpper.Trim Like (RadkHeaderChr.Trim & "*") Then
                     Submodel = InputStr.Substring(InputStr.IndexOf(",") + 1).Trim()
                 ElseIf InputStr.Trim.ToUpper Like ("FAC" & "*") Then
                     GoTo Label1

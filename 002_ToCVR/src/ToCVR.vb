@@ -674,7 +674,12 @@ Module ToCVR
                 .IgnoreSelfView = False
 
                 Console.WriteLine("Calculating Backloads and Sinks")
+                ErrorEncountered = False
                 .Calculate()
+                If ErrorEncountered Then
+                    Console.WriteLine("ERROR: Backloads and sinks could not be calculated")
+                    Exit Sub
+                End If
 
             End With
 

@@ -968,7 +968,8 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
-        Stop
+        ' The arrays are unfinished, so the caller writes no backloads or sinks from them.
+        ErrorEncountered = True
         Exit Sub
         Resume
 
