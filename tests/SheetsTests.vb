@@ -179,8 +179,9 @@ Public Class SheetJobTests
     End Sub
 
     ''' <summary>
-    ''' Two data sets in seconds shown in minutes: the time axis runs one step past the longer
-    ''' one's 10 min, though the shorter one's 300 s exceeds 10 before it is converted.
+    ''' Two data sets in seconds shown in minutes: the strip chart's and the plot's time axes run
+    ''' one step past the longer one's 10 min, though the shorter one's 300 s exceeds 10 before it
+    ''' is converted.
     ''' </summary>
     <Fact>
     Public Sub StripChartTimeAxisSpansEveryDataSetInShownUnits()
@@ -196,6 +197,8 @@ Public Class SheetJobTests
         Next
         tarpSession.tarpStripCharts.Add("Strips")
         tarpSession.tarpStripCharts("Strips").SeriesData = {Nothing, Series("Long", "N.1", 1), Series("Short", "N.1", 1)}
+        tarpSession.tarpPlots.Add("Plot")
+        tarpSession.tarpPlots("Plot").SeriesData = {Nothing, Series("Long", "N.1"), Series("Short", "N.1")}
         MakeWorkbook(Folder)
         ' The axis limits are not in the saved text, so the sheet is made once more in a new book.
         tarpSession.xlApp = New Microsoft.Office.Interop.Excel.Application
@@ -204,6 +207,7 @@ Public Class SheetJobTests
         Dim Answer As Windows.Forms.Timer = AnswerDialogs(Function(Dialog) False)
         Try
             tarpGlobals.CurSession.CreateXLStripCharts(Book)
+            tarpGlobals.CurSession.CreateXLPlots(Book)
         Finally
             Answer.Stop()
             tarpGlobals.LogStream.Close()
@@ -214,6 +218,7 @@ Public Class SheetJobTests
         Dim Axis = Member(Member(Book.Worksheets("Strips"), "ChartObjects"), "Items")(0).Chart.Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory)
         Assert.Empty(Messages)
         Assert.Equal("11.00000", CStr(Axis.MaximumScale))
+        Assert.Equal("11.00000", CStr(Book.Charts("Plot").Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory).MaximumScale))
     End Sub
 
     <Fact>

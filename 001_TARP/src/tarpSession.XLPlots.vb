@@ -132,13 +132,13 @@ Partial Public Class tarpSession
                     FilteredDataSheet = tarpDerivedDataSets.Item(tarpPlots.Item(X).SeriesData(A).SourceSheetName.Replace("DerivedDataSet:", ""))
 
                     'X axis limits
-                    If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart) < ch Then
+                    If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart) * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0) < ch Then
                         ch = CType(FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleStart), Single)
                         If FilteredDataSheet.ConvertTimeFrom <> FilteredDataSheet.ConvertTimeTo Then
                             ch = ch * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0)
                         End If
                     End If
-                    If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd) > Ci Then
+                    If FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd) * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0) > Ci Then
                         Ci = CType(FilteredDataSheet.TimeSteps(FilteredDataSheet.LastCycleEnd), Single)
                         If FilteredDataSheet.ConvertTimeFrom <> FilteredDataSheet.ConvertTimeTo Then
                             Ci = Ci * FilteredDataSheet.ConversionArray(0, FilteredDataSheet.ConvertTimeFrom, FilteredDataSheet.ConvertTimeTo, 0)
@@ -245,13 +245,13 @@ Partial Public Class tarpSession
                     DataSheet = tarpDataSets.Item(tarpPlots.Item(X).SeriesData(A).SourceSheetName)
 
                     'X axis limits
-                    If DataSheet.TimeSteps(DataSheet.LastCycleStart) < ch Then
+                    If DataSheet.TimeSteps(DataSheet.LastCycleStart) * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0) < ch Then
                         ch = CType(DataSheet.TimeSteps(DataSheet.LastCycleStart), Single)
                         If DataSheet.ConvertTimeFrom <> DataSheet.ConvertTimeTo Then
                             ch = ch * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0)
                         End If
                     End If
-                    If DataSheet.TimeSteps(DataSheet.LastCycleEnd) > Ci Then
+                    If DataSheet.TimeSteps(DataSheet.LastCycleEnd) * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0) > Ci Then
                         Ci = CType(DataSheet.TimeSteps(DataSheet.LastCycleEnd), Single)
                         If DataSheet.ConvertTimeFrom <> DataSheet.ConvertTimeTo Then
                             Ci = Ci * DataSheet.ConversionArray(0, DataSheet.ConvertTimeFrom, DataSheet.ConvertTimeTo, 0)
