@@ -187,6 +187,27 @@ Public Class DataJobTests
         Assert.Equal({"Error encountered during processing." & vbCrLf & "Please check log file: " & tarpGlobals.LogFile}, Messages.Skip(1))
     End Sub
 
+    ''' <summary>
+    ''' A compare heat map on data sets, with fewer than the six it asks for and a second model of
+    ''' no known type, still gives the data set's sheet.
+    ''' </summary>
+    <Fact>
+    Public Sub ACompareHeatMapOnTooFewDataSetsKeepsTheirSheets()
+        Dim Folder As String = NewRun(), Config As String = InstallTemplate(Folder), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover", "model.inp")
+        Try
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HeatMap.xlsm"), Path.Combine(Folder, "config", "BRIRENEX", "HeatMap.xlsm"))
+            AddDataSet("Temps", Path.Combine(Folder, "twosub.out"))
+            tarpSession.tarpWorkBookProperties.CompareHeatMap = True
+            tarpSession.AdditionalFiles.InputFileA = Model : tarpSession.AdditionalFiles.InputFileB = Model
+            Dim Book = MakeWorkbookAnswered(Folder)
+            Assert.DoesNotContain(Messages, Function(Message) Message.StartsWith("Error in MakeXL"))
+            Assert.Equal(New Double() {20, 22}, RowValues(Book("Temps"), "PANEL.1", 2))
+        Finally
+            tarpSession.tarpWorkBookProperties.CompareHeatMap = False
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Config)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DerivedDataSetsSubtractAndDifferentiate()
         Dim Folder As String = NewRun()
@@ -507,6 +528,38 @@ Public Class DataRuleTests
         Assert.Equal(New Integer() {0, 1, 2}, {Backloads.SSIndex, Backloads.LastCycleStart, Backloads.LastCycleEnd})
     End Sub
 
+    ''' <summary>
+    ''' A backload's sink sheet, made as the workbook run makes it, takes each node's weighting from
+    ''' the conductor sums of its sink file, also where a comment follows a sum directly (data/radk's
+    ''' backload: PANEL.10 0.032, PANEL.20 0.026).
+    ''' </summary>
+    <Fact>
+    Public Sub SinkSheetWeightingsKeepSumsWithACommentRightAfterThem()
+        Dim Folder As String = NewRun(), Radk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "radk"), Sinks As String = Path.Combine(Folder, "case.snk")
+        For Each Name In {"model.rdk", "model.out", "heat.csv"}
+            File.Copy(Path.Combine(Radk, Name), Path.Combine(Folder, Name))
+        Next
+        File.WriteAllText(Path.Combine(Folder, "backload.trp"), File.ReadAllText(Path.Combine(Radk, "backload.trp")).Replace("%DIR%", Folder).Replace("%WORK%", Folder))
+        tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "backload.trp"))
+        tarpSession.tarpBackloads(0).Calculate()
+        tarpSession.tarpBackloads(0).OutputEqSinks()
+        File.WriteAllLines(Sinks, File.ReadAllLines(Sinks).Select(Function(Line) If(Line Like "*PANEL.#0,*", Line.TrimEnd & "$ sum", Line)))
+        Dim Book = New Microsoft.Office.Interop.Excel.Application().Workbooks.Add()
+        tarpGlobals.LogFile = Path.Combine(Folder, "run.log")
+        tarpGlobals.LogStream = New Common.StreamWriterPlus(tarpGlobals.LogFile)
+        tarpSession.tarpDataSets.Add("Panel_Snk")
+        With tarpSession.tarpDataSets("Panel_Snk")
+            .SourceFile = Sinks : .SourceParameter = "Sink" : .SourceFormat = "TARP"
+            .GetCSVData()
+            .WriteDataToExcel(Book, 0, 6, True, True)
+            .LocalGroups = tarpSession.tarpGroups.Clone
+            .CreateGroupsOnBLSinkDataSetSheetsSinks(Book, tarpSession.tarpDataSets.Count - 1, True, False, Nothing, Nothing, 6)
+        End With
+        tarpGlobals.LogStream.Close()
+        tarpGlobals.LogStream = Nothing
+        Assert.Equal({"PANEL.10", "0.032", "PANEL.20", "0.026"}, {3, 4}.SelectMany(Function(Row) {7, 6}.Select(Function(Column) CStr(Book.Worksheets("Panel_Snk").Cells(Row, Column).Value))))
+    End Sub
+
     <Fact>
     Public Sub OutputTimestepSelectionSurvivesARereadAndFiltersTheSheetRows()
         Dim Folder As String = NewRun()
@@ -636,7 +689,7 @@ Public Class UserDataSetTests
     ''' <summary>
     ''' The sheet of a user data set whose dialog was given the model and these rows, in a session
     ''' whose groups PANELS and BOXES hold the panel and box nodes (PANELS' subgroup HOT holds
-    ''' PANEL.20); the messages are in Messages.
+    ''' PANEL.20), or Nothing when the run made none; the messages are in Messages.
     ''' </summary>
     Private Shared Function UserDataSetSheet(ByVal Rows() As String) As List(Of String())
         Dim Folder As String = NewRun(), Model As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "cover")
@@ -663,12 +716,24 @@ Public Class UserDataSetTests
         tarpGlobals.ValidLicense = True
         Try
             Book = MakeWorkbook(Folder)
+            AwaitAFailedRunsLastMessage()
         Finally
             tarpGlobals.ValidLicense = False
             Answer.Stop()
         End Try
-        Return Book(DataSet.SheetName)
+        Return If(Book.ContainsKey(DataSet.SheetName), Book(DataSet.SheetName), Nothing)
     End Function
+
+    ''' <summary>
+    ''' After a run that met an error, waits for its last message, which comes from its own thread.
+    ''' </summary>
+    Private Shared Sub AwaitAFailedRunsLastMessage()
+        Dim Start As Date = Now
+        Do While tarpGlobals.ErrorEncountered AndAlso Not Messages.Any(Function(M) M.StartsWith("Error encountered")) AndAlso (Now - Start).TotalSeconds < 5
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
 
     <Fact>
     Public Sub UserDataSetSheetHoldsTheHeatFlowsBetweenNodesSubmodelsAndGroups()
@@ -719,6 +784,47 @@ Public Class UserDataSetTests
     End Sub
 
     ''' <summary>
+    ''' Rows of heats alone give their heats with no message: PANEL.10 5 and 6, PANELS 9 and 10.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetHeatRowsAloneGiveTheirHeats()
+        Dim Sheet = UserDataSetSheet({"NOD:HEAT(PANEL.10)", "GRP:HEAT(PANELS)"})
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {5, 6}, RowValues(Sheet, "NOD:HEAT(PANEL.10)", 2))
+        Assert.Equal(New Double() {9, 10}, RowValues(Sheet, "GRP:HEAT(PANELS)", 2))
+    End Sub
+
+    ''' <summary>
+    ''' Rows of conductances alone give the conductances between their nodes with no message:
+    ''' BOX.2 (0.25) and the radk conductor 1001 (0.002).
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetConductanceRowsAloneGiveTheirConductances()
+        Dim Sheet = UserDataSetSheet({"NOD:GL(BOX.10|PANEL.10)", "NOD:GR(BOX.10|PANEL.10)"})
+        Assert.Empty(Messages)
+        Assert.Equal(New Double() {0.25, 0.25}, RowValues(Sheet, "NOD:GL(BOX.10|PANEL.10)", 2))
+        Assert.Equal(New Double() {0.002, 0.002}, RowValues(Sheet, "NOD:GR(BOX.10|PANEL.10)", 2))
+    End Sub
+
+    ''' <summary>
+    ''' A row whose variable is not in the list is named in a message and filled as a node that is
+    ''' not found, while the other rows keep their values. A row without its parenthesis ends the
+    ''' calculation with a message (the run then fails on the empty set), and the session's tree is
+    ''' joined again.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDataSetRowsThatCannotBeReadAreReported()
+        Dim Sheet = UserDataSetSheet({"NOD:TEMP(PANEL.10)", "NOD:TMP(PANEL.10)"})
+        Assert.Equal({"Variable in NOD:TMP(PANEL.10) not found"}, Messages)
+        Assert.Equal(New Double() {20, 22}, RowValues(Sheet, "NOD:TEMP(PANEL.10)", 2))
+        Assert.Equal(New Double() {9.9999E+36, 9.9999E+36}, RowValues(Sheet, "NOD:TMP(PANEL.10)", 2))
+
+        UserDataSetSheet({"NOD:TEMP PANEL.10"})
+        Assert.StartsWith("Error in UserDataSet.Calculate method", Messages(0))
+        Assert.NotNull(tarpSession.TreeView)
+    End Sub
+
+    ''' <summary>
     ''' A new user data set leaves the session's data sets and heat maps alone, and is written to
     ''' the session before its dialog has given it rows, with the dialog's radiation constants.
     ''' </summary>
@@ -741,11 +847,12 @@ Public Class UserDataSetTests
     ''' <summary>
     ''' A user data set read from a session file as TARP writes it, with no heat or radk file, gives
     ''' its flows in Make Workbook with no message. The rig (data/userflows): WALL.1-WALL.2 G 0.8,
-    ''' WALL.2-RACK.5 G 0.3, radk WALL.1-RACK.5 0.005, times 0, 100 and 200.
+    ''' WALL.2-RACK.5 G 0.3, radk WALL.1-RACK.5 0.005, times 0, 100 and 200. With its output file
+    ''' gone, the next run says so first and gives no sheet, not the last run's flows.
     ''' </summary>
     <Fact>
     Public Sub AUserDataSetReadFromASessionWithoutAHeatFileGivesItsFlows()
-        Dim Folder As String = NewRun(), Book As Dictionary(Of String, List(Of String()))
+        Dim Folder As String = NewRun(), Book, Again As Dictionary(Of String, List(Of String())), First As List(Of String)
         For Each Name As String In {"rig.out", "rig.inp", "rig.rdk"}
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "userflows", Name), Path.Combine(Folder, Name))
         Next
@@ -755,11 +862,18 @@ Public Class UserDataSetTests
         Try
             tarpGlobals.MainForm.OpenSession(Path.Combine(Folder, "rig.trp"))
             Book = MakeWorkbook(Folder)
+            First = Messages.ToList
+            File.Delete(Path.Combine(Folder, "rig.out")) : File.Delete(Path.Combine(Folder, "run.xlsx"))
+            Again = MakeWorkbook(Folder)
+            AwaitAFailedRunsLastMessage()
         Finally
             tarpGlobals.ValidLicense = False
             Answer.Stop()
         End Try
-        Assert.Empty(Messages)
+        Assert.Empty(First)
+        Assert.Equal("Source File not specified for UserDataSet...exiting", Messages(0))
+        Assert.False(Again.ContainsKey("Flows"))
+        Assert.NotNull(tarpSession.TreeView)
         Assert.Equal(New Double() {2.4, 3.2, 3.2}, RowValues(Book("Flows"), "NOD:HFL(WALL.1|WALL.2)", 3).Select(Function(V) Math.Round(V, 4)))
         Assert.Equal(New Double() {0.7718, 0.8148, 0.7519}, RowValues(Book("Flows"), "NOD:HFR(WALL.1|RACK.5)", 3).Select(Function(V) Math.Round(V, 4)))
         Assert.Equal(New Double() {-6.6, -6.6, -6}, RowValues(Book("Flows"), "SUB:HFL(WALL|RACK)", 3).Select(Function(V) Math.Round(V, 4)))

@@ -644,7 +644,9 @@ LASTCOLUMN:
                 Else
                     ' For heat maps, the model is read from InputFileA. If its file type is
                     ' unknown, it falls back to the first dataset's format, then to the first
-                    ' binary heatmap's format. A compare heat map also reads InputFileB into pXL2.
+                    ' binary heatmap's format. A compare heat map also reads InputFileB into pXL2,
+                    ' whose type falls back to the second binary heatmap's format or, when there
+                    ' is one, to that of dataset 3, the first of the second T, Q, G triple.
                     If tarpWorkBookProperties.HeatMap Or tarpWorkBookProperties.CompareHeatMap Then
                         tarpGlobals.LogStream.WriteLine(Now.ToString("MM/dd/yyyy HH:mm:ss") & ": Reading SINDA/TAK Descriptions/Node Pairings")
                         SteadyState.FileName = AdditionalFiles.InputFileA
@@ -666,7 +668,7 @@ LASTCOLUMN:
                             If pXL2.FileType = "" Then
                                 If tarpBinaryHeatmaps.Count > 0 Then
                                     pXL2.FileType = tarpBinaryHeatmaps(1).TMMFormat
-                                Else
+                                ElseIf tarpDataSets.Count > 3 Then
                                     pXL2.FileType = tarpDataSets(3).SourceFormat
                                 End If
                             End If
@@ -1006,12 +1008,15 @@ LASTCOLUMN:
                                 For k = 0 To NodeListLast
                                     If NewNodeStr2 = NodeListNumbers(k) Then Exit For
                                 Next k
-                                If k = NodeListLast Then
+                                ' A prefix not yet listed is added, as for the node names above.
+                                If k = NodeListLast + 1 Then
                                     If NodeListLast = 0 Then
-                                        NewNodeStr = NodeListNumbers(0)
+                                        NewNodeStr = NewNodeStr2
                                     Else
-                                        NewNodeStr = NewNodeStr & "," & NodeListNumbers(i)
+                                        NewNodeStr = NewNodeStr & "," & NewNodeStr2
                                     End If
+                                    NodeListNumbers(k) = NewNodeStr2
+                                    NodeListLast += 1
                                 End If
                             Else
                                 NewNodeStr = ""

@@ -610,9 +610,9 @@ Partial Public Class tarpSession
                                         SinkL(NoLines) = ParsedLine(2)
                                         If ParsedLine(3).IndexOf("$") <> -1 Then   'We found a comment on the line
                                             ' The text before "$" is kept and trimmed. For example
-                                            ' "  3.7 $ note" has "$" at index 6, so Substring(0,
-                                            ' 5) gives "  3.7", trimmed to "3.7".
-                                            SinkR(NoLines) = ParsedLine(3).Substring(0, ParsedLine(3).IndexOf("$") - 1).Trim
+                                            ' "  3.7$ note" has "$" at index 5, so Substring(0, 5)
+                                            ' gives "  3.7", trimmed to "3.7".
+                                            SinkR(NoLines) = ParsedLine(3).Substring(0, ParsedLine(3).IndexOf("$")).Trim
                                         Else
                                             SinkR(NoLines) = ParsedLine(3)
                                         End If

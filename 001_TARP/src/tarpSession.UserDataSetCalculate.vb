@@ -43,13 +43,15 @@ Namespace TARP
 
                     ' The label L0 sits right below, so the first pass reaches it with Err.Number
                     ' 0 and runs the Else branch. Any later run-time error jumps back to L0, shows
-                    ' the message and leaves the Sub. Nothing after the failing step runs,
-                    ' including the reset of IsRunning at the end.
+                    ' the message, joins the session's tree again if it is still held in TC and
+                    ' leaves the Sub. Nothing else after the failing step runs, including the reset
+                    ' of IsRunning at the end.
                     On Error GoTo L0
 
 L0:
                     If Err.Number <> 0 Then
                         MsgBox("Error in UserDataSet.Calculate method" & vbCrLf & Err.Description)
+                        If Not IsNothing(TC) Then TreeViewControl = TC
                     Else
                         Mod62 = Nothing
                         CalcStartTime = Now
@@ -59,21 +61,21 @@ L0:
 
                         'Create the Cover Input file.  If there is one in the directory already delete it....
 
-                        If SourceFile <> "" AndAlso FSO.FileExists(SourceFile) Then
-                            If FSO.FileExists(SourceFile) Then
-                                ' The cover file name is built from the parent folder and base
-                                ' name of SourceFile, with the .uds extension. When SourceFile is
-                                ' empty or missing, CoverFilename keeps whatever value it had.
-                                CoverFilename = FSO.GetParentFolderName(SourceFile) + "\" + FSO.GetBaseName(SourceFile) + ".uds"
-                            Else
-                                MsgBox("Source File not specified for UserDataSet...exiting")
-                                Exit Sub
-                            End If
-                            ' Any old cover file is removed, so CreateFile does not start from an
-                            ' existing file.
-                            If FSO.FileExists(CoverFilename) Then
-                                Kill(CoverFilename)
-                            End If
+                        If FSO.FileExists(SourceFile) Then
+                            ' The cover file name is built from the parent folder and base name
+                            ' of SourceFile, with the .uds extension. When SourceFile is empty or
+                            ' missing, the calculation ends here with the session's tree joined
+                            ' again, so no earlier cover file is read.
+                            CoverFilename = FSO.GetParentFolderName(SourceFile) + "\" + FSO.GetBaseName(SourceFile) + ".uds"
+                        Else
+                            MsgBox("Source File not specified for UserDataSet...exiting")
+                            TreeViewControl = TC
+                            Exit Sub
+                        End If
+                        ' Any old cover file is removed, so CreateFile does not start from an
+                        ' existing file.
+                        If FSO.FileExists(CoverFilename) Then
+                            Kill(CoverFilename)
                         End If
 
                         'Parse the UserRows into the HeatFlowData object
@@ -121,6 +123,9 @@ L0:
 
                                     'Need Heats
                                     HeatFlowData.ProcessHeats = True
+                                    'Need Temps: the output file's format is found on reading
+                                    'them, and each row is as wide as their time steps
+                                    HeatFlowData.ProcessTemps = True
 
                                 Case "ENV"
 
@@ -219,6 +224,9 @@ L0:
 
                                     'Need Conds
                                     HeatFlowData.ProcessConds = True
+                                    'Need Temps and the network, which the rows are read over
+                                    HeatFlowData.ProcessTemps = True
+                                    HeatFlowData.ProcessHeatFlows = True
 
                                 ' GK differs from GL and GR in also needing radiation data.
                                 Case "GK"
@@ -227,18 +235,23 @@ L0:
                                     HeatFlowData.ProcessConds = True
                                     'NEED Rads
                                     HeatFlowData.ProcessRadks = True
+                                    'Need Temps and the network, as for GL and GR
+                                    HeatFlowData.ProcessTemps = True
+                                    HeatFlowData.ProcessHeatFlows = True
 
                                 Case "CAP"
 
                                     'Need Caps
                                     HeatFlowData.ProcessCaps = True
+                                    'Need Temps, as for HEAT
+                                    HeatFlowData.ProcessTemps = True
 
                                 ' Every name handled by the loops further down must also be listed
                                 ' here, or the data it reads is never asked for in the cover file.
                                 Case Else
 
                                     'Problem....
-                                    Stop
+                                    MsgBox("Variable in " + UserRows(j) + " not found")
 
                             End Select
 
@@ -916,6 +929,13 @@ L0:
                                 Case "COND"
                                     'NA
                                 Case Else
+                                    ' A variable not found above keeps its row, filled as a name
+                                    ' that is not found.
+                                    VaryingNodeList(j - 1) = UserRows(j)
+                                    VaryingNodeIndexes(j - 1) = j - 1
+                                    For k = 0 To HeatFlowData.Temps.NoTimesteps - 1
+                                        VaryingData(j - 1, k) = 9.9999E+36!
+                                    Next
                             End Select
                         Next
 
