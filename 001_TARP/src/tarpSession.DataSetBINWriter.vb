@@ -123,9 +123,9 @@ Namespace TARP
                                         Components(SinkIndex) = ParsedString(2)
                                         'Conservative assumption in cbiosed
                                         If ParsedString(3).IndexOf("$") <> -1 Then
-                                            ' A trailing "$" remark is dropped together with the
-                                            ' character just before it, and the rest is trimmed.
-                                            Responses(SinkIndex) = ParsedString(3).Substring(0, ParsedString(3).IndexOf("$") - 1).Trim
+                                            ' A trailing "$" remark is dropped, and the rest is
+                                            ' trimmed.
+                                            Responses(SinkIndex) = ParsedString(3).Substring(0, ParsedString(3).IndexOf("$")).Trim
                                         Else
                                             Responses(SinkIndex) = ParsedString(3)
                                         End If

@@ -155,10 +155,9 @@ Partial Public Class tarpSession
                                     strFields = Common.ParseString(t, ",", dumlen, True)
                                     strarr(NodeCount) = strFields(2)
                                     If Not strFields(3).IndexOf("$") = -1 Then
-                                        ' Any trailing "$" comment is cut off, along with the
-                                        ' character just before the "$". Then the rest is trimmed,
-                                        ' so "0.25 $ note" becomes "0.25".
-                                        dblarr(NodeCount) = strFields(3).Substring(0, strFields(3).IndexOf("$") - 1).Trim
+                                        ' Any trailing "$" comment is cut off. Then the rest is
+                                        ' trimmed, so "0.25$ note" becomes "0.25".
+                                        dblarr(NodeCount) = strFields(3).Substring(0, strFields(3).IndexOf("$")).Trim
                                     Else
                                         dblarr(NodeCount) = strFields(3)
                                     End If
