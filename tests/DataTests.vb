@@ -784,23 +784,18 @@ Public Class UserDataSetTests
     End Sub
 
     ''' <summary>
-    ''' Rows of heats alone give their heats with no message: PANEL.10 5 and 6, PANELS 9 and 10.
+    ''' Rows of one kind alone give their values with no message: heats (PANEL.10 5 and 6,
+    ''' PANELS 9 and 10), and the conductances between their nodes (BOX.2 0.25 and the radk
+    ''' conductor 1001 0.002).
     ''' </summary>
     <Fact>
-    Public Sub UserDataSetHeatRowsAloneGiveTheirHeats()
+    Public Sub UserDataSetRowsOfOneKindAloneGiveTheirValues()
         Dim Sheet = UserDataSetSheet({"NOD:HEAT(PANEL.10)", "GRP:HEAT(PANELS)"})
         Assert.Empty(Messages)
         Assert.Equal(New Double() {5, 6}, RowValues(Sheet, "NOD:HEAT(PANEL.10)", 2))
         Assert.Equal(New Double() {9, 10}, RowValues(Sheet, "GRP:HEAT(PANELS)", 2))
-    End Sub
 
-    ''' <summary>
-    ''' Rows of conductances alone give the conductances between their nodes with no message:
-    ''' BOX.2 (0.25) and the radk conductor 1001 (0.002).
-    ''' </summary>
-    <Fact>
-    Public Sub UserDataSetConductanceRowsAloneGiveTheirConductances()
-        Dim Sheet = UserDataSetSheet({"NOD:GL(BOX.10|PANEL.10)", "NOD:GR(BOX.10|PANEL.10)"})
+        Sheet = UserDataSetSheet({"NOD:GL(BOX.10|PANEL.10)", "NOD:GR(BOX.10|PANEL.10)"})
         Assert.Empty(Messages)
         Assert.Equal(New Double() {0.25, 0.25}, RowValues(Sheet, "NOD:GL(BOX.10|PANEL.10)", 2))
         Assert.Equal(New Double() {0.002, 0.002}, RowValues(Sheet, "NOD:GR(BOX.10|PANEL.10)", 2))
